@@ -1,0 +1,6 @@
+Namespace TurningPoint
+Partial Public Class frmSessionMgmt
+    Inherits System.Windows.Forms.Form
+
+End Class
+End Namespace

@@ -1,0 +1,109 @@
+Namespace TurningPoint
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmUpdateProgress
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmUpdateProgress))
+        Me.TpOrangePanel1 = New TurningPoint.TPOrangePanel(Me.components)
+        Me.lblBytesDownloaded = New System.Windows.Forms.Label
+        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar
+        Me.lblMessage = New System.Windows.Forms.Label
+        Me.btnCancel = New System.Windows.Forms.Button
+        Me.TpOrangePanel1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'TpOrangePanel1
+        '
+        Me.TpOrangePanel1.Anchor = System.Windows.Forms.AnchorStyles.None
+        Me.TpOrangePanel1.Controls.Add(Me.lblBytesDownloaded)
+        Me.TpOrangePanel1.Controls.Add(Me.ProgressBar1)
+        Me.TpOrangePanel1.Controls.Add(Me.lblMessage)
+        Me.TpOrangePanel1.Controls.Add(Me.btnCancel)
+        Me.TpOrangePanel1.Location = New System.Drawing.Point(-1, 2)
+        Me.TpOrangePanel1.Name = "TpOrangePanel1"
+        Me.TpOrangePanel1.Size = New System.Drawing.Size(529, 226)
+        Me.TpOrangePanel1.TabIndex = 74
+        '
+        'lblBytesDownloaded
+        '
+        Me.lblBytesDownloaded.AutoSize = True
+        Me.lblBytesDownloaded.BackColor = System.Drawing.Color.White
+        Me.lblBytesDownloaded.Location = New System.Drawing.Point(42, 171)
+        Me.lblBytesDownloaded.Name = "lblBytesDownloaded"
+        Me.lblBytesDownloaded.Size = New System.Drawing.Size(61, 13)
+        Me.lblBytesDownloaded.TabIndex = 46
+        Me.lblBytesDownloaded.Text = "20/100 MB"
+        '
+        'ProgressBar1
+        '
+        Me.ProgressBar1.Location = New System.Drawing.Point(45, 110)
+        Me.ProgressBar1.Name = "ProgressBar1"
+        Me.ProgressBar1.Size = New System.Drawing.Size(431, 32)
+        Me.ProgressBar1.Style = System.Windows.Forms.ProgressBarStyle.Marquee
+        Me.ProgressBar1.TabIndex = 45
+        '
+        'lblMessage
+        '
+        Me.lblMessage.BackColor = System.Drawing.Color.White
+        Me.lblMessage.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblMessage.Location = New System.Drawing.Point(167, 69)
+        Me.lblMessage.Name = "lblMessage"
+        Me.lblMessage.Size = New System.Drawing.Size(193, 27)
+        Me.lblMessage.TabIndex = 44
+        Me.lblMessage.Text = "Downloading update..."
+        Me.lblMessage.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
+        '
+        'btnCancel
+        '
+        Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnCancel.Location = New System.Drawing.Point(429, 187)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(74, 24)
+        Me.btnCancel.TabIndex = 0
+        Me.btnCancel.Text = "Cancel"
+        Me.btnCancel.UseVisualStyleBackColor = True
+        '
+        'frmUpdateProgress
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(528, 228)
+        Me.Controls.Add(Me.TpOrangePanel1)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Name = "frmUpdateProgress"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "frmUpdateProgress"
+        Me.TpOrangePanel1.ResumeLayout(False)
+        Me.TpOrangePanel1.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents TpOrangePanel1 As TurningPoint.TPOrangePanel
+    Friend WithEvents lblMessage As System.Windows.Forms.Label
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents lblBytesDownloaded As System.Windows.Forms.Label
+End Class
+End Namespace
