@@ -1,0 +1,48 @@
+// Stand-in for the outside web servers the product talks to (they can't be had): one console program
+// that listens on 127.0.0.1 and answers SOAP requests for each service it hosts, keeping its state from
+// a data file (ServerData.xml, one section per service) and appending every call a client sends to a
+// record file. Services hosted now:
+//   tplicman.asmx  - the licence/roster web service of 010_LicenseManager (LicenseManagerService.cs)
+// More services are added by writing a SoapService subclass and listing it below.
+//
+// Start: mono Servers.exe [-port 8090] [-data ServerData.xml] [-record ServerRecord.log]
+// Defaults come from Servers.exe.config. It prints "Listening on http://127.0.0.1:PORT/" when ready
+// and runs until it is stopped.
+using System;
+using System.Configuration;
+using System.Threading;
+using System.Xml.Linq;
+
+namespace Servers
+{
+    public static class Program
+    {
+        public static int Main(string[] args)
+        {
+            string port = ConfigurationManager.AppSettings["Port"] ?? "8090";
+            string dataFile = ConfigurationManager.AppSettings["DataFile"] ?? "ServerData.xml";
+            string recordFile = ConfigurationManager.AppSettings["RecordFile"] ?? "ServerRecord.log";
+            for (int i = 0; i + 1 < args.Length; i += 2)
+            {
+                switch (args[i].TrimStart('-', '/').ToLowerInvariant())
+                {
+                    case "port": port = args[i + 1]; break;
+                    case "data": dataFile = args[i + 1]; break;
+                    case "record": recordFile = args[i + 1]; break;
+                    default:
+                        Console.Error.WriteLine("Usage: Servers.exe [-port N] [-data file.xml] [-record file.log]");
+                        return 2;
+                }
+            }
+
+            XElement data = XDocument.Load(dataFile).Root;
+            var host = new SoapHost(int.Parse(port), recordFile,
+                new LicenseManagerService(data.Element("LicenseManager") ?? new XElement("LicenseManager")));
+            host.Start();
+            Console.WriteLine("Listening on " + host.BaseUrl);
+            Console.Out.Flush();
+            Thread.Sleep(Timeout.Infinite);
+            return 0;
+        }
+    }
+}
