@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class ContextTaskPane
+Partial Class TPActionPane
     Inherits System.Windows.Forms.UserControl
 
     'UserControl overrides dispose to clean up the component list.
@@ -50,6 +50,39 @@ Partial Class ContextTaskPane
         Me.Ans10 = New System.Windows.Forms.GroupBox()
         Me.cboAns10Vals = New System.Windows.Forms.ComboBox()
         Me.Ans10ValLabel = New System.Windows.Forms.Label()
+        Me.gbSlideOpts = New System.Windows.Forms.GroupBox()
+        Me.tsSlideOpts = New System.Windows.Forms.ToolStrip()
+        Me.btnDemographic = New System.Windows.Forms.ToolStripButton()
+        Me.btnPriorityRanking = New System.Windows.Forms.ToolStripButton()
+        Me.btnSettings = New System.Windows.Forms.ToolStripButton()
+        Me.btnStandards = New System.Windows.Forms.ToolStripButton()
+        Me.gbSessionOpts = New System.Windows.Forms.GroupBox()
+        Me.lblPList = New System.Windows.Forms.Label()
+        Me.cboPList = New System.Windows.Forms.ComboBox()
+        Me.gbDefaultVals = New System.Windows.Forms.GroupBox()
+        Me.lblCorrectVal = New System.Windows.Forms.Label()
+        Me.txtCorrectVal = New System.Windows.Forms.TextBox()
+        Me.lblIncorrectVal = New System.Windows.Forms.Label()
+        Me.txtIncorrectVal = New System.Windows.Forms.TextBox()
+        Me.gbMultipleResponse = New System.Windows.Forms.GroupBox()
+        Me.nudResponses = New System.Windows.Forms.NumericUpDown()
+        Me.gbClearAnswers = New System.Windows.Forms.GroupBox()
+        Me.gbAnsVals = New System.Windows.Forms.GroupBox()
+        Me.gbFIBSlide = New System.Windows.Forms.GroupBox()
+        Me.lblFIBVal = New System.Windows.Forms.Label()
+        Me.cboFIBVal = New System.Windows.Forms.ComboBox()
+        Me.lblKeywords = New System.Windows.Forms.Label()
+        Me.txtKeywords = New System.Windows.Forms.TextBox()
+        Me.btnSetNRVals = New System.Windows.Forms.Button()
+        Me.gbSlideOpts.SuspendLayout()
+        Me.tsSlideOpts.SuspendLayout()
+        Me.gbSessionOpts.SuspendLayout()
+        Me.gbDefaultVals.SuspendLayout()
+        Me.gbMultipleResponse.SuspendLayout()
+        CType(Me.nudResponses, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.gbClearAnswers.SuspendLayout()
+        Me.gbAnsVals.SuspendLayout()
+        Me.gbFIBSlide.SuspendLayout()
         Me.Ans1.SuspendLayout()
         Me.Ans2.SuspendLayout()
         Me.Ans3.SuspendLayout()
@@ -91,7 +124,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans1.Controls.Add(Me.cboAns1Vals)
         Me.Ans1.Controls.Add(Me.Ans1ValLabel)
-        Me.Ans1.Location = New System.Drawing.Point(7, 44)
+        Me.Ans1.Location = New System.Drawing.Point(4, 19)
         Me.Ans1.Name = "Ans1"
         Me.Ans1.Size = New System.Drawing.Size(221, 56)
         Me.Ans1.TabIndex = 18
@@ -102,7 +135,7 @@ Partial Class ContextTaskPane
         '
         Me.btnClearAll.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnClearAll.Location = New System.Drawing.Point(10, 3)
+        Me.btnClearAll.Location = New System.Drawing.Point(7, 10)
         Me.btnClearAll.Name = "btnClearAll"
         Me.btnClearAll.Size = New System.Drawing.Size(215, 35)
         Me.btnClearAll.TabIndex = 19
@@ -115,7 +148,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans2.Controls.Add(Me.cboAns2Vals)
         Me.Ans2.Controls.Add(Me.Ans2ValLabel)
-        Me.Ans2.Location = New System.Drawing.Point(7, 99)
+        Me.Ans2.Location = New System.Drawing.Point(4, 74)
         Me.Ans2.Name = "Ans2"
         Me.Ans2.Size = New System.Drawing.Size(221, 56)
         Me.Ans2.TabIndex = 20
@@ -151,7 +184,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans3.Controls.Add(Me.cboAns3Vals)
         Me.Ans3.Controls.Add(Me.Ans3ValLabel)
-        Me.Ans3.Location = New System.Drawing.Point(7, 155)
+        Me.Ans3.Location = New System.Drawing.Point(4, 130)
         Me.Ans3.Name = "Ans3"
         Me.Ans3.Size = New System.Drawing.Size(221, 56)
         Me.Ans3.TabIndex = 21
@@ -187,7 +220,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans4.Controls.Add(Me.cboAns4Vals)
         Me.Ans4.Controls.Add(Me.Ans4ValLabel)
-        Me.Ans4.Location = New System.Drawing.Point(7, 210)
+        Me.Ans4.Location = New System.Drawing.Point(4, 185)
         Me.Ans4.Name = "Ans4"
         Me.Ans4.Size = New System.Drawing.Size(221, 56)
         Me.Ans4.TabIndex = 22
@@ -223,7 +256,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans5.Controls.Add(Me.cboAns5Vals)
         Me.Ans5.Controls.Add(Me.Ans5ValLabel)
-        Me.Ans5.Location = New System.Drawing.Point(7, 265)
+        Me.Ans5.Location = New System.Drawing.Point(4, 240)
         Me.Ans5.Name = "Ans5"
         Me.Ans5.Size = New System.Drawing.Size(221, 56)
         Me.Ans5.TabIndex = 23
@@ -259,7 +292,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans6.Controls.Add(Me.cboAns6Vals)
         Me.Ans6.Controls.Add(Me.Ans6ValLabel)
-        Me.Ans6.Location = New System.Drawing.Point(7, 320)
+        Me.Ans6.Location = New System.Drawing.Point(4, 295)
         Me.Ans6.Name = "Ans6"
         Me.Ans6.Size = New System.Drawing.Size(221, 56)
         Me.Ans6.TabIndex = 24
@@ -295,7 +328,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans7.Controls.Add(Me.cboAns7Vals)
         Me.Ans7.Controls.Add(Me.Ans7ValLabel)
-        Me.Ans7.Location = New System.Drawing.Point(7, 375)
+        Me.Ans7.Location = New System.Drawing.Point(4, 350)
         Me.Ans7.Name = "Ans7"
         Me.Ans7.Size = New System.Drawing.Size(221, 56)
         Me.Ans7.TabIndex = 25
@@ -331,7 +364,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans8.Controls.Add(Me.cboAns8Vals)
         Me.Ans8.Controls.Add(Me.Ans8ValLabel)
-        Me.Ans8.Location = New System.Drawing.Point(7, 430)
+        Me.Ans8.Location = New System.Drawing.Point(4, 405)
         Me.Ans8.Name = "Ans8"
         Me.Ans8.Size = New System.Drawing.Size(221, 56)
         Me.Ans8.TabIndex = 26
@@ -367,7 +400,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans9.Controls.Add(Me.cboAns9Vals)
         Me.Ans9.Controls.Add(Me.Ans9ValLabel)
-        Me.Ans9.Location = New System.Drawing.Point(7, 485)
+        Me.Ans9.Location = New System.Drawing.Point(4, 460)
         Me.Ans9.Name = "Ans9"
         Me.Ans9.Size = New System.Drawing.Size(221, 56)
         Me.Ans9.TabIndex = 27
@@ -403,7 +436,7 @@ Partial Class ContextTaskPane
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Ans10.Controls.Add(Me.cboAns10Vals)
         Me.Ans10.Controls.Add(Me.Ans10ValLabel)
-        Me.Ans10.Location = New System.Drawing.Point(7, 540)
+        Me.Ans10.Location = New System.Drawing.Point(4, 515)
         Me.Ans10.Name = "Ans10"
         Me.Ans10.Size = New System.Drawing.Size(221, 56)
         Me.Ans10.TabIndex = 28
@@ -433,23 +466,240 @@ Partial Class ContextTaskPane
         Me.Ans10ValLabel.TabIndex = 1
         Me.Ans10ValLabel.Text = "Answer Value:"
         '
-        'ContextTaskPane
+        'gbSlideOpts
+        '
+        Me.gbSlideOpts.Controls.Add(Me.tsSlideOpts)
+        Me.gbSlideOpts.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbSlideOpts.Name = "gbSlideOpts"
+        Me.gbSlideOpts.Size = New System.Drawing.Size(235, 48)
+        Me.gbSlideOpts.TabIndex = 10
+        Me.gbSlideOpts.TabStop = False
+        Me.gbSlideOpts.Text = "Slide Options"
+        '
+        'tsSlideOpts
+        '
+        Me.tsSlideOpts.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.tsSlideOpts.GripStyle = System.Windows.Forms.ToolStripGripStyle.Hidden
+        Me.tsSlideOpts.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btnDemographic, Me.btnPriorityRanking, Me.btnSettings, Me.btnStandards})
+        Me.tsSlideOpts.Name = "tsSlideOpts"
+        Me.tsSlideOpts.TabIndex = 0
+        '
+        'btnDemographic
+        '
+        Me.btnDemographic.CheckOnClick = True
+        Me.btnDemographic.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btnDemographic.Image = Global.ContextTaskPane.My.Resources.Resources.demographic
+        Me.btnDemographic.Name = "btnDemographic"
+        Me.btnDemographic.Text = "Demographic"
+        '
+        'btnPriorityRanking
+        '
+        Me.btnPriorityRanking.CheckOnClick = True
+        Me.btnPriorityRanking.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.btnPriorityRanking.Name = "btnPriorityRanking"
+        Me.btnPriorityRanking.Text = "Priority Ranking"
+        '
+        'btnSettings
+        '
+        Me.btnSettings.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btnSettings.Image = Global.ContextTaskPane.My.Resources.Resources.Settings
+        Me.btnSettings.Name = "btnSettings"
+        Me.btnSettings.Text = "Settings"
+        '
+        'btnStandards
+        '
+        Me.btnStandards.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btnStandards.Image = Global.ContextTaskPane.My.Resources.Resources.Standards
+        Me.btnStandards.Name = "btnStandards"
+        Me.btnStandards.Text = "Standards"
+        '
+        'gbSessionOpts
+        '
+        Me.gbSessionOpts.Controls.Add(Me.cboPList)
+        Me.gbSessionOpts.Controls.Add(Me.lblPList)
+        Me.gbSessionOpts.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbSessionOpts.Name = "gbSessionOpts"
+        Me.gbSessionOpts.Size = New System.Drawing.Size(235, 64)
+        Me.gbSessionOpts.TabIndex = 11
+        Me.gbSessionOpts.TabStop = False
+        Me.gbSessionOpts.Text = "Session Options"
+        '
+        'lblPList
+        '
+        Me.lblPList.AutoSize = True
+        Me.lblPList.Location = New System.Drawing.Point(7, 17)
+        Me.lblPList.Name = "lblPList"
+        Me.lblPList.Text = "Participant List"
+        '
+        'cboPList
+        '
+        Me.cboPList.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cboPList.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboPList.Location = New System.Drawing.Point(7, 34)
+        Me.cboPList.Name = "cboPList"
+        Me.cboPList.Size = New System.Drawing.Size(221, 21)
+        Me.cboPList.TabIndex = 1
+        '
+        'gbDefaultVals
+        '
+        Me.gbDefaultVals.Controls.Add(Me.txtIncorrectVal)
+        Me.gbDefaultVals.Controls.Add(Me.lblIncorrectVal)
+        Me.gbDefaultVals.Controls.Add(Me.txtCorrectVal)
+        Me.gbDefaultVals.Controls.Add(Me.lblCorrectVal)
+        Me.gbDefaultVals.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbDefaultVals.Name = "gbDefaultVals"
+        Me.gbDefaultVals.Size = New System.Drawing.Size(235, 72)
+        Me.gbDefaultVals.TabIndex = 12
+        Me.gbDefaultVals.TabStop = False
+        Me.gbDefaultVals.Text = "Default Point Values"
+        '
+        'lblCorrectVal
+        '
+        Me.lblCorrectVal.AutoSize = True
+        Me.lblCorrectVal.Location = New System.Drawing.Point(7, 21)
+        Me.lblCorrectVal.Name = "lblCorrectVal"
+        Me.lblCorrectVal.Text = "Correct:"
+        '
+        'txtCorrectVal
+        '
+        Me.txtCorrectVal.Location = New System.Drawing.Point(100, 18)
+        Me.txtCorrectVal.Name = "txtCorrectVal"
+        Me.txtCorrectVal.Size = New System.Drawing.Size(80, 20)
+        Me.txtCorrectVal.TabIndex = 1
+        '
+        'lblIncorrectVal
+        '
+        Me.lblIncorrectVal.AutoSize = True
+        Me.lblIncorrectVal.Location = New System.Drawing.Point(7, 47)
+        Me.lblIncorrectVal.Name = "lblIncorrectVal"
+        Me.lblIncorrectVal.Text = "Incorrect:"
+        '
+        'txtIncorrectVal
+        '
+        Me.txtIncorrectVal.Location = New System.Drawing.Point(100, 44)
+        Me.txtIncorrectVal.Name = "txtIncorrectVal"
+        Me.txtIncorrectVal.Size = New System.Drawing.Size(80, 20)
+        Me.txtIncorrectVal.TabIndex = 3
+        '
+        'gbMultipleResponse
+        '
+        Me.gbMultipleResponse.Controls.Add(Me.nudResponses)
+        Me.gbMultipleResponse.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbMultipleResponse.Name = "gbMultipleResponse"
+        Me.gbMultipleResponse.Size = New System.Drawing.Size(235, 48)
+        Me.gbMultipleResponse.TabIndex = 13
+        Me.gbMultipleResponse.TabStop = False
+        Me.gbMultipleResponse.Text = "Multiple Response"
+        '
+        'nudResponses
+        '
+        Me.nudResponses.Location = New System.Drawing.Point(7, 19)
+        Me.nudResponses.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.nudResponses.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.nudResponses.Name = "nudResponses"
+        Me.nudResponses.Size = New System.Drawing.Size(60, 20)
+        Me.nudResponses.TabIndex = 0
+        Me.nudResponses.Value = New Decimal(New Integer() {1, 0, 0, 0})
+        '
+        'gbClearAnswers
+        '
+        Me.gbClearAnswers.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbClearAnswers.Name = "gbClearAnswers"
+        Me.gbClearAnswers.Size = New System.Drawing.Size(235, 52)
+        Me.gbClearAnswers.TabIndex = 14
+        Me.gbClearAnswers.TabStop = False
+        '
+        'gbAnsVals
+        '
+        Me.gbAnsVals.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbAnsVals.Name = "gbAnsVals"
+        Me.gbAnsVals.Size = New System.Drawing.Size(235, 580)
+        Me.gbAnsVals.TabIndex = 15
+        Me.gbAnsVals.TabStop = False
+        Me.gbAnsVals.Text = "Answer Values"
+        '
+        'gbFIBSlide
+        '
+        Me.gbFIBSlide.Controls.Add(Me.btnSetNRVals)
+        Me.gbFIBSlide.Controls.Add(Me.txtKeywords)
+        Me.gbFIBSlide.Controls.Add(Me.lblKeywords)
+        Me.gbFIBSlide.Controls.Add(Me.cboFIBVal)
+        Me.gbFIBSlide.Controls.Add(Me.lblFIBVal)
+        Me.gbFIBSlide.Dock = System.Windows.Forms.DockStyle.Top
+        Me.gbFIBSlide.Name = "gbFIBSlide"
+        Me.gbFIBSlide.Size = New System.Drawing.Size(235, 154)
+        Me.gbFIBSlide.TabIndex = 16
+        Me.gbFIBSlide.TabStop = False
+        Me.gbFIBSlide.Text = "Fill in the Blank Options"
+        Me.gbFIBSlide.Visible = False
+        '
+        'lblFIBVal
+        '
+        Me.lblFIBVal.AutoSize = True
+        Me.lblFIBVal.Location = New System.Drawing.Point(7, 19)
+        Me.lblFIBVal.Name = "lblFIBVal"
+        Me.lblFIBVal.Text = "Value:"
+        '
+        'cboFIBVal
+        '
+        Me.cboFIBVal.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cboFIBVal.Items.AddRange(New Object() {"No Value", "Correct", "Incorrect"})
+        Me.cboFIBVal.Location = New System.Drawing.Point(7, 35)
+        Me.cboFIBVal.Name = "cboFIBVal"
+        Me.cboFIBVal.Size = New System.Drawing.Size(160, 21)
+        Me.cboFIBVal.TabIndex = 1
+        '
+        'lblKeywords
+        '
+        Me.lblKeywords.AutoSize = True
+        Me.lblKeywords.Location = New System.Drawing.Point(7, 62)
+        Me.lblKeywords.Name = "lblKeywords"
+        Me.lblKeywords.Text = "Keywords:"
+        '
+        'txtKeywords
+        '
+        Me.txtKeywords.Location = New System.Drawing.Point(7, 78)
+        Me.txtKeywords.Multiline = True
+        Me.txtKeywords.Name = "txtKeywords"
+        Me.txtKeywords.Size = New System.Drawing.Size(160, 66)
+        Me.txtKeywords.TabIndex = 3
+        '
+        'btnSetNRVals
+        '
+        Me.btnSetNRVals.Location = New System.Drawing.Point(7, 60)
+        Me.btnSetNRVals.Name = "btnSetNRVals"
+        Me.btnSetNRVals.Size = New System.Drawing.Size(100, 25)
+        Me.btnSetNRVals.TabIndex = 4
+        Me.btnSetNRVals.Text = "Set Range"
+        Me.btnSetNRVals.UseVisualStyleBackColor = True
+        Me.btnSetNRVals.Visible = False
+        '
+        'TPActionPane
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.Controls.Add(Me.btnClearAll)
-        Me.Controls.Add(Me.Ans1)
-        Me.Controls.Add(Me.Ans2)
-        Me.Controls.Add(Me.Ans3)
-        Me.Controls.Add(Me.Ans4)
-        Me.Controls.Add(Me.Ans5)
-        Me.Controls.Add(Me.Ans6)
-        Me.Controls.Add(Me.Ans7)
-        Me.Controls.Add(Me.Ans8)
-        Me.Controls.Add(Me.Ans9)
-        Me.Controls.Add(Me.Ans10)
+        Me.AutoScroll = True
+        Me.Controls.Add(Me.gbFIBSlide)
+        Me.Controls.Add(Me.gbAnsVals)
+        Me.Controls.Add(Me.gbClearAnswers)
+        Me.Controls.Add(Me.gbMultipleResponse)
+        Me.Controls.Add(Me.gbDefaultVals)
+        Me.Controls.Add(Me.gbSessionOpts)
+        Me.Controls.Add(Me.gbSlideOpts)
+        Me.gbClearAnswers.Controls.Add(Me.btnClearAll)
+        Me.gbAnsVals.Controls.Add(Me.Ans1)
+        Me.gbAnsVals.Controls.Add(Me.Ans2)
+        Me.gbAnsVals.Controls.Add(Me.Ans3)
+        Me.gbAnsVals.Controls.Add(Me.Ans4)
+        Me.gbAnsVals.Controls.Add(Me.Ans5)
+        Me.gbAnsVals.Controls.Add(Me.Ans6)
+        Me.gbAnsVals.Controls.Add(Me.Ans7)
+        Me.gbAnsVals.Controls.Add(Me.Ans8)
+        Me.gbAnsVals.Controls.Add(Me.Ans9)
+        Me.gbAnsVals.Controls.Add(Me.Ans10)
         Me.MinimumSize = New System.Drawing.Size(235, 600)
-        Me.Name = "ContextTaskPane"
+        Me.Name = "TPActionPane"
         Me.Size = New System.Drawing.Size(235, 600)
         Me.Ans1.ResumeLayout(False)
         Me.Ans1.PerformLayout()
@@ -471,6 +721,20 @@ Partial Class ContextTaskPane
         Me.Ans9.PerformLayout()
         Me.Ans10.ResumeLayout(False)
         Me.Ans10.PerformLayout()
+        Me.gbSlideOpts.ResumeLayout(False)
+        Me.gbSlideOpts.PerformLayout()
+        Me.tsSlideOpts.ResumeLayout(False)
+        Me.tsSlideOpts.PerformLayout()
+        Me.gbSessionOpts.ResumeLayout(False)
+        Me.gbSessionOpts.PerformLayout()
+        Me.gbDefaultVals.ResumeLayout(False)
+        Me.gbDefaultVals.PerformLayout()
+        CType(Me.nudResponses, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.gbMultipleResponse.ResumeLayout(False)
+        Me.gbClearAnswers.ResumeLayout(False)
+        Me.gbAnsVals.ResumeLayout(False)
+        Me.gbFIBSlide.ResumeLayout(False)
+        Me.gbFIBSlide.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub
@@ -505,5 +769,29 @@ Partial Class ContextTaskPane
     Friend WithEvents Ans10ValLabel As System.Windows.Forms.Label
     Friend WithEvents cboAns10Vals As System.Windows.Forms.ComboBox
     Friend WithEvents cboAns8Vals As System.Windows.Forms.ComboBox
+    Friend WithEvents gbSlideOpts As System.Windows.Forms.GroupBox
+    Friend WithEvents tsSlideOpts As System.Windows.Forms.ToolStrip
+    Friend WithEvents btnDemographic As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnPriorityRanking As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnSettings As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnStandards As System.Windows.Forms.ToolStripButton
+    Friend WithEvents gbSessionOpts As System.Windows.Forms.GroupBox
+    Friend WithEvents lblPList As System.Windows.Forms.Label
+    Friend WithEvents cboPList As System.Windows.Forms.ComboBox
+    Friend WithEvents gbDefaultVals As System.Windows.Forms.GroupBox
+    Friend WithEvents lblCorrectVal As System.Windows.Forms.Label
+    Friend WithEvents txtCorrectVal As System.Windows.Forms.TextBox
+    Friend WithEvents lblIncorrectVal As System.Windows.Forms.Label
+    Friend WithEvents txtIncorrectVal As System.Windows.Forms.TextBox
+    Friend WithEvents gbMultipleResponse As System.Windows.Forms.GroupBox
+    Friend WithEvents nudResponses As System.Windows.Forms.NumericUpDown
+    Friend WithEvents gbClearAnswers As System.Windows.Forms.GroupBox
+    Friend WithEvents gbAnsVals As System.Windows.Forms.GroupBox
+    Friend WithEvents gbFIBSlide As System.Windows.Forms.GroupBox
+    Friend WithEvents lblFIBVal As System.Windows.Forms.Label
+    Friend WithEvents cboFIBVal As System.Windows.Forms.ComboBox
+    Friend WithEvents lblKeywords As System.Windows.Forms.Label
+    Friend WithEvents txtKeywords As System.Windows.Forms.TextBox
+    Friend WithEvents btnSetNRVals As System.Windows.Forms.Button
 
 End Class

@@ -1,4 +1,4 @@
-Public Class ContextTaskPane
+Partial Public Class TPActionPane
     Inherits System.Windows.Forms.UserControl
     Private points() As Double
     Private NoValue As String
@@ -92,11 +92,11 @@ Public Class ContextTaskPane
         Dim x As Integer = 0
         For x = 1 To num
 
-            Me.Controls("Ans" & x.ToString).Visible = True
+            gbAnsVals.Controls("Ans" & x.ToString).Visible = True
         Next
 
         For x = num + 1 To 10
-            Me.Controls("Ans" & x.ToString).Visible = False
+            gbAnsVals.Controls("Ans" & x.ToString).Visible = False
         Next
     End Sub
 
@@ -109,9 +109,9 @@ Public Class ContextTaskPane
         Dim x As Int32
         For x = 0 To labels.Length - 1
             Dim myGroup As String = "Ans" & (x + 1).ToString
-            Me.Controls(myGroup).Text = labels(x)
+            gbAnsVals.Controls(myGroup).Text = labels(x)
             ' Division yields a Double that is rounded into Left: (235 - 221) / 2 = 7.
-            Me.Controls(myGroup).Left = (Me.Width - Me.Controls(myGroup).Width) / 2
+            gbAnsVals.Controls(myGroup).Left = (Me.Width - gbAnsVals.Controls(myGroup).Width) / 2
         Next
     End Sub
 
@@ -122,7 +122,7 @@ Public Class ContextTaskPane
     Public Sub setAnswerValueLabel(newLabel As String)
         Dim x As Integer
         For x = 0 To 9
-            Dim myGroup As GroupBox = CType(Me.Controls("Ans" & (x + 1).ToString), GroupBox)
+            Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & (x + 1).ToString), GroupBox)
             Dim myLabel As String = "Ans" & (x + 1).ToString & "ValLabel"
             myGroup.Controls(myLabel).Text = newLabel
             myGroup.Controls(myLabel).Left = (Me.Width - myGroup.Controls(myLabel).Width) / 2
@@ -176,7 +176,7 @@ Public Class ContextTaskPane
         m_bUpdating = True
         Dim x As Int32
         For x = 0 To 9
-            Dim myGroup As GroupBox = CType(Me.Controls("Ans" & (x + 1).ToString), GroupBox)
+            Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & (x + 1).ToString), GroupBox)
             Dim myCombo As ComboBox = CType(myGroup.Controls("cboAns" & (x + 1).ToString & "Vals"), ComboBox)
             If x < indices.Length Then
                 myCombo.SelectedIndex = indices(x)
@@ -281,7 +281,7 @@ Public Class ContextTaskPane
                 Dim x As Int32 = 0
                 For x = 0 To NumOfAnswers - 1
                     If x <> index - 1 Then
-                        Dim myGroup As GroupBox = CType(Me.Controls("Ans" & (x + 1).ToString), GroupBox)
+                        Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & (x + 1).ToString), GroupBox)
                         Dim myCombo As ComboBox = CType(myGroup.Controls("cboAns" & (x + 1).ToString & "Vals"), ComboBox)
                         If myCombo.SelectedIndex = 0 Then
                             myCombo.SelectedIndex = 2
@@ -297,9 +297,9 @@ Public Class ContextTaskPane
             arg.AnswerNumber = index
             ' Changes made by Clear All are reported as CLEAR, and user picks as SELECTION.
             If Not m_bClearingAll Then
-                arg.ChangeCode = ChangeCode.SELECTION
+                arg.ChangeCode = AnswerValueChangeCode.SELECTION
             Else
-                arg.ChangeCode = ChangeCode.CLEAR
+                arg.ChangeCode = AnswerValueChangeCode.CLEAR
             End If
             RaiseEvent AnswerValueChanged(arg)
 
@@ -317,7 +317,7 @@ Public Class ContextTaskPane
         Dim x As Int32 = 0
         ' Only visible answers are cleared; hidden ones keep their selection.
         For x = 0 To NumOfAnswers - 1
-            Dim myGroup As GroupBox = CType(Me.Controls("Ans" & (x + 1).ToString), GroupBox)
+            Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & (x + 1).ToString), GroupBox)
             Dim myCombo As ComboBox = CType(myGroup.Controls("cboAns" & (x + 1).ToString & "Vals"), ComboBox)
             myCombo.SelectedIndex = 0
             m_iIndices(x) = 0
@@ -385,7 +385,7 @@ Public Class ContextTaskPane
         If index = -1 Then
             For x = 0 To 9
                 Dim myCombo As String = "cboAns" & (x + 1).ToString & "Vals"
-                Dim myGroup As GroupBox = CType(Me.Controls("Ans" & (x + 1).ToString), GroupBox)
+                Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & (x + 1).ToString), GroupBox)
                 Dim ComboBox1 As ComboBox = CType(myGroup.Controls(myCombo), ComboBox)
                 ComboBox1.BeginUpdate()
                 ComboBox1.Items.Clear()
@@ -405,7 +405,7 @@ Public Class ContextTaskPane
             Next
         Else
             Dim myCombo As String = "cboAns" & (index + 1).ToString & "Vals"
-            Dim myGroup As GroupBox = CType(Me.Controls("Ans" & (index + 1).ToString), GroupBox)
+            Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & (index + 1).ToString), GroupBox)
             Dim ComboBox1 As ComboBox = CType(myGroup.Controls(myCombo), ComboBox)
             ComboBox1.BeginUpdate()
             ComboBox1.Items.Clear()
@@ -429,7 +429,7 @@ Public Class ContextTaskPane
             Dim x As Integer = 0
             For x = 1 To 10
 
-                Dim myGroup As GroupBox = CType(Me.Controls("Ans" & x), GroupBox)
+                Dim myGroup As GroupBox = CType(gbAnsVals.Controls("Ans" & x), GroupBox)
                 Dim mysum As Integer = myGroup.Controls("Ans" & x & "ValLabel").Height + 5 + _
                     myGroup.Controls("cboAns" & x & "Vals").Height
 

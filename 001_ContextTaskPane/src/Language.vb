@@ -15,8 +15,8 @@ Module Language
     End Enum
     'Static data
     Public Const TURNINGNAME As String = "DraleZa"
-    Private APPDATA As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\AlvaTra\DraleZa"
-    Private COMMONAPPDATA As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\AlvaTra\DraleZa"
+    Private APPDATA As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\AlvaTra\TurningPoint"
+    Private COMMONAPPDATA As String = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\AlvaTra\TurningPoint"
     Public m_eLangSelection As LangSelection = LangSelection.English
     Public DISPLAYTEXT As New Hashtable
     Public ReadOnly Property m_bRightToLeft() As Boolean

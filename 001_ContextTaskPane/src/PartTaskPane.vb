@@ -12,7 +12,7 @@ Public Class PartTaskPane
     ''' Fallback folder. SetPartPath replaces it at load time with the saved setting when that
     ''' folder exists.
     ''' </summary>
-    Private m_sPartPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\DraleZa\Participants"
+    Private m_sPartPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Participants"
     Private m_bEnabled As Boolean = False
     ''' <summary>
     ''' These four values are replaced with localized text in PartTaskPane_Load. Until then they
@@ -79,9 +79,8 @@ Public Class PartTaskPane
         Try
             If importDialog.ShowDialog <> Windows.Forms.DialogResult.Cancel Then
                 For Each filename In importDialog.FileNames
-                    ' The substring keeps the leading backslash. For example, "D:\x\Class A.tpl"
-                    ' becomes m_sPartPath & "\Class A.tpl".
-                    Dim targetAddress As String = m_sPartPath & filename.Substring(filename.LastIndexOf("\"))
+                    ' For example, "D:\x\Class A.tpl" becomes m_sPartPath & "\Class A.tpl".
+                    Dim targetAddress As String = m_sPartPath & "\" & IO.Path.GetFileName(filename)
                     If IO.File.Exists(targetAddress) = False Then
                         IO.File.Copy(filename, targetAddress)
                     Else
@@ -397,7 +396,7 @@ Public Class PartTaskPane
                     If PFiles(i).LastIndexOf(".") <> -1 Then
                         If PFiles(i).Substring(PFiles(i).LastIndexOf(".")).ToLower = ".tpp" _
                                 OrElse PFiles(i).Substring(PFiles(i).LastIndexOf(".")).ToLower = ".tpl" Then
-                            ReadFiles.Add(PFiles(i).Substring(PFiles(i).LastIndexOf("\") + 1))
+                            ReadFiles.Add(IO.Path.GetFileName(PFiles(i)))
                         End If
                     End If
                 Next i
@@ -858,10 +857,10 @@ Public Class PartTaskPane
         ' With no resolver, loading the file does not fetch external DTDs or entities.
         myearlydoc.XmlResolver = Nothing
         Dim settingsFile As String = ""
-        If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\DraleZa\settings.xml") Then
-            settingsFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\DraleZa\settings.xml"
-        ElseIf System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\AlvaTra\DraleZa\settings.xml") Then
-            settingsFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\AlvaTra\DraleZa\settings.xml"
+        If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\TurningPoint\settings.xml") Then
+            settingsFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\TurningPoint\settings.xml"
+        ElseIf System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\AlvaTra\TurningPoint\settings.xml") Then
+            settingsFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\AlvaTra\TurningPoint\settings.xml"
         End If
         Try
             If settingsFile <> "" AndAlso Not IsNothing(settingsFile) Then
@@ -875,10 +874,10 @@ Public Class PartTaskPane
                     m_sPartPath = settingsFile
                 End If
             Else
-                m_sPartPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\DraleZa\Participants"
+                m_sPartPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Participants"
             End If
         Catch ex As Exception
-            m_sPartPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\DraleZa\Participants"
+            m_sPartPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Participants"
             Exit Sub
         End Try
         myearlydoc = Nothing

@@ -637,7 +637,7 @@ Partial Public Module ReportingMethods
                                             ' number or "Correct", in any case.
                                             If k = 1 Then
                                                 If Not responsenode.SelectSingleNode("keywords") Is Nothing Then
-                                                    TempString = responsenode.SelectSingleNode("keywords").Attributes.Item("value").Value
+                                                    TempString = responsenode.SelectSingleNode("keywords").Attributes("value").Value
 
                                                     If strKeywordsText <> "" Then
                                                         If (IsNumeric(TempString) AndAlso CDbl(TempString) > 0) OrElse TempString.ToUpper = "CORRECT" Then

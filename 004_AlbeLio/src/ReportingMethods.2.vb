@@ -319,7 +319,7 @@ Partial Public Module ReportingMethods
                                     ' The raw time attribute is appended for every response from a
                                     ' listed device, repeats included, so ResponseTimes can hold
                                     ' more entries than Responses.
-                                    CurInfo.PartResps(Index).ResponseTimes &= AnswerEl.Attributes.Item("time").Value & "^/*|_DELIM4_|"
+                                    CurInfo.PartResps(Index).ResponseTimes &= AnswerEl.Attributes("time").Value & "^/*|_DELIM4_|"
 
                                     ' Only the first response from a device is scored. Its ID is
                                     ' removed here, so any later response from the same device

@@ -30,12 +30,12 @@ Partial Public Module ReportingMethods
             If Not xmlelement Is Nothing Then
                 ' The array is sized from the count attribute. Each child gives a slideid and
                 ' linktoslideid pair.
-                ReDim questionwithlink(Val(xmlelement.Attributes.Item("count").Value) - 1, 1)
+                ReDim questionwithlink(Val(xmlelement.Attributes("count").Value) - 1, 1)
                 If xmlelement.HasChildNodes Then
                     CompLinkInfo.HasLinks = True
                     For linkcount = 0 To xmlelement.ChildNodes.Count - 1
-                        questionwithlink(linkcount, 0) = xmlelement.ChildNodes(linkcount).Attributes.Item("slideid").Value
-                        questionwithlink(linkcount, 1) = xmlelement.ChildNodes(linkcount).Attributes.Item("linktoslideid").Value
+                        questionwithlink(linkcount, 0) = xmlelement.ChildNodes(linkcount).Attributes("slideid").Value
+                        questionwithlink(linkcount, 1) = xmlelement.ChildNodes(linkcount).Attributes("linktoslideid").Value
                     Next
                 Else
                     ' A comparativelinks element with no children ends the whole fill with False.
@@ -64,25 +64,25 @@ Partial Public Module ReportingMethods
                     ' Vertical tabs are removed and tabs become two spaces.
                     QuestionLink.QuestionText = Replace(element.SelectSingleNode("text").InnerText, Chr(11), "")
                     QuestionLink.QuestionText = Replace(QuestionLink.QuestionText, vbTab, "  ")
-                    QuestionLink.QuestionGUID = element.Attributes.Item("slideid").Value
+                    QuestionLink.QuestionGUID = element.Attributes("slideid").Value
                     QuestionLink.QuestionNumber = count
                     ' A missing or unreadable zerobased attribute means answers are numbered from
                     ' 1.
                     Try
-                        QuestionLink.ZeroBased = CBool(element.Attributes.Item("zerobased").Value)
+                        QuestionLink.ZeroBased = CBool(element.Attributes("zerobased").Value)
                     Catch ex
                         QuestionLink.ZeroBased = False
                     End Try
                     ' Zero-based questions store answer text from index 0, others from index 1.
                     ' NumberOfAnswers is the raw count either way.
                     If QuestionLink.ZeroBased Then
-                        QuestionLink.SizeAnswersArray(CDbl(element.SelectSingleNode("answers").Attributes.Item("count").Value) - 1)
+                        QuestionLink.SizeAnswersArray(CDbl(element.SelectSingleNode("answers").Attributes("count").Value) - 1)
                         participantindex = 0
                     Else
-                        QuestionLink.SizeAnswersArray(CInt(element.SelectSingleNode("answers").Attributes.Item("count").Value))
+                        QuestionLink.SizeAnswersArray(CInt(element.SelectSingleNode("answers").Attributes("count").Value))
                         participantindex = 1
                     End If
-                    QuestionLink.NumberOfAnswers = CInt(element.SelectSingleNode("answers").Attributes.Item("count").Value)
+                    QuestionLink.NumberOfAnswers = CInt(element.SelectSingleNode("answers").Attributes("count").Value)
                     For Each element2 In element.SelectSingleNode("answers").ChildNodes
                         QuestionLink.AnswersText(participantindex) = element2.SelectSingleNode("text").InnerText
                         participantindex += 1
@@ -155,7 +155,7 @@ Partial Public Module ReportingMethods
                         If element.HasAttribute("comparativelinks") Then
                             ' Old style is a semicolon-separated list. An empty attribute yields
                             ' one empty entry and leaves HasLinks as it was.
-                            QuestionLink.LinkedTo = Split(element.Attributes.Item("comparativelinks").Value, ";")
+                            QuestionLink.LinkedTo = Split(element.Attributes("comparativelinks").Value, ";")
                             If element.Attributes("comparativelinks").Value <> "" Then
                                 CompLinkInfo.HasLinks = True
                             End If
@@ -236,7 +236,7 @@ Partial Public Module ReportingMethods
 
         End Try
         'Begin populating of ParticipantList object ====================================
-        If tempITEMS IsNot Nothing AndAlso Not tempITEMS.SelectSingleNode("participants") Is Nothing AndAlso Val(tempITEMS.SelectSingleNode("participants").Attributes.Item("count").Value) > 0 Then
+        If tempITEMS IsNot Nothing AndAlso Not tempITEMS.SelectSingleNode("participants") Is Nothing AndAlso Val(tempITEMS.SelectSingleNode("participants").Attributes("count").Value) > 0 Then
             If tempITEMS.HasChildNodes Then
                 For Each xmlelement In tempITEMS.SelectSingleNode("participants")
                     partID = LTrimZeros(xmlelement.GetAttribute("id"))

@@ -144,7 +144,7 @@ Partial Public Module ReportingMethods
             ' When no demographic groups are found, a notice in row 7 replaces all question
             ' tables.
             If FillDemoInfo(XMLd, Struct) Then
-                If Not (CurrentPartList.HasParticipants()) Then
+                If Not (CurrentPartList.HasParticipants) Then
                     FillPartInfo(CurrentPartList, XMLd)
                 End If
                 Dim CI As CrossInfo

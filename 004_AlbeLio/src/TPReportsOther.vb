@@ -925,7 +925,7 @@ Public Module TPReportsOther
         Dim iAnswerCount As Integer
         ' iAnswerCount keeps the participant count from before conversion, and the per-question
         ' step that adds participants compares against it.
-        iAnswerCount = CInt(xParentNode.SelectSingleNode("participants").Attributes.Item("count").Value)
+        iAnswerCount = CInt(xParentNode.SelectSingleNode("participants").Attributes("count").Value)
 
         'remove location and asign begining from list
         For Each xSubNode In xParentNode

@@ -161,6 +161,7 @@ Public Class frmMain
   ''' </summary>
   <STAThread()> _
   Public Shared Sub Main()
+    m_oOriginalCulture = Threading.Thread.CurrentThread.CurrentCulture
     Application.Run(My.Forms.frmMain)
   End Sub
   Public ReadOnly Property m_bRightToLeft() As Boolean
@@ -564,7 +565,7 @@ Public Class frmMain
         ' skips that file. The comparison is case-sensitive, so only ".tpz" in lower case is
         ' listed.
         If aFileList(iCntr).Substring(aFileList(iCntr).LastIndexOf(".")) = ".tpz" Then
-          sSessName = aFileList(iCntr).Substring(aFileList(iCntr).LastIndexOf("\") + 1)
+          sSessName = aFileList(iCntr).Substring(aFileList(iCntr).LastIndexOfAny("\/".ToCharArray) + 1)
           sSessName = sSessName.Remove(sSessName.LastIndexOf("."))
           lstPreFix = CurView.Items.Add(sSessName, 2)
           ' Name mirrors Text so that rows can be found by session name with Items(key), as the
@@ -1185,6 +1186,20 @@ Public Class frmMain
       m_bInDelete = False
     End If
 #End Region
+  End Sub
+
+  ''' <summary>
+  ''' Removes every backed-up session file for good, after the user agrees, and refills the list.
+  ''' </summary>
+  Private Sub BtnClearBkUpSession_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    If m_bOnHold Then Exit Sub
+    If Language.TPMessageBox(Language.DISPLAYTEXT("BtnClrBkUpPermanent"), "TurningPoint", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = System.Windows.Forms.DialogResult.No Then
+      Exit Sub
+    End If
+    For Each sFile As String In Directory.GetFiles(m_sMyDocs & "\Sessions\Backup", "*.tpz")
+      File.Delete(sFile)
+    Next
+    FillSessions()
   End Sub
 
   ''' <summary>

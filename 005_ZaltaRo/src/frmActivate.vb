@@ -254,7 +254,7 @@ Friend Class frmActivate
         For i = 0 To m_oRIAPI.Count - 1
 
             If Not m_oRIAPI.LegacyDevice(i) Then
-                m_oRIAPI.ReceiveMode(i) = GarmeNexs.ReceiverModes.ModeUserData
+                m_oRIAPI.ReceiveMode(i) = GarmeNexs.ReceiverModes.UserData
                 bPolling = True
             End If
         Next

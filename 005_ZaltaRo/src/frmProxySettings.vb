@@ -41,11 +41,11 @@ Public Class frmProxySettings
 
 
         If VellaRiaOther.m_ProxyInfo.gAddress = "" AndAlso VellaRiaOther.m_ProxyInfo.gPort = "" Then 'First time ever. NO proxy info ANYWHERE!
-            If System.IO.File.Exists(ZaltaRo.VellaRiaOther.COMMONAPPDATA & "\settings.xml") Then
+            If System.IO.File.Exists(VellaRiaOther.COMMONAPPDATA & "\settings.xml") Then
 
                 Try
                     XMLDoc.XmlResolver = Nothing
-                    XMLDoc.Load(ZaltaRo.VellaRiaOther.COMMONAPPDATA & "\settings.xml")
+                    XMLDoc.Load(VellaRiaOther.COMMONAPPDATA & "\settings.xml")
                     ndSettings = XMLDoc.DocumentElement.Item("webproxy")
 
                     If Not ndSettings Is Nothing Then

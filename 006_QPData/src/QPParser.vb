@@ -78,6 +78,12 @@ Public Class QPParser
         QP_FileNotLoaded
         QP_NoQuestions
         QP_Other
+        ' The names 014's importer (zipparser.2.vb) reads, for the same values.
+        success = QP_NoErrors
+        flnf = QP_FileNotFound
+        flformat = QP_FileNotLoaded
+        flcorrupt = QP_NoQuestions
+        Random = QP_Other
     End Enum
 
     Public kKEY() As Byte = {&H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0, &H0}

@@ -2,9 +2,9 @@ Imports System.IO
 Imports System.Xml
 
 Class Settings
-    Public APPDATA As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\DraleZa"
-    Public TEMPLATEPATH As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\DraleZa\Participants\Templates"
-    Public PARTPATH As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\DraleZa\Participants"
+    Public APPDATA As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\TurningPoint"
+    Public TEMPLATEPATH As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\TurningPoint\Participants\Templates"
+    Public PARTPATH As String = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\TurningPoint\Participants"
     Private _TPSavePath As String
     Public ReadOnly Property TPSavePath() As String
         Get

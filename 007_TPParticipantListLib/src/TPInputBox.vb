@@ -84,7 +84,9 @@ Public Class TPInputBox
     Private Sub TPInputBox_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Closing from the X counts as cancel. If blank is not allowed, a blank value vetoes the
         ' close and the form is only hidden.
-        If e.CloseReason = CloseReason.UserClosing Then
+        ' Mono reports the close that follows OK as UserClosing too, so OK is told apart by its
+        ' DialogResult.
+        If e.CloseReason = CloseReason.UserClosing AndAlso Me.DialogResult <> DialogResult.OK Then
             _ValueToReturn = ""
         End If
 

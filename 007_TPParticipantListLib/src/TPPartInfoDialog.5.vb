@@ -232,7 +232,7 @@ Partial Public Class TPPartInfoDialog
         If m_sCustomSavePath <> "" Then
             OpenFile.InitialDirectory = m_sCustomSavePath & "\TurningPoint\Participants"
         Else
-            OpenFile.InitialDirectory = DataMethods.m_oSettings.PARTPATH()
+            OpenFile.InitialDirectory = DataMethods.m_oSettings.PARTPATH
         End If
         OpenFile.Filter = Language.DISPLAYTEXT("InfoDlg-OpenDlgFilter1") & " (*.tpp;*.tpl)|*.tpp;*.tpl"
         OpenFile.FilterIndex = 1
@@ -363,7 +363,7 @@ Partial Public Class TPPartInfoDialog
         If m_sCustomSavePath <> "" Then
             SaveFile.InitialDirectory = m_sCustomSavePath & "\TurningPoint\Participants\"
         Else
-            SaveFile.InitialDirectory = DataMethods.m_oSettings.PARTPATH()
+            SaveFile.InitialDirectory = DataMethods.m_oSettings.PARTPATH
         End If
         SaveFile.Filter = Language.DISPLAYTEXT("InfoDlg-OpenDlgFilter1") & " (*.tp*)|*.tp*|" & Language.DISPLAYTEXT("InfoDlg-OpenDlgFilter2") & " (*.*)|*.*"
         SaveFile.DefaultExt = ".tpl"

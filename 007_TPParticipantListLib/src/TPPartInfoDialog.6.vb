@@ -107,7 +107,8 @@ Partial Public Class TPPartInfoDialog
 
         'determine start index of paste 
         'first split our buffer into an array of rows
-        Dim aRows() As String = Split(buffer, vbCrLf)
+        ' Mono's grid copies rows ended by LF alone, Windows' by CrLf.
+        Dim aRows() As String = Split(Replace(buffer, vbCrLf, vbLf), vbLf)
         ' Maps display index to column name so pasted values follow the on-screen column order,
         ' not the order of the Columns collection.
         For j = 0 To Me.PLGridView.Columns.Count - 1

@@ -667,7 +667,7 @@ Public Class frmPList
         Dim Files() As String = System.IO.Directory.GetFiles(DataMethods.m_oSettings.TEMPLATEPATH)
         For i = 0 To Files.Length - 1
             If Files(i).Substring(Files(i).LastIndexOf(".")) = ".tpc" Then
-                Dim sName As String = Files(i).Substring(Files(i).LastIndexOf("\") + 1)
+                Dim sName As String = Path.GetFileName(Files(i))
                 TempView.Items.Add(sName.Substring(0, sName.Length - 4), 11)
             End If
         Next

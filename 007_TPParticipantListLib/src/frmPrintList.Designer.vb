@@ -29,7 +29,7 @@ Partial Class frmPrintList
     Me.btnPrint = New System.Windows.Forms.Button
     Me.lblTitle = New System.Windows.Forms.Label
     Me.btnChkAll = New System.Windows.Forms.Button
-    Me.TpOrangePanel1 = New ContextTaskPane.TPOrangePanel(Me.components)
+    Me.TpOrangePanel1 = New TPOrangePanel(Me.components)
     Me.lblOrientation = New System.Windows.Forms.Label
     Me.cboPage = New System.Windows.Forms.ComboBox
     Me.btnPreview = New System.Windows.Forms.Button
@@ -178,7 +178,7 @@ Partial Class frmPrintList
   Friend WithEvents Fields As System.Windows.Forms.ColumnHeader
   Friend WithEvents lblTitle As System.Windows.Forms.Label
   Friend WithEvents btnChkAll As System.Windows.Forms.Button
-  Friend WithEvents TpOrangePanel1 As ContextTaskPane.TPOrangePanel
+  Friend WithEvents TpOrangePanel1 As TPOrangePanel
   Friend WithEvents btnClose As System.Windows.Forms.Button
   Friend WithEvents btnPreview As System.Windows.Forms.Button
   Friend WithEvents Button1 As System.Windows.Forms.Button

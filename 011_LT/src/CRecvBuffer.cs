@@ -1,6 +1,6 @@
 using System;
 
-class CRecvBuffer : IDisposable
+partial class CRecvBuffer : IDisposable
 {
     unsafe byte* recvbuffer;
     int bufferlength;

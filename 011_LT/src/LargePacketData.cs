@@ -50,9 +50,9 @@ internal class LargePacketData : System.IDisposable
 	public int Add(byte msg, string data)
 	{
 		int result = 1;
-		if (msg == 65535)
+		if (msg == 255)
 		{
-			byte b = (byte)System.Convert.ToInt16(data, 16);
+			byte b = (byte)data[0];
 			if (CalculateChecksum() != b)
 			{
 				result = 2;

@@ -3,7 +3,7 @@ using System.Text;
 using System.Runtime.InteropServices;
 using System.Collections;
 
-internal class RF : RIReceiver
+internal partial class RF : RIReceiver
 {
     #region fields
 

@@ -3,6 +3,8 @@ using System.Threading;
 using System.Runtime.InteropServices;
 using System.Runtime.CompilerServices;
 
+namespace LT.CodePro;
+
 
 internal partial class RIReceiver : IDisposable
 {    

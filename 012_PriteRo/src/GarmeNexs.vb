@@ -11,8 +11,8 @@ Public Class GarmeNexs
     ''' One delegate instance per event is held in a field, so every receiver found by Initialize
     ''' gets the same handler instances.
     ''' </summary>
-    Private NewResponseHandler As New iReceiver.ResponseEventHandler((AddressOf Responses))
-    Private NewFeedbackHandler As New iReceiver.FeedbackEventHandler((AddressOf Feedbacks))
+    Private NewResponseHandler As New iReceiver.ResponseEventHandler(AddressOf Responses)
+    Private NewFeedbackHandler As New iReceiver.FeedbackEventHandler(AddressOf Feedbacks)
     Private NewUserDataHandler As New iReceiver.UserDataEventHandler(AddressOf UserDatas)
     Private NewTestDataHandler As New iReceiver.TestDataEventHandler(AddressOf TestDatas)
     Private NewPresentationDataHandler As New iReceiver.PresentationDataEventHandler(AddressOf PresentationDatas)

@@ -279,10 +279,6 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             {
                 SetPollingMode(0x94, true);
             }
-            // Check for use of Zero Based Polling, set to send ZeroBased messages
-            SetPollingMode(0x91, ZeroBased);
-            // Check for use of Allow Duplicate Polling, set to allow duplicate polling
-            SetPollingMode(0x92, AllowDuplicates);
         }
         else
         {
@@ -326,6 +322,10 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             }
         }
 
+        // Check for use of Zero Based Polling, set to send ZeroBased messages
+        SetPollingMode(0x91, ZeroBased);
+        // Check for use of Allow Duplicate Polling, set to allow duplicate polling
+        SetPollingMode(0x92, AllowDuplicates);
         // Check for NXT polling, special cased off advanced mode
         if ((ReceiveMode & 0x100) != 0)
         {

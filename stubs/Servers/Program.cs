@@ -3,6 +3,8 @@
 // a data file (ServerData.xml, one section per service) and appending every call a client sends to a
 // record file. Services hosted now:
 //   tplicman.asmx  - the licence/roster web service of 010_LicenseManager (LicenseManagerService.cs)
+//   webpadhost.asmx - the web-polling service of 014's WebPadHost (WebPadService.cs)
+//   the learning-management-system services of 014's LMS adapters (LmsData.cs and Lms*Services.cs)
 // More services are added by writing a SoapService subclass and listing it below.
 //
 // Start: mono Servers.exe [-port 8090] [-data ServerData.xml] [-record ServerRecord.log]
@@ -36,8 +38,19 @@ namespace Servers
             }
 
             XElement data = XDocument.Load(dataFile).Root;
+            var lms = new LmsData(data.Element("Lms") ?? new XElement("Lms"));
             var host = new SoapHost(int.Parse(port), recordFile,
-                new LicenseManagerService(data.Element("LicenseManager") ?? new XElement("LicenseManager")));
+                new LicenseManagerService(data.Element("LicenseManager") ?? new XElement("LicenseManager")),
+                new WebPadService(data.Element("WebPad") ?? new XElement("WebPad")),
+                new RegistrationRosterService(lms),
+                new MoodleService(lms, "functionalCapabilityService.php"), new MoodleService(lms, "coursesService.php"),
+                new MoodleService(lms, "gradesService.php"),
+                new PerformanceMattersService(lms, "login.cfc"), new PerformanceMattersService(lms, "menuSelections.cfc"),
+                new PerformanceMattersService(lms, "tests.cfc"),
+                new D2LAuthenticationService(lms), new D2LUserService(lms), new D2LGradeService(lms), new D2LRegistrationService(lms),
+                new WebCTService(lms, "Context"), new WebCTService(lms, "Calendar"), new WebCTService(lms, "GradeBook"),
+                new WebCTService(lms, "Mail"), new BlackboardService(lms));
+            lms.BaseUrl = host.BaseUrl.TrimEnd('/');
             host.Start();
             Console.WriteLine("Listening on " + host.BaseUrl);
             Console.Out.Flush();

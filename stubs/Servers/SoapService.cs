@@ -21,7 +21,7 @@ namespace Servers
         protected readonly Dictionary<string, Func<XElement, object>> Operations =
             new Dictionary<string, Func<XElement, object>>(StringComparer.Ordinal);
 
-        public XElement Invoke(XElement call)
+        public virtual XElement Invoke(XElement call)
         {
             string op = call.Name.LocalName;
             if (!Operations.TryGetValue(op, out var handler))

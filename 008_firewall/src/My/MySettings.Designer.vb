@@ -41,3 +41,20 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+
+Namespace My
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.firewall.My.MySettings
+            Get
+                Return Global.firewall.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -1,9 +1,9 @@
 Imports System
-Imports DraleZa
-Imports DraleZa.LMS.API
+Imports TurningPoint
+Imports TurningPoint.LMS.API
 
 
-Namespace DraleZa
+Namespace TurningPoint
     Namespace LMS
         Namespace Services
             Namespace Blackboard

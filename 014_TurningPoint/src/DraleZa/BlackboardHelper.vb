@@ -1,9 +1,9 @@
 Imports System.Collections.Generic
 Imports System.Xml
-Imports DraleZa
-Imports DraleZa.LMS.API
+Imports TurningPoint
+Imports TurningPoint.LMS.API
 
-Namespace DraleZa
+Namespace TurningPoint
 Namespace LMS
 Namespace Services
 Namespace Blackboard
@@ -23,7 +23,7 @@ Public Class BlackboardHelper
         ' stay identical. The "Blackboard User ID" text in the NoBBIDHeader message must match as
         ' well.
         Dim lms As String = "Blackboard"
-        Dim plist As New DraleZa.TPSessionLibrary.TPParticipantList()
+        Dim plist As New TurningPoint.TPSessionLibrary.TPParticipantList()
         Dim doc As New XmlDocument()
         Dim frag As XmlDocumentFragment = doc.CreateDocumentFragment()
         Dim root As XmlElement = doc.CreateElement("participantlist")

@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 Imports System.Math
 Imports Microsoft.Office.Interop.Excel
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class Charts
 
 #Region "Ranking Stuff"

@@ -5,9 +5,9 @@ Imports Microsoft.Office.Interop.Excel
 Imports Microsoft.Office.Core
 
 Imports System.Runtime.InteropServices
-Imports DraleZa.FilterList
-Imports DraleZa.GroupAndSubgroups
-Namespace DraleZa
+Imports TurningPoint.FilterList
+Imports TurningPoint.GroupAndSubgroups
+Namespace TurningPoint
 Partial Public Class Charts
 
     ''' <summary>
@@ -272,25 +272,25 @@ Partial Public Class Charts
         ElseIf ChartType = TPChartType.ThreeDColumn Then
             ' The picture is copied into the presentation (not linked, saved with the document).
             ' The bitmap must exist under the FusionCharts path when this runs.
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\3DColumn.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\3DColumn.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDColumn Then
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\2DColumn.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\2DColumn.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.ThreeDPie Then
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\3DPie.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\3DPie.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDPie Then
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\2DPie.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\2DPie.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.ThreeDDoughnut Then
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\3DDoughnut.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\3DDoughnut.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDDoughnut Then
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\2DDoughnut.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\2DDoughnut.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDBar Then
-            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.DraleZaPaths.FusionCharts) & "\2DBar.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
+            oShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) & "\2DBar.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, iChartLeft, iChartTop, ChartWidth, ChartHeight)
             oShape.Visible = MsoTriState.msoFalse
         Else 'ole chart:
             oShape = CurSlide.Shapes.AddOLEObject(1721, iChartTop, ChartWidth, ChartHeight, "Excel.Chart", , MsoTriState.msoFalse)

@@ -1,7 +1,7 @@
 Imports PPT = Microsoft.Office.Interop.PowerPoint
 Imports XL = Microsoft.Office.Interop.Excel
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class Charts2008
 
     ''' <summary>

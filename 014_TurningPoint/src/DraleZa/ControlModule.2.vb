@@ -3,31 +3,25 @@ Option Explicit On
 
 Imports Microsoft.Win32
 Imports System.Runtime.InteropServices
-Imports DraleZa.TPPresentationSettings
+Imports TurningPoint.TPPresentationSettings
 Imports ppExtnWrapper = ContextTaskPaneWrapper.ppExtnWrapper
 Imports Microsoft.Office.Interop
 Imports System.Timers
 Imports System.Reflection
 Imports QPData
-Imports DraleZa.FileIO.CSV
+Imports TurningPoint.FileIO.CSV
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Module ControlModule
 
     'When no other files are open, these are the toolbar objects 
-    Public m_oData As Data
-    Public m_oToolBarMenus As ToolBarMenus
 
     'Declare new objects with classes that contain events, use the WithEvents keyword
-    Public WithEvents m_oResponseDevices As ResponseDevices
-    Public WithEvents m_oKeySim As KeySimData
 
     'Instance of the TPSlideInfo class that holds info for the currently selected slide
-    Public m_oCurShowSlideInfo As TPSlideInfo
 
-    Public m_ofrmCountdown As frmCountdownCircle
 
-    Public Function GetLinkChartStrings(ByRef CurSlide As PowerPoint.Slide, ByVal ChartType As DraleZa.Charts.TPChartType, ByVal Format As String, ByVal Value As String) As String
+    Public Function GetLinkChartStrings(ByRef CurSlide As PowerPoint.Slide, ByVal ChartType As TurningPoint.Charts.TPChartType, ByVal Format As String, ByVal Value As String) As String
 
 
         ' This maps each question slide's GUID to its slide index. When two slides share a GUID,
@@ -227,16 +221,16 @@ Partial Module ControlModule
                         Dim index As Integer = Array.IndexOf(m_oData.m_oGroupInfo.GroupIndex, strGroupCodes(intVoterResponse))
                         ' A device joins a group only once. The first member marks the group as
                         ' having responders and counts it as a team.
-                        If Not m_oData.m_oGroupInfo.Groups.Item(index).Contains(m_oResponseDevices.DeviceData.DeviceIDs(intIndex)) Then
-                            If m_oData.m_oGroupInfo.Groups.Item(index).Count = 0 Then
+                        If Not m_oData.m_oGroupInfo.Groups(index).Contains(m_oResponseDevices.DeviceData.DeviceIDs(intIndex)) Then
+                            If m_oData.m_oGroupInfo.Groups(index).Count = 0 Then
                                 m_oData.m_oGroupInfo.GroupHasResponders(index) = True
                                 m_oData.m_oGroupInfo.TeamsCount += 1
                             End If
-                            m_oData.m_oGroupInfo.Groups.Item(index).Add(m_oResponseDevices.DeviceData.DeviceIDs(intIndex))
+                            m_oData.m_oGroupInfo.Groups(index).Add(m_oResponseDevices.DeviceData.DeviceIDs(intIndex))
                             ' The points and time lists take one entry per member, so they stay in
                             ' step with Groups.
-                            m_oData.m_oGroupInfo.ParticipantTotalPoints.Item(index).Add(0)
-                            m_oData.m_oGroupInfo.ParticipantTotalTime.Item(index).Add(0)
+                            m_oData.m_oGroupInfo.ParticipantTotalPoints(index).Add(0)
+                            m_oData.m_oGroupInfo.ParticipantTotalTime(index).Add(0)
                         End If
                     End If
                 Next

@@ -6,12 +6,10 @@ Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Text.RegularExpressions
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Module ControlModule
 
 
-    Public m_oDataSlicing As DataSlicing
-    Public DISPLAYTEXT As Hashtable
 
     Private Sub FillResultsKeywordsStrings(ByRef CurSlide As PowerPoint.Slide, Optional ByVal IsNumericResponse As Boolean = False)
         Dim rTable As PowerPoint.Table

@@ -6,16 +6,11 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Drawing
 Imports System
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Module ControlModule
 
 #Region "Module Level Variable"
 
-    Public m_oCurrentSlide As PowerPoint.Slide
-    Private m_sCurSelShapeName As String
-    Public m_oSettings As Settings
-    Public m_oCharts As Charts
-    Public m_iCurSlideIndex As Integer   'Flag to identify current slide selection.
 
 
 #End Region

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 ''' <summary>
 ''' This class defines the custom Exception to be used by the LMS
 ''' <example>

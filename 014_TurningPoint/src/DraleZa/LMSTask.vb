@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Namespace LMS
 Namespace API
 

@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.IO
 
 
-Namespace DraleZa
+Namespace TurningPoint
 Namespace LMS
     Namespace Common
         ''' <summary>

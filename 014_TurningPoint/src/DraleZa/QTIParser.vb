@@ -4,7 +4,7 @@ Imports System.Drawing.Imaging
 Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Core
 
-Namespace DraleZa
+Namespace TurningPoint
 Public Class QTIParser
 
     Private WithEvents m_tmrFormat As New System.Windows.Forms.Timer
@@ -662,18 +662,18 @@ Public Class QTIParser
 
         If Update Then
             If Val(ControlModule.PPApp.Version) > 11 Then
-                If System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx") Then
-                    System.IO.File.Delete(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx")
+                If System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx") Then
+                    System.IO.File.Delete(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx")
                 End If
             Else
-                If System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt") Then
-                    System.IO.File.Delete(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt")
+                If System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt") Then
+                    System.IO.File.Delete(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt")
                 End If
             End If
         End If
 
         If Val(ControlModule.PPApp.Version) > 11 Then
-            If Not System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx") Then
+            If Not System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx") Then
                 Dim LibraryObject As Object
 
                 ' Makes sure a presentation with a window is open besides the windowless template
@@ -695,23 +695,23 @@ Public Class QTIParser
                 oProgress.PBar.Value = 1
                 ' buildSlide copies slide AnswerCount - 1 of this file, so the order of these
                 ' inserts fixes which slide serves which answer count.
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 2, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 2
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 3, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 3
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 4, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 4
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 5, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 5
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 6, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 6
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 7, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 7
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 8, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 8
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 9, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 9
-                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 10, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+                ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
                 oProgress.PBar.Value = 10
 
                 ' The task-pane key is taken from the template before saving and read back from
@@ -719,7 +719,7 @@ Public Class QTIParser
                 ControlModule.m_sCurrentTPKey = oPresentation.Tags("taskpanekey")
 
                 ControlModule.m_bIgnoreActivate = True
-                oPresentation.SaveAs(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx", PowerPoint.PpSaveAsFileType.ppSaveAsDefault)
+                oPresentation.SaveAs(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", PowerPoint.PpSaveAsFileType.ppSaveAsDefault)
                 ControlModule.m_bIgnoreActivate = False
 
                 ControlModule.m_sCurrentTPKey = ControlModule.PPApp.ActivePresentation.Tags("taskpanekey")
@@ -728,7 +728,7 @@ Public Class QTIParser
                 ControlModule.ReleaseCOMObjects(LibraryObject)
                 oPresentation = LibraryObject
                 ' The file is marked hidden only after it has been saved and closed.
-                System.IO.File.SetAttributes(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx", IO.FileAttributes.Hidden)
+                System.IO.File.SetAttributes(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", IO.FileAttributes.Hidden)
                 oProgress.Close()
 
                 If IsChanged Then
@@ -739,7 +739,7 @@ Public Class QTIParser
                     End If
                 End If
             End If
-        ElseIf Not System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt") Then
+        ElseIf Not System.IO.File.Exists(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt") Then
             Dim LibraryObject As Object
 
             If ControlModule.PPApp.Presentations.Count = 0 Then
@@ -756,29 +756,29 @@ Public Class QTIParser
             System.Windows.Forms.Application.DoEvents()
             'Add the template slides that will be used as the basis of questions.
             oProgress.PBar.Value = 1
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 2, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 2
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 3, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 3
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 4, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 4
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 5, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 5
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 6, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 6
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 7, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 7
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 8, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 8
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 9, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 9
-            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.R3A1, 10, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
+            ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oPresentation, True, True, Nothing, 0, False, False, Nothing)
             oProgress.PBar.Value = 10
 
             ControlModule.m_sCurrentTPKey = oPresentation.Tags("taskpanekey")
 
             ControlModule.m_bIgnoreActivate = True
-            oPresentation.SaveAs(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt", PowerPoint.PpSaveAsFileType.ppSaveAsDefault)
+            oPresentation.SaveAs(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", PowerPoint.PpSaveAsFileType.ppSaveAsDefault)
             ControlModule.m_bIgnoreActivate = False
 
             ControlModule.m_sCurrentTPKey = ControlModule.PPApp.ActivePresentation.Tags("taskpanekey")
@@ -786,7 +786,7 @@ Public Class QTIParser
             LibraryObject = oPresentation
             ControlModule.ReleaseCOMObjects(LibraryObject)
             oPresentation = LibraryObject
-            System.IO.File.SetAttributes(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt", IO.FileAttributes.Hidden)
+            System.IO.File.SetAttributes(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", IO.FileAttributes.Hidden)
             oProgress.Close()
 
             If IsChanged Then
@@ -966,7 +966,7 @@ Public Class QTIParser
 
         Select Case CurSlideInfo.SType
             Case "M"
-                slideCount = ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.MomentToMoment, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                slideCount = ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
                 CurSlide = ControlModule.PPApp.ActivePresentation.Slides(ControlModule.PPApp.ActivePresentation.Slides.Count)
                 QuesShape = CurSlide.Shapes(1)
                 QuesShape.TextFrame.TextRange.Text = ControlModule.DISPLAYTEXT("M2MScale") & " <u>" & CurSlideInfo.QuesText & "</u>"
@@ -985,7 +985,7 @@ Public Class QTIParser
                 slideCount = ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
 
             Case "F"
-                slideCount = ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInTheBlank, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                slideCount = ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
                 DoQuesFormat = True
                 DoChart = False
 
@@ -997,9 +997,9 @@ Public Class QTIParser
                     ' the current last slide, e.g. a 4-answer item copies slide 3. It returns the
                     ' number of slides inserted, so slideCount is reset to the new last slide's
                     ' index on the next line.
-                    slideCount = ControlModule.PPApp.ActivePresentation.Slides.InsertFromFile(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx", ControlModule.PPApp.ActivePresentation.Slides.Count, Me.CurSlideInfo.AnswerCount - 1, Me.CurSlideInfo.AnswerCount - 1)
+                    slideCount = ControlModule.PPApp.ActivePresentation.Slides.InsertFromFile(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", ControlModule.PPApp.ActivePresentation.Slides.Count, Me.CurSlideInfo.AnswerCount - 1, Me.CurSlideInfo.AnswerCount - 1)
                 Else
-                    slideCount = ControlModule.PPApp.ActivePresentation.Slides.InsertFromFile(ControlModule.m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt", ControlModule.PPApp.ActivePresentation.Slides.Count, Me.CurSlideInfo.AnswerCount - 1, Me.CurSlideInfo.AnswerCount - 1)
+                    slideCount = ControlModule.PPApp.ActivePresentation.Slides.InsertFromFile(ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", ControlModule.PPApp.ActivePresentation.Slides.Count, Me.CurSlideInfo.AnswerCount - 1, Me.CurSlideInfo.AnswerCount - 1)
                 End If
                 slideCount = ControlModule.PPApp.ActivePresentation.Slides.Count
                 DoQuesFormat = True

@@ -1,9 +1,9 @@
 Option Explicit On
-Imports DraleZa.LMS
-Imports DraleZa.TPSessionLibrary
+Imports TurningPoint.LMS
+Imports TurningPoint.TPSessionLibrary
 
 
-Namespace DraleZa
+Namespace TurningPoint
     Namespace LMS
         Namespace Common
             ' This Class might grow to be more universal in purpose.  Some of the language keys refer to
@@ -52,7 +52,7 @@ Namespace DraleZa
                     padText &= Messages.getMessage("LMSServices-ReportCorrectAnswers") & incorrectList & vbCrLf
                     padText &= Messages.getMessage("LMSServices-ReportUsersAnswers")
                     incorrectList = ""
-                    Dim rsp As TPResponse = participant.Response(ques.Key)
+                    Dim rsp As TPResponse = participant.Responses(ques.Key)
                     ' With no response for this question, the "Your response(s): " line is left
                     ' empty.
                     If (rsp IsNot Nothing) Then

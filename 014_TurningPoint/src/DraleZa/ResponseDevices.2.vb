@@ -1,5 +1,5 @@
 Option Strict Off
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class ResponseDevices
     
     Partial Public Class vPadHostAPI

@@ -12,20 +12,12 @@ Imports System.Net
 Imports System.Net.NetworkInformation
 Imports System.IO
 Imports System.Management
-Imports DraleZa.PriteRo
+Imports TurningPoint.PriteRo
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class ResponseDevices
 
     Partial Public Structure DeviceList
-        Public DeviceIDs As LookupList
-        Public UnlicensedDeviceIDs As List(Of String)
-        Private _ResponseType As ResponseType
-        Private _ResponseCount As Integer
-        Public DeviceInfoList As List(Of DeviceInfo)
-        Private _Initialized As Boolean
-        Private _QuestionCount As Integer
-        Private _HasResponses As Boolean
 
         Public Property ResponseType() As ResponseType
             Get
@@ -498,7 +490,7 @@ Partial Public Class ResponseDevices
             End Get
         End Property
 
-        Public Property Connected(ByVal connectionId As Integer) As Boolean
+        Default Public Property Connected(ByVal connectionId As Integer) As Boolean
             Get
                 Dim i As Integer
                 For i = 0 To ClientSockets.Count - 1

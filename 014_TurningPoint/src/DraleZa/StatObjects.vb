@@ -4,7 +4,7 @@ Option Explicit On
 Imports Microsoft.Office.Interop
 Imports Microsoft.Office.Core
 
-Namespace DraleZa
+Namespace TurningPoint
 Public Class StatObjects
 
     Private m_iData() As Integer

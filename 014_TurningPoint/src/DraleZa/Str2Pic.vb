@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports System
 
-Namespace DraleZa
+Namespace TurningPoint
 Public Class Str2Pic
 
   Private Height As Integer = 22

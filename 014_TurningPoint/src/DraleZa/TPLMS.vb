@@ -1,7 +1,7 @@
-Imports DraleZa.LMS.API
+Imports TurningPoint.LMS.API
 
 
-Namespace DraleZa
+Namespace TurningPoint
 Namespace LMSForm
 Public Module TPLMS
     Public Function DisplayForm(ByVal ProductName As String)

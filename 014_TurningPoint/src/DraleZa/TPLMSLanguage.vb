@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Namespace LMSForm
 Module TPLMSLanguage
     ''' <summary>
@@ -142,7 +142,7 @@ Module TPLMSLanguage
     ''' "SK" with "LMSGUI-ID" tries "SK-LMSGUI-ID" first. key2 fills {1} in whichever entry is
     ''' found, and the result is Nothing when neither key exists.
     ''' </summary>
-    Public Function DISPLAYTEXTWRAPPER(oLMS As DraleZa.LMS.API.ILMSDescriptor, key As String, Optional ByVal key2 As String = Nothing) As String
+    Public Function DISPLAYTEXTWRAPPER(oLMS As TurningPoint.LMS.API.ILMSDescriptor, key As String, Optional ByVal key2 As String = Nothing) As String
         Dim retval As String = Nothing
         If (oLMS IsNot Nothing AndAlso oLMS.LanguageID IsNot Nothing) Then
             retval = DISPLAYTEXT(oLMS.LanguageID & "-" & key, key2)

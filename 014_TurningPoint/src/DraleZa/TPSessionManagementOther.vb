@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Xml
 
-Namespace DraleZa
+Namespace TurningPoint
 Public Module TPSessionManagementOther
 
 #Region "public declarations"
@@ -1143,6 +1143,19 @@ Public Module TPSessionManagementOther
     ''' This is what is actually going to be exported to the file.
     ''' </summary>
     ''' <remarks>2.3.0.9</remarks>
+    ''' <summary>ExportFormat.ScoreFormat: the score kinds of GetScore (1 percent, 2 grade, 3 point total).</summary>
+    Public Enum EXValType
+        _ValsPercent = 1
+        _ValsGrade = 2
+        _ValsTotal = 3
+    End Enum
+
+    ''' <summary>ExportFormat.CalculateType: 1 correct/incorrect (optCI), 2 point values (optPVALS).</summary>
+    Public Enum CALCS
+        Correct = 1
+        Points = 2
+    End Enum
+
     Public Structure ExportFormat
         'Group Data
         Dim Questions As Boolean 'Do we need to include Questions? 1

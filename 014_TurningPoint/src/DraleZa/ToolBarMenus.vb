@@ -5,15 +5,12 @@ Imports Microsoft.Office.Core
 
 Imports System.Windows.Forms.AccessibleObject
 
-Imports DraleZa.TPExcel
+Imports TurningPoint.TPExcel
 
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class ToolBarMenus
 
-    Public WithEvents btnSetDefaultCorrectValue As Microsoft.Office.Core.CommandBarButton
-    Public WithEvents btnSetDefaultIncorrectValue As Microsoft.Office.Core.CommandBarButton
-    Public WithEvents btnDemoteSlide As Microsoft.Office.Core.CommandBarButton
 
 #Region "Right-Click Menu Methods"
 

@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Xml
 Imports Microsoft.Office.Interop
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class ZipParser
 
     Private exVOn As Boolean = False
@@ -72,18 +72,18 @@ Partial Public Class ZipParser
         Dim oTempPres As PowerPoint.Presentation
         If Update = True Then
             If (Val(PPApp.Version) > 11) Then
-                If File.Exists(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx") Then
-                    File.Delete(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx")
+                If File.Exists(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx") Then
+                    File.Delete(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx")
                 End If
             Else
-                If File.Exists(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt") Then
-                    File.Delete(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt")
+                If File.Exists(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt") Then
+                    File.Delete(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt")
                 End If
             End If
         End If
 
         If (Val(PPApp.Version) > 11) Then
-            If Not File.Exists(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx") Then
+            If Not File.Exists(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx") Then
                 ' An open presentation must exist because ActivePresentation is read again after
                 ' the template is saved.
                 If PPApp.Presentations.Count = 0 Then
@@ -102,44 +102,44 @@ Partial Public Class ZipParser
                 oProgressBar.PBar.Value = 1
                 ' Nine templates are inserted with indexes 2 through 10. Other code may look
                 ' templates up by position in the saved file, so their order matters.
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 2, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide2: Multiple MC
                 oProgressBar.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 3, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide3: Single TF
                 oProgressBar.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 4, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide4: Multiple TF
                 oProgressBar.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 5, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide5: Short Answer
                 oProgressBar.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 6, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide6: Statement
                 oProgressBar.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 7, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide7: Poll
                 oProgressBar.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 8, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide7: Algorithmic
                 oProgressBar.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 9, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide8: Matching
                 oProgressBar.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 10, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 oProgressBar.PBar.Value = 10
                 ' The current key points at the template presentation while it is saved, with
                 ' activation handling suppressed. Afterwards it is put back to the active
                 ' presentation's key, so these steps must stay in this order.
                 m_sCurrentTPKey = oTempPres.Tags("taskpanekey")
                 m_bIgnoreActivate = True
-                oTempPres.SaveAs(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx", Microsoft.Office.Interop.PowerPoint.PpSaveAsFileType.ppSaveAsDefault, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
+                oTempPres.SaveAs(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", Microsoft.Office.Interop.PowerPoint.PpSaveAsFileType.ppSaveAsDefault, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
                 m_bIgnoreActivate = False
                 m_sCurrentTPKey = PPApp.ActivePresentation.Tags.Item("taskpanekey")
                 oTempPres.Close()
                 ReleaseCOMObjects(oTempPres)
                 'Make the parser file hidden just to prevent accidental deletion
-                File.SetAttributes(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.pptx", FileAttributes.Hidden)
+                File.SetAttributes(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", FileAttributes.Hidden)
                 oProgressBar.Close()
                 If bCheck Then
                     If (Val(PPApp.Version) > 11) Then
@@ -154,7 +154,7 @@ Partial Public Class ZipParser
 
             ' This branch repeats the .pptx branch for older versions, so any change to the
             ' template set must be made in both.
-            If Not File.Exists(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt") Then
+            If Not File.Exists(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt") Then
                 If PPApp.Presentations.Count = 0 Then
                     PPApp.Presentations.Add()
                 End If
@@ -168,41 +168,41 @@ Partial Public Class ZipParser
 
                 ' Slide1: Single MC
                 oProgressBar.PBar.Value = 1
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 2, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide2: Multiple MC
                 oProgressBar.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 3, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide3: Single TF
                 oProgressBar.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 4, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide4: Multiple TF
                 oProgressBar.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 5, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide5: Short Answer
                 oProgressBar.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 6, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide6: Statement
                 oProgressBar.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 7, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide7: Poll
                 oProgressBar.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 8, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide7: Algorithmic
                 oProgressBar.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 9, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 ' Slide8: Matching
                 oProgressBar.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.tpMC, 10, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oTempPres, True, True, Nothing, 0, False, False, Nothing)
                 oProgressBar.PBar.Value = 10
                 m_sCurrentTPKey = oTempPres.Tags("taskpanekey")
                 m_bIgnoreActivate = True
-                oTempPres.SaveAs(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt", Microsoft.Office.Interop.PowerPoint.PpSaveAsFileType.ppSaveAsDefault, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
+                oTempPres.SaveAs(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", Microsoft.Office.Interop.PowerPoint.PpSaveAsFileType.ppSaveAsDefault, Microsoft.Office.Core.MsoTriState.msoTriStateMixed)
                 m_bIgnoreActivate = False
                 m_sCurrentTPKey = PPApp.ActivePresentation.Tags.Item("taskpanekey")
                 oTempPres.Close()
                 ReleaseCOMObjects(oTempPres)
                 'Make the parser file hidden just to prevent accidental deletion
-                File.SetAttributes(m_oSettings.GetPath(Settings.DraleZaPaths.UserAppData) & "\parser.ppt", FileAttributes.Hidden)
+                File.SetAttributes(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", FileAttributes.Hidden)
                 oProgressBar.Close()
                 If bCheck Then
                     If (Val(PPApp.Version) > 11) Then

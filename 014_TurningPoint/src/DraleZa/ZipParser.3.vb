@@ -5,7 +5,7 @@ Imports System.Xml
 Imports System.Drawing
 Imports System.Runtime.InteropServices
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class ZipParser
 
     'Shape attributes

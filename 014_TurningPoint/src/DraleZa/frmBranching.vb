@@ -1,6 +1,6 @@
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 
-Namespace DraleZa
+Namespace TurningPoint
 ''' <summary>
 ''' Edits the branch rules of one question slide at a time. BranchView holds the working copy of the
 ''' rules, which is written back to the slide's "Branches" tag when another slide is picked and when

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Public Class frmColors
 
     Private _SelectedColor As Color

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmCompareSlide
     Inherits System.Windows.Forms.Form
@@ -28,7 +28,7 @@ Partial Class frmCompareSlide
         Me.cboSlides = New System.Windows.Forms.ComboBox
         Me.cboLinkSlides = New System.Windows.Forms.ComboBox
         Me.lblLinkToSlide = New System.Windows.Forms.Label
-        Me.TpOrangePanel1 = New DraleZa.TPOrangePanel(Me.components)
+        Me.TpOrangePanel1 = New TurningPoint.TPOrangePanel(Me.components)
         Me.SuspendLayout()
         '
         'btnOK
@@ -129,6 +129,6 @@ Partial Class frmCompareSlide
     Friend WithEvents cboSlides As System.Windows.Forms.ComboBox
     Friend WithEvents cboLinkSlides As System.Windows.Forms.ComboBox
     Friend WithEvents lblLinkToSlide As System.Windows.Forms.Label
-    Friend WithEvents TpOrangePanel1 As DraleZa.TPOrangePanel
+    Friend WithEvents TpOrangePanel1 As TurningPoint.TPOrangePanel
 End Class
 End Namespace

@@ -1,6 +1,6 @@
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 
-Namespace DraleZa
+Namespace TurningPoint
 ''' <summary>
 ''' Dialog for picking two polled question slides. LinkGUID and SlideGUID hold the SlideGUID tags of
 ''' the chosen slides and stay empty until a choice is made.

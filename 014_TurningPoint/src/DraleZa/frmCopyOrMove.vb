@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 ''' <summary>
 ''' Returns the choice through ReturnCmdVal instead of DialogResult: 0 cancel, 1 copy, 2 move.
 ''' </summary>

@@ -1,7 +1,7 @@
-Namespace DraleZa
+Namespace TurningPoint
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmCountdown
-    Inherits DraleZa.TPForm
+    Inherits TurningPoint.TPForm
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
@@ -24,11 +24,11 @@ Partial Class frmCountdown
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmCountdown))
-        Me.lblTime = New DraleZa.TPLabel
+        Me.lblTime = New TurningPoint.TPLabel
         Me.pnlSeparate = New System.Windows.Forms.Panel
-        Me.btnSubtract = New DraleZa.TPButton
-        Me.btnStartStop = New DraleZa.TPButton
-        Me.btnAdd = New DraleZa.TPButton
+        Me.btnSubtract = New TurningPoint.TPButton
+        Me.btnStartStop = New TurningPoint.TPButton
+        Me.btnAdd = New TurningPoint.TPButton
         Me.SuspendLayout()
         '
         'lblTime
@@ -56,7 +56,7 @@ Partial Class frmCountdown
         Me.btnSubtract.AutoAdjustImageColor = True
         Me.btnSubtract.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.btnSubtract.ButtonText = ""
-        Me.btnSubtract.DefaultImageColor = DraleZa.DefaultImageColor.Black
+        Me.btnSubtract.DefaultImageColor = TurningPoint.DefaultImageColor.Black
         Me.btnSubtract.DropDownContextMenuStrip = Nothing
         Me.btnSubtract.Font = New System.Drawing.Font("Microsoft Sans Serif", 25.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnSubtract.ForeColor = System.Drawing.Color.White
@@ -75,7 +75,7 @@ Partial Class frmCountdown
         Me.btnStartStop.AutoAdjustImageColor = True
         Me.btnStartStop.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.btnStartStop.ButtonText = ""
-        Me.btnStartStop.DefaultImageColor = DraleZa.DefaultImageColor.Black
+        Me.btnStartStop.DefaultImageColor = TurningPoint.DefaultImageColor.Black
         Me.btnStartStop.DropDownContextMenuStrip = Nothing
         Me.btnStartStop.ForeColor = System.Drawing.Color.White
         Me.btnStartStop.Image = My.Resources.CountdownPauseWhite
@@ -92,7 +92,7 @@ Partial Class frmCountdown
         Me.btnAdd.AutoAdjustImageColor = True
         Me.btnAdd.BackColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
         Me.btnAdd.ButtonText = ""
-        Me.btnAdd.DefaultImageColor = DraleZa.DefaultImageColor.Black
+        Me.btnAdd.DefaultImageColor = TurningPoint.DefaultImageColor.Black
         Me.btnAdd.DropDownContextMenuStrip = Nothing
         Me.btnAdd.Font = New System.Drawing.Font("Microsoft Sans Serif", 25.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.btnAdd.ForeColor = System.Drawing.Color.White
@@ -129,10 +129,10 @@ Partial Class frmCountdown
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents lblTime As DraleZa.TPLabel
-    Friend WithEvents btnStartStop As DraleZa.TPButton
-    Friend WithEvents btnAdd As DraleZa.TPButton
-    Friend WithEvents btnSubtract As DraleZa.TPButton
+    Friend WithEvents lblTime As TurningPoint.TPLabel
+    Friend WithEvents btnStartStop As TurningPoint.TPButton
+    Friend WithEvents btnAdd As TurningPoint.TPButton
+    Friend WithEvents btnSubtract As TurningPoint.TPButton
     Friend WithEvents pnlSeparate As System.Windows.Forms.Panel
 End Class
 End Namespace

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Public Class frmCountdown
 
     Private WithEvents m_oTimer As TPCountdownTimer

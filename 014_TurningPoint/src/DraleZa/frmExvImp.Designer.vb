@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Partial Class frmExvImp
     Inherits System.Windows.Forms.Form
 

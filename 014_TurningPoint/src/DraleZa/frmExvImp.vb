@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports System.IO
 
-Namespace DraleZa
+Namespace TurningPoint
 ''' <summary>
 ''' Import wizard: picks the source file, converts it to XML if needed and, for question banks only,
 ''' lets the user pick how many of each type to import.

@@ -1,6 +1,6 @@
 Option Strict Off
 Imports System.Drawing.Drawing2D
-Namespace DraleZa
+Namespace TurningPoint
 Public Class frmLoginInfo
 
     Dim MDX As Integer

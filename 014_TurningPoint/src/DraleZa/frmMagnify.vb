@@ -1,5 +1,5 @@
 Option Strict On
-Namespace DraleZa
+Namespace TurningPoint
 Public Class frmMagnify
 
     ''' <summary>

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Partial Class frmMain
 
     Inherits System.Windows.Forms.Form

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 Public Class frmMain
 
     Public Sub New()

@@ -1,4 +1,4 @@
-Namespace DraleZa
+Namespace TurningPoint
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmPartMerge
     Inherits System.Windows.Forms.Form

@@ -6,7 +6,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports Microsoft.Office.Interop
 
-Namespace DraleZa
+Namespace TurningPoint
 Public Class frmPartMerge
 
 #Region "Member Variables"
@@ -172,7 +172,7 @@ Public Class frmPartMerge
     'Otherwise an empty string is returned
     Private Function CopySession(ByVal SourcePath As String, ByVal SessionName As String) As String
         Dim bFound As Boolean
-        Dim sTPDatPath As String = m_oSettings.GetPath(Settings.DraleZaPaths.Sessions)
+        Dim sTPDatPath As String = m_oSettings.GetPath(Settings.TurningPointPaths.Sessions)
         Dim sFileName As String
 
         ' A name already in the sessions folder gets the copy prefix added again until it is free.
@@ -208,7 +208,7 @@ Public Class frmPartMerge
         OpenDialog.DefaultExt = ".tpz"
         OpenDialog.Filter = DISPLAYTEXT("LoadTPSessTPSess") & " (*.tpz) |*.tpz"
         OpenDialog.FilterIndex = 0
-        OpenDialog.InitialDirectory = m_oSettings.GetPath(Settings.DraleZaPaths.Sessions)
+        OpenDialog.InitialDirectory = m_oSettings.GetPath(Settings.TurningPointPaths.Sessions)
 
         If OpenDialog.ShowDialog = DialogResult.Cancel Then
             m_bHold = False

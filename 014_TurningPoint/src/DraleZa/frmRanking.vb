@@ -3,7 +3,7 @@ Imports System.Xml
 Imports Microsoft.Office.Interop.PowerPoint
 Imports Microsoft.Office.Core
 
-Namespace DraleZa
+Namespace TurningPoint
 
 Partial Public Class frmRanking
    Inherits System.Windows.Forms.Form
@@ -13,23 +13,8 @@ Partial Public Class frmRanking
    ''' <summary>
    ''' maxR holds the number of leading enabled ratings.
    ''' </summary>
-   Dim maxR As Integer
    Dim m_bFromEvent As Boolean
-   Dim m_bOnHold As Boolean
 
-   Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
-   Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-   Friend WithEvents ScaleView As System.Windows.Forms.ListView
-   Friend WithEvents ScaleMenu As System.Windows.Forms.ContextMenu
-   Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
-   Friend WithEvents ItemMenu As System.Windows.Forms.ContextMenu
-   Friend WithEvents mnEItem As System.Windows.Forms.MenuItem
-   Friend WithEvents ListView As System.Windows.Forms.ListView
-   Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
-   Friend WithEvents btnNext As System.Windows.Forms.Button
-   Friend WithEvents btnBack As System.Windows.Forms.Button
-   Friend WithEvents tbarItems As System.Windows.Forms.ToolBar
-   Friend WithEvents tbAdded As System.Windows.Forms.TextBox
 
    ''' <summary>
    ''' Setting Checked on other items below raises ItemCheck again, so m_bFromEvent makes those

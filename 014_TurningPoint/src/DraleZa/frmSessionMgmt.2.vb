@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.IO
 Imports System.Xml
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class frmSessionMgmt
     Inherits System.Windows.Forms.Form
 
@@ -453,14 +453,14 @@ Partial Public Class frmSessionMgmt
             ' m_oNode order.
             i = EditQuesView.SelectedItems(0).Index
 
-            iexpans = m_oNode.Item(i).SelectSingleNode("answers")
-            ians = m_oNode.Item(i)
+            iexpans = m_oNode(i).SelectSingleNode("answers")
+            ians = m_oNode(i)
 
             ' A missing demo attribute counts as standard. A value CBool cannot read throws and
             ' leaves the rest of the form unfilled.
-            Select Case m_oNode.Item(i).GetAttribute("demo")
+            Select Case m_oNode(i).GetAttribute("demo")
                 Case Is <> ""
-                    If CBool(m_oNode.Item(i).GetAttribute("demo")) Then
+                    If CBool(m_oNode(i).GetAttribute("demo")) Then
                         Me.lblEditQuesInfo.Text = DISPLAYTEXT("EQViewDemo")
                     Else
                         Me.lblEditQuesInfo.Text = DISPLAYTEXT("EQViewStd")
@@ -558,9 +558,9 @@ Partial Public Class frmSessionMgmt
         ' MenuItem6 is shown for Q and hidden for F. Other types leave it as it was.
         If EditQuesView.SelectedItems.Count > 0 Then
             lngIndex = EditQuesView.SelectedItems(0).Index
-            If m_oNode.Item(lngIndex).GetAttribute("type") = "Q" Then
+            If m_oNode(lngIndex).GetAttribute("type") = "Q" Then
                 MenuItem6.Visible = True
-            ElseIf m_oNode.Item(lngIndex).GetAttribute("type") = "F" Then
+            ElseIf m_oNode(lngIndex).GetAttribute("type") = "F" Then
                 MenuItem6.Visible = False
             End If
         End If
@@ -578,8 +578,8 @@ Partial Public Class frmSessionMgmt
             ' Clearing either selection makes SelectedItems(0) throw. The Catch then leaves the
             ' labels as they were.
             i = EditQuesView.SelectedItems(0).Index
-            iexpans = m_oNode.Item(i).SelectSingleNode("answers")
-            iques = m_oNode.Item(i)
+            iexpans = m_oNode(i).SelectSingleNode("answers")
+            iques = m_oNode(i)
             ' Only type Q answers are looked up. The answer's position in EditAnsView must match
             ' its child order under "answers", which is the order the question handler adds them
             ' in.

@@ -5,12 +5,12 @@ Imports Microsoft.VisualBasic
 Imports System.Collections.Generic
 Imports System.IO.Compression
 Imports System.Security.Cryptography
-Imports DraleZa.ModuleExports
+Imports TurningPoint.ModuleExports
 Imports System.Math
-Imports DraleZa.clsScoring
+Imports TurningPoint.clsScoring
 
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class frmSessionMgmt
     Inherits System.Windows.Forms.Form
 

@@ -8,46 +8,12 @@ Imports System.Drawing.Imaging
 Imports System.Windows.Forms
 Imports Microsoft.VisualBasic.FileIO
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class frmSessionMgmt
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents tabHeaders As System.Windows.Forms.TabPage
-    Friend WithEvents PBar As System.Windows.Forms.ProgressBar
-    Friend WithEvents pnlExportStep1 As System.Windows.Forms.Panel
-    Friend WithEvents ChkUseSchemes As System.Windows.Forms.CheckBox
-    Friend WithEvents SchemeView As System.Windows.Forms.ListView
-    Friend WithEvents pnlExportStep2 As System.Windows.Forms.Panel
-    Friend WithEvents pnlResults As System.Windows.Forms.Panel
-    Friend WithEvents optHorizontal As System.Windows.Forms.RadioButton
-    Friend WithEvents Panel3 As System.Windows.Forms.Panel
-    Friend WithEvents txtTotpoints As System.Windows.Forms.TextBox
-    Friend WithEvents Panel4 As System.Windows.Forms.Panel
-    Friend WithEvents pnlScore As System.Windows.Forms.Panel
-    Friend WithEvents chkScoreFormat1 As System.Windows.Forms.CheckBox
-    Friend WithEvents chkScoreFormat2 As System.Windows.Forms.CheckBox
-    Friend WithEvents txtScale1 As System.Windows.Forms.ComboBox
-    Friend WithEvents txtScale2 As System.Windows.Forms.ComboBox
-    Friend WithEvents txtScale3 As System.Windows.Forms.ComboBox
-    Friend WithEvents txtScale4 As System.Windows.Forms.ComboBox
-    Friend WithEvents txtScale5 As System.Windows.Forms.ComboBox
-    Friend WithEvents pnlExportStep3 As System.Windows.Forms.Panel
-    Friend WithEvents DataView As System.Windows.Forms.ListView
-    Friend WithEvents pnlExportStep4 As System.Windows.Forms.Panel
-    Friend WithEvents QuestionView As System.Windows.Forms.ListView
-    Friend WithEvents Partview As System.Windows.Forms.ListView
-    Friend WithEvents Bonusview As System.Windows.Forms.ListView
-    Friend WithEvents QnAView As System.Windows.Forms.ListView
-    Friend WithEvents chkScoreFormat0 As System.Windows.Forms.CheckBox
-    Friend WithEvents TabData As System.Windows.Forms.TabControl
-    Friend WithEvents optAnsNone As System.Windows.Forms.RadioButton
-    Friend WithEvents optAnsAll As System.Windows.Forms.RadioButton
 
 #Region "Export Data Variables"
-	Dim m_sCurScheme As String
-	Dim m_bStopExportStep As Boolean
-	Dim m_ExportVersion As String
-	Dim m_bUseOrder As Boolean
 #End Region
 #Region "Export Subs"
     ''' <summary>

@@ -13,7 +13,7 @@ Imports Microsoft.Office.Interop
 Imports System.ComponentModel.Design
 #End Region
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 

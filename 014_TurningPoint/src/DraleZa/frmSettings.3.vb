@@ -4,7 +4,7 @@ Imports Microsoft.Office.Interop
 
 Imports Microsoft.Win32
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 
@@ -17,7 +17,6 @@ Partial Public Class frmSettings
         ''' Every setting lives in this slide's tags. A getter falls back to the presentation-wide
         ''' value when the tag is empty.
         ''' </summary>
-        Private m_oSelectedSlide As PowerPoint.Slide
 
 #Region "Chart Settings"
         <System.ComponentModel.Category("chartsettings"), _

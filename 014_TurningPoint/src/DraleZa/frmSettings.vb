@@ -10,11 +10,11 @@ Imports word = Microsoft.Office.Interop.Word
 Imports Microsoft.Office.Core
 Imports System.Collections.Generic
 
-Imports DraleZa.Utilities.Files
-Imports DraleZa.PPT
-Imports DraleZa.Utilities.Settings
+Imports TurningPoint.Utilities.Files
+Imports TurningPoint.PPT
+Imports TurningPoint.Utilities.Settings
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 
@@ -33,22 +33,12 @@ Partial Public Class frmSettings
     Private oM2M As Object
     Private oGlobal As Object
 
-    Private m_bHasPres As Boolean
-    Private m_bHasSlides As Boolean
 
     Private m_iSelIndex As Integer
-    Private m_bActivated As Boolean
-    Private m_bLangChanged As Boolean
-    Private m_bInUse As Boolean
 
-    Private m_sDefaults As String
 
-    Private m_RefreshList As Boolean
 
-    Private m_sCurLang As String
-    Private m_sNewLanguage As String
 
-    Dim sUserInfo As String
     ''' <summary>
     ''' Assigning a new timer to this WithEvents field moves its Handles-bound handlers from the old
     ''' instance to the new one.
@@ -119,22 +109,16 @@ Partial Public Class frmSettings
 
 #Region "Properties"
 
-    Private m_bInCombo As Boolean
     Private lvItem As ListViewItem
-    Private m_bApply As Boolean
 
 #End Region
 
-    Private sOriginalSetting As String
 
 
-    Private m_bRefreshDisplay As Boolean
-    Private m_bAlreadyPrompted As Boolean
     ''' <summary>
     ''' Keys are unique and kept in sorted order; adding a key that is already present throws
     ''' ArgumentException.
     ''' </summary>
-    Private oDeviceLookup As SortedList(Of String, ListViewItem)
 
 End Class
 End Namespace

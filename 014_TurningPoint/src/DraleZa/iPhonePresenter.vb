@@ -1,6 +1,6 @@
 Imports Microsoft.Office.Interop
 
-Namespace DraleZa
+Namespace TurningPoint
 Public Class iPhonePresenter
 
 
@@ -1472,25 +1472,25 @@ Closed:
 
                 Select Case iSlideID
                     Case 1 '2 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 2 '3 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 3, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 3 '4 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 4 '5 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 5 '6 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 6, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 6 '7 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 7 '8 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 8, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 8 '9 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 9, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 9 '10 answers
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicMultChoice, 10, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     Case 10 'Fill in the Blank
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eFITB, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 11 'Numeric Entry
 
@@ -1498,7 +1498,7 @@ Closed:
                         frmResponse.ShowDialog()
 
                         If frmResponse.Cancel = False Then
-                            m_oSlides.InsertNewSlide(Slides.TPSlideType.eFITB, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, True, frmResponse.ReturnValuesArray)
+                            m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, True, frmResponse.ReturnValuesArray)
                         End If
 
                         frmResponse = Nothing
@@ -1510,40 +1510,40 @@ Closed:
                         End If
 
                     Case 13 'Yes/No
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicTrueFalse, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.YesNo, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 14 'True/False
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassic1JQ, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.TrueFalse, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 15 'Yes/No/Abstain
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eClassicTripleYesNoNeutral, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.YesAbstainNo, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 16 'Likert 4 Point
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eLikert, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 17 'Likert 5 Point
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eLikert, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 18 'Likert 7 Point
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eLikert, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 19 'ResponseCard RF Channel Slide
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eChannelSlide, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.RespCardChannel, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 20 'Essay
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eEssay, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 21 'Team Leader Board
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eTeamLeaderBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
 
                     Case 22 'Team Leader Board (Accumlate Points)
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eTeamLeaderBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                     Case 23 'Participant Leader Board
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eParticipantLeaderBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
 
                     Case 24 'Participant Leader Board (Accumlate Points)
-                        m_oSlides.InsertNewSlide(Slides.TPSlideType.eParticipantLeaderBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                 End Select
 
@@ -1586,7 +1586,7 @@ Closed:
                                 For iCount = 0 To sAnswers.Length - 1
                                     sBlankString = sBlankString & sAnswers(iCount) & vbCrLf
                                 Next iCount
-                                m_oSlides.InsertNewSlide(Slides.TPSlideType.eUnknown, -1, True, sTitle, sBlankString, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                                m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, -1, True, sTitle, sBlankString, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
                         End Select
                     End If

@@ -6,19 +6,12 @@ Imports ChilkatDotNet
 
 #End Region
 
-Namespace DraleZa
+Namespace TurningPoint
 Partial Public Class ZipParser
     ''' <summary>
     ''' Each of these holds question numbers with a trailing separator, for example "2, 5, " after
     ''' questions 2 and 5.
     ''' </summary>
-    Dim sMatching As String
-    Dim sAlgorithmic As String
-    Dim sMultipleChoice As String
-    Dim sMultipleResponse As String
-    Dim sTrueFalse As String
-    Dim sFillInBlank As String
-    Dim sEssay As String
 
     ''' <summary>
     ''' Builds one slide from an item node. A slide is added only when the item has a presentation

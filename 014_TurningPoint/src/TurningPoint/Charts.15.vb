@@ -195,6 +195,50 @@ Partial Public Class Charts
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Shows the slide's results in the chart movie sChartPath (chart types 50-56 of frmFusionCharts):
+    ''' one bar or slice per answer, labelled by bullet or alias as SetFusionChartBullets decides,
+    ''' valued from the tab-separated chart string. A value format other than "0" shows the
+    ''' fractions of the Per chart string as percentages.
+    ''' </summary>
+    Public Sub PopulateFusionChartNETForm(ByVal oFusionChart As AxShockwaveFlashObjects.AxShockwaveFlash, ByVal sChartString As String, _
+                                          ByVal sValueFormat As String, ByVal lResponseCount As Long, ByVal CurSlide As PowerPoint.Slide, _
+                                          ByVal sChartPath As String, ByVal bToggle As Boolean, ByVal iChartType As Integer)
+        Dim sValues() As String = Split(sChartString, vbTab)
+        Dim iNumAnswers As Integer = sValues.Length
+        Dim bPercent As Boolean = (sValueFormat <> "0")
+        Dim bBullets As Boolean = (m_oSettings.PresentationSettings.ChartLabels = TPPresentationSettings.TPChartLabels.Bullets)
+        If CurSlide.Tags("ChartLabels") <> "" Then bBullets = (CurSlide.Tags("ChartLabels") <> "0")
+
+        SetFusionChartBullets(CurSlide, iNumAnswers)
+        Dim sBullets() As String = m_oSlides.GetBullets(True, CurSlide)
+        If CurSlide.Tags("ZeroBased") = "True" Then sBullets = New String() {"0", "1", "2", "3", "4", "5", "6", "7", "8", "9"}
+        Dim sAliases() As String = Split(CurSlide.Tags("AnswersAlias"), m_oSettings.DEL1)
+
+        Dim oXml As New System.Text.StringBuilder
+        oXml.Append("<graph showNames='1' decimalPrecision='0' formatNumberScale='0' subcaption='")
+        oXml.Append(System.Security.SecurityElement.Escape(lResponseCount.ToString))
+        oXml.Append("'")
+        If bPercent Then oXml.Append(" numberSuffix='%25'")
+        oXml.Append(">")
+        For i As Integer = 0 To iNumAnswers - 1
+            Dim sLabel As String = ""
+            If bBullets AndAlso i <= UBound(sBullets) Then
+                sLabel = sBullets(i)
+            ElseIf i <= UBound(sAliases) Then
+                sLabel = sAliases(i)
+            End If
+            Dim dValue As Double = Val(sValues(i))
+            If bPercent Then dValue = Math.Round(dValue * 100, 0, MidpointRounding.AwayFromZero)
+            oXml.Append("<set name='" & System.Security.SecurityElement.Escape(sLabel) & "' value='" & dValue.ToString(Globalization.CultureInfo.InvariantCulture) & "'/>")
+        Next
+        oXml.Append("</graph>")
+
+        oFusionChart.Stop()
+        oFusionChart.LoadMovie(0, sChartPath & "?chartWidth=" & oFusionChart.Width & "&chartHeight=" & oFusionChart.Height & "&dataXML=" & oXml.ToString)
+        oFusionChart.Play()
+    End Sub
+
     Public Sub SetBullets(ByRef CurSlide As PowerPoint.Slide, ByRef oGraph As Graph.Chart, ByVal iNumAnswers As Integer, Optional ByVal AddValues As Boolean = False, Optional ByVal QuitGraph As Boolean = False)
         Dim qTextRange As PowerPoint.TextRange
         Dim DataSheet As Graph.DataSheet

@@ -486,13 +486,13 @@ Partial Public Class Charts
             Try
                 If oChart.HasLegend Then
                     If AnswersChanged Then
-                        FormatLegEntryLength(oChart)
+                        FormatLegEntryLength(CObj(oChart))
                     End If
                 End If
 
                 If ChartType = TPChartType.Vertical Then
                     If AnswersChanged Then
-                        FormatVerticalChartAlias(oChart)
+                        FormatVerticalChartAlias(CObj(oChart))
                     End If
 
                 End If 'Vertical

@@ -311,21 +311,21 @@ Namespace TurningPoint
             ' Among the scale handlers, only the second argument differs, and it matches the
             ' number in the handler's name. All the other arguments are the same as those the quiz
             ' and game handlers pass.
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_ACTIVITY, 4, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 4, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a Five Scale slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub controlFiveScale(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_ACTIVITY, 5, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 5, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a Seven Scale slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub controlSevenScale(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_ACTIVITY, 7, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 7, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
 #End Region
 
@@ -337,63 +337,63 @@ Namespace TurningPoint
         Sub control2Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
             ' Quiz slides differ from the scale slides above only in the slide type. The second
             ' argument again matches the number in the handler's name, from 2 to 10.
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 3 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control3Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 3, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 4 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control4Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 4, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 5 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control5Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 5, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 6 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control6Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 6, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 7 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control7Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 7, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 8 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control8Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 8, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 9 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control9Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 9, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         ''' <summary>
         ''' Add a 10 Answer quiz slide
         ''' </summary>
         ''' <param name="control">The current RibbonControl object</param>
         Sub control10Answer(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_QUESTION, 10, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
 #End Region
 
@@ -402,10 +402,10 @@ Namespace TurningPoint
         ''' Both game handlers pass 2 as the second argument and differ only in the slide type.
         ''' </summary>
         Sub controlHorseRace(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_HORSERACE, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.HorseRaceSlide, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
         Sub controlBalloonRace(ByVal control As Microsoft.Office.Core.IRibbonControl)
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.PPTPSLD_BALLOONRACE, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.BalloonRace, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
         End Sub
 #End Region
 

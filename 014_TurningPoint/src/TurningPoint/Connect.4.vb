@@ -10,15 +10,15 @@ Partial Public Class Connect
     ''' <summary>
     ''' True until the first selected-index query for the input source control has been answered.
     ''' </summary>
-    Private m_bInputSourceFirstTime As Boolean
+    Private m_bInputSourceFirstTime As Boolean = True
     ''' <summary>
     ''' Labels for the three input sources in drop-down order, filled by GetInputSourceItemCount.
     ''' </summary>
-    Private m_sInputSourceSplit() As String
+    Private m_sInputSourceSplit(2) As String
     ''' <summary>
     ''' Zero-based index of the input source in use, or -1 before it is first loaded.
     ''' </summary>
-    Private m_iInputSourceSelectedIndex As Integer
+    Private m_iInputSourceSelectedIndex As Integer = -1
 
     ''' <summary>
     ''' Visibility is fixed per control ID. Any control not listed is always shown.

@@ -19,7 +19,6 @@ Partial Module ControlModule
 
 #Region " Public Variables "
 
-    Public ReadOnly Property PPApp As PowerPoint.Application
 
 #End Region
 

@@ -24,7 +24,7 @@ Partial Module ControlModule
     ''' polling or fills the slide, depending on the new slide's SlideType tag, and finally logs the
     ''' change and tracks the slide index.
     ''' </summary>
-    Public Sub PPApp_SlideShowNextSlide(ByVal Wn As PowerPoint.SlideShowWindow)
+    Public Sub PPApp_SlideShowNextSlide(ByVal Wn As PowerPoint.SlideShowWindow) Handles PPApp.SlideShowNextSlide
         ' Any exception in the body is swallowed here. Everything after the failing step is
         ' skipped, including the feedback log and the m_iLastIndex update at the end.
         Try
@@ -243,7 +243,7 @@ Partial Module ControlModule
                         ' check further down does not look at m_bInsertFinishLineSlide.
                         If m_bRacingGameWon AndAlso m_bInsertFinishLineSlide AndAlso Not m_bFinishLineSlideInserted Then
                             m_oShowbar.ChangeButtonState()
-                            m_oSlides.InsertNewSlide(Slides.TPSlideType.FinishLineSlide, 2, False, "", "", Nothing, Nothing, Nothing, True, ReturnTop2Teams(GetGroupScores(True, True)), 0, False, False, Nothing)
+                            m_oSlides.InsertNewSlide(Slides.TPSlideType.FinishLine, 2, False, "", "", Nothing, Nothing, Nothing, True, ReturnTop2Teams(GetGroupScores(True, True)), 0, False, False, Nothing)
                         End If
                     ' These types only get the common slide setup; no poll is opened for them.
                     Case "FL", "A"
@@ -445,22 +445,22 @@ Partial Module ControlModule
                                             ' use the default point values; empty or other text
                                             ' leaves the answer ungraded.
                                             If IsNumeric(asTempValues(x)) Then
-                                                m_oCurShowSlideInfo.AnswerPoints.Item(lIndex) = Val(asTempValues(x))
+                                                m_oCurShowSlideInfo.AnswerPoints(lIndex) = Val(asTempValues(x))
                                                 oPreviousValues.Add(Val(asTempValues(x)))
                                                 m_oCurShowSlideInfo.Gradeable = True
                                                 If Val(asTempValues(x)) > 0 Then
-                                                    m_oCurShowSlideInfo.CorrectAnswers.Item(lIndex) = True
+                                                    m_oCurShowSlideInfo.CorrectAnswers(lIndex) = True
                                                 End If
                                             Else
                                                 If asTempValues(x) = "Correct" Then
-                                                    m_oCurShowSlideInfo.CorrectAnswers.Item(lIndex) = True
-                                                    m_oCurShowSlideInfo.AnswerPoints.Item(lIndex) = dCorrectPoints
+                                                    m_oCurShowSlideInfo.CorrectAnswers(lIndex) = True
+                                                    m_oCurShowSlideInfo.AnswerPoints(lIndex) = dCorrectPoints
                                                     oPreviousValues.Add(dCorrectPoints)
                                                     m_oCurShowSlideInfo.Gradeable = True
 
                                                 ElseIf asTempValues(x) = "Incorrect" Then
-                                                    m_oCurShowSlideInfo.AnswerPoints.Item(lIndex) = dIncorrectPoints
-                                                    m_oCurShowSlideInfo.IncorrectAnswers.Item(lIndex) = True
+                                                    m_oCurShowSlideInfo.AnswerPoints(lIndex) = dIncorrectPoints
+                                                    m_oCurShowSlideInfo.IncorrectAnswers(lIndex) = True
                                                     oPreviousValues.Add(dIncorrectPoints)
                                                     m_oCurShowSlideInfo.Gradeable = True
                                                 End If
@@ -504,17 +504,17 @@ Partial Module ControlModule
                                     End If
                                     If m_oCurrentShowSlide.Tags.Item("Values") <> "" Then
                                         If IsNumeric(m_oCurrentShowSlide.Tags.Item("Values")) Then
-                                            m_oCurShowSlideInfo.AnswerPoints.Item(0) = Val(m_oCurrentShowSlide.Tags.Item("Values"))
+                                            m_oCurShowSlideInfo.AnswerPoints(0) = Val(m_oCurrentShowSlide.Tags.Item("Values"))
                                         Else
                                             ' For a non-numeric Values tag, answer 1 always gets
                                             ' the incorrect points, even when the tag is not
                                             ' "Correct". Answer 0 is only set and flagged correct
                                             ' for "Correct".
                                             If m_oCurrentShowSlide.Tags.Item("Values") = "Correct" Then
-                                                m_oCurShowSlideInfo.CorrectAnswers.Item(0) = True
-                                                m_oCurShowSlideInfo.AnswerPoints.Item(0) = dValue
+                                                m_oCurShowSlideInfo.CorrectAnswers(0) = True
+                                                m_oCurShowSlideInfo.AnswerPoints(0) = dValue
                                             End If
-                                            m_oCurShowSlideInfo.AnswerPoints.Item(1) = dValue2
+                                            m_oCurShowSlideInfo.AnswerPoints(1) = dValue2
                                         End If
                                         m_dPrevSlideMaxPoints = CalculateSlideMaxPoints(1, oPreviousValues)
                                     Else
@@ -640,7 +640,7 @@ Partial Module ControlModule
                     If m_bRacingGameWon Then
                         If Not m_bFinishLineSlideInserted Then
                             m_oShowbar.ChangeButtonState()
-                            m_oSlides.InsertNewSlide(Slides.TPSlideType.FinishLineSlide, 2, False, "", "", Nothing, Nothing, Nothing, True, ReturnTop2Teams(GetGroupScores(True, True)), 0, False, False, Nothing)
+                            m_oSlides.InsertNewSlide(Slides.TPSlideType.FinishLine, 2, False, "", "", Nothing, Nothing, Nothing, True, ReturnTop2Teams(GetGroupScores(True, True)), 0, False, False, Nothing)
 
                         End If
                     End If

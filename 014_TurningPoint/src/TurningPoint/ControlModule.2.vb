@@ -17,7 +17,6 @@ Partial Module ControlModule
     'so docked task panes don't disappear when presentation window/task is
     'changed
 
-    Public WithEvents m_oCurrentShowSlide As PowerPoint.Slide
 #End Region
 
 #Region "TP 2007 TaskPane Creator subs"
@@ -252,10 +251,10 @@ Partial Module ControlModule
         End If
     End Sub
 
-    Private Sub PPApp_PresentationSave(ByVal Pres As PowerPoint.Presentation)
+    Private Sub PPApp_PresentationSave(ByVal Pres As PowerPoint.Presentation) Handles PPApp.PresentationSave
     End Sub
 
-    Public Sub PPApp_SlideSelectionChanged(ByVal SldRange As PowerPoint.SlideRange)
+    Public Sub PPApp_SlideSelectionChanged(ByVal SldRange As PowerPoint.SlideRange) Handles PPApp.SlideSelectionChanged
         'note that the selection can be different than the active slide!
         'not an issue if you keyed the event trigger off of the active slide's deletion
         'note that the argument for the active slide change event is slide, as opposed
@@ -280,7 +279,7 @@ Partial Module ControlModule
     End Sub
 
     'Removed SlideShowAfterNext because it simply calls this sub
-    Private Sub PPApp_SlideShowOnNext(ByVal Wn As PowerPoint.SlideShowWindow)
+    Private Sub PPApp_SlideShowOnNext(ByVal Wn As PowerPoint.SlideShowWindow) Handles PPApp.SlideShowOnNext
         'ONLY DO ALL THIS IF THERE IS A VOTE LAUNCHED AN A COUNTDOWN TIMER ON!
         If Val(PPApp.Version) > 11 Then
             'Only perform these on next actions if the timers are on to

@@ -217,7 +217,7 @@ Partial Module ControlModule
             Case "truefalse"
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.TrueFalse, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "yesnoabstain"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.YesNoAbstain, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.YesAbstainNo, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "likert4"
                 ' The Likert and "gen" commands differ only in the second argument: 4, 5 or 7 for
                 ' Likert and 2 to 10 for General.
@@ -227,28 +227,28 @@ Partial Module ControlModule
             Case "likert7"
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen2"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen3"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 3, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen4"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen5"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen6"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 6, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen7"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen8"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 8, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen9"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 9, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "gen10"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.General, 10, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "vpadlogin"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.vPadLogin, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.vPadLogIn, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
             Case "fillblank"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.FillBlank, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
             Case "essay"
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
@@ -256,18 +256,18 @@ Partial Module ControlModule
             Case "tlb"
                 ' "tlb" and "ptlb" differ from "tlb-ap" and "plb-ap" only in the ninth argument,
                 ' False instead of True.
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamLTB, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
 
             Case "tlb-ap"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamLTB, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
             Case "ptlb"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.PlaceLTB, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
 
             Case "plb-ap"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.PlaceLTB, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             Case "rf"
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.RapidFire, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.FastestResponders, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
         End Select
     End Sub
@@ -467,11 +467,8 @@ Partial Module ControlModule
 #End Region
 
 #Region " ControlModule Globals "
-    Public Property m_oResponseDevices() As ResponseDevices
 
-    Public Property m_oKeySim() As KeySimData
 
-    Public Property m_oCurrentShowSlide() As PowerPoint.Slide
 #End Region
 
 #Region " VPadPresenterHost"
@@ -479,6 +476,25 @@ Partial Module ControlModule
         ' Datagrams are only queued here as received. They are not dispatched to PresenterCommands
         ' from this handler.
         m_aPresenterCommands.Add(e.Datagram)
+    End Sub
+
+    ''' <summary>
+    ''' Carries out the queued presenter commands on the UI thread: those of the vPad presenter
+    ''' (the command's name) and the keys of the presenter's keypad (key 1 to 0 pick the 1st to
+    ''' 10th command of RDPresenterCommands).
+    ''' </summary>
+    Private Sub m_oPresenterTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_oPresenterTimer.Tick
+        Do While m_aPresenterCommands.Count > 0
+            Dim sCommand As String = CStr(m_aPresenterCommands(0)).Trim(ChrW(0), " "c, ChrW(13), ChrW(10)).ToLower
+            m_aPresenterCommands.RemoveAt(0)
+            If sCommand <> "" Then PresenterCommands(sCommand)
+        Loop
+        Do While m_oRDPresenterCommands.Count > 0
+            Dim iIndex As Integer = "1234567890".IndexOf(m_oRDPresenterCommands(0))
+            m_oRDPresenterCommands.RemoveAt(0)
+            Dim sCommands() As String = Split(m_oSettings.RDPresenterCommands, ",")
+            If iIndex >= 0 AndAlso iIndex < sCommands.Length AndAlso sCommands(iIndex) <> "" Then PresenterCommands(sCommands(iIndex))
+        Loop
     End Sub
 
 

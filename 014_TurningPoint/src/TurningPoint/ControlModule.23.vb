@@ -505,7 +505,7 @@ Partial Module ControlModule
         End If
     End Function
 
-    Private Sub PPApp_WindowActivate(ByVal Pres As Microsoft.Office.Interop.PowerPoint.Presentation, ByVal Wn As Microsoft.Office.Interop.PowerPoint.DocumentWindow)
+    Private Sub PPApp_WindowActivate(ByVal Pres As Microsoft.Office.Interop.PowerPoint.Presentation, ByVal Wn As Microsoft.Office.Interop.PowerPoint.DocumentWindow) Handles PPApp.WindowActivate
 
         ' Each activated window gets the task pane of its own presentation.
         SetTaskPane(Pres)

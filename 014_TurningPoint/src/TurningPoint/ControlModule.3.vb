@@ -7,7 +7,7 @@ Imports Microsoft.Office.Core
 Namespace TurningPoint
 Partial Module ControlModule
 
-    Public Sub PPApp_WindowSelectionChange(ByVal Sel As PowerPoint.Selection)
+    Public Sub PPApp_WindowSelectionChange(ByVal Sel As PowerPoint.Selection) Handles PPApp.WindowSelectionChange
         'This event is behaving strangely in PowerPoint 2003. It is triggered in the Outline View whenver any part of the active text area
         'is changed. It is not triggered below version 10.0.
 

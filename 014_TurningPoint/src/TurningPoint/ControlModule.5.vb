@@ -11,7 +11,7 @@ Imports System.Reflection
 Namespace TurningPoint
 Partial Module ControlModule
 
-    Private Sub PPApp_PresentationOpen(ByVal Pres As PowerPoint.Presentation)
+    Private Sub PPApp_PresentationOpen(ByVal Pres As PowerPoint.Presentation) Handles PPApp.PresentationOpen
         Dim CurrentPartList As String
         Dim sCurrentPartList As String
         Dim bConvert As Boolean
@@ -336,7 +336,7 @@ Partial Module ControlModule
         TaskPaneMethods.UpdateTaskPane()
     End Sub
 
-    Private Sub PPApp_PresentationNewSlide(ByVal Sld As PowerPoint.Slide)
+    Private Sub PPApp_PresentationNewSlide(ByVal Sld As PowerPoint.Slide) Handles PPApp.PresentationNewSlide
 
         ' The saved state is captured before the tag edits below. It is restored at the end so
         ' that tagging a new slide alone does not mark a saved deck as changed.
@@ -373,7 +373,7 @@ Partial Module ControlModule
         End If
     End Sub
 
-    Private Sub PPApp_PresentationCloseFinal(ByVal Pres As PowerPoint.Presentation)
+    Private Sub PPApp_PresentationCloseFinal(ByVal Pres As PowerPoint.Presentation) Handles PPApp.PresentationCloseFinal
         If Val(PPApp.Version) >= 12 Then
             If Not CTP Is Nothing Then
                 If Not m_oAnsTaskPane Is Nothing Then
@@ -419,7 +419,7 @@ Partial Module ControlModule
         RemoveTaskPane(Pres.Tags.Item("taskpanekey"))
     End Sub
 
-    Private Sub PPApp_PresentationClose(ByVal Pres As PowerPoint.Presentation)
+    Private Sub PPApp_PresentationClose(ByVal Pres As PowerPoint.Presentation) Handles PPApp.PresentationClose
 
         If Not m_oCurrentSlide Is Nothing Then
             ' The current slide is checked before the deck goes away, and the reference is dropped

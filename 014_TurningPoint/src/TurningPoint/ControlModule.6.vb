@@ -31,7 +31,7 @@ Partial Module ControlModule
 
 
     ' When a new presentation shows.
-    Private Sub PPApp_NewPresentation(ByVal Pres As PowerPoint.Presentation)
+    Private Sub PPApp_NewPresentation(ByVal Pres As PowerPoint.Presentation) Handles PPApp.NewPresentation
 
         '//-- Add various settings to the PPT file and save them.
         Pres.Tags.Add("TPVersion", "2008")
@@ -53,7 +53,7 @@ Partial Module ControlModule
         End If
 
         ' add default presentation settings to the presentation and copy over any settings from the TPConfig file
-        Dim oPresSettings As PresentationSettings = m_oSettings.PresentationSettings
+        Dim oPresSettings As TPPresentationSettings = m_oSettings.PresentationSettings
         oPresSettings.WritePresentationTags(Pres)
 
         ' Marks the tags just written as saved, so a new presentation the user has not touched is
@@ -72,7 +72,7 @@ Partial Module ControlModule
 
     End Sub
 
-    Private Sub PPApp_SlideShowBegin(ByVal Wn As PowerPoint.SlideShowWindow)
+    Private Sub PPApp_SlideShowBegin(ByVal Wn As PowerPoint.SlideShowWindow) Handles PPApp.SlideShowBegin
 
         ' Track this variable so we know if the chart was initiated
         ' by double click on an existing object or when the actual event
@@ -391,7 +391,7 @@ Partial Module ControlModule
 
     End Sub
 
-    Private Sub PPApp_SlideShowEnd(ByVal Pres As PowerPoint.Presentation)
+    Private Sub PPApp_SlideShowEnd(ByVal Pres As PowerPoint.Presentation) Handles PPApp.SlideShowEnd
         SlideShowEnd()
     End Sub
 

@@ -18,7 +18,7 @@ Partial Module ControlModule
     ''' Runs once per slide build. Each m_aBuilds entry is a "+"-separated list of shape names for
     ''' one build, and m_iBuildCount picks the entry.
     ''' </summary>
-    Private Sub PPApp_SlideShowNextBuild(ByVal Wn As PowerPoint.SlideShowWindow)
+    Private Sub PPApp_SlideShowNextBuild(ByVal Wn As PowerPoint.SlideShowWindow) Handles PPApp.SlideShowNextBuild
         Dim lNumSabout As Short
         Dim aBuilds() As String
         Dim oEffect As PowerPoint.Effect

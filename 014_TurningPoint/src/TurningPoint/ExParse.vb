@@ -136,23 +136,23 @@ Public Class ExParse
                 oProg.PBar.Value = 1
                 ' Nine TF slides go in at positions 2 to 10, and BuildSlides picks one by answer
                 ' count.
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 2, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 3, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 4, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 5, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 6, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 7, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 8, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 9, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 10, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 10
                 ' During SaveAs, the current task-pane key is the template's and activation
                 ' handling is suppressed; both are restored right after.
@@ -189,23 +189,23 @@ Public Class ExParse
                 oProg.Show()
                 Application.DoEvents()
                 oProg.PBar.Value = 1
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 2, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 3, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 4, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 5, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 6, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 7, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 8, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 9, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.TF, 10, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oPres, True, True, Nothing, 0, False, False, Nothing)
                 oProg.PBar.Value = 10
                 m_sCurrentTPKey = oPres.Tags("taskpanekey")
                 m_bIgnoreActivate = True
@@ -467,13 +467,13 @@ Public Class ExParse
                 Dim bPicCheck As Boolean
                 If QuesType(j) = "NR" Or QuesType(j) = "CO" Or QuesType(j) = "PR" Then
                     'create the answer text/individual slides
-                    iTempSld = m_oSlides.InsertNewSlide(Slides.TPSlideType.NR, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                    iTempSld = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
                     bInsert = True
                     bPicCheck = False
                 ElseIf QuesType(j) = "SA" Or QuesType(j) = "ES" Then
                     bInsert = True
                     bPicCheck = False
-                    iTempSld = m_oSlides.InsertNewSlide(Slides.TPSlideType.SA, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                    iTempSld = m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
                 Else
                     ' This is required to keep the Common file references (e.g. parser overlay file).
                     If Val(PPApp.Version) > 11 Then

@@ -8,7 +8,7 @@ Imports Microsoft.Win32
 Imports System.Windows.Forms
 
 Namespace TurningPoint
-Module Language
+Partial Module Language
 #Region "Properties"
 
     Public Const TURNINGNAME As String = "TurningPoint"
@@ -97,7 +97,7 @@ Module Language
             Catch ex As Exception
                 ' A failure on one control is swallowed so the remaining controls are still
                 ' processed.
-                Application.DoEvents()
+                System.Windows.Forms.Application.DoEvents()
             End Try
         Next
         oForm.ResumeLayout()
@@ -174,7 +174,7 @@ Module Language
             End If
         Catch ex As Exception
             ' Errors are swallowed. Items handled before the failure stay moved and tagged.
-            Application.DoEvents()
+            System.Windows.Forms.Application.DoEvents()
         End Try
     End Sub
 

@@ -123,23 +123,23 @@ Public Class Parser
                 ' The k-th template slide is built with k + 1 as the second argument, so the
                 ' slides cover 2 to 10 answers. buildSlide picks one by AnswerCount - 1, so the
                 ' order of these calls has to stay as it is.
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 2, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 3, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 4, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 5, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 6, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 7, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 8, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 9, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 10, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 10
                 m_sCurrentTPKey = oTempPres.Tags("taskpanekey")
 
@@ -183,23 +183,23 @@ Public Class Parser
                 System.Windows.Forms.Application.DoEvents()
 
                 sTemp.PBar.Value = 1
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 2, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 3, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 4, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 5, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 6, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 7, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 8, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 9, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.ppNormal, 10, False, "", "", 0, oTempPres, True, True)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oTempPres, True, True)
                 sTemp.PBar.Value = 10
                 m_sCurrentTPKey = oTempPres.Tags("taskpanekey")
                 m_bIgnoreActivate = True 'Temporarily ignore PresentationActivate events
@@ -989,6 +989,102 @@ Public Class Parser
     ''' <summary>
     ''' Parses the selected Excel file used for the Cyberslice tool
     ''' </summary>
+    ''' <summary>
+    ''' Imports a Word document laid out like the sheet: a paragraph holds a question, the paragraphs
+    ''' after it hold its answers, and an empty paragraph builds that slide. A question paragraph
+    ''' may start with the same "&lt;T:x" slide-type directive as column A of a sheet.
+    ''' </summary>
+    Public Sub parseDoc(ByVal sFilename As String)
+        Dim obj As New Microsoft.Office.Interop.Word.Application
+        Dim oDoc As Microsoft.Office.Interop.Word.Document = Nothing
+        Dim iTotal, iStartSlide, iBuilt As Integer
+        Dim sTemp As frmProgress = New frmProgress
+        CurPath = sFilename.Substring(0, CType(sFilename.LastIndexOf("\") + 1, Integer))
+
+        Try
+            oDoc = obj.Documents.Open(sFilename)
+            Dim sLines As New List(Of String)
+            For i As Integer = 1 To oDoc.Paragraphs.Count
+                sLines.Add(CStr(oDoc.Paragraphs(i).Range.Text).Replace(vbCr, "").Replace(vbLf, "").Replace(Chr(7), "").Trim)
+            Next
+            sLines.Add("")
+
+            If sLines(0) <> "" Then
+                If PPApp.Presentations.Count > 0 AndAlso TPMessageBox(DISPLAYTEXT("Parser-MsgAddToEnd"), "TurningPoint", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
+                    oPres = PPApp.ActivePresentation
+                Else
+                    oPres = PPApp.Presentations.Add(MsoTriState.msoTrue)
+                End If
+
+                CreateTemplates(True)
+                iTotal = oPres.Slides.Count
+                iStartSlide = iTotal + 1
+
+                sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
+                sTemp.PBar.Value = 0
+                sTemp.PBar.Maximum = 10
+                sTemp.Show()
+                System.Windows.Forms.Application.DoEvents()
+
+                For Each sLine As String In sLines
+                    If sLine = "" Then
+                        If CurSlideInfo.QuesText <> "" Then
+                            If CurSlideInfo.SType = "" Then CurSlideInfo.SType = "Q"
+                            buildSlide()
+                            iBuilt += 1
+                            m_iStart = iStartSlide
+                            m_iStop = PPApp.ActivePresentation.Slides.Count
+                            m_tmrFormat.Start()
+                            If iBuilt = sTemp.PBar.Maximum Then sTemp.PBar.Maximum += 25
+                            sTemp.PBar.Value = iBuilt
+                        End If
+                    ElseIf CurSlideInfo.QuesText = "" Then
+                        Dim sQuestion As String = sLine
+                        If sQuestion.StartsWith("<") AndAlso sQuestion.Length > 3 AndAlso (sQuestion.Chars(1) = "T"c OrElse sQuestion.Chars(1) = "t"c) Then
+                            CurSlideInfo.SType = UCase(sQuestion.Chars(3))
+                            If "QPDSFEMN".Contains(CurSlideInfo.SType) = False Then CurSlideInfo.SType = "Q"
+                            sQuestion = sQuestion.Substring(4).Trim
+                        End If
+                        CurSlideInfo.QuesText = sQuestion
+                    Else
+                        CurSlideInfo.AnsText.Add(sLine)
+                        CurSlideInfo.AnsAlias.Add("")
+                        CurSlideInfo.AnsValue.Add("")
+                        CurSlideInfo.AnsFileName.Add("")
+                        CurSlideInfo.AnswerCount = CurSlideInfo.AnswerCount + 1
+                    End If
+                Next
+            Else
+                TPMessageBox(DISPLAYTEXT("Slicing-NoQuesFnd"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                m_bDone = True
+            End If
+            If iBuilt = 0 Then m_bDone = True
+            If iSkipped > 0 Then
+                TPMessageBox(DISPLAYTEXT("Parser-MsgSkipped").ToString.Replace("{1}", iSkipped.ToString), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            End If
+        Catch ex As Exception
+            m_bDone = True
+        Finally
+            Try
+                If Not oDoc Is Nothing Then oDoc.Close(False)
+                obj.Quit()
+            Catch ex As Exception
+            End Try
+        End Try
+
+        ReleaseCOMObjects(oDoc)
+        ReleaseCOMObjects(obj)
+
+        sTemp.PBar.Value = sTemp.PBar.Maximum
+        sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
+        Do While m_bDone = False
+            System.Windows.Forms.Application.DoEvents()
+        Loop
+        sTemp.Close()
+        sTemp = Nothing
+        m_bWSCExit = False
+    End Sub
+
     Public Sub parseSheet(ByVal sFilename As String)
         ' Reads the active sheet row by row. Column A holds the question and columns B to K hold
         ' the answers. A blank row after a question builds that slide, and two blank rows in a row
@@ -1308,7 +1404,7 @@ Public Class Parser
             Case "M"
                 ' The question goes into the first shape after the M2MScale prefix, between <u>
                 ' markers. Those markers locate the range to underline and are then removed.
-                CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.ppMinimizedPoll, 2, False)
+                CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M, 2, False)
                 CurSlide = PPApp.ActivePresentation.Slides.Item(PPApp.ActivePresentation.Slides.Count)
                 QuesShape = CurSlide.Shapes.Item(1)
                 QuesShape.TextFrame.TextRange.Text = DISPLAYTEXT("M2MScale") & " <u>" & CurSlideInfo.QuesText & "</u>"
@@ -1324,12 +1420,12 @@ Public Class Parser
             Case "E"
                 IsMultiResponse = True
                 IsEssay = False
-                CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.ppEssay, 2)
+                CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2)
             Case "F", "N"
                 If CurSlideInfo.SType = "N" Then
-                    CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.ppFITB, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, True, Split(CurSlideInfo.AnsText(0), ";"))
+                    CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, True, Split(CurSlideInfo.AnsText(0), ";"))
                 Else
-                    CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.ppFITB, 2)
+                    CountStart = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2)
                 End If
                 IsMultiResponse = True
                 IsEssay = False

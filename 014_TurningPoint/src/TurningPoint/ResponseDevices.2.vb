@@ -20,6 +20,8 @@ Partial Public Class ResponseDevices
     Public Event NewResponse As NewResponseEventHandler
     Public Event NewQuestionComment As NewQuestionCommentEventHandler
     Public Event NewFlag As NewFlagEventHandler
+    Public Event NewCommand As NewCommandEventHandler
+    Public Event NewPresenterCommand As NewPresenterCommandEventHandler
     ''' <summary>
     ''' Maps receiver serial to its user-area string, filled on first sight.
     ''' </summary>
@@ -394,7 +396,7 @@ Partial Public Class ResponseDevices
 
 #Region "New For Voting"
 
-    Private Sub m_oGarmeNex_AlphaData(ByVal Sender As Object, ByVal e As TTDeviceDataArgs)
+    Private Sub m_oGarmeNex_AlphaData(ByVal Sender As Object, ByVal e As TTDeviceDataArgs) Handles m_oGarmeNex.AlphaData
         Dim sResp As String = e.Response
 
         If Trim(sResp) = "?" Then
@@ -411,7 +413,7 @@ Partial Public Class ResponseDevices
         End If
     End Sub
 
-    Private Sub m_oGarmeNex_MultiDigitData(ByVal sender As Object, ByVal e As PriteRo.PriteRo.TTDeviceDataArgs)
+    Private Sub m_oGarmeNex_MultiDigitData(ByVal sender As Object, ByVal e As PriteRo.PriteRo.TTDeviceDataArgs) Handles m_oGarmeNex.MultiDigitData
         Dim sResp As String = Trim(e.Response)
 
         If _PollMode = PollingMode.pmText Then
@@ -432,7 +434,7 @@ Partial Public Class ResponseDevices
 
     End Sub
 
-    Private Sub m_oGarmeNex_PresentationData(ByVal Sender As Object, ByVal e As TTDeviceDataArgs)
+    Private Sub m_oGarmeNex_PresentationData(ByVal Sender As Object, ByVal e As TTDeviceDataArgs) Handles m_oGarmeNex.PresentationData
         If Language.IsArabic Then
             ' ChrW(8206) is the Unicode left-to-right mark. It keeps IDs in reading order in an
             ' Arabic UI, and the check stops a second mark from being added.
@@ -482,7 +484,7 @@ Partial Public Class ResponseDevices
         End Try
     End Sub
 
-    Private Sub m_oGarmeNex_QuestionData(ByVal sender As Object, ByVal e As TTDeviceDataArgs)
+    Private Sub m_oGarmeNex_QuestionData(ByVal sender As Object, ByVal e As TTDeviceDataArgs) Handles m_oGarmeNex.QuestionData
         Dim asChannel As String
         Dim sFeedback As String
         Dim sQuestion As String
@@ -555,7 +557,7 @@ Partial Public Class ResponseDevices
     End Property
 
 
-    Public Sub m_oGarmeNex_Response(ByVal sender As Object, ByVal e As TTDeviceDataArgs)
+    Public Sub m_oGarmeNex_Response(ByVal sender As Object, ByVal e As TTDeviceDataArgs) Handles m_oGarmeNex.Response
         ResponseHandler(sender, e)
     End Sub
 

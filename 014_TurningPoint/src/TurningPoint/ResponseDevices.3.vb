@@ -40,7 +40,7 @@ Partial Public Class ResponseDevices
     Private WithEvents tmrManageRPInfo As System.Windows.Forms.Timer
 
 
-    Private Sub m_oGarmeNex_UserData(ByVal sender As Object, ByVal e As TTDeviceDataArgs)
+    Private Sub m_oGarmeNex_UserData(ByVal sender As Object, ByVal e As TTDeviceDataArgs) Handles m_oGarmeNex.UserData
         Dim DeviceID As String
         Dim Response As String
         Dim ResultArray() As String 'In response string from device, time and response are separated by tabs

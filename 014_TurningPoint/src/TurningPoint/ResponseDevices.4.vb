@@ -3,7 +3,7 @@ Namespace TurningPoint
     Partial Public Class ResponseDevices
 
         ''' <summary>Process the socket data for a ResponseDevice.</summary>
-        Private Sub tmrProcessvPadData_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub tmrProcessvPadData_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrProcessvPadData.Tick
 
             If m_ovPadData.Count = 0 Then Exit Sub
             Dim bFromTimer As Boolean = False

@@ -231,7 +231,7 @@ Partial Public Class ResponseDevices
             End If
         End Sub
 
-        Default Public ReadOnly Property Value(ByVal Index As Integer) As vPadInfo
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As vPadInfo
             Get
                 If Sockets.Contains(Index) = True Then
                     Dim tmpIndex As Integer = Sockets.IndexOf(Index)
@@ -244,7 +244,7 @@ Partial Public Class ResponseDevices
             End Get
         End Property
 
-        Default Public ReadOnly Property Value(ByVal DeviceID As String) As vPadInfo
+        Default Public ReadOnly Property Item(ByVal DeviceID As String) As vPadInfo
             Get
                 If DeviceIDs.Contains(UCase(DeviceID)) Then
                     Dim tmpIndex As Integer = DeviceIDs.IndexOf(UCase(DeviceID))
@@ -625,7 +625,7 @@ Partial Public Class ResponseDevices
     End Sub
 
     Private Sub m_oWebPadHost_UserData(ByVal DeviceID As String, ByVal FirstName As String, _
-                                       ByVal LastName As String, ByVal UserID As String)
+                                       ByVal LastName As String, ByVal UserID As String) Handles m_oWebPadHost.UserData
         Dim strDeviceID As String = LTrimZeros(DeviceID).ToUpper()
         If Me.m_oWebvPadList.Contains(strDeviceID) = False Then Exit Sub
         Dim param(3) As String
@@ -636,7 +636,7 @@ Partial Public Class ResponseDevices
         DeviceData.SetUserFields(strDeviceID, param)
     End Sub
 
-    Private Sub m_oWebPadHost_NewDevice(ByVal DeviceID As String, ByVal Licensed As Boolean, ByVal FirstName As String, ByVal LastName As String, ByVal UserData As String)
+    Private Sub m_oWebPadHost_NewDevice(ByVal DeviceID As String, ByVal Licensed As Boolean, ByVal FirstName As String, ByVal LastName As String, ByVal UserData As String) Handles m_oWebPadHost.NewDevice
 
         Dim strDeviceID As String = LTrimZeros(DeviceID).ToUpper()
         If m_ovPads.Contains(strDeviceID) = True Then
@@ -673,7 +673,7 @@ Partial Public Class ResponseDevices
         DeviceData.SetUserFields(strDeviceID, param)
     End Sub
 
-    Private Sub m_oWebPadHost_NewQuestion(ByVal DeviceID As String, ByVal Question As String)
+    Private Sub m_oWebPadHost_NewQuestion(ByVal DeviceID As String, ByVal Question As String) Handles m_oWebPadHost.NewQuestion
         If _Test Then
             'pass the data off to the parent control (to duplicate program flow)
             _NewPollItems.Add(New NewPollItem(DeviceID, "ResponseWare", Question, "0"))
@@ -697,7 +697,7 @@ Partial Public Class ResponseDevices
         End If
     End Sub
 
-    Private Sub m_oWebPadHost_NewResponse(ByVal DeviceID As String, ByVal Response As String, ByVal Time As Date)
+    Private Sub m_oWebPadHost_NewResponse(ByVal DeviceID As String, ByVal Response As String, ByVal Time As Date) Handles m_oWebPadHost.NewResponse
         Dim tmpVal As String
         Dim tmp As Integer
         Dim intIndex As Integer
@@ -770,13 +770,13 @@ Partial Public Class ResponseDevices
         End If
     End Sub
 
-    Private Sub m_oWebPadHost_RemoveDevice(ByVal DeviceID As String)
+    Private Sub m_oWebPadHost_RemoveDevice(ByVal DeviceID As String) Handles m_oWebPadHost.RemoveDevice
         If Me.m_oWebvPadList.Contains(UCase(DeviceID)) Then
             Me.m_oWebvPadList.Remove(UCase(DeviceID))
         End If
     End Sub
 
-    Private Sub tmrProcessWebPadData_Tick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tmrProcessWebPadData_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrProcessWebPadData.Tick
         Static lngLastUpdate As Long = 0
 
         If m_oWebPadHost IsNot Nothing AndAlso m_oWebPadHost.IsConnected() Then
@@ -784,7 +784,7 @@ Partial Public Class ResponseDevices
         End If
     End Sub
 
-    Private Sub m_oWebPadHost_WebServiceError(ByVal Err As WebPadHost.WebHostErrors)
+    Private Sub m_oWebPadHost_WebServiceError(ByVal Err As WebPadHost.WebHostErrors) Handles m_oWebPadHost.WebServiceError
         Select Case Err
             Case WebPadHost.WebHostErrors.eEndFailed
                 TPMessageBox(DISPLAYTEXT("WebPadHost-EndFailed"), DISPLAYTEXT("WebPadHost-Error"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -801,7 +801,7 @@ Partial Public Class ResponseDevices
 
 
 #End Region
-    Private Sub tmrProcessRPMonitorData_Tick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub tmrProcessRPMonitorData_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrProcessRPMonitorData.Tick
         Dim ClientRequest As RPMonitorData
         Dim DeviceID As String
         tmrProcessRPMonitorData.Enabled = False

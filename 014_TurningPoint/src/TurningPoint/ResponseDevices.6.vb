@@ -63,11 +63,6 @@ Partial Public Class ResponseDevices
 
         ' Implementation of the class
 
-        Dim bConnecting As Boolean
-        Dim m_sHost As Socket
-        Dim bConn As Boolean
-        Dim ThreadReader As System.Threading.Thread
-        Dim ContinueProcess As Boolean
 
         ''' <summary>
         ''' Runs as the BeginConnect callback. bConnecting is cleared whether the connect succeeds

@@ -25,7 +25,7 @@ Partial Class TPInputBox
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(TPInputBox))
-        Me.TpOrangePanel1 = New TPParticipantListLib.TPOrangePanel(Me.components)
+        Me.TpOrangePanel1 = New TPOrangePanel(Me.components)
         Me.txtInput = New System.Windows.Forms.TextBox
         Me.lblDescription = New System.Windows.Forms.Label
         Me.btnCancel = New System.Windows.Forms.Button
@@ -100,7 +100,7 @@ Partial Class TPInputBox
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents TpOrangePanel1 As TPParticipantListLib.TPOrangePanel
+    Friend WithEvents TpOrangePanel1 As TPOrangePanel
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents btnOk As System.Windows.Forms.Button
     Friend WithEvents txtInput As System.Windows.Forms.TextBox

@@ -69,7 +69,7 @@ Public Class TPOrangeForm
     End Property
 
     <Category("Appearance"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
-    <Description("Gets/sets the display text."), Editor(GetType(RoundCornersEditor), GetType(System.Drawing.Design.UITypeEditor))> _
+    <Description("Gets/sets the display text."), Editor(GetType(TPButtonRoundCornersEditor), GetType(System.Drawing.Design.UITypeEditor))> _
     Public Property TitleText() As String
         Get
             Return m_DisplayText
@@ -85,7 +85,7 @@ Public Class TPOrangeForm
     End Property
 
     <Category("Appearance"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), DefaultValue(GetType(Corners), "None")> _
-    <Description("Gets/sets the corners of the control to round."), Editor(GetType(RoundCornersEditor), GetType(System.Drawing.Design.UITypeEditor))> _
+    <Description("Gets/sets the corners of the control to round."), Editor(GetType(TPButtonRoundCornersEditor), GetType(System.Drawing.Design.UITypeEditor))> _
     Public Property RoundCorners() As PillBoxFormCorners
         Get
             Return m_RoundCorners

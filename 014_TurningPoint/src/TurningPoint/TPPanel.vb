@@ -151,7 +151,7 @@ Public Class TPPanel
         End Set
     End Property
 
-    <Description("Gets/sets the corners of the control to round."), Editor(GetType(RoundCornersEditor), GetType(UITypeEditor)), Category("Appearance"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), DefaultValue(GetType(TurningPoint.TPPanel.TPFormCorners), "None")> _
+    <Description("Gets/sets the corners of the control to round."), Editor(GetType(TPButtonRoundCornersEditor), GetType(UITypeEditor)), Category("Appearance"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), DefaultValue(GetType(TurningPoint.TPPanel.TPFormCorners), "None")> _
     Public Property RoundCorners() As TPFormCorners
         Get
             Return m_RoundCorners

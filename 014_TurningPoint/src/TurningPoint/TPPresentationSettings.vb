@@ -15,7 +15,7 @@ Friend Class TPPresentationSettings
     ''' <summary>
     ''' Folder that must contain settings.xml. While it does not, no setter persists anything.
     ''' </summary>
-    Dim APPDATA As String
+    Dim APPDATA As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\AlvaTra\TurningPoint"
     ''' <summary>
     ''' These enums are stored in settings.xml and tags as their numeric values, so renumbering or
     ''' reordering members changes what already-saved values mean.
@@ -202,6 +202,98 @@ Friend Class TPPresentationSettings
         CurPres.Tags.Add("showflashwarning", _ShowFlashWarning)
         CurPres.Tags.Add("alwaysopenpoll", _AlwaysOpenPoll)
 
+    End Sub
+
+    ''' <summary>
+    ''' Reads back the tags WritePresentationTags stored on CurPres. A tag that is missing or does not
+    ''' convert keeps the current value. m_bLoadingSettings stops the setters writing the values
+    ''' back to settings.xml and the tags while they are read.
+    ''' </summary>
+    Public Sub LoadFromPresentationTags(ByRef CurPres As Microsoft.Office.Interop.PowerPoint.Presentation)
+        Dim bWasLoading As Boolean = m_bLoadingSettings
+        m_bLoadingSettings = True
+        Try
+            For Each sKey As String In kTagNames
+                Dim sValue As String = CurPres.Tags.Item(sKey)
+                If sValue <> "" Then SetFromText(sKey, sValue)
+            Next
+        Finally
+            m_bLoadingSettings = bWasLoading
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Puts back the settings the add-in was installed with: the shared settings.xml under
+    ''' CommonAppData. Each value goes through its setter, so it is saved to the user's settings.xml
+    ''' and the active presentation's tags.
+    ''' </summary>
+    Public Sub RestorePresDefaults()
+        Dim sFile As String = m_oSettings.GetPath(Settings.TurningPointPaths.CommonAppData) & "\settings.xml"
+        If Not System.IO.File.Exists(sFile) Then Exit Sub
+        Dim oDoc As New Xml.XmlDocument
+        oDoc.XmlResolver = Nothing
+        oDoc.Load(sFile)
+        For Each oNode As Xml.XmlNode In oDoc.DocumentElement.ChildNodes
+            If TypeOf oNode Is Xml.XmlElement AndAlso Array.IndexOf(kTagNames, oNode.Name) >= 0 Then
+                SetFromText(oNode.Name, oNode.InnerText)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>The tag names WritePresentationTags writes.</summary>
+    Private Shared ReadOnly kTagNames() As String = {"showbarvisible", "expandshowbar", "usesecondarymonitor", "savecsvwithsession", _
+        "csvformat", "bullettype", "answernowstyle", "answernowtext", "countdownstyle", "respcounterstyle", "respcounterformat", _
+        "resptablestyle", "countdownseconds", "inputsource", "numresponses", "allowduplicates", "backupsessions", "backupmaintenance", _
+        "chartvalueformat", "autoadvance", "reviewonly", "rotationinterval", "autoupdatealiases", "stdchart", "raceendpoints", _
+        "racersmaxdisplayed", "raceanimationspeed", "skipremainingraceslides", "participantsinleaderboard", "teamsinleaderboard", _
+        "maxresponders", "bubblenamevisible", "bubblesizevisible", "bubblevalueformat", "bubblegrouping", "defaultnumteams", _
+        "customgridbackcolor", "customcellforecolor", "customcellbackcolor1", "customcellbackcolor2", "customcellbackcolor3", _
+        "customcellbackcolor4", "useschemecolors", "displayname", "displaydevicenumber", "displaydeviceid", "gridopacity", _
+        "gridrotationinterval", "autosizegrid", "gridsize", "gridposition", "gridfontsize", "pollingcycle", "chartcolors", _
+        "chartlabels", "resetcharts", "includenonresponders", "multirespdivisor", "includeppt", "allowuserfeedback", _
+        "correctpointvalue", "incorrectpointvalue", "realtimebackup", "realtimebackuppath", "zerobased", "autoadjustpartrange", _
+        "chartscale", "advancedsettingsview", "fibdisplayresults", "fibnumresults", "fibincludeother", "fibdisplaykeywords", _
+        "prresponse1", "prresponse2", "prresponse3", "prresponse4", "prresponse5", "prresponse6", "prresponse7", "prresponse8", _
+        "prresponse9", "prresponse10", "showflashwarning", "alwaysopenpoll"}
+
+    ''' <summary>
+    ''' Sets the property stored under the tag Key from its text. Tags are the lower-case property
+    ''' names except for the short keys mapped here. Colours are ARGB numbers, GridSize is
+    ''' Size.ToString text, enums are their numbers.
+    ''' </summary>
+    Private Sub SetFromText(ByVal Key As String, ByVal Value As String)
+        Dim sName As String
+        Select Case Key
+            Case "bullettype" : sName = "AnswerBulletType"
+            Case "answernowstyle" : sName = "ANStyle"
+            Case "answernowtext" : sName = "ANText"
+            Case "countdownstyle" : sName = "CDStyle"
+            Case "respcounterstyle" : sName = "RCStyle"
+            Case "respcounterformat" : sName = "RCFormat"
+            Case "resptablestyle" : sName = "RTStyle"
+            Case "stdchart" : sName = "StandardChartType"
+            Case Else : sName = Key
+        End Select
+        Dim oProp As Reflection.PropertyInfo = Me.GetType.GetProperty(sName, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase)
+        If oProp Is Nothing OrElse Not oProp.CanWrite Then Exit Sub
+        Try
+            Dim t As Type = oProp.PropertyType
+            If t Is GetType(Boolean) Then
+                oProp.SetValue(Me, CBool(Value), Nothing)
+            ElseIf t Is GetType(String) Then
+                oProp.SetValue(Me, Value, Nothing)
+            ElseIf t Is GetType(Color) Then
+                oProp.SetValue(Me, Color.FromArgb(CInt(Value)), Nothing)
+            ElseIf t Is GetType(Size) Then
+                Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(Value, "Width=(-?\d+).*Height=(-?\d+)")
+                If m.Success Then oProp.SetValue(Me, New Size(CInt(m.Groups(1).Value), CInt(m.Groups(2).Value)), Nothing)
+            ElseIf t.IsEnum Then
+                oProp.SetValue(Me, [Enum].ToObject(t, CInt(Val(Value))), Nothing)
+            Else
+                oProp.SetValue(Me, Convert.ChangeType(Val(Value), t), Nothing)
+            End If
+        Catch ex As Exception
+        End Try
     End Sub
 
 #Region "internal variables"
@@ -658,10 +750,14 @@ Friend Class TPPresentationSettings
     End Property
 
     <Description("CheckForUpdatesDes")> _
-    Public ReadOnly Property CheckForUpdates() As Boolean
+    Public Property CheckForUpdates() As Boolean
         Get
             Return _CheckForUpdates
         End Get
+        Set(ByVal value As Boolean)
+            _CheckForUpdates = value
+            UpdatePresSettingXML("checkforupdates", value)
+        End Set
     End Property
     <Description("AddInAlwaysLoadedDes")> _
     Public Property AddInAlwaysLoaded() As Boolean

@@ -795,23 +795,23 @@ Public Class TXLTParser
                 frmCreate.PBar.Value = 1
                 ' Template slide k is built with argument k + 1 (2 to 10), which buildSlide relies
                 ' on when it picks slide AnswerCount - 1.
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 2, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 3, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 4, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 5, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 6, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 7, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 8, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 9, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 10, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, , , , , NewPres, , , )
 
                 frmCreate.PBar.Value = 10
 
@@ -865,23 +865,23 @@ Public Class TXLTParser
                 System.Windows.Forms.Application.DoEvents()
 
                 frmCreate.PBar.Value = 1
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 2, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 3, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 4, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 4
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 5, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 5
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 6, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 6
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 7, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 7
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 8, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 8
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 9, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, , , , , NewPres, , , )
                 frmCreate.PBar.Value = 9
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoSlide, 10, , , , , NewPres, , , )
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, , , , , NewPres, , , )
 
                 frmCreate.PBar.Value = 10
 
@@ -962,7 +962,7 @@ Public Class TXLTParser
 
         Select Case CurSlideInfo.SType
             Case "M"
-                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.AlternateAnswer)   '2 cor 1 incor
+                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M)   '2 cor 1 incor
                 SLide = PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count)
                 QShape = SLide.Shapes(1)    'text
                 ' The question is wrapped in <u> markers so Find can locate exactly that span. The
@@ -979,11 +979,11 @@ Public Class TXLTParser
             Case "E"
                 HasAnswer = True
                 bCorrect = False
-                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.EssaySlide)
+                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay)
             Case "F"
                 ' For numeric responses the keywords are passed split on ";". Keywords is "" after
                 ' ClearCurInfo, never Nothing.
-                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.FreeFormSlide, , , , , , , , , , , , IsNumericResponse, IIf(IsNumericResponse, Split(CurSlideInfo.Keywords, ";"), Nothing))
+                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, , , , , , , , , , , , IsNumericResponse, IIf(IsNumericResponse, Split(CurSlideInfo.Keywords, ";"), Nothing))
                 HasAnswer = True
                 bCorrect = False
 
@@ -1238,7 +1238,7 @@ Public Class TXLTParser
                 SLide.Tags.Add("ChartColors", 1)
                 'set charts colors to color scheme (will be loaded here when the color scheme is changed)
             ElseIf m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.ColorScheme Then
-                m_oCharts.SetChartColors(oChart, CType(Val(SLide.Shapes.Item("TPChart").Tags.Item("ChartType")), Charts.TPChartType))
+                m_oCharts.SetChartColors(oChart, CType(Val(SLide.Shapes.Item("TPChart").Tags.Item("ChartType")), Charts.TPChartType), "")
                 SLide.Tags.Add("ChartColors", 0)
             ElseIf m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.CorrectIncorrect Then
                 m_oCharts.SetCorrectPoints(oChart, SLide.Tags.Item("Values"), CType(Val(SLide.Shapes.Item("TPChart").Tags.Item("ChartType")), Charts.TPChartType), ChartColorIndices)

@@ -20,9 +20,9 @@ Module TaskPaneMethods
                         ' The tag text is converted to Boolean, so it must read as a Boolean
                         ' value. An empty tag does not convert.
                         If oSlide.Tags("NumericResponse") Then
-                            SetFIBTaskPane(oSlide, True)
+                            SetFIBTaskPane(PPApp.ActiveWindow.Selection, True)
                         Else
-                            SetFIBTaskPane(oSlide, False)
+                            SetFIBTaskPane(PPApp.ActiveWindow.Selection, False)
                         End If
                     Case Else
                         TaskPaneShowNothing()

@@ -98,7 +98,7 @@ Partial Public Class ToolBarMenus
                 If tpSelect.SlideRange.Count = 1 Then ' only handle one slide at a time for this
                     slideIdx = tpSelect.SlideRange.SlideIndex
                     slide = PPApp.ActivePresentation.Slides(slideIdx)
-                    sValues = Split(slide.Tags("Values"), m_oSettings.DEL1)
+                    sValues = Strings.Split(slide.Tags("Values"), m_oSettings.DEL1)
                     Try
                         ' Resizes the stored values to the number of answer paragraphs. If
                         ' TPAnswers is missing, the error is swallowed and the tag's own length is
@@ -217,7 +217,7 @@ Partial Public Class ToolBarMenus
                 End If
 
             Else ' handle non-picture select
-                sValues = Split(tpSelect.SlideRange(1).Tags("Values"), m_oSettings.DEL1)
+                sValues = Strings.Split(tpSelect.SlideRange(1).Tags("Values"), m_oSettings.DEL1)
                 Try
                     ' Same resize as the picture path. Values beyond the current answer count are
                     ' dropped and new answers start blank.

@@ -510,7 +510,7 @@ Partial Public Class ToolBarMenus
     End Sub
 
     Public Sub btnTeamBoard_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TPSGrid, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnStandards_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)

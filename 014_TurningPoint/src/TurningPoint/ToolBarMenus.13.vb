@@ -229,12 +229,12 @@ Partial Public Class ToolBarMenus
     End Sub
 
     Sub btnFastest_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.MCResponseFastest, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.FastestResponders, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
     End Sub
 
     Sub btnTeamAssign_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.CreateTeam, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamAssign, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
     End Sub
 

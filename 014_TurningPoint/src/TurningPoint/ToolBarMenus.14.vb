@@ -38,7 +38,7 @@ Partial Public Class ToolBarMenus
     End Sub
 
     Public Sub btnPriorityRanking_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_PriorityRanking, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.PriorityRanking, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnTXLTImp_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
@@ -138,21 +138,21 @@ Partial Public Class ToolBarMenus
 
 
     Public Sub btnHorseRaceSlide_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_Horserace, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.HorseRaceSlide, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnBalloonRaceSlide_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_BalloonRace, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.BalloonRace, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnTeamMVP_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_TeamMVP, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamMVP, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Public Sub btnWagerSlide_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_EnhancedTF, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Wager, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Public Sub btnResponsesOnly_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_ResponsesOnly, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.ResponsesOnly, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnResponseWareWeb_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
@@ -202,7 +202,7 @@ Partial Public Class ToolBarMenus
         ' is passed as Nothing.
         If (oFrm.Cancel = False) Then
             Dim aVals(,) As String
-            m_oSlides.InsertNewSlide(Slides.TPSlideType.TP_CopyofPoll, 2, False, "", "", 0, Nothing, False, True, aVals, 0, False, True, oFrm.ReturnValuesArray)
+            m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, False, "", "", 0, Nothing, False, True, aVals, 0, False, True, oFrm.ReturnValuesArray)
         End If
 
     End Sub

@@ -14,7 +14,6 @@ Partial Public Class ToolBarMenus
 
 #Region "Properties"
 
-    Public WithEvents cboPList As Office.CommandBarComboBox
 
 #End Region
 
@@ -290,11 +289,11 @@ Partial Public Class ToolBarMenus
     End Sub
 
     Public Sub btnVertical_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Bar_Vertical, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdVertical, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnHorizontal_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Bar_Horizontal, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdHorizontal, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnDemoCompare_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
@@ -304,7 +303,7 @@ Partial Public Class ToolBarMenus
         ' Only OK inserts a slide. Cancelling leaves the presentation unchanged.
         If ofrmDemoCompare.DialogResult = System.Windows.Forms.DialogResult.OK Then
             Try
-                intSlideNumber = m_oSlides.InsertNewSlide(Slides.TPSlideType.DemoCompare, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                intSlideNumber = m_oSlides.InsertNewSlide(Slides.TPSlideType.DemographicComparison, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                 PPApp.ActivePresentation.Slides(intSlideNumber).Tags.Add("DCDemoGUID", ofrmDemoCompare.DemoGUID)
                 PPApp.ActivePresentation.Slides(intSlideNumber).Tags.Add("DCSlideGUID", ofrmDemoCompare.SlideGUID)
                 Dim strType As String = PPApp.ActivePresentation.Slides(intSlideNumber).Tags("ValueFormat")
@@ -335,7 +334,7 @@ Partial Public Class ToolBarMenus
         Dim ofrmCompareSlide As New frmCompareSlide
         ofrmCompareSlide.ShowDialog()
         If ofrmCompareSlide.DialogResult = System.Windows.Forms.DialogResult.OK Then
-            intSlideNumber = m_oSlides.InsertNewSlide(Slides.TPSlideType.CompareLink, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+            intSlideNumber = m_oSlides.InsertNewSlide(Slides.TPSlideType.ComparativeLink, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
             PPApp.ActivePresentation.Slides(intSlideNumber).Tags.Add("CompSlideGUID", ofrmCompareSlide.SlideGUID)
             PPApp.ActivePresentation.Slides(intSlideNumber).Tags.Add("CompLinkToGUID", ofrmCompareSlide.LinkGUID)
             Dim strType As String = PPApp.ActivePresentation.Slides(intSlideNumber).Tags("ValueFormat")
@@ -356,15 +355,15 @@ Partial Public Class ToolBarMenus
     End Sub
 
     Public Sub btnOffset_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.BarOffset_Horizontal, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdOffset, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btn3D_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Bar_Vertical_3D, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Std3DPie, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnD3D_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Pie_2D, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdPie, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 End Class
 End Namespace

@@ -145,7 +145,7 @@ Partial Public Class ZipParser
                 'consistent functionality in this one case as opposed
                 'to developing separate case handlers for a template
                 'based slide or an inserted slide.
-                tpSldsCount = m_oSlides.InsertNewSlide(Slides.TPSlideType.Scale, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                tpSldsCount = m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
 
                 'Get my new slide object
                 tpSld = PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count)
@@ -173,11 +173,11 @@ Partial Public Class ZipParser
 
                 bAddAnswers = False
 
-                tpSldsCount = m_oSlides.InsertNewSlide(Slides.TPSlideType.FreeResponse, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                tpSldsCount = m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
 
             Case "F"
 
-                tpSldsCount = m_oSlides.InsertNewSlide(Slides.TPSlideType.Numeric, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
+                tpSldsCount = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, False, "", "", 0, Nothing, True, True, Nothing, 0, False, False, Nothing)
 
                 bAddQues = True
 

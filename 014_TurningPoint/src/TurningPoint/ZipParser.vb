@@ -16,59 +16,33 @@ Imports System.Threading
 Namespace TurningPoint
 Partial Public Class ZipParser
 
-    Private exVOn As Boolean
 
-    Public CurSlideInfo As TPSlide
     Private inXML As System.Xml.XmlDocument
-    Private ExVParser As TurningPoint.TPExam.ExParse
+    Private ExVParser As ExParse
     Private SessionID As String
     Private iTot As Integer
     Private m_iStart, m_iStop As Integer
 
     Public Event ParserStatus As ParserStatusEventHandler
-    Public Prompt As String
 
     Private oPres As Presentation
-    Private CurPath As String
 
 
-    Public Button As DialogResult
     Public UBackColor As System.Drawing.Color
     Public UQuesColor As System.Drawing.Color
     Public UAnsColor As System.Drawing.Color
 
-    Private CurFontName As String
     Private fonts As ArrayList
 
-    Private m_bDone As Boolean
-    Private WithEvents m_tmrFormat As System.Windows.Forms.Timer
 
     Private m_sDoc As String
-    Private m_bLoadString As Boolean
-    Private iSkipped As Integer
 
     Private m_sFilename As String
 
     Private m_oCurrentTable As Table
-    Private m_bFirstRow As Boolean
-    Private m_iRow As Integer
-    Private m_iCol As Integer
 
-    Private inRespCond As Boolean
 
-    Private oSlides As ArrayList
-    Private iSlideCnt As Integer
-    Private bRespondus As Boolean
-    Private bD2L As Boolean
 
-    Private iMatching As Integer
-    Private iAlgorithmic As Integer
-    Private iMultipleChoice As Integer
-    Private iMultipleResponse As Integer
-    Private iTrueFalse As Integer
-    Private iFillInBlank As Integer
-    Private iEssay As Integer
-    Private iQuestionCount As Integer
 
     Private sMatching As String
     Private sAlgorithmic As String
@@ -79,10 +53,6 @@ Partial Public Class ZipParser
     Private sEssay As String
     '7.9.08 TK733
     Private m_oCurrentEVTable As TPExamViewTable
-    Public ExtractPath As String
-    Private bValidSlide As Boolean
-    Private bMatching As Boolean
-    Private bAlgorithmic As Boolean
 
 
     Private Shared missing As Object = System.Reflection.Missing.Value

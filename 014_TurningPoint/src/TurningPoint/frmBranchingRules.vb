@@ -961,7 +961,7 @@ Public Class frmBranchingRules
 
     ''' <summary>
     ''' Handles a click on one placeholder in the compound editor. It picks a new value and stores
-    ''' it in the current condition. It mirrors the value into the first list row (subitem 5 answer,
+    ''' it in the current condition. It mirrors the value into the rule's list row (subitem 5 answer,
     ''' 6 value, 7 operator) and then rewrites the link text.
     ''' </summary>
     Private Sub m_llCompound_ClickAny(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
@@ -997,7 +997,7 @@ Public Class frmBranchingRules
             Else
                 m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sCompOp = 0
             End If
-            Me.lvCBRules.Items(0).SubItems(7).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sCompOp
+            Me.lvCBRules.Items(m_iLastRule).SubItems(7).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sCompOp
         ElseIf m_llCompound.Links(iindex).Tag = "X-Value" Then
             ' Percentage conditions (template 0) take a value from 1 to 100. Response counts
             ' (template 1) take a positive number of up to six digits. Other templates get no
@@ -1012,7 +1012,7 @@ Public Class frmBranchingRules
                 Return
             Else
                 m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).iValue = CInt(strResult)
-                Me.lvCBRules.Items(0).SubItems(6).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).iValue
+                Me.lvCBRules.Items(m_iLastRule).SubItems(6).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).iValue
             End If
         ElseIf m_llCompound.Links(iindex).Tag = "Answer-Value" Then
             strResult = showAnswers()
@@ -1026,7 +1026,7 @@ Public Class frmBranchingRules
                 Else
                     m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sAnswer = Split(strResult, " ")(0)
                 End If
-                Me.lvCBRules.Items(0).SubItems(5).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sAnswer
+                Me.lvCBRules.Items(m_iLastRule).SubItems(5).Text = m_acrtCurrent(m_iLastRule).oRule(m_iCurrentRule).sAnswer
             End If
         End If
         If strResult = "Nothing" Or strResult = Nothing Then
@@ -1167,16 +1167,16 @@ Public Class frmBranchingRules
                         Return
                     End If
                     ' The picked entry has the form "index text". Only the leading slide index is
-                    ' kept, and it is mirrored into subitem 2 of the first row.
+                    ' kept, and it is mirrored into subitem 2 of the rule's row.
                     m_acrtCurrent(m_iLastRule).iDestSlideID1 = CInt(Split(strResult, " ")(0))
-                    Me.lvCBRules.Items(0).SubItems(2).Text = m_acrtCurrent(m_iLastRule).iDestSlideID1
+                    Me.lvCBRules.Items(m_iLastRule).SubItems(2).Text = m_acrtCurrent(m_iLastRule).iDestSlideID1
                 ElseIf m_llallone.Links(iindex).Tag = "Next" Then
                     strResult = showSlides()
                     If strResult = "Nothing" Or strResult = Nothing Then
                         Return
                     End If
                     m_acrtCurrent(m_iLastRule).iDestSlideID2 = CInt(Split(strResult, " ")(0))
-                    Me.lvCBRules.Items(0).SubItems(3).Text = m_acrtCurrent(m_iLastRule).iDestSlideID2
+                    Me.lvCBRules.Items(m_iLastRule).SubItems(3).Text = m_acrtCurrent(m_iLastRule).iDestSlideID2
                 ElseIf m_llallone.Links(iindex).Tag = "Condition" Then
                     ' A link still showing the generic condition label marks a new condition.
                     ' m_bNew makes the compound editor delete it if it is closed without OK. A

@@ -250,9 +250,9 @@ Public Class frmFusionCharts
             If m_bTakeScreenShot = True Then
                 Dim bAnimationSetting As Boolean
                 Dim iAnimationOrder As Integer
-                Dim oAdvanceMode As PowerPoint.PpAdvanceMode
-                Dim oEntryEffect As PowerPoint.PpEntryEffect
-                Dim sShapes As PowerPoint.ShapeRange
+                Dim oAdvanceMode As Microsoft.Office.Interop.PowerPoint.PpAdvanceMode
+                Dim oEntryEffect As Microsoft.Office.Interop.PowerPoint.PpEntryEffect
+                Dim sShapes As Microsoft.Office.Interop.PowerPoint.ShapeRange
                 Dim bInsertFirst As Boolean = True
                 Dim sChartType As String
 

@@ -39,7 +39,7 @@ Partial Class frmProxySettings
         Me.btnTest = New System.Windows.Forms.Button
         Me.Panel1 = New System.Windows.Forms.Panel
         Me.grpSettings = New System.Windows.Forms.GroupBox
-        Me.TpOrangePanel1 = New ContextTaskPane.TPOrangePanel(Me.components)
+        Me.TpOrangePanel1 = New TPOrangePanel(Me.components)
         Me.grpAuth.SuspendLayout()
         Me.Panel1.SuspendLayout()
         Me.grpSettings.SuspendLayout()
@@ -283,6 +283,6 @@ Partial Class frmProxySettings
     Friend WithEvents btnTest As System.Windows.Forms.Button
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents grpSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents TpOrangePanel1 As ContextTaskPane.TPOrangePanel
+    Friend WithEvents TpOrangePanel1 As TPOrangePanel
 End Class
 End Namespace

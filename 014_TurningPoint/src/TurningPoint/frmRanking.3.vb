@@ -206,13 +206,13 @@ Partial Public Class frmRanking
 
         Select Case iXYZ
             Case 1
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.RC1BubbleChart, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.RnkXOnly, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                 Application.DoEvents()
             Case 2
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.RC2BubbleChart, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.RnkBubble, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                 Application.DoEvents()
             Case 3
-                m_oSlides.InsertNewSlide(Slides.TPSlideType.RC2BubbleChart, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                m_oSlides.InsertNewSlide(Slides.TPSlideType.RnkBubble, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                 Application.DoEvents()
         End Select
 

@@ -199,7 +199,7 @@ Partial Public Class frmRanking
 
                             ' This runs before the zero-based renumbering below, so that loop
                             ' writes the bullet characters last.
-                            m_oCharts.SetBullets(PPApp.ActivePresentation.Slides(j), oChart, PPApp.ActivePresentation.Slides(j).Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count, False, True)
+                            m_oCharts.SetBullets2008(PPApp.ActivePresentation.Slides(j), oChart, PPApp.ActivePresentation.Slides(j).Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count, False, True)
 
                             If PPApp.ActivePresentation.Slides(j).Tags("ZeroBased") = "True" Then
                                 Try

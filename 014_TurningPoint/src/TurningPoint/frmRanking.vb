@@ -440,7 +440,7 @@ Partial Class frmRanking
 
         End If
 
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Ranking, iOpt, False, sCriteria(1), sTemp, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, iOpt, False, sCriteria(1), sTemp, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
 
         System.Windows.Forms.Application.DoEvents()
@@ -472,7 +472,7 @@ Partial Class frmRanking
         offset = PPApp.ActivePresentation.Slides.Count
         ' One slide per item per criterion. For example 6 items and 2 criteria give 12.
         PBar.Maximum = iXYZ * ListView.Items.Count
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Ranking, maxR, False, "temp", sScale, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, maxR, False, "temp", sScale, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
 
         System.Windows.Forms.Application.DoEvents()
 

@@ -13,19 +13,6 @@ Namespace TurningPoint
 Partial Public Class frmSettings
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents TVSelection As System.Windows.Forms.TreeView
-    Public WithEvents tmrNewPollItem As System.Windows.Forms.Timer
-    Friend WithEvents optAdvanced As System.Windows.Forms.RadioButton
-    Friend WithEvents lblSettingDesc As System.Windows.Forms.Label
-    Friend WithEvents lblSettingDescTitle As System.Windows.Forms.Label
-    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
-    Friend WithEvents chkMag As System.Windows.Forms.CheckBox
-    Friend WithEvents btnTest As System.Windows.Forms.Button
-    Friend WithEvents PollView As System.Windows.Forms.ListView
-    Friend WithEvents ColumnHeader13 As System.Windows.Forms.ColumnHeader
-    Friend WithEvents SettingsView As MyListView.MyListView
-    Friend WithEvents tmrRefreshDeviceList As System.Windows.Forms.Timer
-    Friend WithEvents txtUserInformation As System.Windows.Forms.TextBox
 
     ''' <summary>
     ''' Toggles the keypad test. The same button starts a test when polling is closed and ends it

@@ -36,7 +36,7 @@ Partial Public Class frmSessionMgmt
 	Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
 		If EditQuesView.SelectedItems.Count = 0 Then Exit Sub
 		Dim Index As Integer = EditQuesView.SelectedItems(0).Index		'Verifies that at least one item has been selected
-		TPSessionManagementOther.m_oNode.Item(Index).SetAttribute("demo", "False")
+		TPSessionManagementOther.m_oNode(Index).SetAttribute("demo", "False")
 		EditQuesView_SelectedIndexChanged(EditQuesView, e)
 		m_bSessionEdited = True
 	End Sub
@@ -46,7 +46,7 @@ Partial Public Class frmSessionMgmt
 	Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
 		If EditQuesView.SelectedItems.Count = 0 Then Exit Sub
 		Dim Index As Integer = EditQuesView.SelectedItems(0).Index		'Verifies that at least one item has been selected
-		TPSessionManagementOther.m_oNode.Item(Index).SetAttribute("demo", "True")
+		TPSessionManagementOther.m_oNode(Index).SetAttribute("demo", "True")
 		EditQuesView_SelectedIndexChanged(EditQuesView, e)
 		m_bSessionEdited = True
 	End Sub
@@ -188,7 +188,7 @@ Partial Public Class frmSessionMgmt
 		' Only the first selected question is edited. Its list index must line up with the order
 		' of m_oNode.
 		Index = EditQuesView.SelectedItems.Item(0).Index()
-		QuesNode = TPSessionManagementOther.m_oNode.Item(Index)
+		QuesNode = TPSessionManagementOther.m_oNode(Index)
 		' Val yields 0 for a missing or non-numeric cvalue/ivalue, so absent defaults score 0.
 		CVal = Val(QuesNode.GetAttribute("cvalue"))
 		IVal = Val(QuesNode.GetAttribute("ivalue"))
@@ -230,7 +230,7 @@ Partial Public Class frmSessionMgmt
 			'answers to "Incorrect" if answer was incorrect (Changed=TRUE)
 			'Also, creating Keywords string of answer values.
 			'(This is what happens when a question is manually created in PowerPoint).
-			AnsNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("answers")
+			AnsNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("answers")
 			j = 0
 			If Not AnsNode Is Nothing Then
 				For i As Integer = 0 To EditAnsView.SelectedItems.Count - 1
@@ -266,7 +266,7 @@ Partial Public Class frmSessionMgmt
 			End If
 		End If
 
-		RespNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("responses")
+		RespNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("responses")
 		StartTime = Val(RespNode.GetAttribute("starttime"))
 		EndTime = Val(RespNode.GetAttribute("endtime"))
 		If Not RespNode Is Nothing Then
@@ -296,8 +296,8 @@ Partial Public Class frmSessionMgmt
 			Exit Sub
 		End If
 		Index = EditQuesView.SelectedItems.Item(0).Index()
-		AnsNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("answers")
-		QuesNode = TPSessionManagementOther.m_oNode.Item(Index)
+		AnsNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("answers")
+		QuesNode = TPSessionManagementOther.m_oNode(Index)
 		CVal = Val(QuesNode.GetAttribute("cvalue"))
 		IVal = Val(QuesNode.GetAttribute("ivalue"))
 		QType = QuesNode.GetAttribute("type")
@@ -358,7 +358,7 @@ Partial Public Class frmSessionMgmt
 				QuesNode.SelectSingleNode("keywords").Attributes("value").Value = Keywords
 			End If
 		End If
-		RespNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("responses")
+		RespNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("responses")
 		StartTime = Val(RespNode.GetAttribute("starttime"))
 		EndTime = Val(RespNode.GetAttribute("endtime"))
 		If Not RespNode Is Nothing Then
@@ -398,8 +398,8 @@ Partial Public Class frmSessionMgmt
 			Exit Sub
 		End Try
 		Index = EditQuesView.SelectedItems.Item(0).Index()
-		AnsNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("answers")
-		QuesNode = TPSessionManagementOther.m_oNode.Item(Index)
+		AnsNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("answers")
+		QuesNode = TPSessionManagementOther.m_oNode(Index)
 		CVal = Val(QuesNode.GetAttribute("cvalue"))
 		IVal = Val(QuesNode.GetAttribute("ivalue"))
 		QType = QuesNode.GetAttribute("type")
@@ -451,7 +451,7 @@ Partial Public Class frmSessionMgmt
 				QuesNode.SelectSingleNode("keywords").Attributes("value").Value = Keywords
 			End If
 		End If
-		RespNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("responses")
+		RespNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("responses")
 		StartTime = Val(RespNode.GetAttribute("starttime"))
 		EndTime = Val(RespNode.GetAttribute("endtime"))
 		If Not RespNode Is Nothing Then
@@ -481,7 +481,7 @@ Partial Public Class frmSessionMgmt
 			Exit Sub
 		End If
 		Index = EditQuesView.SelectedItems.Item(0).Index()
-		QuesNode = TPSessionManagementOther.m_oNode.Item(Index)
+		QuesNode = TPSessionManagementOther.m_oNode(Index)
 		CVal = Val(QuesNode.GetAttribute("cvalue"))
 		IVal = Val(QuesNode.GetAttribute("ivalue"))
 		Dim QType As String = QuesNode.GetAttribute("type")
@@ -509,11 +509,11 @@ Partial Public Class frmSessionMgmt
 			Numericresponse = False
 		End Try
 
-		If TPSessionManagementOther.m_oNode.Item(Index).GetAttribute("type") = "F" Then
-			AnsNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("keywords")
+		If TPSessionManagementOther.m_oNode(Index).GetAttribute("type") = "F" Then
+			AnsNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("keywords")
 			AnsNode.SetAttribute("value", "")
 		Else
-			AnsNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("answers")
+			AnsNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("answers")
 			If Not AnsNode Is Nothing Then
 				' When every selected answer already has no value there is nothing to change, and
 				' responses are not recalculated.
@@ -556,7 +556,7 @@ Partial Public Class frmSessionMgmt
 			End If
 		End If
 		' AnsNode is reused here to hold the responses node.
-		AnsNode = TPSessionManagementOther.m_oNode.Item(Index).SelectSingleNode("responses")
+		AnsNode = TPSessionManagementOther.m_oNode(Index).SelectSingleNode("responses")
 		StartTime = Val(AnsNode.GetAttribute("starttime"))
 		EndTime = Val(AnsNode.GetAttribute("endtime"))
 		If Not AnsNode Is Nothing Then

@@ -128,9 +128,9 @@ Partial Public Class frmSessionMgmt
         If sType = "E" OrElse sType = "F" Then
             MenuItem1.Visible = False
             MenuItem2.Visible = False
-        ElseIf Not UCase(m_oNode.Item(EditQuesView.SelectedItems(0).Index).GetAttribute("type")) = "M" Then
+        ElseIf Not UCase(m_oNode(EditQuesView.SelectedItems(0).Index).GetAttribute("type")) = "M" Then
 
-            If m_oNode.Item(EditQuesView.SelectedItems(0).Index).GetAttribute("demo").ToUpper = "TRUE" Then
+            If m_oNode(EditQuesView.SelectedItems(0).Index).GetAttribute("demo").ToUpper = "TRUE" Then
                 MenuItem1.Visible = True
                 MenuItem2.Visible = False
             Else

@@ -21,6 +21,14 @@ Partial Public Class frmSessionMgmt
         EditSession = 7
     End Enum
 
+    ''' <summary>
+    ''' Actions of the session list (DraleZa pieces); no mode of this form opens with them.
+    ''' </summary>
+    Private Enum e_DataAction
+        DeleteSession = 8
+        ImportSession = 9
+    End Enum
+
     Public Structure PartInfo
         Public CTotal As Integer
         Public PTotal As Long

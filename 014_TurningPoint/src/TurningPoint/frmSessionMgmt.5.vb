@@ -24,7 +24,7 @@ Partial Public Class frmSessionMgmt
 
         ' m_ButtonVal must be set before the form loads. Load reads it once to pick the title,
         ' buttons and selection mode.
-        If m_ButtonVal = wizMergeSesIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.MergeSession Then
             Me.Label3.Text = DISPLAYTEXT.Item("SelectSessions")
         End If
 
@@ -134,7 +134,7 @@ Partial Public Class frmSessionMgmt
         Me.BtnExtractPartList.Visible = False
         Me.ChkIncludePPT.Visible = False
 
-        If m_ButtonVal = wizMergeSesIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.MergeSession Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optMerge")
             Me.SessionView.MultiSelect = True
             Me.BackupView.MultiSelect = True
@@ -149,7 +149,7 @@ Partial Public Class frmSessionMgmt
 
         End If
 
-        If m_ButtonVal = wizExtTPPTIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.ExtractPPT Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optExtractPPT")
             Me.btnNext.Visible = False
             Me.btnBack.Visible = False
@@ -158,7 +158,7 @@ Partial Public Class frmSessionMgmt
             Me.BtnExtractPPP.Visible = True
         End If
 
-        If m_ButtonVal = wizExtTXMLIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.ExtractXML Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optExtractXML")
             Me.btnNext.Visible = False
             Me.btnBack.Visible = False
@@ -167,7 +167,7 @@ Partial Public Class frmSessionMgmt
             Me.BtnExtractSessionXML.Visible = True
         End If
 
-        If m_ButtonVal = wizPartListIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.ExtractPList Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optExtractPartList")
             Me.btnNext.Visible = False
             Me.btnBack.Visible = False
@@ -176,19 +176,19 @@ Partial Public Class frmSessionMgmt
             Me.BtnExtractPartList.Visible = True
         End If
 
-        If m_ButtonVal = wizEmailSesIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.SendSession Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optSendMail")
             Me.SessionView.MultiSelect = True
             Me.BackupView.MultiSelect = True
 
         End If
 
-        If m_ButtonVal = wizEditSessIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.EditSession Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optEditSession")
         End If
 
 
-        If m_ButtonVal = wizExpSessIdx Then
+        If m_ButtonVal = SessionMgmtFunctions.ExportSession Then
             Me.Text = "TurningPoint - " & DISPLAYTEXT.Item("optExport")
         End If
 
@@ -205,7 +205,7 @@ Partial Public Class frmSessionMgmt
             Me.BackupView.Visible = False
 
             '*** 12.21.2007 Additional button on that page
-            If m_ButtonVal = wizMergeSesIdx Then
+            If m_ButtonVal = SessionMgmtFunctions.MergeSession Then
                 ChkIncludePPT.Visible = True
             End If
 
@@ -218,7 +218,7 @@ Partial Public Class frmSessionMgmt
             ' is inserted at index 0 in red with the ChgStepCurSess text, which ListViewSort
             ' searches for to move it back to the top.
             If m_sCurSession <> "" AndAlso m_sCurSession = DISPLAYTEXT.Item("CurSess") Then
-                If m_ButtonVal = wizPartListIdx Or m_ButtonVal = wizExpSessIdx Or m_ButtonVal = wizMergeSesIdx Or m_ButtonVal = wizExtTXMLIdx Then
+                If m_ButtonVal = SessionMgmtFunctions.ExtractPList Or m_ButtonVal = SessionMgmtFunctions.ExportSession Or m_ButtonVal = SessionMgmtFunctions.MergeSession Or m_ButtonVal = SessionMgmtFunctions.ExtractXML Then
                     Dim TempLitem As New ListViewItem
                     TempLitem = SessionView.Items.Insert(0, DISPLAYTEXT.Item("ChgStepCurSess"), 10)
                     TempLitem.Tag = "Current Session"
@@ -431,7 +431,7 @@ Partial Public Class frmSessionMgmt
         'get current session if active and place at top of listbox
         If m_oData.HasSessionData AndAlso System.IO.File.Exists(USERAPPDATA & "\Current Session\TPSession.xml") Then
             Select Case m_ButtonVal
-                Case wizExpSessIdx, wizMergeSesIdx, wizPartListIdx, wizExtTXMLIdx
+                Case SessionMgmtFunctions.ExportSession, SessionMgmtFunctions.MergeSession, SessionMgmtFunctions.ExtractPList, SessionMgmtFunctions.ExtractXML
                     TempLitem = SessionView.Items.Insert(0, DISPLAYTEXT.Item("CurSess"), 10)
                     TempLitem.Tag = "Current Session"
                     TempLitem.SubItems.Add(Convert.ToString(Format(DateTime.Today, "short date")))
@@ -549,13 +549,19 @@ Partial Public Class frmSessionMgmt
             BtnClearBkUpSession.Visible = True
 
             '*** 12.21.2007 Additional button on that page
-            If m_ButtonVal = wizMergeSesIdx Then
+            If m_ButtonVal = SessionMgmtFunctions.MergeSession Then
                 ChkIncludePPT.Visible = False
             End If
 
             FillSessions()
         End If
 
+    End Sub
+
+    ''' <summary>Clears the backup sessions chosen in the backup list.</summary>
+    Private Sub BtnClearBkUpSession_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnClearBkUpSession.Click
+        If m_bHold Then Exit Sub
+        DeleteSession()
     End Sub
 
     Private Sub BackupView_ColumnClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles BackupView.ColumnClick

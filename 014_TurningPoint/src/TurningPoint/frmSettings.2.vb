@@ -30,19 +30,6 @@ Partial Public Class frmSettings
     Private m_bAlreadyPrompted As Boolean = False
     Private oDeviceLookup As New SortedList(Of String, ListViewItem)
 
-	Friend WithEvents optCommon As System.Windows.Forms.RadioButton
-    Friend WithEvents SettingCombo1 As System.Windows.Forms.ComboBox
-    Friend WithEvents CountdownSoundDlg As System.Windows.Forms.OpenFileDialog
-	Friend WithEvents btnApplyAll As System.Windows.Forms.Button
-    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
-    Friend WithEvents TabSettings As System.Windows.Forms.TabPage
-    Friend WithEvents TabPolling As System.Windows.Forms.TabPage
-    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
-    Friend WithEvents btnDone As System.Windows.Forms.Button
-    Friend WithEvents btnDefaults As System.Windows.Forms.Button
-    Friend WithEvents lblUserInfo As System.Windows.Forms.Label
-    Friend WithEvents btnRestoreDefaults As System.Windows.Forms.Button
-    Friend WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
 
 	Public Sub New()
 		MyBase.New()

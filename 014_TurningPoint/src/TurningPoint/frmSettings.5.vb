@@ -4,7 +4,6 @@ Option Explicit On
 Namespace TurningPoint
 Partial Public Class frmSettings
 	Inherits System.Windows.Forms.Form
-	Private m_sLanguages() As Langs
 	''' <summary>
 	''' Gets a list of Langs found in the lang_* files
 	''' </summary>

@@ -934,9 +934,9 @@ Friend Class frmShowBar
                     If (ofrmCustomQuestion.chkAnonymous.Checked) Then
                         ' The two calls differ only in the twelfth argument, which follows the
                         ' anonymous check box.
-                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTCustom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, True, False, Nothing)
+                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, True, False, Nothing)
                     Else
-                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTCustom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     End If
                 End If
                 ofrmCustomQuestion = Nothing
@@ -1196,71 +1196,71 @@ Friend Class frmShowBar
     Private Sub MenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem9.Click
         ' The second argument is the answer count: MenuItem9 to MenuItem17 give 2 to 10 answers,
         ' and the Likert items give 4, 5 and 7.
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem10.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 3, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem12.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 6, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 8, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 9, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTGBankQuestion, 10, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTLikertQuestion, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 4, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTLikertQuestion, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 5, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTLikertQuestion, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, 7, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTYesNoCustom, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.YesAbstainNo, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTTrueFalse, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.TrueFalse, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTYesNo, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.YesNo, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTvPadLogIn, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.vPadLogIn, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem19.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTFillInTheBlank, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub ToolBar1_ButtonDropDown(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles ToolBar1.ButtonDropDown
@@ -1271,11 +1271,11 @@ Friend Class frmShowBar
     End Sub
 
     Private Sub MenuItem20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem20.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTEssay, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem21.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTRFChannelSlide, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.RespCardChannel, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     ''' <summary>
@@ -1333,19 +1333,19 @@ Friend Class frmShowBar
     Private Sub MenuItem22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem22.Click
         ' MenuItem22 and MenuItem23 pass False as the ninth argument. MenuItem24 and MenuItem25,
         ' the "Accumulate Points" entries, pass True and are otherwise identical.
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTLeaderBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem23.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTDFLeaderBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, True, "", "", 0, Nothing, False, False, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTLeaderBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub MenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem25.Click
-        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTDFLeaderBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, True, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Private Sub CheckWebvPadStatus()
@@ -1559,9 +1559,9 @@ Friend Class frmShowBar
                 ofrmCustomQuestion.ShowDialog()
                 If ofrmCustomQuestion.Title <> "" And ofrmCustomQuestion.Body <> "" Then
                     If (ofrmCustomQuestion.chkAnonymous.Checked) Then
-                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTCustom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, True, False, Nothing)
+                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, True, False, Nothing)
                     Else
-                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTCustom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                        ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.Custom, -1, True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                     End If
                 End If
                 ofrmCustomQuestion = Nothing
@@ -1585,7 +1585,7 @@ Friend Class frmShowBar
                 ofrmCustomQuestion.cboResps.Visible = True
                 ofrmCustomQuestion.ShowDialog()
                 If ofrmCustomQuestion.Title <> "" And ofrmCustomQuestion.Body <> "" Then
-                    ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.tpSTPriorityRanking, CInt(Val(ofrmCustomQuestion.cboResps.SelectedItem)), True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+                    ControlModule.m_oSlides.InsertNewSlide(Slides.TPSlideType.PriorityRanking, CInt(Val(ofrmCustomQuestion.cboResps.SelectedItem)), True, ofrmCustomQuestion.Title, ofrmCustomQuestion.Body, 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
                 End If
                 ofrmCustomQuestion = Nothing
             Catch ex As Exception

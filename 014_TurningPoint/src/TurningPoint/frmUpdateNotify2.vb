@@ -357,6 +357,36 @@ Partial Public Class frmUpdateNotify2
 
 #End Region
 
+    ''' <summary>
+    ''' tmrTimeOut callback (a pool thread): no download progress for 10 seconds. The download is
+    ''' cancelled as the user's cancel would be, the progress window closed on its own thread, and the
+    ''' error shown.
+    ''' </summary>
+    Private Sub DownloadTimeout(ByVal state As Object)
+        If bCancelled Then Exit Sub
+        bCancelled = True
+        Try
+            If Not tmrTimeOut Is Nothing Then tmrTimeOut.Change(Timeout.Infinite, Timeout.Infinite)
+            If Not oWebClient Is Nothing AndAlso oWebClient.IsBusy Then oWebClient.CancelAsync()
+        Catch ex As Exception
+        End Try
+        Try
+            If Not ofrmProgress Is Nothing AndAlso Not ofrmProgress.IsDisposed Then
+                ofrmProgress.Invoke(New ThreadSafeClose(AddressOf ofrmProgress.ThreadSafeClose))
+            End If
+        Catch ex As Exception
+        End Try
+        Try
+            Me.BeginInvoke(New ThreadSafeClose(AddressOf DisplayUpdateError))
+        Catch ex As Exception
+        End Try
+    End Sub
+
+    ''' <summary>The update could not be downloaded.</summary>
+    Private Sub DisplayUpdateError()
+        TPMessageBox(DISPLAYTEXT("UpdateServerError"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+    End Sub
+
 #Region "Release Notes"
     Private Sub lnkReleaseNotes_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkReleaseNotes.LinkClicked
 

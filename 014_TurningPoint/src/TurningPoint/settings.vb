@@ -317,6 +317,9 @@ Class Settings
             ' "C:\Addins\TP". GetPath for ApplicationPath, FusionCharts and Placeholders relies on
             ' this having run.
             APPPATH = APPPATH.Substring(6)
+        ElseIf APPPATH.IndexOf("file:/") = 0 Then
+            ' Outside Windows the folder is "file:/opt/TP": dropping "file:" leaves "/opt/TP".
+            APPPATH = APPPATH.Substring(5)
         End If
 
         'INITIALIZE LANGUAGE FIRST

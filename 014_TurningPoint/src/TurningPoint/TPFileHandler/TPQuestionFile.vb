@@ -75,7 +75,7 @@ Public Class TPQuestionFile
     Public Function SaveFile(ByVal oDoc As XmlDocument) As Boolean
         Dim oFile As New TPSingleFile
         Try
-            Return oFile.Save(oDoc, TPFile.FileType.Question, m_sSessionsDirectory)
+            Return oFile.Save(oDoc, TPFile.FileType.TPQuestions, m_sSessionsDirectory)
         Catch ex As Exception
             Return False
         End Try

@@ -156,7 +156,7 @@ Namespace TurningPoint.TPSessionLibrary
             End Get
         End Property
 
-        Default Public Overrides ReadOnly Property Answers(ByVal Index As Integer) As TPAnswer
+        Public Overrides ReadOnly Property Answers(ByVal Index As Integer) As TPAnswer
 
             Get
                 If Index < 0 OrElse Index >= oAnswers.Count Then

@@ -299,10 +299,10 @@ End Function
 
 Public Property Header(ByVal Index As Int32) as String
 	Get
-		Return Header(Parent(Index).Name)
+		Return Header(Parent.Headers(Index).Name)
 	End Get
 	Set(value As String)
-        Header(Parent(Index).Name) = value
+        Header(Parent.Headers(Index).Name) = value
 	End Set
 End Property
 

@@ -94,7 +94,7 @@ Namespace TurningPoint.TPSessionLibrary
         ''' <summary>
         ''' Returns Nothing instead of throwing when Index is out of range.
         ''' </summary>
-        Default Public ReadOnly Property Headers(ByVal Index As Integer) As TPParticipantHeader
+        Public ReadOnly Property Headers(ByVal Index As Integer) As TPParticipantHeader
             Get
                 If Index >= 0 AndAlso Index < oHeaders.Count Then
                     Return oHeaders(Index)

@@ -314,6 +314,29 @@ Namespace TurningPoint.TPSessionLibrary
             oNode.SetAttribute("zerobased", CStr(False))
         End Sub
 
+        ''' <summary>
+        ''' Reads back one attribute written by SaveAttributes. "type", "value", "multiresponse" and
+        ''' "zerobased" are fixed by the question's class; attributes not known here are kept in
+        ''' UnknownAttributes.
+        ''' </summary>
+        Protected Sub LoadAttribute(ByVal oAttribute As System.Xml.XmlNode)
+            Select Case LCase(oAttribute.Name)
+                Case "slideid" : SlideID = New Guid(oAttribute.Value)
+                Case "id" : Me.GUID = New Guid(oAttribute.Value)
+                Case "order" : Order = CInt(Val(oAttribute.Value))
+                Case "type", "value", "multiresponse", "zerobased"
+                Case "cvalue" : Me.ScoringInfo.Correct = CDbl(oAttribute.Value)
+                Case "ivalue" : Me.ScoringInfo.Incorrect = CDbl(oAttribute.Value)
+                Case "speed" : Me.ScoringInfo.SpeedScoring = Common.ReadBoolean(oAttribute.Value)
+                Case "demo" : Me.Demo = Common.ReadBoolean(oAttribute.Value)
+                Case "team" : Me.Team = Common.ReadBoolean(oAttribute.Value)
+                Case "picture" : Me.Picture = Common.ReadBoolean(oAttribute.Value)
+                Case "priorityranking" : Me.PriorityRanking = Common.ReadBoolean(oAttribute.Value)
+                Case Else
+                    UnknownAttributes(oAttribute.Name) = oAttribute.Value
+            End Select
+        End Sub
+
         Protected Sub SaveChildren(ByVal oNode As System.Xml.XmlElement)
             'save question children
             Dim oStandard As TPStandard
@@ -535,7 +558,7 @@ Namespace TurningPoint.TPSessionLibrary
             End Set
         End Property
 
-        Default Public Property TTProperty(ByVal Key As String) As String
+        Default Public Property Item(ByVal Key As String) As String
             Get
                 ' Keys are upper-cased, so lookups ignore case. The getter returns Nothing for
                 ' unset keys. The list is created on first set.

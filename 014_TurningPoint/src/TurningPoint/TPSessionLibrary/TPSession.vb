@@ -323,7 +323,7 @@ Public Class TPSession
     ''' <summary>
     ''' An index out of range returns Nothing rather than throwing.
     ''' </summary>
-    Default Public ReadOnly Property Questions(ByVal Index As Integer) As TPQuestion
+    Public ReadOnly Property Questions(ByVal Index As Integer) As TPQuestion
         Get
             If Index >= 0 AndAlso Index < oQuestions.Count Then
                 Return oQuestions(Index)

@@ -38,7 +38,7 @@ Public Class WagerQuestion
     ''' A <see cref="TPAnswer">TPAnswer</see><para/>
     ''' Nothing if Index is invalid.
     ''' </returns>
-    Default Public Overrides ReadOnly Property Answers(ByVal Index As Integer) As TPAnswer
+    Public Overrides ReadOnly Property Answers(ByVal Index As Integer) As TPAnswer
         Get
             ' An out-of-range index gives Nothing rather than an exception. MoveAnswer relies on
             ' this.

@@ -1,4 +1,4 @@
-Namespace DraleZa.LMS.Common
+Namespace TurningPoint.LMS.Common
 
   ''' <summary>
   '''   The purpose of this class is to collect language keys into a easily accessible location.  Adding language keys here

@@ -52,7 +52,7 @@ Public Class D2LServiceAdapter
     ''' Only checks that the host answers. Sign-in happens in connect with the username and
     ''' password, so there is no login URL and Nothing is returned.
     ''' </summary>
-    Public Function getLoginURL(ByVal lmsType As API.ILMSDescriptor) As String Implements API.ILMSServiceAdapter.getLoginURL
+    Public Function getLoginURL(ByVal lmsType As API.ILMSDescriptor) As String Implements Services.ILMSServiceAdapter.getLoginURL
         ' attempt to connect to the LMS
         If (Not IsAlive(lmsType.URL)) Then
             Throw New LMSException(ControlModule.DISPLAYTEXT("LMSServices-UnableConnect"), LMSException.Type.LMSGeneral)
@@ -61,7 +61,7 @@ Public Class D2LServiceAdapter
         Return Nothing
     End Function
 
-    Public Function getLogoutURL(ByVal lmsType As API.ILMSDescriptor) As String Implements API.ILMSServiceAdapter.getLogoutURL
+    Public Function getLogoutURL(ByVal lmsType As API.ILMSDescriptor) As String Implements Services.ILMSServiceAdapter.getLogoutURL
         ' attempt to connect to the LMS
         If (Not IsAlive(lmsType.URL)) Then
             Throw New LMSException(ControlModule.DISPLAYTEXT("LMSServices-UnableConnect"), LMSException.Type.LMSGeneral)
@@ -71,14 +71,14 @@ Public Class D2LServiceAdapter
     End Function
 
 
-    Public Function getInstitutions(ByVal lmsType As API.ILMSDescriptor) As System.Collections.Generic.List(Of API.ILMSInstitution) Implements API.ILMSServiceAdapter.getInstitutions
+    Public Function getInstitutions(ByVal lmsType As API.ILMSDescriptor) As System.Collections.Generic.List(Of API.ILMSInstitution) Implements Services.ILMSServiceAdapter.getInstitutions
         Dim institutions As New List(Of API.ILMSInstitution)
         ' There is a single fixed institution. connect ignores the institution argument.
         institutions.Add(New D2LLMSInstitution("Default", "Default"))
         Return institutions
     End Function
 
-    Public Function connect(ByVal lmsType As API.ILMSDescriptor, ByVal institution As API.ILMSInstitution) As Boolean Implements API.ILMSServiceAdapter.connect
+    Public Function connect(ByVal lmsType As API.ILMSDescriptor, ByVal institution As API.ILMSInstitution) As Boolean Implements Services.ILMSServiceAdapter.connect
         'Authenticate yourself
         host = lmsType.URL
 
@@ -216,7 +216,7 @@ Public Class D2LServiceAdapter
         MessageBox.Show(message)
     End Sub
 
-    Public Function getCourses(ByVal lmsType As API.ILMSDescriptor, ByVal institution As API.ILMSInstitution) As System.Collections.Generic.List(Of API.ILMSCourse) Implements API.ILMSServiceAdapter.getCourses
+    Public Function getCourses(ByVal lmsType As API.ILMSDescriptor, ByVal institution As API.ILMSInstitution) As System.Collections.Generic.List(Of API.ILMSCourse) Implements Services.ILMSServiceAdapter.getCourses
         'connect to the LMS
         If Not connect(lmsType, Nothing) Then
             Return Nothing
@@ -259,7 +259,7 @@ Public Class D2LServiceAdapter
         Return courses
     End Function
 
-    Public Function getGradebookDescriptors(ByVal lmsType As API.ILMSDescriptor, ByVal institution As API.ILMSInstitution, ByVal course As API.ILMSCourse) As System.Collections.Generic.List(Of API.ILMSGradebookDescriptor) Implements API.ILMSServiceAdapter.getGradebookDescriptors
+    Public Function getGradebookDescriptors(ByVal lmsType As API.ILMSDescriptor, ByVal institution As API.ILMSInstitution, ByVal course As API.ILMSCourse) As System.Collections.Generic.List(Of API.ILMSGradebookDescriptor) Implements Services.ILMSServiceAdapter.getGradebookDescriptors
         'connect to the LMS
         If Not connect(lmsType, Nothing) Then
             Return Nothing
@@ -347,7 +347,7 @@ Public Class D2LServiceAdapter
         End If
         Return registrationService
     End Function
-    Public Function getParticipantList(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor, ByVal lmsInstitution As API.ILMSInstitution, ByVal lmsCourse As TurningPoint.LMS.API.ILMSCourse) As TurningPoint.TPSessionLibrary.TPParticipantList Implements TurningPoint.LMS.API.ILMSServiceAdapter.getParticipantList
+    Public Function getParticipantList(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor, ByVal lmsInstitution As API.ILMSInstitution, ByVal lmsCourse As TurningPoint.LMS.API.ILMSCourse) As TurningPoint.TPSessionLibrary.TPParticipantList Implements TurningPoint.LMS.Services.ILMSServiceAdapter.getParticipantList
 
 
         'connect to the LMS
@@ -444,7 +444,7 @@ Public Class D2LServiceAdapter
         Next
         Return False
     End Function
-    Public Function addGrades(ByVal lmsType As ILMSDescriptor, ByVal lmsInstitution As ILMSInstitution, ByVal lmsCourse As ILMSCourse, ByVal session As TPSession, ByVal gradebookInfo As LMSGradebookDescriptor, ByVal overrideExisting As Boolean, ByVal ignoreNonResponders As Boolean) As Object Implements TurningPoint.LMS.API.ILMSServiceAdapter.addGrades
+    Public Function addGrades(ByVal lmsType As ILMSDescriptor, ByVal lmsInstitution As ILMSInstitution, ByVal lmsCourse As ILMSCourse, ByVal session As TPSession, ByVal gradebookInfo As LMSGradebookDescriptor, ByVal overrideExisting As Boolean, ByVal ignoreNonResponders As Boolean) As Object Implements TurningPoint.LMS.Services.ILMSServiceAdapter.addGrades
 
 
         'make sure that you can access this via LMS services selected for this session. 

@@ -20,7 +20,7 @@ Namespace TurningPoint.LMS.Services.Moodle
             Return cryptoManager.Encrypt(toEncrypt)
         End Function
 
-        Function createParticipantList(ByVal students As List(Of ILMSStudent)) As TPSessionLibrary.TPParticipantList
+        Function createParticipantList(ByVal students As List(Of API.ILMSStudent)) As TPSessionLibrary.TPParticipantList
             Const MOODLE As String = "Moodle"
             Dim newList As New TPSessionLibrary.TPParticipantList()
             Dim doc = New XmlDocument()

@@ -373,7 +373,7 @@ Namespace TurningPoint.LMS.Services.PerformanceMatters
             ' * only save valid questions
             Dim questionCount = session.QuestionCount
             For i As Integer = 0 To questionCount - 1
-                Dim question As TPQuestion = session(i)
+                Dim question As TPQuestion = session.Questions(i)
 
                 If (question("PMInvalid") IsNot Nothing) Then
                     If Not CBool(question("PMInvalid")) Then
