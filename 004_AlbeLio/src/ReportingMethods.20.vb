@@ -324,6 +324,7 @@ Partial Public Module ReportingMethods
                 End If
 
                 StdsCnt = 0
+                ReDim grpTots(UBound(pGrouping.GroupIndex))
 
                 ' Each standard starts with a merged, bordered header row. r += 2 below leaves a
                 ' blank row before the first group.

@@ -794,7 +794,7 @@ Partial Public Module ReportingMethods
                                                 If bShowResp Then
 
                                                     Select Case ReportType
-                                                        Case "Q"
+                                                        Case "Q", "D"
                                                             ' Zero-based choices use slots 0 to count - 1.
                                                             ' Otherwise slots 1 to count are used.
                                                             If bStartWithZero Then
@@ -860,7 +860,7 @@ Partial Public Module ReportingMethods
                                             If bShowResp Then
                                                 If iRepeatRows > 0 Then
                                                     Select Case ReportType
-                                                        Case "Q", "H" '*** THE HORIZONTAL REP EXTRA DOT WAS SKIPPING OVER ANSWER TEXT
+                                                        Case "Q", "D", "H" '*** THE HORIZONTAL REP EXTRA DOT WAS SKIPPING OVER ANSWER TEXT
                                                             'Set the merge line
                                                             For iIndex = 1 To CInt(Val(answerlist.GetAttribute("count")) + 1)
                                                                 With ws
@@ -930,7 +930,7 @@ Partial Public Module ReportingMethods
                                             If bShowResp Then
                                                 Select Case ReportType
                                                     'Dealing with the question type of response categorization
-                                                    Case "Q"
+                                                    Case "Q", "D"
                                                         ' Mid into ColStr maps 1 to C, so count + 1 is the
                                                         ' column after the last count, which holds the
                                                         ' average. Example: 4 choices give C to G. For

@@ -11,15 +11,20 @@ Public Class ReportTests
         Ui.Prepare()
     End Sub
 
-    ''' <summary>Runs the report leaves and returns the first visible sheet of each workbook.</summary>
-    Private Shared Function Sheets(ParamArray Leaves() As String) As IXLWorksheet()
-        Dim result As New List(Of IXLWorksheet)
+    ''' <summary>Runs the report leaves and returns each saved workbook.</summary>
+    Private Shared Function Books(ParamArray Leaves() As String) As XLWorkbook()
+        Dim result As New List(Of XLWorkbook)
         Ui.WithMainForm(Sub(f)
                             For Each leaf In Leaves
-                                result.Add(Ui.RunReport(f, leaf).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible))
+                                result.Add(Ui.RunReport(f, leaf))
                             Next
                         End Sub)
         Return result.ToArray()
+    End Function
+
+    ''' <summary>Runs the report leaves and returns the first visible sheet of each workbook.</summary>
+    Private Shared Function Sheets(ParamArray Leaves() As String) As IXLWorksheet()
+        Return Books(Leaves).Select(Function(wb) wb.Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)).ToArray()
     End Function
 
     Private Shared Function C(ByVal ws As IXLWorksheet, ByVal Address As String) As String
@@ -28,21 +33,29 @@ Public Class ReportTests
 
     <Fact>
     Public Sub ResultsByQuestionCountsEachAnswer()
-        Dim ws = Sheets("nResQues")(0)
+        Dim b = Books("nResQues", "nResQuesChart")
+        Dim ws = b(0).Worksheet("Results by Question")
         Assert.Equal("Session Name: Quiz", C(ws, "A3"))
         Assert.Equal({"3", "25%", "1"}, {C(ws, "A17"), C(ws, "H17"), C(ws, "I17")})
         Assert.Equal({"4", "50%", "2"}, {C(ws, "A18"), C(ws, "H18"), C(ws, "I18")})
         Assert.Equal({"Keywords: blue", "2"}, {C(ws, "A34"), C(ws, "I34")})
         Assert.Equal("3", C(ws, "I36"))
+        ' With chart: the percentages are numbers, and each bar is labelled from them.
+        Dim g = b(1).Worksheet("Graphical Results by Question")
+        Assert.Equal({"Paris", "2", "66.67%"}, {C(g, "A45"), C(g, "F45"), C(g, "G45")})
+        Assert.Equal(0.6667, g.Cell("G45").GetDouble())
+        Dim labels = b(1).Worksheet("_charts").Column(17).CellsUsed().Select(Function(x) x.GetString()).ToList()
+        Assert.Equal({"DataLabels", "50%" & vbTab & "50%", "25%" & vbTab & "50%" & vbTab & "25%", "66.7%" & vbTab & "33.3%", "66.7%" & vbTab & "33.3%"}, labels)
     End Sub
 
     <Fact>
     Public Sub DemographicAndGraphComparisonSplitByTheDemographicAnswer()
         Dim s = Sheets("nDemoComp", "nGraphComp")
-        ' 2 + 2: Male answered 3 and 4, Female 4 and 5.
-        Assert.Equal({"Male", "1", "1", "0", "2"}, {C(s(0), "A13"), C(s(0), "B13"), C(s(0), "C13"), C(s(0), "D13"), C(s(0), "E13")})
-        Assert.Equal({"Female", "0", "1", "1"}, {C(s(0), "A14"), C(s(0), "B14"), C(s(0), "C14"), C(s(0), "D14")})
-        Assert.Equal({"50.00%", "50.00%", "0.00%"}, {C(s(1), "B33"), C(s(1), "C33"), C(s(1), "D33")})
+        ' 2 + 2: Male answered 3 and 4, Female 4 and 5; the Red group (Ann, Cid) 3 and 4.
+        Assert.Equal({"Red", "1", "1", "0", "2"}, {C(s(0), "A15"), C(s(0), "B15"), C(s(0), "C15"), C(s(0), "D15"), C(s(0), "E15")})
+        Assert.Equal({"Male", "1", "1", "0", "2"}, {C(s(0), "A17"), C(s(0), "B17"), C(s(0), "C17"), C(s(0), "D17"), C(s(0), "E17")})
+        Assert.Equal({"Female", "0", "1", "1"}, {C(s(0), "A18"), C(s(0), "B18"), C(s(0), "C18"), C(s(0), "D18")})
+        Assert.Equal({"Male", "50.00%", "50.00%", "0.00%"}, {C(s(1), "A37"), C(s(1), "B37"), C(s(1), "C37"), C(s(1), "D37")})
     End Sub
 
     <Fact>
@@ -51,7 +64,7 @@ Public Class ReportTests
         ' Distribution: one participant with 3 of 3, three with 1 of 3.
         Assert.Equal({"3 out of  3", "1", "1 out of  3", "3", "4"}, {C(s(0), "B10"), C(s(0), "F10"), C(s(0), "B12"), C(s(0), "F12"), C(s(0), "F15")})
         ' Statistics: mean of 100, 33.33, 33.33, 33.33.
-        Assert.Equal("50% ", C(s(1), "B7"))
+        Assert.Equal("50%", C(s(1), "B7"))
         Assert.Equal({"10A001", "100%", "+50%"}, {C(s(1), "A12"), C(s(1), "E12"), C(s(1), "F12")})
         Assert.Equal({"10A002", "33.33%"}, {C(s(1), "A13"), C(s(1), "E13")})
         Assert.Equal({"99th Percentile", "10A001", "100%"}, {C(s(2), "A7"), C(s(2), "A8"), C(s(2), "D8")})
@@ -61,21 +74,32 @@ Public Class ReportTests
     <Fact>
     Public Sub ResultsByParticipantMarkEachResponse()
         Dim s = Sheets("nResPart", "nResPartADet", "nResPartRDet", "nResPartSDet", "nIndScor")
-        Assert.Equal({"Ann Adams", "2 c", "100%"}, {C(s(0), "A6"), C(s(0), "H8"), C(s(0), "H13")})
-        Assert.Equal({"Bob Brown", "2  i", "green i", "33.33%"}, {C(s(0), "A15"), C(s(0), "H19"), C(s(0), "H21"), C(s(0), "H22")})
+        Assert.Equal({"Ann Adams", "2 c", "100%"}, {C(s(0), "A6"), C(s(0), "H8"), C(s(0), "H14")})
+        Assert.Equal({"Bob Brown", "2  i", "green i", "33.33%"}, {C(s(0), "A16"), C(s(0), "H20"), C(s(0), "H22"), C(s(0), "H24")})
         Assert.Equal({"2 c", "2)  4"}, {C(s(1), "H8"), C(s(1), "K8")})
-        Assert.Equal({"Rome", "    [Paris]", "10"}, {C(s(2), "G21"), C(s(2), "A22"), C(s(2), "G26")})
+        Assert.Equal({"Rome", "    [Paris]", "10"}, {C(s(2), "G22"), C(s(2), "A23"), C(s(2), "G28")})
         Assert.Equal({"Ann Adams", "100%", "30"}, {C(s(3), "A6"), C(s(3), "G7"), C(s(3), "G8")})
-        Assert.Equal({"4", "50%", "100%", "50%"}, {C(s(4), "A11"), C(s(4), "C11"), C(s(4), "F11"), C(s(4), "H11")})
+        Assert.Equal({"5", "50%", "100%", "50%"}, {C(s(4), "A11"), C(s(4), "C11"), C(s(4), "F11"), C(s(4), "H11")})
+    End Sub
+
+    <Fact>
+    Public Sub ParticipantResultsListResponsesAndTotals()
+        Dim s = Sheets("nPartRes", "nPartResC-I", "nPartResRatio", "nPartResPts")
+        ' Columns: ID, names, the groups Red and Blue, then questions 1 to 5 (F to J) and the total (K).
+        Assert.Equal({"10A004", "True", "2", "3", "-", "blue", ""}, {C(s(0), "A10"), C(s(0), "E10"), C(s(0), "F10"), C(s(0), "G10"), C(s(0), "H10"), C(s(0), "I10"), C(s(0), "K10")})
+        Assert.Equal({"2 c", "2  i", "green i", "33.33%", "100%"}, {C(s(1), "G8"), C(s(1), "H8"), C(s(1), "I8"), C(s(1), "K8"), C(s(1), "K7")})
+        Assert.Equal({"Total", "3 / 3", "1 / 3"}, {C(s(2), "K6"), C(s(2), "K7"), C(s(2), "K9")})
+        Assert.Equal({"Total Points", "30", "10"}, {C(s(3), "K6"), C(s(3), "K7"), C(s(3), "K10")})
     End Sub
 
     <Fact>
     Public Sub ParticipantReportsListTheSession()
-        Dim s = Sheets("nPListXL", "nAttend", "nRespDataExp")
-        Assert.Equal({"10A004", "Davis", "Dee"}, {C(s(0), "A10"), C(s(0), "B10"), C(s(0), "C10")})
+        Dim s = Sheets("nPListXL", "nAttend", "nRespDataExp", "nPartQC")
+        Assert.Equal({"10A004", "Davis", "Dee", "Blue", "True"}, {C(s(0), "A10"), C(s(0), "B10"), C(s(0), "C10"), C(s(0), "E6"), C(s(0), "E10")})
         Assert.Equal({"Attended", "10A003"}, {C(s(1), "D6"), C(s(1), "A9")})
         Assert.NotEqual("", C(s(1), "D9"))
         Assert.Equal({"2", "3", "-", "blue"}, {C(s(2), "B9"), C(s(2), "C9"), C(s(2), "D9"), C(s(2), "E9")})
+        Assert.Equal({"Bob Brown Says  (35): ", "Please repeat the question"}, {C(s(3), "A9"), C(s(3), "E9")})
     End Sub
 
     <Fact>
@@ -87,15 +111,39 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub ReportsWithoutTheirDataSayWhy()
-        Dim s = Sheets("nM2MRes", "nCompLinks", "nOAllStds", "nIndStds", "nGrpStds", "nResGrp", "nPartQC")
-        Assert.Equal("No Moment to Moment data found in selected session.", C(s(0), "A7"))
-        Assert.Equal("No comparative links found in the session.", C(s(1), "A6"))
-        Assert.Equal("No Standards found in selected session.", C(s(2), "A7"))
-        Assert.Equal("No Standards found in selected session.", C(s(3), "A7"))
-        Assert.Equal("No Standards or Groups found in selected session.", C(s(4), "A7"))
-        Assert.Equal("No Groups found in selected session.", C(s(5), "A7"))
-        Assert.Equal("No Questions/Comments found in selected session.", C(s(6), "A7"))
+    Public Sub GroupReportsScoreEachGroup()
+        ' Red: Ann and Cid; Blue: Bob and Dee (Dee did not answer question 3).
+        Dim s = Sheets("nResGrp", "nGrpStds", "nTeamPts")
+        Assert.Equal({"Red = 50%", "Blue = 50%", "Red = 100%", "Blue = 0%"}, {C(s(0), "B22"), C(s(0), "B23"), C(s(0), "B32"), C(s(0), "B33")})
+        Assert.Equal({"Math", "Red = 50%", "Geography", "Red = 100%", "Blue = 0%"}, {C(s(1), "A6"), C(s(1), "B8"), C(s(1), "A10"), C(s(1), "B12"), C(s(1), "B13")})
+        ' Team points: the mean points of the members per question, summed.
+        Assert.Equal({"Red = 20", "Blue = 10"}, {C(s(2), "B7"), C(s(2), "B8")})
+        Assert.Equal({"Red", "2", "0", "Blue", "0", "2"}, {C(s(2), "B12"), C(s(2), "C12"), C(s(2), "D12"), C(s(2), "B13"), C(s(2), "C13"), C(s(2), "D13")})
+        Assert.Equal({"Red", "1", "1", "0", "5"}, {C(s(2), "B17"), C(s(2), "C17"), C(s(2), "D17"), C(s(2), "E17"), C(s(2), "F17")})
+        Assert.Equal({"2", "10", "0", "0"}, {C(s(2), "C22"), C(s(2), "E22"), C(s(2), "D22"), C(s(2), "E23")})
+    End Sub
+
+    <Fact>
+    Public Sub StandardsReportsScoreEachStandard()
+        ' Math is question 2, Geography question 3.
+        Dim s = Sheets("nOAllStds", "nIndStds")
+        Assert.Equal({"Math = 50%", "4", "50%", "2"}, {C(s(0), "A6"), C(s(0), "B12"), C(s(0), "H12"), C(s(0), "I12")})
+        Assert.Equal({"Geography = 66.67%", "Paris", "2"}, {C(s(0), "A17"), C(s(0), "B22"), C(s(0), "I22")})
+        Assert.Equal({" Bob Brown", "Math = 100%", "Geography = 0%"}, {C(s(1), "A19"), C(s(1), "B21"), C(s(1), "B27")})
+        Assert.Equal({" Dee Davis", "Math = 0%", "Geography = 0%"}, {C(s(1), "A45"), C(s(1), "B47"), C(s(1), "B53")})
+    End Sub
+
+    <Fact>
+    Public Sub MomentToMomentAndComparativeLinksChartTheirData()
+        Dim b = Books("nM2MRes", "nCompLinks")
+        ' The moment-to-moment trace 1.5, 2, 3 over 123.4 seconds.
+        Dim temp = b(0).Worksheet("TempData")
+        Assert.Equal({1.5, 2.0, 3.0}, {temp.Cell("B1").GetDouble(), temp.Cell("B2").GetDouble(), temp.Cell("B3").GetDouble()})
+        Dim chart = b(0).Worksheet("_charts")
+        Assert.Equal({"Clarity", "2 minutes and 2 seconds", "1.5" & vbTab & "2" & vbTab & "3"}, {chart.Cell("H2").GetString(), chart.Cell("K2").GetString(), chart.Cell("P2").GetString()})
+        ' Capital of France linked to 2 + 2: the first slide's shares beside its own.
+        Dim ws = b(1).Worksheet("Comparative Links")
+        Assert.Equal({"Paris", "25%", "67%", "Rome", "50%", "33%"}, {C(ws, "A8"), C(ws, "F8"), C(ws, "G8"), C(ws, "A9"), C(ws, "F9"), C(ws, "G9")})
     End Sub
 
     <Fact>

@@ -2,8 +2,10 @@ Imports System.IO.Compression
 Imports System.Xml
 
 ''' <summary>
-''' A small session as the add-in writes it (TPSession.xml in a .tpz): four participants, a
-''' demographic question, two graded multiple-choice questions, a short-answer question and a
+''' A small session as the add-in writes it (TPSession.xml in a .tpz): four participants in the
+''' groups Red (Ann, Cid) and Blue (Bob, Dee), a demographic question, two graded multiple-choice
+''' questions with the standards Math and Geography, a short-answer question, a moment-to-moment
+''' question, a comparative link (question 3 to question 2), one participant comment and a
 ''' priority ranking table.
 ''' </summary>
 Public Module TestSession

@@ -276,7 +276,7 @@ namespace Microsoft.Office.Interop.Excel
                     // "37.5%" is the number 0.375 shown as a percentage.
                     c.SetValue(pct / 100);
                     if (c.Style.NumberFormat.NumberFormatId <= 0 && string.IsNullOrEmpty(c.Style.NumberFormat.Format))
-                        c.Style.NumberFormat.Format = pct == Math.Floor(pct) ? "0%" : "0.00%";
+                        c.Style.NumberFormat.Format = t.Contains(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator) ? "0.00%" : "0%";
                     return;
                 }
                 if (!textFormat && s.Trim().Length > 0 && !s.StartsWith("'") && double.TryParse(s, NumberStyles.Float, CultureInfo.CurrentCulture, out double d))
@@ -518,7 +518,18 @@ namespace Microsoft.Office.Interop.Excel
         public object RowHeight
         {
             get => Sheet.Xl.Row(R1).Height;
-            set { double h = Convert.ToDouble(value); for (int r = R1; r <= Math.Min(R2, R1 + 100000); r++) Sheet.Xl.Row(r).Height = h; }
+            set
+            {
+                double h = Convert.ToDouble(value);
+                if (WholeCols)
+                {
+                    // Every row of the sheet: the sheet's default height, and each row already defined.
+                    Sheet.Xl.RowHeight = h;
+                    foreach (var row in Sheet.Xl.Rows()) row.Height = h;
+                    return;
+                }
+                for (int r = R1; r <= R2; r++) Sheet.Xl.Row(r).Height = h;
+            }
         }
         public object Width => Enumerable.Range(C1, Math.Min(NCols, 1000)).Sum(c => Sheet.Xl.Column(c).Width) * 5.25;
         public object Height => Enumerable.Range(R1, Math.Min(NRows, 10000)).Sum(r => Sheet.Xl.Row(r).Height);
