@@ -68,7 +68,7 @@ Friend Module PaneHost
             File.WriteAllText(Path.Combine(folder, r), "Device ID" & vbTab & "Last Name" & vbCrLf & "1A2B3C" & vbTab & "Smith" & vbCrLf)
         Next
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(root, "config"))
-        Dim settingsDir As String = Path.Combine(root, "config", "AlvaTra", "DraleZa")
+        Dim settingsDir As String = Path.Combine(root, "config", "AlvaTra", "TurningPoint")
         Directory.CreateDirectory(settingsDir)
         File.WriteAllText(Path.Combine(settingsDir, "settings.xml"), "<settings><tpsavepath>" & folder & "</tpsavepath></settings>")
         Return folder
