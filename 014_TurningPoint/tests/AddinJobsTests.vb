@@ -1,21 +1,33 @@
+Imports System.Xml.Linq
 Imports Microsoft.Office.Interop
 Imports PowerPointHost
 
 ''' <summary>
-''' The add-in as PowerPoint runs it: the host example (stubs/PowerPointHost) creates the stand-in
-''' PowerPoint, makes TurningPoint.Connect and calls OnConnection ... OnStartupComplete, then each
-''' job is pressed on the ribbon by control id on a new presentation.
+''' PowerPoint as the host example runs it: the stand-in PowerPoint is created, TurningPoint.Connect
+''' gets OnConnection ... OnStartupComplete, and each job is pressed on the ribbon by control id on
+''' a new presentation, then read back from the saved presentation file.
 ''' </summary>
 Public Class HostFixture
-    Implements IDisposable
-    Public ReadOnly Host As New AddinHost()
-    Public Sub New()
-        Host.Out = TextWriter.Null
-        Host.Start(AppDomain.CurrentDomain.BaseDirectory)
-    End Sub
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Host.Quit()
-    End Sub
+    ''' <summary>One PowerPoint with the add-in per test process (the add-in's module state is process-wide).</summary>
+    Private Shared ReadOnly Started As New Lazy(Of AddinHost)(AddressOf StartHost)
+    Public ReadOnly Property Host As AddinHost
+        Get
+            Return Started.Value
+        End Get
+    End Property
+
+    Private Shared Function StartHost() As AddinHost
+        ' The shared settings an install puts beside the add-in (default team count, point values ...).
+        Dim common As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlvaTra", "TurningPoint")
+        Directory.CreateDirectory(common)
+        If Not File.Exists(Path.Combine(common, "settings.xml")) Then
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CommonAppData", "settings.xml"), Path.Combine(common, "settings.xml"))
+        End If
+        Dim h As New AddinHost()
+        h.Out = TextWriter.Null
+        h.Start(AppDomain.CurrentDomain.BaseDirectory)
+        Return h
+    End Function
 End Class
 
 Public Class AddinJobsTests
@@ -33,19 +45,93 @@ Public Class AddinJobsTests
         End Get
     End Property
 
-    Private Function Saved() As String
+    ''' <summary>The saved presentation's slide (1-based) as the file holds it.</summary>
+    Private Function SavedSlide(index As Integer) As XElement
         Dim f As String = Path.GetTempFileName()
         Host.Execute("save " & f)
-        Return File.ReadAllText(f)
+        Return XDocument.Load(f).Root.Elements("slide").ElementAt(index - 1)
+    End Function
+
+    Private Shared Function Tag(e As XElement, name As String) As String
+        Return e.Element("tags").Elements("tag").Where(Function(t) t.@name = name.ToUpperInvariant()).Select(Function(t) t.@value).FirstOrDefault()
+    End Function
+
+    Private Shared Function Shape(slide As XElement, name As String) As XElement
+        Return slide.Descendants("shape").FirstOrDefault(Function(s) s.@name = name)
+    End Function
+
+    ''' <summary>The answer-values pane of the active presentation (host target pane&lt;n&gt;).</summary>
+    Private Function AnswerPane() As String
+        Dim key As String = Pres.Tags("taskpanekey")
+        Dim panes = Host.TaskPanes.Panes
+        Dim i As Integer = panes.FindLastIndex(Function(p) p.ContentControl.GetType().Name = "TPActionPane")
+        Return "pane" & (i + 1)
     End Function
 
     <Fact>
-    Public Sub StartBuildsRibbonAndTaskPanes()
-        Assert.Equal("TurningPoint 2008", Host.RibbonRoot.Children(0).Children(0).Children(0).Label)
-        Assert.NotNull(Host.Find("YesNo"))
-        ' The new presentation got its task-pane key and its answer and participant panes.
+    Public Sub StartShowsRibbonAndTaskPanes()
+        Assert.Equal("Yes/No", Host.LabelOf(Host.Find("yesno")))
         Assert.NotEqual("", Pres.Tags("taskpanekey"))
-        Assert.Contains(Host.TaskPanes.Panes, Function(p) p.ContentControl.GetType().Name = "TPActionPane")
+        Assert.Contains(Host.TaskPanes.Panes, Function(p) p.Visible AndAlso p.ContentControl.GetType().Name = "TPActionPane")
         Assert.Contains(Host.TaskPanes.Panes, Function(p) p.ContentControl.GetType().Name = "PartTaskPane")
+    End Sub
+
+    <Fact>
+    Public Sub InsertSlideAddsQuestionSlides()
+        Host.Execute("press YesNo")
+        Host.Execute("press TeamAssignmentSlide")
+        Host.Execute("press HorseRaceSlide")
+        Dim yesNo As XElement = SavedSlide(1)
+        Assert.Equal("Q", Tag(yesNo, "SlideType"))
+        Assert.NotEqual("", Tag(yesNo, "SlideGUID"))
+        Assert.Equal("Yes|smicln|No", Tag(yesNo, "AnswersAlias"))
+        Assert.NotNull(Shape(yesNo, "TPChart"))
+        Dim team As XElement = SavedSlide(2)
+        Assert.Equal("True", Tag(team, "TeamAssign"))
+        Assert.Equal("TR", Tag(SavedSlide(3), "SlideType"))
+        Assert.Equal("H", Tag(SavedSlide(3), "RaceType"))
+    End Sub
+
+    <Fact>
+    Public Sub InsertObjectOnSelectedQuestionSlide()
+        Host.Execute("press FourAnswer")
+        Host.Execute("select slide 1")
+        Host.Execute("press ThreeDColumnObject")
+        Host.Execute("press Countdown")
+        Host.Execute("press Tube")
+        Host.Execute("press Mean")
+        Dim s As XElement = SavedSlide(1)
+        Assert.Equal("50", Tag(Shape(s, "TPChart"), "ChartType"))
+        Assert.NotNull(Shape(s, "CountdownNew"))
+        Assert.Equal("Style_Tube", Tag(Shape(s, "ResponseCounter"), "RCType"))
+        Assert.NotNull(Shape(s, "StatObject0"))
+    End Sub
+
+    <Fact>
+    Public Sub AnswerValuesPaneSetsTheCorrectAnswerAndItsIndicator()
+        Host.Execute("press FourAnswer")
+        Host.Execute("select slide 1")
+        Host.Execute("set " & AnswerPane() & " cboAns2Vals Correct")
+        Host.Execute("press Checkmark")
+        Dim s As XElement = SavedSlide(1)
+        Assert.Equal("Incorrect|smicln|Correct|smicln|Incorrect|smicln|Incorrect", Tag(s, "Values"))
+        Assert.Equal("True", Tag(Shape(s, "CorShape1"), "CorShape"))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsPaneToggleShowsTheHiddenPane()
+        Dim pane = Host.TaskPanes.Panes(Integer.Parse(AnswerPane().Substring(4)) - 1)
+        pane.Visible = False
+        Host.Execute("press EnableSettingsPane")
+        Assert.True(pane.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ResetCurrentSlideClearsRaceStandings()
+        Host.Execute("press HorseRaceSlide")
+        Pres.Slides(1).Shapes("TPStandings").TextFrame.TextRange.Text = "1. Team A"
+        Host.Execute("select slide 1")
+        Host.Execute("press CurrentSlide")
+        Assert.Equal("", Pres.Slides(1).Shapes("TPStandings").TextFrame.TextRange.Text)
     End Sub
 End Class

@@ -157,10 +157,12 @@ namespace PowerPointHost
             return items;
         }
 
-        /// <summary>Presses a ribbon control by id: its onAction is called as Office calls it.</summary>
+        /// <summary>Presses a ribbon control by id (or by its onAction's name): its onAction is called as Office calls it.</summary>
         public void Press(string id, string argument = null)
         {
-            var n = Find(id) ?? throw new ArgumentException("No ribbon control with id " + id);
+            // A control id, or the name of a control's onAction callback (Office matches those without regard to case).
+            var n = Find(id) ?? AllControls().FirstOrDefault(c => string.Equals(c.Attr("onAction"), id, StringComparison.OrdinalIgnoreCase))
+                ?? throw new ArgumentException("No ribbon control with id or callback " + id);
             string action = n.Attr("onAction") ?? throw new ArgumentException("Control " + n.Id + " has no onAction");
             var ctl = new RibbonControl(n.Id);
             switch (n.Kind)
@@ -255,15 +257,17 @@ namespace PowerPointHost
         public const string Help =
 @"commands:
   ribbon                      the ribbon's controls by label [id] -> callback
-  press <id> [arg]            call the control's onAction (arg: dropDown index, checkBox true/false)
+  press <id|callback> [arg]   call the control's onAction (arg: dropDown index, checkBox true/false)
   new | new presentation      a new presentation          open <file>   open a saved presentation
   select slide <n> | select none                          slides | slide <n>   show slides / one slide
   show start | show next | show end                       save <file>   save the presentation
   rightclick                  the slide context menu event
+  picture <file> [l t w h]    insert a picture on the slide being edited
   panes | pane<n> show|hide   task panes                  forms        open windows
   controls <target>           controls of dialog | pane<n> | form<n>
   click <target> <name|text>  set <target> <name|text> <value>   close <target>
-  wait <ms>                   let timers run              echo <text>   quit";
+  wait <ms>                   let timers run              running      commands still waiting for a dialog
+  echo <text>                 quit";
 
         /// <summary>Carries out one typed command; false for quit.</summary>
         public bool Execute(string line)
@@ -287,6 +291,7 @@ namespace PowerPointHost
                 case "slides": PrintSlides(); break;
                 case "slide": PrintSlide(int.Parse(w[1])); break;
                 case "show":
+                    if ((w.Length > 1 ? w[1].ToLowerInvariant() : "start") != "start" && App.SlideShowWindows.Count == 0) { Out.WriteLine("(no slide show running)"); break; }
                     switch (w.Length > 1 ? w[1].ToLowerInvariant() : "start")
                     {
                         case "start": Active.SlideShowSettings.Run(); break;
@@ -296,6 +301,12 @@ namespace PowerPointHost
                     break;
                 case "save": Active.SaveAs(rest); Out.WriteLine("saved " + rest); break;
                 case "rightclick": App.RaiseWindowBeforeRightClick(); break;
+                case "picture":
+                    // PowerPoint's Insert > Picture on the slide being edited: picture <file> [left top width height].
+                    var pw = w.Skip(2).Select(x => float.Parse(x, System.Globalization.CultureInfo.InvariantCulture)).ToArray();
+                    ((PowerPoint.Slide)App.ActiveWindow.View.Slide).Shapes.AddPicture(w[1], MsoTriState.msoFalse, MsoTriState.msoTrue,
+                        pw.Length > 0 ? pw[0] : 100, pw.Length > 1 ? pw[1] : 100, pw.Length > 2 ? pw[2] : -1, pw.Length > 3 ? pw[3] : -1);
+                    break;
                 case "panes": PrintPanes(); break;
                 case "forms":
                     int k = 1;
@@ -308,7 +319,11 @@ namespace PowerPointHost
                     break;
                 case "controls": PrintControls(Target(w[1]), "  "); break;
                 case "click": Click(Target(w[1]), string.Join(" ", w.Skip(2))); break;
-                case "set": SetValue(Target(w[1]), w[2], string.Join(" ", w.Skip(3))); break;
+                case "set":
+                    // The value is the rest of the line as typed (list items may hold double spaces).
+                    var m = System.Text.RegularExpressions.Regex.Match(line, @"^\S+\s+\S+\s+\S+\s?(.*)$");
+                    SetValue(Target(w[1]), w[2], m.Groups[1].Value);
+                    break;
                 case "close": ((Control)Target(w[1])).FindForm()?.Close(); break;
                 case "wait":
                     var until = DateTime.Now.AddMilliseconds(int.Parse(w[1]));
@@ -400,6 +415,7 @@ namespace PowerPointHost
             {
                 case ComboBox co:
                     int i = co.FindStringExact(value);
+                    if (i < 0) i = co.FindString(value);
                     if (i >= 0) co.SelectedIndex = i; else co.Text = value;
                     break;
                 case CheckBox x: x.Checked = bool.Parse(value); break;

@@ -55,6 +55,13 @@ namespace PowerPointHost
                 string cmd = line;
                 if (cmd.Trim() == "" || cmd.TrimStart().StartsWith("#")) continue;
                 Console.WriteLine("> " + cmd);
+                if (cmd.Trim() == "running")
+                {
+                    // Commands still running (each waits for a dialog it opened).
+                    pending.RemoveAll(r => r.IsCompleted);
+                    Console.WriteLine("  " + pending.Count + " command(s) still running");
+                    continue;
+                }
                 int dialogs = OpenDialogs();
                 var sw = Stopwatch.StartNew();
                 pending.Add(form.BeginInvoke(new Action(() => { if (cmd == "start") form.StartAddin(); else form.Run(cmd); })));
@@ -66,7 +73,6 @@ namespace PowerPointHost
                     Thread.Sleep(50);
                 }
                 pending.RemoveAll(r => r.IsCompleted);
-                if (form.Quitting) return;
             }
             while ((line = input.ReadLine()) != null);
             form.BeginInvoke(new Action(() => form.Run("quit")));
@@ -124,10 +130,13 @@ namespace PowerPointHost
             {
                 if (cmd.Trim().ToLowerInvariant() == "quit")
                 {
-                    // Windows still open are closed first, then PowerPoint ends (the add-in is told).
-                    foreach (var f in host.Forms()) f.Close();
-                    Quitting = true;
-                    host.Execute(cmd);
+                    // PowerPoint ends: the add-in is told (it may ask to save the session: the next
+                    // commands answer it). A second quit, or the end of the input, ends at once.
+                    if (!Quitting)
+                    {
+                        Quitting = true;
+                        host.Execute(cmd);
+                    }
                     Console.Out.Flush();
                     Environment.Exit(0);
                 }

@@ -14,7 +14,8 @@
 //     <Subject id="..." name="..." />  <GradeLevel id="..." name="..." sequence="..." />   (PM)
 //   </Lms>
 // Uploaded grade columns and scores are added to this in-memory copy, sent mails and uploaded test
-// results are kept under <Mail> and <TestResults>; the host records every call in the record file.
+// results are kept under <Mail> and <TestResults>; the host records every call in the record file,
+// and after each change the whole <Lms> state is written to StateFile (Program: <record file>.lms.xml).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -30,6 +31,7 @@ namespace Servers
         // The host's address (set by Program once the host is made): some services hand it back as
         // the address of a further service.
         public string BaseUrl = "";
+        public string StateFile;
         int nextId = 9000;
 
         public LmsData(XElement data) { Data = data; }
@@ -67,7 +69,7 @@ namespace Servers
         public XElement AddColumn(XElement course, string name, string max)
         {
             var column = new XElement("GradeColumn", new XAttribute("id", NewId()), new XAttribute("name", name), new XAttribute("max", max));
-            lock (Sync) course.Add(column);
+            lock (Sync) { course.Add(column); Save(); }
             return column;
         }
 
@@ -77,9 +79,12 @@ namespace Servers
             {
                 column.Elements("Score").Where(s => A(s, "student") == studentId).Remove();
                 column.Add(new XElement("Score", new XAttribute("student", studentId), new XAttribute("value", value)));
+                Save();
             }
         }
 
-        public void Keep(XElement item) { lock (Sync) Data.Add(item); }
+        public void Keep(XElement item) { lock (Sync) { Data.Add(item); Save(); } }
+
+        void Save() { if (StateFile != null) Data.Save(StateFile); }
     }
 }

@@ -51,6 +51,7 @@ namespace Servers
                 new WebCTService(lms, "Context"), new WebCTService(lms, "Calendar"), new WebCTService(lms, "GradeBook"),
                 new WebCTService(lms, "Mail"), new BlackboardService(lms));
             lms.BaseUrl = host.BaseUrl.TrimEnd('/');
+            lms.StateFile = recordFile + ".lms.xml";
             host.Start();
             Console.WriteLine("Listening on " + host.BaseUrl);
             Console.Out.Flush();

@@ -61,17 +61,40 @@ static int trash(const char *path) {
     return 0;
 }
 
-int SHFileOperationA(SHFILEOPSTRUCTA *op) {
-    if (!op || op->wFunc != FO_DELETE || !op->pFrom) return 1;
+/* Windows' own layout: hwnd is pointer-sized (the 32-bit Integer above is how older declarations
+ * give it). wFunc, which follows hwnd, tells the two apart. */
+typedef struct {
+    void *hwnd;
+    int wFunc;
+    const char *pFrom;
+    const char *pTo;
+    short fFlags;
+    int fAnyOperationsAborted;
+    void *hNameMappings;
+    const char *lpszProgressTitle;
+} SHFILEOPSTRUCTA_WIN;
+
+static int delete_files(const char *from, short flags) {
     int result = 0;
     /* pFrom is a list of names, each ended by a null, the list by a second null. */
-    for (const char *p = op->pFrom; *p; p += strlen(p) + 1) {
+    for (const char *p = from; *p; p += strlen(p) + 1) {
         char path[PATH_MAX];
         snprintf(path, sizeof path, "%s", p);
         for (char *c = path; *c; c++) if (*c == '\\') *c = '/';
-        int r = (op->fFlags & FOF_ALLOWUNDO) ? trash(path) : (unlink(path) == 0 ? 0 : errno);
+        int r = (flags & FOF_ALLOWUNDO) ? trash(path) : (unlink(path) == 0 ? 0 : errno);
         if (r) result = r;
     }
-    op->fAnyOperationsAborted = 0;
     return result;
+}
+
+int SHFileOperationA(SHFILEOPSTRUCTA *op) {
+    if (!op) return 1;
+    if (op->wFunc == FO_DELETE && op->pFrom) {
+        op->fAnyOperationsAborted = 0;
+        return delete_files(op->pFrom, op->fFlags);
+    }
+    SHFILEOPSTRUCTA_WIN *w = (SHFILEOPSTRUCTA_WIN *)op;
+    if (w->wFunc != FO_DELETE || !w->pFrom) return 1;
+    w->fAnyOperationsAborted = 0;
+    return delete_files(w->pFrom, w->fFlags);
 }

@@ -33,6 +33,8 @@ Partial Public Class Connect
 
             m_oResponseDevices = New ResponseDevices
             m_oResponseTable = New ResponseTable
+            ' A new empty session (as after a reset); Continue Session loads a saved one instead.
+            m_oData.CreateSessionDocument(False)
 
             ' Versions before the ribbon get the command bar; all get the slide right-click items.
             If Val(PPApp.Version) < 12 Then
@@ -64,6 +66,8 @@ Partial Public Class Connect
     Public Sub OnBeginShutdown(ByRef custom As Array) Implements IDTExtensibility2.OnBeginShutdown
         m_bInOnBeginShutdown = True
         Try
+            ' Offers to save the session's responses and empties the current-session folder.
+            CheckForSaveSession(True)
             If m_oUpdatesTimer IsNot Nothing Then m_oUpdatesTimer.Stop()
             m_oPresenterTimer.Enabled = False
             If m_oFWatcher IsNot Nothing Then m_oFWatcher.EnableRaisingEvents = False

@@ -77,8 +77,11 @@ Public Class TPInputBox
     End Sub
 
     Private Sub TPInputBox_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Under Mono the OK button's DialogResult closes the form (as UserClosing) before OK's Click
+        ' runs, so the typed text is taken here.
+        If Me.DialogResult = DialogResult.OK Then Me.ReturnInput()
         ' Closing from the title bar counts as a cancel and clears the value.
-        If e.CloseReason = CloseReason.UserClosing Then _ValueToReturn = ""
+        If e.CloseReason = CloseReason.UserClosing AndAlso Me.DialogResult <> DialogResult.OK Then _ValueToReturn = ""
 
         ' When blanks are not allowed, an empty result cancels the close and hides the form
         ' instead.

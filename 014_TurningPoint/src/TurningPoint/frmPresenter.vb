@@ -70,17 +70,17 @@ Public Class frmPresenter
         txtStart.Text = m_oCommandsHash.Item("viewshow")
         ' Each fixed entry ends with a comma so the five saved commands can be appended directly,
         ' giving eleven comma-separated entries.
-        m_sPresCmds += m_oCommandsHash.Item("viewshow") & ","
+        m_sPresCmds += "viewshow,"
         txtPrev.Text = m_oCommandsHash.Item("previous")
-        m_sPresCmds += m_oCommandsHash.Item("previous") & ","
+        m_sPresCmds += "previous,"
         txtNext.Text = m_oCommandsHash.Item("next")
-        m_sPresCmds += m_oCommandsHash.Item("next") & ","
+        m_sPresCmds += "next,"
         txtRepoll.Text = m_oCommandsHash.Item("repoll")
-        m_sPresCmds += m_oCommandsHash.Item("repoll") & ","
+        m_sPresCmds += "repoll,"
         txtYesNo.Text = m_oCommandsHash.Item("yesno")
-        m_sPresCmds += m_oCommandsHash.Item("yesno") & ","
+        m_sPresCmds += "yesno,"
         txtGen10.Text = m_oCommandsHash.Item("gen10")
-        m_sPresCmds += m_oCommandsHash.Item("gen10") & ","
+        m_sPresCmds += "gen10,"
 
         LoadRDPresenterSettings()
     End Sub

@@ -446,7 +446,7 @@ Partial Public Class frmSessionMgmt
                 ' compare is case-sensitive, so only the exact ".tpz" is listed.
                 If Files(i).Substring(Files(i).LastIndexOf(".")) = ".tpz" Then
                     '*** Load only if it is a TPZ file  
-                    Item = MyView.Items.Add(Files(i).Substring(Files(i).LastIndexOf("\") + 1), 10)
+                    Item = MyView.Items.Add(System.IO.Path.GetFileName(Files(i)), 10)
                     Item.Name = Item.Text
                     ' The creation time is stored as text in the current culture's format.
                     Item.SubItems.Add(Convert.ToString(System.IO.File.GetCreationTime(Files(i))))

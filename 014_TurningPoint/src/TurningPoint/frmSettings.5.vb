@@ -12,7 +12,7 @@ Partial Public Class frmSettings
 
 		Dim settingsPath As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\Example Software\TurningPoint"
 		' Assembly folder, without trailing backslash.
-		Dim TPProgramLocation As String = System.Reflection.Assembly.GetExecutingAssembly.Location.Substring(0, System.Reflection.Assembly.GetExecutingAssembly.Location.LastIndexOf("\"))
+		Dim TPProgramLocation As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
 		Dim langPath As String = TPProgramLocation & "\Language"
 		Dim xmlLang As New System.Xml.XmlDocument
 		Dim xElement As System.Xml.XmlElement
@@ -28,7 +28,7 @@ Partial Public Class frmSettings
 			For x = 0 To UBound(LangFiles)
 				' Keeps earlier entries so indexes match LangFiles.
 				ReDim Preserve m_sLanguages(x)
-				m_sLanguages(x).FileName = LangFiles(x).Substring(LangFiles(x).LastIndexOf("\") + 1)
+				m_sLanguages(x).FileName = System.IO.Path.GetFileName(LangFiles(x))
 				Try
 					xmlLang.Load(LangFiles(x))
 					'Language type attribute

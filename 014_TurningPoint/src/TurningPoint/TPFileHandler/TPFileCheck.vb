@@ -137,7 +137,7 @@ Public MustInherit Class TPFile
 
     'Folder Paths
     Public m_sParticipantsDirectory As String = m_oSettings.GetPath(Settings.TurningPointPaths.Participants)
-    Public m_sWorkingDirectory As String
+    Public m_sWorkingDirectory As String = m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData)
     Public m_sSessionsDirectory As String = m_oSettings.GetPath(Settings.TurningPointPaths.Sessions)
 
 
