@@ -85,6 +85,6 @@ namespace Servers
 
         public void Keep(XElement item) { lock (Sync) { Data.Add(item); Save(); } }
 
-        void Save() { if (StateFile != null) Data.Save(StateFile); }
+        public void Save() { if (StateFile != null) Data.Save(StateFile); }
     }
 }

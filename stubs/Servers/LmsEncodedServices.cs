@@ -179,7 +179,7 @@ namespace Servers
                     {
                         XElement mail = lms.Data.Elements("Mail").FirstOrDefault(x => LmsData.A(x, "receipt") == Text(call, "receiptId"));
                         if (mail == null) throw new SoapFault("Client", "Unknown receipt");
-                        lock (lms.Sync) mail.SetAttributeValue("delivered", "true");
+                        lock (lms.Sync) { mail.SetAttributeValue("delivered", "true"); lms.Save(); }
                         return null;
                     };
                     break;

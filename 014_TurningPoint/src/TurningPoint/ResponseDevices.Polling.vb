@@ -103,7 +103,7 @@ Partial Public Class ResponseDevices
         If _PollingOpen Then Exit Sub
         Dim bListen As Boolean = False
         For i As Integer = 0 To m_oGarmeNex.Count - 1
-            If Not m_oGarmeNex.LegacyDevice(i) Then
+            If Not CBool(m_oGarmeNex.LegacyDevice(i)) Then
                 m_oGarmeNex.ReceiveMode(i) = Global.PriteRo.GarmeNexs.ReceiverModes.UserData
                 bListen = True
             End If

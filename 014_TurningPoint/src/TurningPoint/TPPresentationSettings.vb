@@ -354,7 +354,7 @@ Friend Class TPPresentationSettings
     ''' </summary>
     Private _GridSize As Size
     Private _GridPostion As TPGridPosition
-    Private _GridFontSize As Integer
+    Private _GridFontSize As Integer = 14
     Private _PollingCycle As Integer
     Private _ChartColors As TPChartColors
     Private _ChartLabels As TPChartLabels
