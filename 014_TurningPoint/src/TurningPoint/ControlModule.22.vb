@@ -358,7 +358,7 @@ Partial Module ControlModule
         With m_oSessionWatcher
             ' The watcher path is the session folder and the filter names the file. OnChanged
             ' rebuilds the full file path itself and does not use e.FullPath.
-            .Path = sSource
+            .Path = sSource.Replace("\"c, IO.Path.DirectorySeparatorChar)
             .NotifyFilter = IO.NotifyFilters.LastWrite _
                             Or IO.NotifyFilters.CreationTime _
                             Or IO.NotifyFilters.Size
