@@ -214,8 +214,9 @@ namespace Microsoft.Office.Interop.PowerPoint
             p.SavedFlag = true;
             List.Add(p);
             if (P.B(WithWindow)) p.OpenWindow();
-            App.OnPresentationOpen(p);
+            // The opened presentation is the active one when PresentationOpen arrives (handlers read ActiveWindow).
             if (P.B(WithWindow)) p.ActivateWindow();
+            App.OnPresentationOpen(p);
             return p;
         }
         public Presentation Open2007(string FileName, MsoTriState ReadOnly = MsoTriState.msoFalse, MsoTriState Untitled = MsoTriState.msoFalse, MsoTriState WithWindow = MsoTriState.msoTrue, MsoTriState OpenAndRepair = MsoTriState.msoFalse)

@@ -232,7 +232,7 @@ Partial Module ControlModule
 
         For FlNo = 0 To UBound(FlAr)
             ' No archive is written unless TPSession.xml exists; the result then stays Cancel.
-            If FlAr(FlNo).Substring(FlAr(FlNo).LastIndexOf("\") + 1) = "TPSession.xml" Then
+            If Path.GetFileName(FlAr(FlNo)) = "TPSession.xml" Then
                 ' Slashes and colons from the date and time become dashes so the name is a valid
                 ' file name.
                 strFileName = (IIf(Recovered, "Recovered ", "New Session ") & Now.ToShortDateString.Replace("/", "-") & " " & Now.ToShortTimeString.Replace(":", "-"))

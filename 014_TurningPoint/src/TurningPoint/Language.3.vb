@@ -212,7 +212,7 @@ Partial Module Language
         DISPLAYTEXT.Add("TBar-PListFilter", "Participant Lists")
         DISPLAYTEXT.Add("TBar-MsgPListExists1", "A participant list with this name already exists.")
         DISPLAYTEXT.Add("TBar-MsgPListExists2", "Do you want to replace it?")
-        DISPLAYTEXT.Add("TBar-Anon", "Anonymous")
+        DISPLAYTEXT.Add("TBar-Anon", "(Anonymous)")
         DISPLAYTEXT.Add("TBar-Anon2", "Anonymous Session")
         DISPLAYTEXT.Add("TBar-AnonymousWarning", "You cannot switch to an anonymous session while responses exist. Please reset the session first.")
         DISPLAYTEXT.Add("TBar-AnonymousWarning2", "You cannot switch from an anonymous session while responses exist. Please reset the session first.")

@@ -386,7 +386,7 @@ Partial Public Class ToolBarMenus
                 m_oData.UpdateParticipantList()
             End If
 
-            p.StartInfo.FileName = m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\Reports"
+            p.StartInfo.FileName = IO.Path.Combine(m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath), "Reports.exe")
             ' "/cur" is passed only when session data exists.
             If m_oData.HasSessionData Then p.StartInfo.Arguments = "/cur"
             p.Start()

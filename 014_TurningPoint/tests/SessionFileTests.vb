@@ -1,0 +1,138 @@
+Imports System.IO.Compression
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports System.Xml.Linq
+Imports Microsoft.Office.Interop
+Imports PowerPointHost
+Imports ReceiverSim
+
+''' <summary>
+''' The session-file jobs as the ribbon runs them: Save Session packs the current session folder
+''' into a .tpz (a zip holding TPSession.xml, the file the reports program reads), Continue Session
+''' unpacks one into the current session and goes on with it. File dialogs are answered with a
+''' file name as a user types it; message boxes with No (else OK).
+''' </summary>
+Public Class SessionFileTests
+    Implements IClassFixture(Of HostFixture)
+    Private ReadOnly Host As AddinHost
+    Private Shared ReadOnly CM As Type = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.ControlModule")
+
+    Public Sub New(f As HostFixture)
+        Host = f.Host
+        Host.Execute("new")
+    End Sub
+
+    Private Shared Function Module_(name As String) As Object
+        Const flags As BindingFlags = BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim p As PropertyInfo = CM.GetProperty(name, flags)
+        If p IsNot Nothing Then Return p.GetValue(Nothing)
+        Return CM.GetField(name, flags).GetValue(Nothing)
+    End Function
+
+    ''' <summary>Runs a step that may ask for a file (the name is typed and the dialog accepted) or show a message box.</summary>
+    Private Shared Sub Answering(file As String, modal As Action)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick,
+                Sub()
+                    Dim dlg As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                    If dlg Is Nothing Then Return
+                    Dim buttons = dlg.Controls.OfType(Of Button)
+                    If dlg.GetType().Name = "MessageBoxForm" Then
+                        If buttons.Any(Function(b) b.Text.Replace("&", "") = "No") Then buttons.First(Function(b) b.Text.Replace("&", "") = "No").PerformClick() Else buttons.First().PerformClick()
+                    Else
+                        dlg.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                        buttons.First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                    End If
+                End Sub
+            t.Start()
+            modal()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveSessionWritesTheSessionZip()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
+        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null) With {.FeedTimeout = 10000}
+        sim.Start()
+        Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
+        Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
+        Try
+            Answering("", Sub() devices.RefreshDevices())
+            Host.Execute("press FourAnswer")
+            Host.Execute("show start")
+            sim.Feed("A1B2C3 2")
+            sim.Feed("A1B2C4 3")
+            Dim t As DateTime = DateTime.Now.AddSeconds(10)
+            Do Until devices.ResponseCount = 2 OrElse DateTime.Now > t
+                Application.DoEvents()
+            Loop
+            Host.Execute("show next")
+            Host.Execute("show end")
+            Answering(tpz, Sub() Host.Execute("press SaveSession"))
+
+            Dim session As XElement
+            Using zip As ZipArchive = ZipFile.OpenRead(tpz)
+                session = XElement.Load(zip.GetEntry("TPSession.xml").Open())
+            End Using
+            Dim q As XElement = session.Element("questions").Elements("question").Last()
+            Assert.Equal(Host.App.ActivePresentation.Slides(1).Tags("SlideGUID"), q.@slideid)
+            Assert.Equal("Q", q.@type)
+            Assert.Equal("4", q.Element("answers").@count)
+            Assert.Equal({"A1B2C3=2", "A1B2C4=3"}, q.Element("responses").Elements("response").Select(Function(r) r.@id & "=" & r.Value))
+        Finally
+            sim.Stop()
+            Directory.Delete(folder, True)
+            devices.RefreshDevices()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ContinueSessionReopensTheSavedSession()
+        Host.Execute("press FourAnswer")
+        Dim slideGuid As String = Host.App.ActivePresentation.Slides(1).Tags("SlideGUID")
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "cs" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(folder)
+        Host.Execute("save " & Path.Combine(folder, "Quiz.pptx"))
+        Dim values As String = "Correct|smicln|Incorrect|smicln|Incorrect|smicln|Incorrect"
+        Dim session = <session id="0123456789ABCDEF0123456789ABCDEF" name="" application="TurningPoint" xmlversion="2008" simulated="False">
+                          <questions count="1">
+                              <question slideid=<%= slideGuid %> id=<%= slideGuid %> order="1" value="1" type="Q" demo="False" anonymous="False" zerobased="False" cvalue="7" ivalue="0">
+                                  <keywords value=<%= values %>/>
+                                  <text>Make a selection</text>
+                                  <answers count="4">
+                                      <%= From i In Enumerable.Range(1, 4) Select <answer value=<%= Split(values, "|smicln|")(i - 1) %>><text>Choice <%= i %></text><alias/></answer> %>
+                                  </answers>
+                                  <responses starttime="0" endtime="100">
+                                      <response id="A1B2C3" time="10" points="100">1</response>
+                                      <response id="A1B2C4" time="12" points="0">3</response>
+                                  </responses>
+                              </question>
+                          </questions>
+                          <ranking/><userfeedback count="0"/><comparativelinks count="0"/>
+                      </session>
+        Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
+        Using zip As ZipArchive = ZipFile.Open(tpz, ZipArchiveMode.Create)
+            zip.CreateEntryFromFile(Path.Combine(folder, "Quiz.pptx"), "Quiz.pptx")
+            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
+                session.Save(w)
+            End Using
+        End Using
+        Try
+            Answering(tpz, Sub() Host.Execute("press ContinueSession"))
+
+            Assert.Equal(1, Host.App.Presentations.Count)
+            Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
+            Assert.Equal(slideGuid, slide.Tags("SlideGUID"))
+            Assert.Equal(values, slide.Tags("Values"))
+            Dim current As Xml.XmlDocument = Module_("m_oData").CurrentSession
+            Assert.Equal(2, current.SelectNodes("/session/questions/question[@slideid='" & slideGuid & "']/responses/response").Count)
+        Finally
+            ' A new session with the automatic participant list, as the add-in starts, for the tests that follow.
+            Answering("", Sub() Host.Execute("press Session"))
+            Answering("", Sub() Module_("m_oAnsTaskPane").SetPlistToAuto())
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+End Class
+
