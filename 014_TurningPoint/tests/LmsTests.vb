@@ -14,7 +14,8 @@ Imports TurningPoint.TPSessionLibrary
 ''' </summary>
 Public Class LmsFixture
     Implements IDisposable
-    Public ReadOnly Host As New AddinHost()
+    ' The one add-in host of the test process (HostFixture): the add-in's module state is process-wide.
+    Public ReadOnly Host As AddinHost = New HostFixture().Host
     Public ReadOnly Url As String
     Public ReadOnly RecordFile As String
     Private ReadOnly Server As Process
@@ -59,12 +60,9 @@ Public Class LmsFixture
         Server = Process.Start(psi)
         Server.StandardOutput.ReadLine() ' "Listening on ..."
         Url = "http://127.0.0.1:" & port
-        Host.Out = TextWriter.Null
-        Host.Start(AppDomain.CurrentDomain.BaseDirectory)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Host.Quit()
         If Not Server.HasExited Then Server.Kill()
     End Sub
 End Class
