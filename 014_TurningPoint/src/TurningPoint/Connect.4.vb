@@ -100,7 +100,7 @@ Partial Public Class Connect
             Case "Merge Sessions"
                 ' Only the merge mode gets a starting folder, the Reports folder under the
                 ' application path.
-                l_oFrm = New frmSessionMgmt(2, m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\Reports", False)
+                l_oFrm = New frmSessionMgmt(2, IO.Path.Combine(m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath), "Reports.exe"), False)
                 l_oFrm.ShowDialog()
             Case "Extract PList"
                 l_oFrm = New frmSessionMgmt(3, "", False)
