@@ -256,6 +256,9 @@ Public Class PartTaskPaneTests
             File.WriteAllText(Path.Combine(folder, "Period 4.tpl"), "Device ID" & vbCrLf)
             WaitFor(Function() lst.Items.Contains("Period 4"))
             Assert.Contains("Period 4", lst.Items.Cast(Of String))
+            ' The write raises more than one file event: let them all be handled while the pane
+            ' is still shown, as it is in the add-in, before the watcher stops.
+            WaitFor(Function() False, 2)
             pane.DisableFileWatcher()
         End Using
     End Sub
