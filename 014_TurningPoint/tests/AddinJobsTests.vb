@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.Xml.Linq
 Imports Microsoft.Office.Interop
 Imports PowerPointHost
@@ -29,6 +30,28 @@ Public Class HostFixture
         Return h
     End Function
 End Class
+
+''' <summary>The add-in's module state and the host's message loop, as the tests reach them.</summary>
+Friend Module AddinState
+    Friend ReadOnly CM As Type = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.ControlModule")
+
+    ''' <summary>A member of the add-in's ControlModule (a Friend module).</summary>
+    Friend Function Module_(name As String) As Object
+        Const flags As BindingFlags = BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim p As PropertyInfo = CM.GetProperty(name, flags)
+        If p IsNot Nothing Then Return p.GetValue(Nothing)
+        Return CM.GetField(name, flags).GetValue(Nothing)
+    End Function
+
+    ''' <summary>Handles the host's messages until the condition holds or the time is up.</summary>
+    Friend Sub Pump(until As Func(Of Boolean), Optional seconds As Integer = 10)
+        Dim t As DateTime = DateTime.Now.AddSeconds(seconds)
+        Do Until until() OrElse DateTime.Now > t
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+End Module
 
 Public Class AddinJobsTests
     Implements IClassFixture(Of HostFixture)

@@ -12,28 +12,13 @@ Imports ReceiverSim
 Public Class PollingTests
     Implements IClassFixture(Of HostFixture)
     Private ReadOnly Host As AddinHost
-    Private Shared ReadOnly CM As Type = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.ControlModule")
 
     Public Sub New(f As HostFixture)
         Host = f.Host
         Host.Execute("new")
     End Sub
 
-    ''' <summary>A member of the add-in's ControlModule (a Friend module).</summary>
-    Private Shared Function Module_(name As String) As Object
-        Const flags As BindingFlags = BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim p As PropertyInfo = CM.GetProperty(name, flags)
-        If p IsNot Nothing Then Return p.GetValue(Nothing)
-        Return CM.GetField(name, flags).GetValue(Nothing)
-    End Function
 
-    Private Shared Sub Pump(until As Func(Of Boolean), Optional seconds As Integer = 10)
-        Dim t As DateTime = DateTime.Now.AddSeconds(seconds)
-        Do Until until() OrElse DateTime.Now > t
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-    End Sub
 
     ''' <summary>Runs a call that may show a message box, answered OK as a user would.</summary>
     Private Shared Sub AnsweringOK(modal As Action)

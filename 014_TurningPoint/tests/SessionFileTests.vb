@@ -15,19 +15,12 @@ Imports ReceiverSim
 Public Class SessionFileTests
     Implements IClassFixture(Of HostFixture)
     Private ReadOnly Host As AddinHost
-    Private Shared ReadOnly CM As Type = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.ControlModule")
 
     Public Sub New(f As HostFixture)
         Host = f.Host
         Host.Execute("new")
     End Sub
 
-    Private Shared Function Module_(name As String) As Object
-        Const flags As BindingFlags = BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-        Dim p As PropertyInfo = CM.GetProperty(name, flags)
-        If p IsNot Nothing Then Return p.GetValue(Nothing)
-        Return CM.GetField(name, flags).GetValue(Nothing)
-    End Function
 
     ''' <summary>Runs a step that may ask for a file (the name is typed and the dialog accepted) or show a message box.</summary>
     Private Shared Sub Answering(file As String, modal As Action)
