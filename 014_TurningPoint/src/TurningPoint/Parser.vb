@@ -987,9 +987,6 @@ Public Class Parser
         End Try
     End Sub
     ''' <summary>
-    ''' Parses the selected Excel file used for the Cyberslice tool
-    ''' </summary>
-    ''' <summary>
     ''' Imports a Word document laid out like the sheet: a paragraph holds a question, the paragraphs
     ''' after it hold its answers, and an empty paragraph builds that slide. A question paragraph
     ''' may start with the same "&lt;T:x" slide-type directive as column A of a sheet.
@@ -1085,6 +1082,9 @@ Public Class Parser
         m_bWSCExit = False
     End Sub
 
+    ''' <summary>
+    ''' Parses the selected Excel file used for the Cyberslice tool
+    ''' </summary>
     Public Sub parseSheet(ByVal sFilename As String)
         ' Reads the active sheet row by row. Column A holds the question and columns B to K hold
         ' the answers. A blank row after a question builds that slide, and two blank rows in a row

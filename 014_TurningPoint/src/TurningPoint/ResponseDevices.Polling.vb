@@ -38,8 +38,9 @@ Partial Public Class ResponseDevices
     Friend Const kVPadDisconnectString As String = "#?$%Command:Disconnect%$?#"
 #End Region
 
-    Private ReadOnly bKey As Byte() = {0, 0, 0, 0, 0, 0, 0, 0}
-    Private ReadOnly bIV As Byte() = {0, 0, 0, 0, 0, 0, 0, 0}
+    ' The key pair of frmProxySettings and WebPadHost.
+    Private ReadOnly bKey As Byte() = {1, 2, 3, 4, 5, 6, 7, 8}
+    Private ReadOnly bIV As Byte() = {8, 7, 6, 5, 4, 3, 2, 1}
 
     ''' <summary>
     ''' Question comments received during the show, each "[DeviceID Time_]" then the text.
