@@ -23,6 +23,7 @@ Public Class KeySimData
     Private m_lPollingStartTime As Long
     Private m_lPollingEndTime As Long
     Private m_oRandom As New Random
+    Private m_iFirstAnswers(kSimulatedDevices) As Integer
     Private WithEvents m_tmrSimulate As New System.Windows.Forms.Timer
 
     ''' <summary>Simulated keypads, at most this many in one poll.</summary>
@@ -68,6 +69,8 @@ Public Class KeySimData
         m_iNextDevice = 0
         m_lPollingStartTime = Date.Now.Ticks
         m_lPollingEndTime = 0
+        m_oResponseDevices.StartResponseData(IIf(ZeroBased, ResponseDevices.SlideTypes.StandardZero, ResponseDevices.SlideTypes.Standard), _
+                                             m_iNumResponses, AllowDuplicates, MinAnswer, MaxAnswer)
         m_bPollingOpen = True
         If m_bSimulated Then
             m_tmrSimulate.Interval = 250
@@ -128,11 +131,12 @@ Public Class KeySimData
         Dim iRound As Integer = m_iResponseCount \ kSimulatedDevices
         Dim iSpan As Integer = m_iMaxAnswer - m_iMinAnswer + 1
         Dim iAnswer As Integer
-        If m_bAllowDuplicates OrElse iSpan <= 1 Then
+        If m_bAllowDuplicates OrElse iSpan <= 1 OrElse iRound = 0 Then
             iAnswer = m_iMinAnswer + m_oRandom.Next(iSpan)
+            m_iFirstAnswers(iDevice) = iAnswer
         Else
             ' Without duplicates a keypad's later answers step on from its first one.
-            iAnswer = m_iMinAnswer + ((m_oRandom.Next(iSpan) + iRound) Mod iSpan)
+            iAnswer = m_iMinAnswer + ((m_iFirstAnswers(iDevice) - m_iMinAnswer + iRound) Mod iSpan)
         End If
         If m_bZeroBased Then iAnswer -= 1
         Send(DeviceName(iDevice), iAnswer.ToString)

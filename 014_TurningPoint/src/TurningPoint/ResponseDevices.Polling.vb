@@ -127,17 +127,13 @@ Partial Public Class ResponseDevices
 
         _Test = Test
         _Registration = Registration
-        _ResponsesAllowedPerDevice = Math.Max(1, NumResponses)
-        _AllowDuplicates = AllowDuplicates
-        _LowAnswerNumber = LowAnswer
-        _HighAnswerNumber = HighAnswer
-        _ZeroBased = (SlideType = SlideTypes.StandardZero)
+        If _Test Then _NewPollItems.Clear()
+        StartResponseData(SlideType, NumResponses, AllowDuplicates, LowAnswer, HighAnswer)
 
         iMode = Global.PriteRo.GarmeNexs.ReceiverModes.KeyData Or Global.PriteRo.GarmeNexs.ReceiverModes.UserData Or _
                 Global.PriteRo.GarmeNexs.ReceiverModes.QuestionData Or Global.PriteRo.GarmeNexs.ReceiverModes.PresenterData
-        Select Case SlideType
-            Case SlideTypes.Textual
-                _PollMode = PollingMode.pmText
+        Select Case _PollMode
+            Case PollingMode.pmText
                 iMode = iMode Or Global.PriteRo.GarmeNexs.ReceiverModes.AlphaData
                 If NumericResponse Then
                     iAdvanced = AdvancedReceiverModes.Numeric
@@ -146,21 +142,10 @@ Partial Public Class ResponseDevices
                 Else
                     iAdvanced = AdvancedReceiverModes.Alpha
                 End If
-            Case SlideTypes.Moment2Moment
-                _PollMode = PollingMode.pmMtoM
-            Case Else
-                If _ResponsesAllowedPerDevice > 1 Then
-                    _PollMode = PollingMode.pmMulti
-                    iMode = iMode Or Global.PriteRo.GarmeNexs.ReceiverModes.MultiDigitData
-                    iAdvanced = AdvancedReceiverModes.MultRespNumeric
-                Else
-                    _PollMode = PollingMode.pmSingle
-                End If
+            Case PollingMode.pmMulti
+                iMode = iMode Or Global.PriteRo.GarmeNexs.ReceiverModes.MultiDigitData
+                iAdvanced = AdvancedReceiverModes.MultRespNumeric
         End Select
-
-        If _Test Then _NewPollItems.Clear()
-        DeviceData.ResetDevices()
-        DeviceData.ResponseType = ResponseType.SingleDigit
 
         m_oGarmeNex.EndPolling()
         m_oGarmeNex.AllowDuplicates = _AllowDuplicates
@@ -178,6 +163,34 @@ Partial Public Class ResponseDevices
 
         If Not _Test Then SendPollMode()
         StartPolling_RWW()
+    End Sub
+
+    ''' <summary>
+    ''' The question's response data as a poll opens: answer range, responses per device and poll
+    ''' mode that ResponseHandler reads, and the devices' answers reset for the next question
+    ''' (receiver polls and the keyboard / simulated input source).
+    ''' </summary>
+    Public Sub StartResponseData(ByVal SlideType As SlideTypes, ByVal NumResponses As Integer, ByVal AllowDuplicates As Boolean, _
+                                 ByVal LowAnswer As Integer, ByVal HighAnswer As Integer)
+        _ResponsesAllowedPerDevice = Math.Max(1, NumResponses)
+        _AllowDuplicates = AllowDuplicates
+        _LowAnswerNumber = LowAnswer
+        _HighAnswerNumber = HighAnswer
+        _ZeroBased = (SlideType = SlideTypes.StandardZero)
+        Select Case SlideType
+            Case SlideTypes.Textual
+                _PollMode = PollingMode.pmText
+            Case SlideTypes.Moment2Moment
+                _PollMode = PollingMode.pmMtoM
+            Case Else
+                If _ResponsesAllowedPerDevice > 1 Then
+                    _PollMode = PollingMode.pmMulti
+                Else
+                    _PollMode = PollingMode.pmSingle
+                End If
+        End Select
+        DeviceData.ResetDevices()
+        DeviceData.ResponseType = ResponseType.SingleDigit
     End Sub
 
     ''' <summary>

@@ -359,11 +359,11 @@ Partial Public Class ToolBarMenus
     End Sub
 
     Public Sub btn3D_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.Std3DPie, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdPie, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 
     Public Sub btnD3D_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdPie, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Std3DPie, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
 End Class
 End Namespace
