@@ -71,7 +71,7 @@ Partial Public Class Connect
             If m_oUpdatesTimer IsNot Nothing Then m_oUpdatesTimer.Stop()
             m_oPresenterTimer.Enabled = False
             If m_oFWatcher IsNot Nothing Then m_oFWatcher.EnableRaisingEvents = False
-            If m_oResponseDevices IsNot Nothing Then m_oResponseDevices.m_oGarmeNex.EndPolling()
+            If m_oResponseDevices IsNot Nothing Then m_oResponseDevices.m_oGarmeNex.EndPolling() : m_oResponseDevices.oIPadPresHost.Shutdown()
             If Val(PPApp.Version) < 12 Then
                 m_oToolBarMenus.DeleteCommandbar()
             Else

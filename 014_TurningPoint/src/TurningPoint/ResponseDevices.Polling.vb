@@ -82,6 +82,8 @@ Partial Public Class ResponseDevices
         tmrManageRPInfo = New System.Windows.Forms.Timer
         tmrManageRPInfo.Interval = 5000
 
+        ' The presenter listener takes its port, name and switch from the settings read next.
+        oIPadPresHost = New iPhonePresenter
         GetRDSettings()
 
         m_oGarmeNex = New PriteRo.PriteRo

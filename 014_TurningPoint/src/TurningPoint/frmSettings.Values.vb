@@ -270,6 +270,10 @@ Partial Public Class frmSettings
                     If s.vPadEnabled Then oRD.InitializevPadHost(True) Else oRD.StopListening()
                 Case "Enable RemotePoll Monitor", "RemotePoll Monitor Port"
                     If s.EnableRPMonitor Then oRD.InitializeRPMonitorHost(True) Else oRD.StopListeningRPMonitor()
+                Case "Enable iPhone Presenter", "iPhone Presenter Port", "Bonjour Name"
+                    oRD.oIPadPresHost.LocalPort = s.iPhonePresenterPort
+                    oRD.oIPadPresHost.BonjourName = s.BonjourName
+                    oRD.oIPadPresHost.AcceptData = s.EnableiPhonePresenter
             End Select
         End If
 
