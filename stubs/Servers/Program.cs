@@ -8,8 +8,8 @@
 // More services are added by writing a SoapService subclass and listing it below.
 //
 // Start: mono Servers.exe [-port 8090] [-data ServerData.xml] [-record ServerRecord.log]
-// Defaults come from Servers.exe.config. It prints "Listening on http://127.0.0.1:PORT/" when ready
-// and runs until it is stopped.
+// Defaults come from Servers.exe.config (the default data file is the one beside Servers.exe). It prints
+// "Listening on http://127.0.0.1:PORT/" when ready and runs until it is stopped.
 using System;
 using System.Configuration;
 using System.Threading;
@@ -22,7 +22,7 @@ namespace Servers
         public static int Main(string[] args)
         {
             string port = ConfigurationManager.AppSettings["Port"] ?? "8090";
-            string dataFile = ConfigurationManager.AppSettings["DataFile"] ?? "ServerData.xml";
+            string dataFile = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigurationManager.AppSettings["DataFile"] ?? "ServerData.xml");
             string recordFile = ConfigurationManager.AppSettings["RecordFile"] ?? "ServerRecord.log";
             for (int i = 0; i + 1 < args.Length; i += 2)
             {
