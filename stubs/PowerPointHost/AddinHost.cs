@@ -161,8 +161,15 @@ namespace PowerPointHost
         public void Press(string id, string argument = null)
         {
             // A control id, or the name of a control's onAction callback (Office matches those without regard to case).
-            var n = Find(id) ?? AllControls().FirstOrDefault(c => string.Equals(c.Attr("onAction"), id, StringComparison.OrdinalIgnoreCase))
-                ?? throw new ArgumentException("No ribbon control with id or callback " + id);
+            var n = Find(id) ?? AllControls().FirstOrDefault(c => string.Equals(c.Attr("onAction"), id, StringComparison.OrdinalIgnoreCase));
+            // Or any public control*(IRibbonControl) callback of the add-in, even one no control names.
+            if (n == null && id.StartsWith("control", StringComparison.OrdinalIgnoreCase) && Addin.GetType().GetMethods().Any(m =>
+                    string.Equals(m.Name, id, StringComparison.OrdinalIgnoreCase) && m.GetParameters().Select(p => p.ParameterType).SequenceEqual(new[] { typeof(IRibbonControl) })))
+            {
+                Callback(id, new RibbonControl(id));
+                return;
+            }
+            if (n == null) throw new ArgumentException("No ribbon control with id or callback " + id);
             string action = n.Attr("onAction") ?? throw new ArgumentException("Control " + n.Id + " has no onAction");
             var ctl = new RibbonControl(n.Id);
             switch (n.Kind)
@@ -379,6 +386,7 @@ namespace PowerPointHost
             var all = All(root).ToList();
             return all.FirstOrDefault(c => string.Equals(c.Name, key, StringComparison.OrdinalIgnoreCase))
                 ?? all.FirstOrDefault(c => string.Equals(Plain(c.Text), Plain(key), StringComparison.OrdinalIgnoreCase))
+                ?? all.FirstOrDefault(c => string.Equals(c.GetType().Name, key, StringComparison.OrdinalIgnoreCase))
                 ?? throw new ArgumentException("no control " + key + " in " + root.Name);
         }
 
@@ -388,21 +396,34 @@ namespace PowerPointHost
             {
                 string value = c is CheckBox cb ? " checked=" + cb.Checked : c is RadioButton rb ? " checked=" + rb.Checked
                     : c is ComboBox co ? " items=" + string.Join("|", co.Items.Cast<object>().Select(o => co.GetItemText(o)))
-                    : c is ListView lv ? " items=" + string.Join("|", lv.Items.Cast<ListViewItem>().Select(i => i.Text)) : "";
+                    : c is ListBox lb ? " items=" + string.Join("|", lb.Items.Cast<object>().Select(o => lb.GetItemText(o)))
+                    : c is ListView lv ? " items=" + string.Join("|", lv.Items.Cast<ListViewItem>().Select(i => i.Text))
+                    : c is LinkLabel ll ? " links=" + string.Join("|", Links(ll).Select(k => k.Value)) : "";
                 Out.WriteLine(indent + c.GetType().Name + " " + c.Name + " \"" + Short(c.Text, 40) + "\"" + (c.Visible ? "" : " (hidden)") + (c.Enabled ? "" : " (disabled)") + value);
                 PrintControls(c, indent + "  ");
             }
         }
 
+        /// <summary>The links of a LinkLabel with the text each covers.</summary>
+        private static IEnumerable<KeyValuePair<LinkLabel.Link, string>> Links(LinkLabel l) =>
+            l.Links.Cast<LinkLabel.Link>().Where(k => k.Start + k.Length <= l.Text.Length)
+                .Select(k => new KeyValuePair<LinkLabel.Link, string>(k, l.Text.Substring(k.Start, k.Length)));
+
         private static void Click(Control root, string key)
         {
-            var c = FindControl(root, key);
+            // A link of a LinkLabel by its text, or a control by its name or text.
+            var link = All(root).OfType<LinkLabel>().SelectMany(l => Links(l).Select(k => new { l, k = k.Key, text = k.Value }))
+                .FirstOrDefault(x => string.Equals(Plain(x.text), Plain(key), StringComparison.OrdinalIgnoreCase));
+            var c = link?.l ?? FindControl(root, key);
             switch (c)
             {
                 case Button b: b.PerformClick(); break;
-                case RadioButton r: r.Checked = true; break;
-                case CheckBox x: x.Checked = !x.Checked; break;
+                case LinkLabel l:
+                    typeof(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance | BindingFlags.NonPublic)
+                        .Invoke(l, new object[] { new LinkLabelLinkClickedEventArgs(link?.k ?? (l.Links.Count > 0 ? l.Links[0] : null)) });
+                    break;
                 default:
+                    // A user's click: a RadioButton or CheckBox checks itself, then Click is raised.
                     typeof(Control).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(c, new object[] { EventArgs.Empty });
                     break;
             }
