@@ -221,11 +221,15 @@ namespace Microsoft.Office.Interop.Excel
             foreach (var a in o.AllAxes) { var n = GetAxis(a.Type, a.Group); n.Present = a.Present; if (a.HasTitle) n.AxisTitle.Text = a.TitleText; }
             Range Move(Range r) => r == null ? null : new Range(r.Sheet == o.Owner?.SheetObj ? ws : r.Sheet, r.R1, r.C1, r.R2, r.C2);
             foreach (var s in o.SeriesList)
-                SeriesList.Add(new Series(this)
+            {
+                var n = new Series(this)
                 {
                     SourceRange = Move(s.SourceRange), XRange = Move(s.XRange), NameRange = Move(s.NameRange),
-                    ValuesLiteral = s.ValuesLiteral, XLiteral = s.XLiteral, BubbleLiteral = s.BubbleLiteral, Name = s.Name, HasDataLabels = s.HasDataLabels
-                });
+                    ValuesLiteral = s.ValuesLiteral, XLiteral = s.XLiteral, BubbleLiteral = s.BubbleLiteral, Name = s.Name
+                };
+                n.CopyLabels(s);
+                SeriesList.Add(n);
+            }
         }
 
         public object Select(object Replace = null) => true;
@@ -474,7 +478,7 @@ namespace Microsoft.Office.Interop.Excel
         public object GradientStyle { get; private set; }
         public object GradientVariant { get; private set; }
         public object PresetTexture { get; private set; }
-        public object Type { get; private set; } = 1;
+        public object Type { get; set; } = 1;
         public void TwoColorGradient(MsoGradientStyle Style, int Variant) { GradientStyle = Style; GradientVariant = Variant; Type = 3; }
         public void OneColorGradient(MsoGradientStyle Style, int Variant, float Degree) { GradientStyle = Style; GradientVariant = Variant; Type = 3; }
         public void PresetTextured(MsoPresetTexture PresetTexture) { this.PresetTexture = PresetTexture; Type = 4; }
@@ -638,6 +642,8 @@ namespace Microsoft.Office.Interop.Excel
             return X.Missing(Index) ? (object)labels : labels[Index];
         }
         internal DataLabels LabelsIfAny => HasDataLabels ? labels : null;
+        /// <summary>A sheet copy keeps the series' data labels: their settings and each label's own text.</summary>
+        internal void CopyLabels(Series o) { HasDataLabels = o.HasDataLabels; labels = o.labels?.CopyFor(this); }
 
         public object Points(object Index = null)
         {
@@ -660,8 +666,14 @@ namespace Microsoft.Office.Interop.Excel
 
     public class DataLabels : IEnumerable
     {
-        private readonly Series s;
-        internal readonly Dictionary<int, DataLabel> Items = new Dictionary<int, DataLabel>();
+        private Series s;
+        internal Dictionary<int, DataLabel> Items = new Dictionary<int, DataLabel>();
+        internal DataLabels CopyFor(Series n)
+        {
+            var c = (DataLabels)MemberwiseClone(); c.s = n;
+            c.Items = Items.ToDictionary(kv => kv.Key, kv => kv.Value.CopyFor(n));
+            return c;
+        }
         internal DataLabels(Series series) { s = series; }
         public int Count => s.Count;
         [IndexerName("Item")]
@@ -697,7 +709,8 @@ namespace Microsoft.Office.Interop.Excel
 
     public class DataLabel
     {
-        private readonly Series s; private readonly int index;
+        private Series s; private readonly int index;
+        internal DataLabel CopyFor(Series n) { var c = (DataLabel)MemberwiseClone(); c.s = n; return c; }
         private string text;
         internal DataLabel(Series series, int i) { s = series; index = i; }
         internal bool HasOwnText => text != null;
