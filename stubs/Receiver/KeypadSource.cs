@@ -5,7 +5,7 @@
 //   garble user KEYPADID ...       the same transfer with its checksum spoiled in the air
 //   raw HEX HEX ...                one report of up to 64 bytes, as given
 //   wait MS                        a pause
-// Entries wait until a driver polls the receiver.
+// An entry waits until a driver polls the receiver in a mode that takes it.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -18,7 +18,7 @@ namespace ReceiverSim
     {
         public readonly string SerialNumber;
         public readonly TextWriter Log;
-        /// <summary>How long an entry waits for a driver to poll (ms).</summary>
+        /// <summary>How long an entry waits for a driver to poll in a mode that takes it (ms).</summary>
         public int FeedTimeout = Timeout.Infinite;
 
         protected KeypadSource(string SerialNumber, TextWriter Log)
@@ -32,11 +32,12 @@ namespace ReceiverSim
         protected abstract bool Polling { get; }
         /// <summary>Sends one report (65 bytes, byte 0 the report ID) to the polling drivers.</summary>
         public abstract void Send(byte[] Report);
-        protected abstract void Entry(string KeypadId, string Answer);
+        /// <summary>Sends a keypad entry to the drivers polling in a mode that takes it; false if none does.</summary>
+        protected abstract bool Entry(string KeypadId, string Answer);
         protected abstract List<byte[]> UserData(string KeypadId, string Text);
 
-        /// <summary>Sends the reports of a user-data transfer to the drivers polling for user data.</summary>
-        protected abstract void Transfer(List<byte[]> Reports);
+        /// <summary>Sends the reports of a user-data transfer to the drivers polling for user data; false if none does.</summary>
+        protected abstract bool Transfer(List<byte[]> Reports);
 
         /// <summary>Sends bytes as given (a HID report from its byte 1 on).</summary>
         protected virtual void SendRaw(byte[] Bytes)
@@ -78,13 +79,10 @@ namespace ReceiverSim
                 Thread.Sleep(Int32.Parse(s[1]));
                 return;
             }
-            if (!WaitForPolling())
-            {
-                Log.WriteLine("{0}: not polling, dropped: {1}", SerialNumber, Line);
-                return;
-            }
             if (s[0] == "raw")
             {
+                if (!WaitFor(() => Polling, Line))
+                    return;
                 byte[] b = new byte[Math.Min(s.Length - 1, 64)];
                 for (int i = 0; i < b.Length; i++)
                     b[i] = Byte.Parse(s[i + 1], NumberStyles.HexNumber);
@@ -100,21 +98,30 @@ namespace ReceiverSim
                 List<byte[]> oReports = UserData(KeypadId(s[1]), sText);
                 if (bGarble)
                     Garble(oReports);
-                Transfer(oReports);
+                if (!WaitFor(() => Transfer(oReports), Line))
+                    return;
                 Log.WriteLine("{0}: keypad {1} sent user data{2}", SerialNumber, KeypadId(s[1]), bGarble ? " (garbled)" : "");
                 return;
             }
             if (s.Length >= 2)
-                Entry(KeypadId(s[0]), String.Join(" ", s, 1, s.Length - 1));
+                WaitFor(() => Entry(KeypadId(s[0]), String.Join(" ", s, 1, s.Length - 1)), Line);
         }
 
-        private bool WaitForPolling()
+        /// <summary>Tries Send until a driver takes the entry, or FeedTimeout ends (then it is dropped).</summary>
+        private bool WaitFor(Func<bool> Send, string Line)
         {
             DateTime dtEnd = FeedTimeout == Timeout.Infinite ? DateTime.MaxValue : DateTime.Now.AddMilliseconds(FeedTimeout);
-            while (!Polling)
+            bool bLogged = false;
+            while (!Send())
             {
                 if (DateTime.Now > dtEnd)
+                {
+                    Log.WriteLine("{0}: not polled for, dropped: {1}", SerialNumber, Line);
                     return false;
+                }
+                if (!bLogged)
+                    Log.WriteLine("{0}: waiting for a poll that takes it: {1}", SerialNumber, Line);
+                bLogged = true;
                 Thread.Sleep(20);
             }
             return true;

@@ -85,21 +85,28 @@ namespace ReceiverSim
             Send(Bytes);
         }
 
-        protected override void Transfer(List<byte[]> Frames)
+        protected override bool Transfer(List<byte[]> Frames)
         {
+            bool bSent = false;
             lock (oLines)
                 foreach (Line l in oLines)
                     if (l.Polling && (l.Modes & 2) != 0)
+                    {
                         foreach (byte[] f in Frames)
                             l.Send(f);
+                        bSent = true;
+                    }
+            return bSent;
         }
 
-        protected override void Entry(string KeypadId, string Answer)
+        protected override bool Entry(string KeypadId, string Answer)
         {
+            bool bTaken = false;
             lock (oLines)
                 foreach (Line l in oLines)
                     if (l.Polling)
-                        l.Entry(KeypadId, Answer);
+                        bTaken |= l.Entry(KeypadId, Answer);
+            return bTaken;
         }
 
         /// <summary>A frame: STX, command, length, keypad ID (bytes 3-8), room for data, ETX.</summary>
@@ -247,8 +254,8 @@ namespace ReceiverSim
                 }
             }
 
-            /// <summary>A keypad entry as the packet of the receive mode that asks for it.</summary>
-            public void Entry(string KeypadId, string Answer)
+            /// <summary>A keypad entry as the packet of the receive mode that asks for it; false if no mode does.</summary>
+            public bool Entry(string KeypadId, string Answer)
             {
                 byte[] f;
                 bool bNumeric = Answer.Length > 0 && Answer.TrimStart('-').Trim('0', '1', '2', '3', '4', '5', '6', '7', '8', '9', '.', '/').Length == 0;
@@ -271,11 +278,9 @@ namespace ReceiverSim
                     SimulatedReceiver.Put(f, 11, Answer.PadRight(16));
                 }
                 else
-                {
-                    oOwner.Log.WriteLine("{0}: keypad {1} not polled for \"{2}\"", oOwner.SerialNumber, KeypadId, Answer);
-                    return;
-                }
+                    return false;
                 Send(f);
+                return true;
             }
         }
     }

@@ -82,36 +82,43 @@ namespace ReceiverSim
                         c.Send(Report);
         }
 
-        protected override void Transfer(List<byte[]> Reports)
+        protected override bool Transfer(List<byte[]> Reports)
         {
+            bool bSent = false;
             lock (oConnections)
                 foreach (Connection c in oConnections)
                     if (c.DataMode && c.Polls(0x65))
+                    {
                         foreach (byte[] r in Reports)
                             c.Send(r);
+                        bSent = true;
+                    }
+            return bSent;
         }
 
-        protected override void Entry(string KeypadId, string Answer)
+        protected override bool Entry(string KeypadId, string Answer)
         {
+            bool bTaken = false;
             lock (oConnections)
                 foreach (Connection c in oConnections)
                     if (c.DataMode)
-                        c.Entry(KeypadId, Answer);
+                        bTaken |= c.Entry(KeypadId, Answer);
+            return bTaken;
         }
 
-        /// <summary>The reports of a user-data transfer: header, 16-byte parts, close with checksum.</summary>
-        public static List<byte[]> UserDataReports(string KeypadId, string Text)
+        /// <summary>The reports of a large-packet transfer (user data 0x65, essay 0x86): header, 16-byte parts, close with checksum.</summary>
+        public static List<byte[]> UserDataReports(string KeypadId, string Text, byte Type = 0x65)
         {
             byte[] Data = Encoding.ASCII.GetBytes(Text);
             List<byte[]> oReports = new List<byte[]>();
-            byte[] r = NewReport(0x65, 24, KeypadId);
+            byte[] r = NewReport(Type, 24, KeypadId);
             Put(r, 11, Data.Length.ToString("0000"));
             oReports.Add(r);
             int iSum = 0;
             int iParts = (Data.Length + 15) / 16;
             for (int n = 1; n <= iParts; n++)
             {
-                r = NewReport(0x65, 28, KeypadId);
+                r = NewReport(Type, 28, KeypadId);
                 r[9] = (byte)(n / 100);
                 r[10] = (byte)(n % 100);
                 for (int i = 0; i < 16 && (n - 1) * 16 + i < Data.Length; i++)
@@ -121,7 +128,7 @@ namespace ReceiverSim
                 }
                 oReports.Add(r);
             }
-            r = NewReport(0x65, 24, KeypadId);
+            r = NewReport(Type, 24, KeypadId);
             r[9] = 255;
             r[10] = 255;
             r[14] = (byte)(iSum % 256);
@@ -295,10 +302,11 @@ namespace ReceiverSim
                 }
             }
 
-            /// <summary>A keypad entry, sent as the report of the polling mode that asks for it.</summary>
-            public void Entry(string KeypadId, string Answer)
+            /// <summary>A keypad entry, sent as the report(s) of the polling mode that asks for it; false if no mode does.</summary>
+            public bool Entry(string KeypadId, string Answer)
             {
                 byte[] r;
+                List<byte[]> oReports = null;
                 lock (this)
                 {
                     bool bNumeric = Answer.Length > 0 && Answer.TrimStart('-').Replace(".", "").Replace("/", "").Length > 0
@@ -317,26 +325,32 @@ namespace ReceiverSim
                         r = NewReport(0x6D, 27, KeypadId);
                         Put(r, 11, Answer.PadRight(16));
                     }
-                    else if (oModes.Contains(0x61) && Answer.Length <= 16)
+                    else if ((oModes.Contains(0x61) || bNumeric && oModes.Contains(0x78)) && Answer.Length <= 16)
                     {
+                        // Alpha, and the numeric mode 0x78: an alpha data report.
                         r = NewReport(0x61, 27, KeypadId);
                         Put(r, 11, Answer.PadRight(16));
                     }
-                    else
+                    else if (oModes.Contains(0x86))
                     {
-                        oOwner.Log.WriteLine("{0}: keypad {1} not polled for \"{2}\"", oOwner.SerialNumber, KeypadId, Answer);
-                        return;
+                        // Essay: a large-packet transfer.
+                        oReports = UserDataReports(KeypadId, Answer, 0x86);
+                        r = null;
                     }
-                    string sKey = Encoding.ASCII.GetString(r, 9, 18);
+                    else
+                        return false;
+                    string sKey = oReports != null ? Answer : Encoding.ASCII.GetString(r, 9, 18);
                     string sLast;
                     if (!bAllowDuplicates && oLastAnswers.TryGetValue(KeypadId, out sLast) && sLast == sKey)
                     {
                         oOwner.Log.WriteLine("{0}: keypad {1} duplicate dropped", oOwner.SerialNumber, KeypadId);
-                        return;
+                        return true;
                     }
                     oLastAnswers[KeypadId] = sKey;
                 }
-                Send(r);
+                foreach (byte[] x in oReports ?? new List<byte[]> { r })
+                    Send(x);
+                return true;
             }
         }
     }
