@@ -656,6 +656,7 @@ namespace Microsoft.Office.Interop.Graph
         public object ShowLegendKey { get; set; } = false;
         public object Type { get; set; } = XlDataLabelsType.xlDataLabelsShowValue;
         public object AutoScaleFont { get; set; } = true;
+        public object AutoText { get; set; } = true;
         public object VerticalAlignment { get; set; } = -4108;
         public object HorizontalAlignment { get; set; } = -4108;
         public object ShowSeriesName { get; set; } = false;

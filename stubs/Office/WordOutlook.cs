@@ -2,6 +2,7 @@
 // and tables, as the add-in's TXLT import reads them) and Outlook (Microsoft.Office.Interop.Outlook:
 // mail items, as the add-in sends sessions by e-mail). A Word document is read from / saved to a plain
 // XML file (<document><p>..</p><table><row><cell><p>..</p><picture file=".."/></cell></row></table>);
+// Open also reads a .docx (its paragraphs and tables); a binary .doc cannot be read here;
 // a mail item that is sent or displayed is written as a text file (headers, body, attachment paths)
 // into the folder named by OFFICE_STUB_OUT.
 using System;
@@ -12,6 +13,9 @@ using System.Linq;
 using System.Runtime.CompilerServices;
 using System.Text;
 using System.Xml.Linq;
+using DocumentFormat.OpenXml;
+using DocumentFormat.OpenXml.Packaging;
+using W = DocumentFormat.OpenXml.Wordprocessing;
 
 namespace Microsoft.Office.Interop.Word
 {
@@ -75,6 +79,10 @@ namespace Microsoft.Office.Interop.Word
 
         internal void Load(string path)
         {
+            var head = new byte[4];
+            using (var f = File.OpenRead(path)) f.Read(head, 0, 4);
+            if (head[0] == 0xD0 && head[1] == 0xCF) throw new System.Runtime.InteropServices.COMException("The binary Word format (.doc) cannot be read by this stand-in. (" + path + ")");
+            if (head[0] == 'P' && head[1] == 'K') { LoadDocx(path); return; }
             string text = File.ReadAllText(path);
             XElement root = null;
             try { root = XElement.Parse(text); } catch { }
@@ -98,6 +106,29 @@ namespace Microsoft.Office.Interop.Word
                     TableList.Add(t);
                 }
             }
+        }
+
+        /// <summary>A .docx (Office Open XML): the body's paragraphs and tables in order. As in Word, each paragraph
+        /// of a cell is a paragraph of the document too, a cell's last one ending in CR and Chr(7), and each row ends
+        /// with its own end-of-row paragraph (CR Chr(7)); tabs and line breaks are Chr(9) and Chr(11).</summary>
+        private void LoadDocx(string path)
+        {
+            string Txt(OpenXmlElement p) => string.Concat(p.Descendants().Select(x => x is W.Text t ? t.Text : x is W.TabChar ? "\t" : x is W.Break ? "\v" : ""));
+            using (var doc = WordprocessingDocument.Open(path, false))
+                foreach (var e in doc.MainDocumentPart.Document.Body.ChildElements)
+                {
+                    if (e is W.Paragraph p) Paras.Add(Txt(p));
+                    if (!(e is W.Table tb)) continue;
+                    var t = new Table();
+                    foreach (var r in tb.Elements<W.TableRow>())
+                    {
+                        var ps = r.Elements<W.TableCell>().Select(c => c.Elements<W.Paragraph>().Select(Txt).ToList()).ToList();
+                        t.Grid.Add(ps.Select(c => new Cell(t) { Text = string.Join("\r", c) }).ToList());
+                        foreach (var c in ps) { c[c.Count - 1] += "\r\a"; Paras.AddRange(c); }
+                        Paras.Add("\r\a");
+                    }
+                    TableList.Add(t);
+                }
         }
 
         public void SaveAs(object FileName = null, object FileFormat = null, params object[] rest)
@@ -131,7 +162,7 @@ namespace Microsoft.Office.Interop.Word
     {
         private readonly Document d; private readonly int i;
         internal Paragraph(Document doc, int index) { d = doc; i = index; }
-        public Range Range => new Range(() => d.Paras[i] + "\r", v => d.Paras[i] = v.TrimEnd('\r'));
+        public Range Range => new Range(() => d.Paras[i].EndsWith("\a") ? d.Paras[i] : d.Paras[i] + "\r", v => d.Paras[i] = v.TrimEnd('\r'));
     }
 
     public class Tables : IEnumerable
