@@ -570,7 +570,7 @@ namespace Microsoft.Office.Interop.PowerPoint
         public string Name { get; set; }
         public int SlideIndex => Pres == null ? 0 : Pres.Slides.List.IndexOf((Slide)this) + 1;
         public int SlideNumber => SlideIndex + (Pres?.PageSetup.FirstSlideNumber ?? 1) - 1;
-        public PpSlideLayout Layout { get => LayoutValue; set => LayoutValue = value; }
+        public PpSlideLayout Layout { get => LayoutValue; set { LayoutValue = value; Shapes.AddLayoutPlaceholders(value, true); } }
         public Shapes Shapes { get; private set; }
         public Tags Tags { get; private set; }
         public TimeLine TimeLine { get; private set; }

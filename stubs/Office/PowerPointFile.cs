@@ -218,7 +218,7 @@ namespace Microsoft.Office.Interop.PowerPoint
         {
             var s = new Slide(p, p.NextSlideId++);
             if (e.Attribute("name") != null) s.Name = S(e, "name");
-            s.Layout = En(S(e, "layout"), PpSlideLayout.ppLayoutBlank);
+            s.LayoutValue = En(S(e, "layout"), PpSlideLayout.ppLayoutBlank);
             ReadTags(s.Tags, e);
             var tr = e.Element("transition");
             if (tr != null)

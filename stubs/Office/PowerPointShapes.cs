@@ -187,10 +187,21 @@ namespace Microsoft.Office.Interop.PowerPoint
             }
         }
 
-        internal void AddLayoutPlaceholders(PpSlideLayout layout)
+        /// <summary>The layout's placeholders; with missingOnly (a slide's layout changed) only those the slide
+        /// lacks (a title for a title, a body for a body), each put at its place in the layout's order.</summary>
+        internal void AddLayoutPlaceholders(PpSlideLayout layout, bool missingOnly = false)
         {
             float w = Slide?.Pres.PageSetup.SlideWidth ?? 720, h = Slide?.Pres.PageSetup.SlideHeight ?? 540;
-            void Ph(PpPlaceholderType t, float l, float tp, float wd, float ht) => AddPlaceholder(t, l, tp, wd, ht);
+            var have = missingOnly ? List.Where(x => x.Placeholder != null).ToList() : new List<Shape>();
+            int at = 0;
+            void Ph(PpPlaceholderType t, float l, float tp, float wd, float ht)
+            {
+                int i = at++;
+                var m = have.FirstOrDefault(x => x.Placeholder.IsTitle == new PlaceholderFormat(t).IsTitle);
+                if (m != null) { have.Remove(m); return; }
+                var n = AddPlaceholder(t, l, tp, wd, ht);
+                if (missingOnly) { List.Remove(n); List.Insert(Math.Min(i, List.Count), n); }
+            }
             switch (layout)
             {
                 case PpSlideLayout.ppLayoutBlank: break;
@@ -319,8 +330,9 @@ namespace Microsoft.Office.Interop.PowerPoint
         public MsoAutoShapeType AutoShapeType { get; set; } = MsoAutoShapeType.msoShapeRectangle;
         public float Left { get; set; }
         public float Top { get; set; }
-        public float Width { get; set; }
-        public float Height { get; set; }
+        public float Width { get => CellSize(true, width); set => width = value; }
+        public float Height { get => CellSize(false, height); set => height = value; }
+        private float width, height;
         public float Rotation { get; set; }
         public MsoTriState Visible { get; set; } = MsoTriState.msoTrue;
         public MsoTriState LockAspectRatio { get; set; } = MsoTriState.msoFalse;
@@ -1508,7 +1520,18 @@ namespace Microsoft.Office.Interop.PowerPoint
         public MsoTriState LoopSoundUntilNext { get; set; }
     }
 
-    public partial class Shape { internal Table TableCellOf; }
+    public partial class Shape
+    {
+        internal Table TableCellOf;
+        /// <summary>A table cell's shape has its column's width and its row's height.</summary>
+        private float CellSize(bool isWidth, float own)
+        {
+            var g = TableCellOf?.Grid;
+            int r = g == null ? -1 : g.FindIndex(row => row.Any(c => c.Shape == this));
+            if (r < 0) return own;
+            return isWidth ? TableCellOf.ColWidths[g[r].FindIndex(c => c.Shape == this)] : TableCellOf.RowHeights[r];
+        }
+    }
 }
 
 namespace Microsoft.Office.Core
