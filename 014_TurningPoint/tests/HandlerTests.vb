@@ -23,7 +23,7 @@ Public Class HandlerTests
     ''' Runs a modal call while a timer carries out the steps in turn; a step returns False while
     ''' its window is not there yet. A step that opens another modal window is answered by the next.
     ''' </summary>
-    Private Shared Sub Drive(modal As Action, ParamArray steps() As Func(Of Boolean))
+    Friend Shared Sub Drive(modal As Action, ParamArray steps() As Func(Of Boolean))
         Dim nextStep As Integer = 0, done As Integer = 0
         Dim fault As Exception = Nothing
         Dim deadline As DateTime = DateTime.Now.AddSeconds(30)
@@ -72,19 +72,19 @@ Public Class HandlerTests
     End Sub
 
     ''' <summary>The open modal window of the given type, or Nothing.</summary>
-    Private Shared Function Dialog(typeName As String) As Form
+    Friend Shared Function Dialog(typeName As String) As Form
         Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
     End Function
 
     ''' <summary>Presses a button of the newest message box; False while none is open.</summary>
-    Private Shared Function AnswerBox(button As String) As Boolean
+    Friend Shared Function AnswerBox(button As String) As Boolean
         Dim box As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
         If box Is Nothing Then Return False
         CType(Ctl(box, button), Button).PerformClick()
         Return True
     End Function
 
-    Private Shared Function Ctl(root As Control, name As String) As Control
+    Friend Shared Function Ctl(root As Control, name As String) As Control
         Dim c As Control = root.Controls.Find(name, True).FirstOrDefault()
         If c IsNot Nothing Then Return c
         Return All(root).First(Function(x) x.Text.Replace("&", "") = name)
@@ -106,7 +106,7 @@ Public Class HandlerTests
 
 #Region "Settings window"
     ''' <summary>Selects a row of SettingsView and clicks its value cell (SettingsView_MouseUp opens the editor).</summary>
-    Private Shared Function ClickRow(f As Form, name As String) As ListViewItem
+    Friend Shared Function ClickRow(f As Form, name As String) As ListViewItem
         Dim view As ListView = CType(Ctl(f, "SettingsView"), ListView)
         Dim item As ListViewItem = view.Items(name)
         Assert.True(item IsNot Nothing, name & " is not in " & String.Join(",", view.Items.Cast(Of ListViewItem).Select(Function(i) i.Name)))
@@ -116,14 +116,14 @@ Public Class HandlerTests
         Return item
     End Function
 
-    Private Shared Sub TypeValue(f As Form, text As String)
+    Friend Shared Sub TypeValue(f As Form, text As String)
         Dim box As TextBox = CType(Ctl(f, "txtSettings"), TextBox)
         Assert.True(box.Visible)
         box.Text = text
         Raise(box, "OnKeyDown", New KeyEventArgs(Keys.Enter))
     End Sub
 
-    Private Shared Sub SelectNode(f As Form, tag As String)
+    Friend Shared Sub SelectNode(f As Form, tag As String)
         Dim tree As TreeView = CType(Ctl(f, "TVSelection"), TreeView)
         Dim node As TreeNode = tree.Nodes.Cast(Of TreeNode).FirstOrDefault(Function(n) CStr(n.Tag) = tag)
         Assert.True(node IsNot Nothing, String.Join(",", tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text & "=" & CStr(n.Tag))))

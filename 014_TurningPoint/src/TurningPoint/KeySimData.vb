@@ -23,7 +23,6 @@ Public Class KeySimData
     Private m_lPollingStartTime As Long
     Private m_lPollingEndTime As Long
     Private m_oRandom As New Random
-    Private m_iFirstAnswers(kSimulatedDevices) As Integer
     Private WithEvents m_tmrSimulate As New System.Windows.Forms.Timer
 
     ''' <summary>Simulated keypads, at most this many in one poll.</summary>
@@ -35,9 +34,10 @@ Public Class KeySimData
         End Get
     End Property
 
+    ''' <summary>Keypads that have answered this question, counted as ResponseDevices stores them.</summary>
     Public ReadOnly Property ResponseCount() As Integer
         Get
-            Return m_iResponseCount
+            Return m_oResponseDevices.ResponseCount
         End Get
     End Property
 
@@ -116,7 +116,7 @@ Public Class KeySimData
     End Sub
 
     ''' <summary>
-    ''' Each tick one simulated keypad answers, until every keypad has given NumResponses answers.
+    ''' Each tick one simulated keypad gives its NumResponses answers, until every keypad has.
     ''' </summary>
     Private Sub m_tmrSimulate_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_tmrSimulate.Tick
         If Not m_bPollingOpen Then
@@ -127,19 +127,15 @@ Public Class KeySimData
             m_tmrSimulate.Stop()
             Exit Sub
         End If
-        Dim iDevice As Integer = (m_iResponseCount Mod kSimulatedDevices) + 1
-        Dim iRound As Integer = m_iResponseCount \ kSimulatedDevices
+        Dim iDevice As Integer = (m_iResponseCount \ m_iNumResponses) + 1
         Dim iSpan As Integer = m_iMaxAnswer - m_iMinAnswer + 1
-        Dim iAnswer As Integer
-        If m_bAllowDuplicates OrElse iSpan <= 1 OrElse iRound = 0 Then
-            iAnswer = m_iMinAnswer + m_oRandom.Next(iSpan)
-            m_iFirstAnswers(iDevice) = iAnswer
-        Else
+        Dim iFirst As Integer = m_oRandom.Next(iSpan)
+        For iRound As Integer = 0 To m_iNumResponses - 1
             ' Without duplicates a keypad's later answers step on from its first one.
-            iAnswer = m_iMinAnswer + ((m_iFirstAnswers(iDevice) - m_iMinAnswer + iRound) Mod iSpan)
-        End If
-        If m_bZeroBased Then iAnswer -= 1
-        Send(DeviceName(iDevice), iAnswer.ToString)
+            Dim iAnswer As Integer = m_iMinAnswer + If(m_bAllowDuplicates, m_oRandom.Next(iSpan), (iFirst + iRound) Mod iSpan)
+            If m_bZeroBased Then iAnswer -= 1
+            Send(DeviceName(iDevice), iAnswer.ToString)
+        Next
     End Sub
 End Class
 End Namespace

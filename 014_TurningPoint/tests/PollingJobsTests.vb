@@ -1,0 +1,394 @@
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports Microsoft.Office.Interop
+Imports PowerPointHost
+Imports ReceiverSim
+Imports TurningPoint
+
+''' <summary>
+''' Issue 20's polling jobs in the running host: vPad connections, the keyboard and simulated input
+''' sources, the presenter listener, the special slides during a show and the Insert Slide pies.
+''' Modal windows are answered with HandlerTests.Drive.
+''' </summary>
+Public Class PollingJobsTests
+    Implements IClassFixture(Of HostFixture)
+    Private ReadOnly Host As AddinHost
+    Private ReadOnly Devices As ResponseDevices
+
+    Public Sub New(f As HostFixture)
+        Host = f.Host
+        Devices = Module_("m_oResponseDevices")
+        Host.Execute("new")
+    End Sub
+
+    Private Function Slide(index As Integer) As PowerPoint.Slide
+        Return Host.App.ActivePresentation.Slides(index)
+    End Function
+
+    ''' <summary>The session's responses to a slide's question, "id=answer".</summary>
+    Friend Shared Function SessionAnswers(s As PowerPoint.Slide) As String()
+        Return CType(Module_("m_oData").CurrentSession, Xml.XmlDocument).SelectNodes("/session/questions/question[@slideid='" & s.Tags("SlideGUID") & "']/responses/response") _
+            .Cast(Of Xml.XmlElement).Select(Function(r) r.GetAttribute("id") & "=" & r.InnerText).ToArray()
+    End Function
+
+    Friend Shared Function FreePort() As Integer
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        FreePort = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+    End Function
+
+    ''' <summary>Sends a line on a client connection and reads what comes back until it holds Expected.</summary>
+    Private Shared Function Say(c As Net.Sockets.TcpClient, line As String, expected As String, Optional decode As Func(Of String, String) = Nothing) As String
+        Dim bytes() As Byte = Text.Encoding.UTF8.GetBytes(line)
+        c.GetStream().Write(bytes, 0, bytes.Length)
+        Dim got As String = ""
+        Pump(Function()
+                 If c.Available > 0 Then
+                     Dim b(c.Available - 1) As Byte
+                     c.GetStream().Read(b, 0, b.Length)
+                     got &= Text.Encoding.UTF8.GetString(b)
+                 End If
+                 Return If(decode Is Nothing, got, decode(got)).Contains(expected)
+             End Function)
+        Return If(decode Is Nothing, got, decode(got))
+    End Function
+
+    ''' <summary>The vPad host's secure replies decrypted with the add-in's key pair.</summary>
+    Private Shared Function Secure(replies As String) As String
+        Using des As New Security.Cryptography.DESCryptoServiceProvider With {.Key = {1, 2, 3, 4, 5, 6, 7, 8}, .IV = {8, 7, 6, 5, 4, 3, 2, 1}}
+            Return String.Join("", Regex.Matches(replies, "vp2SECURE_\|(.*?)_\]").Cast(Of Match).Select(
+                Function(m)
+                    Dim b() As Byte = Convert.FromBase64String(m.Groups(1).Value)
+                    Return Text.Encoding.UTF8.GetString(des.CreateDecryptor().TransformFinalBlock(b, 0, b.Length))
+                End Function))
+        End Using
+    End Function
+
+    ''' <summary>Presses a key in the slide show window, as the keyboard input source reads it.</summary>
+    Private Shared Sub Key(digit As Char)
+        Dim m As Message = Message.Create(IntPtr.Zero, &H100, New IntPtr(AscW(digit)), IntPtr.Zero)
+        CType(Module_("m_oKeystrokes"), Keystrokes).PreFilterMessage(m)
+    End Sub
+
+    ''' <summary>Input source back to the receivers: Yes to reset the session, No to saving it.</summary>
+    Private Sub ToReceivers()
+        Dim reset As Boolean = False
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub() reset = HandlerTests.AnswerBox(If(reset, "No", "Yes")) OrElse reset
+            t.Start()
+            Host.Execute("press InputSource 0")
+        End Using
+    End Sub
+
+#Region "vPad"
+    <Fact>
+    Public Sub VPadAnswersReachTheChartAndOthersAreRefused()
+        Dim oldPort As String = Devices.m_oRDSettings.vPadPortNum
+        Devices.m_oRDSettings.vPadPortNum = FreePort().ToString()
+        Dim pads As New List(Of Net.Sockets.TcpClient)
+        Try
+            Devices.InitializevPadHost(True)
+            Host.Execute("press FourAnswer")
+            Host.Execute("show start")
+            For Each entry As String In {"AA0001 1", "AA0002 3", "AA0003 7"}
+                Dim pad As New Net.Sockets.TcpClient("127.0.0.1", CInt(Devices.m_oRDSettings.vPadPortNum))
+                pads.Add(pad)
+                Dim id As String = entry.Split(" "c)(0)
+                Say(pad, "vp2HELLO_|" & id & "_]", "vp2ACCEPT")
+                ' Secure vPad: each reply is "<ticks>_]<command>"; 7 is out of a four-answer range.
+                Dim expected As String = If(id = "AA0003", "vp2MSG_|Invalid response.", "vp2OK_]")
+                Assert.Contains(expected, Say(pad, "vp2DATA_|" & id & "_|" & entry.Split(" "c)(1) & "_]", expected, AddressOf Secure))
+            Next
+            Host.Execute("show next")
+            Assert.Equal("1;3;", Slide(1).Tags("Responses"))
+            Assert.Equal("1" & vbTab & "0" & vbTab & "1" & vbTab & "0", Slide(1).Tags("ChartStringStd"))
+            Assert.Contains("vp2MSG_|Polling is closed.", Say(pads(0), "vp2DATA_|AA0001_|2_]", "Polling", AddressOf Secure))
+        Finally
+            pads.ForEach(Sub(p) p.Close())
+            Host.Execute("show end")
+            Devices.StopListening()
+            Devices.m_oRDSettings.vPadPortNum = oldPort
+        End Try
+    End Sub
+#End Region
+
+#Region "Keyboard and simulated input"
+    <Fact>
+    Public Sub SimulatedKeypadsRankWithoutRepeats()
+        HandlerTests.Drive(Sub() Host.Execute("press PriorityRanking"),
+                           Function()
+                               Dim f As Form = HandlerTests.Dialog("TPInputBox")
+                               If f Is Nothing Then Return False
+                               HandlerTests.Ctl(f, "txtInput").Text = "2"
+                               CType(HandlerTests.Ctl(f, "OK"), Button).PerformClick()
+                               Return True
+                           End Function)
+        Slide(1).Shapes("TPAnswers").TextFrame.TextRange.Text = "Red" & vbCr & "Green"
+        Try
+            Host.Execute("press InputSource 2")
+            Host.Execute("show start")
+            ' Thirty simulated keypads, two ranks each; without duplicates each ranks both answers.
+            Pump(Function() Devices.GetResponses().Split(";"c).Count(Function(r) r.Length = 2) = 30, 120)
+            Host.Execute("show next")
+            Dim answers() As String = SessionAnswers(Slide(1))
+            Assert.Equal(30, answers.Length)
+            Assert.All(answers, Sub(a) Assert.Matches("^SIM0\d\d=(12|21)$", a))
+            Assert.Equal("True", CType(Module_("m_oData").CurrentSession, Xml.XmlDocument).SelectSingleNode("//question[@slideid='" & Slide(1).Tags("SlideGUID") & "']/@priorityranking").Value)
+        Finally
+            Host.Execute("show end")
+            ToReceivers()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeyboardAnswersFillDemographicComparisonAndComparativeLink()
+        Host.Execute("press TeamAssignmentSlide")
+        Host.Execute("press FourAnswer")
+        Host.Execute("press FourAnswer")
+        Host.Execute("select slide 3")
+        HandlerTests.Drive(Sub() Host.Execute("press DemographicComparison"),
+                           Function()
+                               Dim f As Form = HandlerTests.Dialog("frmDemoCompare")
+                               If f Is Nothing Then Return False
+                               CType(HandlerTests.Ctl(f, "cboDemoSlides"), ComboBox).SelectedIndex = 0
+                               CType(HandlerTests.Ctl(f, "cboQuesSlides"), ComboBox).SelectedIndex = 0
+                               CType(HandlerTests.Ctl(f, "btnOK"), Button).PerformClick()
+                               Return True
+                           End Function)
+        Host.Execute("select slide 4")
+        HandlerTests.Drive(Sub() Host.Execute("press ComparativeLinks"),
+                           Function()
+                               Dim f As Form = HandlerTests.Dialog("frmCompareSlide")
+                               If f Is Nothing Then Return False
+                               CType(HandlerTests.Ctl(f, "cboLinkSlides"), ComboBox).SelectedIndex = 1
+                               CType(HandlerTests.Ctl(f, "cboSlides"), ComboBox).SelectedIndex = 2
+                               CType(HandlerTests.Ctl(f, "btnOK"), Button).PerformClick()
+                               Return True
+                           End Function)
+        Try
+            Host.Execute("press InputSource 1")
+            Host.Execute("show start")
+            ' Each key is the next keypad: teams 1 1 2 2, then the two questions.
+            For Each keys As String In {"1122", "1223", "2243"}
+                For Each k As Char In keys
+                    Key(k)
+                Next
+                Host.Execute("show next")
+                Host.Execute("show next")
+            Next
+            Assert.Equal({"SIM001=1", "SIM002=2", "SIM003=2", "SIM004=3"}, SessionAnswers(Slide(2)))
+            ' Team 1 answered 1 and 2, team 2 answered 2 and 3 (columns run from the last answer).
+            Dim sheet As Graph.DataSheet = CType(Slide(4).Shapes("TPChart").OLEFormat.Object, Graph.Chart).Application.DataSheet
+            Assert.Equal({"Team 1", "0", "0", "0.5", "0.5", "Team 2", "0", "0.5", "0.5", "0"},
+                         From r In {2, 3} From c In Enumerable.Range(1, 5) Select CStr(sheet.Cells(r, c).Value))
+            Assert.Equal(MsoTriStateTrue, CInt(Slide(4).Shapes("TPChart").Visible))
+            Host.Execute("show next")
+            Assert.Equal({"First Slide", "1", "2", "1", "0", "Second Slide", "0", "2", "1", "1"},
+                         Slide(5).Tags("CompCountString").Split({vbCrLf}, StringSplitOptions.None).Skip(1).SelectMany(Function(l) l.Split(vbTab(0))))
+        Finally
+            Host.Execute("show end")
+            ToReceivers()
+        End Try
+    End Sub
+    Private Const MsoTriStateTrue As Integer = -1
+#End Region
+
+#Region "Special slides from keypads"
+    <Fact>
+    Public Sub NumericEssayAndMomentToMomentFromKeypads()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
+        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
+        sim.FeedTimeout = 10000
+        sim.Start()
+        Try
+            HandlerTests.Drive(Sub() Devices.RefreshDevices(), Function() HandlerTests.AnswerBox("OK"))
+            HandlerTests.Drive(Sub() Host.Execute("press NumericResponse"),
+                               Function()
+                                   Dim f As Form = HandlerTests.Dialog("frmNumericResponse")
+                                   If f Is Nothing Then Return False
+                                   HandlerTests.Ctl(f, "txtCorrectAnswer").Text = "42"
+                                   CType(HandlerTests.Ctl(f, "btnOK"), Button).PerformClick()
+                                   Return True
+                               End Function)
+            Host.Execute("press EssaySlide")
+            Host.Execute("press MomentToMoment")
+            Host.Execute("show start")
+            For Each poll As String() In {({"A1B2C3 42", "A1B2C4 3.5"}), ({"A1B2C3 Hello world", "A1B2C4 Forty-two, said the long essay"})}
+                For Each entry As String In poll
+                    sim.Feed(entry)
+                Next
+                Pump(Function() Devices.ResponseCount = 2)
+                Host.Execute("show next")
+                Host.Execute("show next")
+            Next
+            Assert.Equal({"A1B2C3=42", "A1B2C4=3.5"}, SessionAnswers(Slide(1)))
+            Assert.Equal({"A1B2C3=Hello world", "A1B2C4=Forty-two, said the long essay"}, SessionAnswers(Slide(2)))
+            ' Moment to moment: the mean of the keypads' latest keys, one value each polling cycle.
+            sim.Feed("A1B2C3 4")
+            sim.Feed("A1B2C4 2")
+            Pump(Function() CStr(CallByName(Module_("m_oM2MInfo"), "Responses", CallType.Get)).EndsWith(vbTab & "3"))
+            Host.Execute("show next")
+            Dim m2m As Xml.XmlNode = CType(Module_("m_oData").CurrentSession, Xml.XmlDocument).SelectSingleNode("//question[@slideid='" & Slide(3).Tags("SlideGUID") & "']/responses/m2mdata")
+            Assert.EndsWith(vbTab & "3", m2m.InnerText)
+        Finally
+            Host.Execute("show end")
+            sim.Stop()
+            Directory.Delete(folder, True)
+            Devices.RefreshDevices()
+        End Try
+    End Sub
+#End Region
+
+#Region "Presenter"
+    <Fact>
+    Public Sub PresenterWithTheRightCodeDrivesTheShow()
+        Dim port As Integer = FreePort()
+        Dim combo As ComboBox = Nothing, chosen As Boolean = False
+        HandlerTests.Drive(Sub() Host.Press("Settings"),
+            Function()
+                Dim f As Form = HandlerTests.Dialog("frmSettings")
+                If f Is Nothing Then Return False
+                HandlerTests.SelectNode(f, "RD")
+                HandlerTests.ClickRow(f, "iPhone Presenter Port")
+                HandlerTests.TypeValue(f, port.ToString())
+                HandlerTests.ClickRow(f, "Enable iPhone Presenter")
+                combo = CType(HandlerTests.Ctl(f, "SettingCombo1"), ComboBox)
+                combo.SelectedIndex = combo.FindStringExact("True")
+                chosen = True
+                Return True
+            End Function,
+            Function()
+                ' tmrApply writes the choice once the list has closed.
+                If Not chosen OrElse combo.Visible Then Return False
+                CType(HandlerTests.Ctl(combo.FindForm(), "btnDone"), Button).PerformClick()
+                Return True
+            End Function)
+        For i As Integer = 1 To 2
+            Host.App.ActivePresentation.Slides.Add(i, PowerPoint.PpSlideLayout.ppLayoutText)
+        Next
+        Dim presenter As New Net.Sockets.TcpClient()
+        Try
+            Pump(Function()
+                     Try
+                         presenter.Connect("127.0.0.1", port)
+                     Catch ex As Net.Sockets.SocketException
+                     End Try
+                     Return presenter.Connected
+                 End Function)
+            Host.Execute("show start")
+            Say(presenter, "<challenge code=""4712"" />", "challengeaccepted")
+            Assert.True(CBool(Module_("m_bShowPresenterMenu")))  ' the ribbon shows Accept Device
+            Assert.Contains("challengewaiting", Say(presenter, "<challengestatus />", "/>"))
+            HandlerTests.Drive(Sub() Host.Execute("press AcceptDevice"),
+                Function()
+                    Dim f As Form = HandlerTests.Dialog("frmAuthentication")
+                    If f Is Nothing Then Return False
+                    Dim accept As Button = CType(HandlerTests.Ctl(f, "btnAccept"), Button)
+                    For Each digit In {"cmbCode1=4", "cmbCode2=7", "cmbCode3=1", "cmbCode4=3"}
+                        CType(HandlerTests.Ctl(f, digit.Split("="c)(0)), ComboBox).SelectedIndex = CInt(digit.Split("="c)(1))
+                    Next
+                    Assert.False(accept.Enabled)
+                    CType(HandlerTests.Ctl(f, "cmbCode4"), ComboBox).SelectedIndex = 2
+                    Assert.True(accept.Enabled)
+                    accept.PerformClick()
+                    Return True
+                End Function)
+            Say(presenter, "<challengestatus />", "challengemet")
+            Say(presenter, "<moveforward />", "acknowledge")
+            Assert.Equal(2, Host.App.SlideShowWindows(1).View.Slide.SlideIndex)
+        Finally
+            presenter.Close()
+            Host.Execute("show end")
+            Devices.m_oRDSettings.EnableiPhonePresenter = False
+            Devices.UpdateRDSettings()
+            Devices.oIPadPresHost.AcceptData = False
+        End Try
+    End Sub
+#End Region
+
+#Region "Insert Slide"
+    <Fact>
+    Public Sub PieSlidesGetTheirOwnChart()
+        Host.Execute("press ThreeDPieSlide")
+        Host.Execute("press DistributedPieSlide")
+        Assert.Equal(CStr(Charts.TPChartType.Pie), Slide(1).Shapes("TPChart").Tags("ChartType"))
+        Assert.Equal(CStr(Charts.TPChartType.DisPie), Slide(2).Shapes("TPChart").Tags("ChartType"))
+    End Sub
+#End Region
+End Class
+
+''' <summary>
+''' Web polling: the presenter signs in at the ResponseWare stand-in (stubs/Servers, webpadhost.asmx)
+''' and opens a session; participants join and answer through the server.
+''' </summary>
+Public Class WebPollingTests
+    Implements IClassFixture(Of LmsFixture)
+    Private ReadOnly Fx As LmsFixture
+
+    Public Sub New(f As LmsFixture)
+        Fx = f
+        Fx.Host.Execute("new")
+    End Sub
+
+    ''' <summary>A participant's call to the server (what a browser or phone sends).</summary>
+    Private Function Participant(op As String, ParamArray args() As String) As String
+        Dim body As New Text.StringBuilder()
+        For i As Integer = 0 To args.Length - 1 Step 2
+            body.AppendFormat("<{0}>{1}</{0}>", args(i), Security.SecurityElement.Escape(args(i + 1)))
+        Next
+        Using w As New Net.WebClient()
+            w.Headers.Add("Content-Type", "text/xml; charset=utf-8")
+            w.Headers.Add("SOAPAction", """http://alvatra.com/webservices/" & op & """")
+            Dim reply As String = w.UploadString(Fx.Url & "/webpadhost.asmx",
+                "<soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><" & op & " xmlns=""http://alvatra.com/webservices/"">" & body.ToString() & "</" & op & "></soap:Body></soap:Envelope>")
+            Return Regex.Match(reply, "<" & op & "Result>(.*?)</" & op & "Result>").Groups(1).Value
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ParticipantsAnswersReachTheChartAndSession()
+        Dim devices As ResponseDevices = Module_("m_oResponseDevices")
+        Dim session As String = Nothing
+        Try
+            HandlerTests.Drive(Sub() Fx.Host.Press("ResponseWareWeb"),
+                Function()
+                    Dim f As Form = HandlerTests.Dialog("frmRWPoll")
+                    If f Is Nothing Then Return False
+                    CType(HandlerTests.Ctl(f, "btnChangeURL"), Button).PerformClick()
+                    HandlerTests.Ctl(f, "txtURL").Text = Fx.Url.Replace("http://", "")
+                    CType(HandlerTests.Ctl(f, "optAllowGuests"), RadioButton).PerformClick()
+                    HandlerTests.Ctl(f, "txtUserName").Text = "jsmith"
+                    HandlerTests.Ctl(f, "txtPassword").Text = "teach123"
+                    CType(HandlerTests.Ctl(f, "btnLogin"), Button).PerformClick()
+                    If HandlerTests.Ctl(f, "pnlAgreement").Visible Then
+                        CType(HandlerTests.Ctl(f, "chkAgree"), CheckBox).Checked = True
+                        CType(HandlerTests.Ctl(f, "btnAccept"), Button).PerformClick()
+                    End If
+                    session = HandlerTests.Ctl(f, "lblSessionID").Text
+                    CType(HandlerTests.Ctl(f, "btnClose"), Button).PerformClick()
+                    Return True
+                End Function)
+            Assert.Matches("^\w{6}$", session)
+            Fx.Host.Execute("press FourAnswer")
+            Fx.Host.Execute("show start")
+            For Each p In {"W1=1", "W2=3"}
+                Dim id As String = p.Split("="c)(0)
+                Assert.Equal("Joined", Participant("JoinSession", "SessionID", session, "DeviceID", id, "FirstName", "Ann", "LastName", id, "UserID", ""))
+            Next
+            ' The presenter accepts the new devices while polling, then their answers count.
+            For Each p In {"W1=1", "W2=3"}
+                Pump(Function() Participant("SendResponse", "SessionID", session, "DeviceID", p.Split("="c)(0), "Response", p.Split("="c)(1)) = "Success", 30)
+            Next
+            Pump(Function() devices.ResponseCount = 2, 30)
+            Fx.Host.Execute("show next")
+            Dim s As PowerPoint.Slide = Fx.Host.App.ActivePresentation.Slides(1)
+            Assert.Equal("1" & vbTab & "0" & vbTab & "1" & vbTab & "0", s.Tags("ChartStringStd"))
+            Assert.Equal({"W1=1", "W2=3"}, PollingJobsTests.SessionAnswers(s))
+        Finally
+            Fx.Host.Execute("show end")
+            If devices.m_oWebPadHost IsNot Nothing Then devices.m_oWebPadHost.Disconnect()
+        End Try
+    End Sub
+End Class
