@@ -23,7 +23,7 @@ Public Class SessionFileTests
 
 
     ''' <summary>Runs a step that may ask for a file (the name is typed and the dialog accepted) or show a message box.</summary>
-    Private Shared Sub Answering(file As String, modal As Action)
+    Friend Shared Sub Answering(file As String, modal As Action)
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick,
                 Sub()
@@ -42,27 +42,40 @@ Public Class SessionFileTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SaveSessionWritesTheSessionZip()
+    ''' <summary>
+    ''' Polls the first slide of the active presentation during a slide show with keypad entries
+    ''' ("KEYPADID KEY") from a simulated receiver, then saves the session (Save Session) as tpz.
+    ''' </summary>
+    Friend Shared Sub PollAndSave(host As AddinHost, tpz As String, ParamArray entries() As String)
         Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
         Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null) With {.FeedTimeout = 10000}
         sim.Start()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
-        Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
         Try
             Answering("", Sub() devices.RefreshDevices())
+            host.Execute("show start")
+            For Each entry As String In entries
+                sim.Feed(entry)
+            Next
+            Pump(Function() devices.ResponseCount = entries.Length)
+            host.Execute("show next")
+            host.Execute("show end")
+            Answering(tpz, Sub() host.Execute("press SaveSession"))
+        Finally
+            host.Execute("show end")
+            sim.Stop()
+            Directory.Delete(folder, True)
+            devices.RefreshDevices()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveSessionWritesTheSessionZip()
+        Dim tpz As String = Path.Combine(Path.GetTempPath(), "Quiz" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".tpz")
+        Try
             Host.Execute("press FourAnswer")
-            Host.Execute("show start")
-            sim.Feed("A1B2C3 2")
-            sim.Feed("A1B2C4 3")
-            Dim t As DateTime = DateTime.Now.AddSeconds(10)
-            Do Until devices.ResponseCount = 2 OrElse DateTime.Now > t
-                Application.DoEvents()
-            Loop
-            Host.Execute("show next")
-            Host.Execute("show end")
-            Answering(tpz, Sub() Host.Execute("press SaveSession"))
+            PollAndSave(Host, tpz, "A1B2C3 2", "A1B2C4 3")
 
             Dim session As XElement
             Using zip As ZipArchive = ZipFile.OpenRead(tpz)
@@ -74,9 +87,7 @@ Public Class SessionFileTests
             Assert.Equal("4", q.Element("answers").@count)
             Assert.Equal({"A1B2C3=2", "A1B2C4=3"}, q.Element("responses").Elements("response").Select(Function(r) r.@id & "=" & r.Value))
         Finally
-            sim.Stop()
-            Directory.Delete(folder, True)
-            devices.RefreshDevices()
+            File.Delete(tpz)
         End Try
     End Sub
 

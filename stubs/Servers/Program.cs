@@ -24,6 +24,7 @@ namespace Servers
             string port = ConfigurationManager.AppSettings["Port"] ?? "8090";
             string dataFile = ConfigurationManager.AppSettings["DataFile"] ?? "ServerData.xml";
             string recordFile = ConfigurationManager.AppSettings["RecordFile"] ?? "ServerRecord.log";
+            string smtpPort = null, mailFolder = "Mail";
             for (int i = 0; i + 1 < args.Length; i += 2)
             {
                 switch (args[i].TrimStart('-', '/').ToLowerInvariant())
@@ -31,6 +32,8 @@ namespace Servers
                     case "port": port = args[i + 1]; break;
                     case "data": dataFile = args[i + 1]; break;
                     case "record": recordFile = args[i + 1]; break;
+                    case "smtp": smtpPort = args[i + 1]; break;
+                    case "mail": mailFolder = args[i + 1]; break;
                     default:
                         Console.Error.WriteLine("Usage: Servers.exe [-port N] [-data file.xml] [-record file.log]");
                         return 2;
@@ -53,6 +56,7 @@ namespace Servers
             lms.BaseUrl = host.BaseUrl.TrimEnd('/');
             lms.StateFile = recordFile + ".lms.xml";
             host.Start();
+            if (smtpPort != null) new SmtpServer(int.Parse(smtpPort), mailFolder).Start();
             Console.WriteLine("Listening on " + host.BaseUrl);
             Console.Out.Flush();
             Thread.Sleep(Timeout.Infinite);

@@ -12,7 +12,7 @@ Public Module TPSessionManagementOther
     '************************************************************************************
     Friend m_frmMain As frmSessionMgmt
 
-    Public USERAPPDATA As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\DraleZa"
+    Public USERAPPDATA As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\TurningPoint"
     Public m_oNode() As XmlElement 'Array holding selected xml nodes from left tree for preview.
     Public m_iCTotal As Integer 'Count of correct points in preview pane on left tree print
     Public m_bHold As Boolean = False 'needed to over come recursive loop in comboboxes.

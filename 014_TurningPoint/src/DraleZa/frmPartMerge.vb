@@ -367,11 +367,11 @@ Public Class frmPartMerge
         ' Sets SESSIONSPATH, which ExtractSession needs to find the .tpz files.
         m_sMyDocs = m_oSettings.PresentationSettings.TPSavePath
 
-        If Directory.Exists(m_sMyDocs & "\DraleZa") = False Then
-            m_sMyDocs = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\DraleZa"
+        If Directory.Exists(m_sMyDocs & "\TurningPoint") = False Then
+            m_sMyDocs = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         End If
 
-        m_sMyDocs &= "\DraleZa"
+        m_sMyDocs &= "\TurningPoint"
 
         SESSIONSPATH = m_sMyDocs & "\Sessions"
 
@@ -402,7 +402,7 @@ Public Class frmPartMerge
                 ' case-sensitive.
                 If s.Substring(s.LastIndexOf(".")) = ".tpz" Then
                     Dim FileTitle As String
-                    FileTitle = s.Substring(s.LastIndexOf("\") + 1)
+                    FileTitle = Path.GetFileName(s)
                     FileTitle = FileTitle.Remove(FileTitle.LastIndexOf("."))
 
                     lvItem = New ListViewItem(FileTitle, 10)

@@ -106,8 +106,11 @@ Partial Public Class Connect
                 l_oFrm = New frmSessionMgmt(3, "", False)
                 l_oFrm.ShowDialog()
                 ' The participant pane is reloaded from the presentation's Participants folder
-                ' after the dialog closes, so lists extracted there appear at once.
-                m_oPartTaskPane.ExternalFillLists(m_oSettings.PresentationSettings.TPSavePath & "\TurningPoint\Participants")
+                ' after the dialog closes, so lists extracted there appear at once. With no
+                ' presentation open there is no pane (or only a removed one).
+                If Not m_oPartTaskPane Is Nothing AndAlso Not m_oPartTaskPane.IsDisposed Then
+                    m_oPartTaskPane.ExternalFillLists(m_oSettings.PresentationSettings.TPSavePath & "\TurningPoint\Participants")
+                End If
             Case "Extract PPT"
                 l_oFrm = New frmSessionMgmt(4, "", False)
                 l_oFrm.ShowDialog()

@@ -333,7 +333,7 @@ Partial Module ControlModule
             If e.NewIndex > 2 Then
                 ' Reduces a path to the bare list name, for example "...\Class A.tpl" becomes
                 ' "Class A".
-                m_oToolBarMenus.ParticipantList = e.NewList.Substring(e.NewList.LastIndexOf("\") + 1)
+                m_oToolBarMenus.ParticipantList = IO.Path.GetFileName(e.NewList)
                 m_oToolBarMenus.ParticipantList = m_oToolBarMenus.ParticipantList.Substring(0, m_oToolBarMenus.ParticipantList.LastIndexOf("."))
             Else
                 m_oToolBarMenus.ParticipantList = e.NewList
@@ -409,7 +409,7 @@ Partial Module ControlModule
                     ' falls back to the automatic list.
                     If TPMessageBox(DISPLAYTEXT("TBar-MsgDupsFnd1") & vbCrLf & vbCrLf & DISPLAYTEXT("TBar-MsgDupsFnd3"), , MessageBoxButtons.YesNo, MessageBoxIcon.Question) = vbYes Then
                         Try
-                            Dim sListname As String = e.NewList.Substring(e.NewList.LastIndexOf("\") + 1)
+                            Dim sListname As String = IO.Path.GetFileName(e.NewList)
                             sListname = sListname.Substring(0, sListname.LastIndexOf("."))
                             Dim oDialog As New TPParticipantListLib.TPPartInfoDialog(True)
                             oDialog.ShowPartInfoDialog(e.NewList)

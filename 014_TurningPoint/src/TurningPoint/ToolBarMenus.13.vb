@@ -47,10 +47,9 @@ Partial Public Class ToolBarMenus
             End If
 
             For Each sFile As String In oDlg.FileNames
-                ' Substring keeps the leading backslash, so the Participants path must not end
-                ' with a separator. For example, "C:\Lists\class.tpl" gives "\class.tpl", which is
-                ' appended to that folder.
-                sNewList = m_oSettings.GetPath(Settings.TurningPointPaths.Participants) & sFile.Substring(sFile.LastIndexOf("\"))
+                ' The file's name is appended to the Participants folder: "C:\Lists\class.tpl" gives
+                ' "<Participants>\class.tpl".
+                sNewList = m_oSettings.GetPath(Settings.TurningPointPaths.Participants) & "\" & Path.GetFileName(sFile)
                 If Not File.Exists(sNewList) Then
                     File.Copy(sFile, sNewList)
                 Else

@@ -34,8 +34,8 @@ Partial Public Class ToolBarMenus
             ' at the whole path, not only the file name.
             If strParticipantsList(intLoop).LastIndexOf(".") <> -1 Then
                 If strParticipantsList(intLoop).Substring(strParticipantsList(intLoop).LastIndexOf(".")).ToLower = ".tpp" OrElse strParticipantsList(intLoop).Substring(strParticipantsList(intLoop).LastIndexOf(".")).ToLower = ".tpl" Then
-                    ' Keeps only the file name after the last backslash, still with its extension.
-                    MyArray.Add(strParticipantsList(intLoop).Substring(strParticipantsList(intLoop).LastIndexOf("\") + 1))
+                    ' Keeps only the file name (no folder), still with its extension.
+                    MyArray.Add(IO.Path.GetFileName(strParticipantsList(intLoop)))
                 End If
             End If
         Next

@@ -29,7 +29,7 @@ Public Class frmDelete
             ' The current participant list, in either its .tpl or .tpp form, is never listed, so
             ' it cannot be picked for deletion.
             For Each sFullName In System.IO.Directory.GetFiles(Path)
-                sShortName = sFullName.Substring(sFullName.LastIndexOf("\") + 1)
+                sShortName = IO.Path.GetFileName(sFullName)
                 If sShortName <> (m_oToolBarMenus.ParticipantList & ".tpl") AndAlso sShortName <> (m_oToolBarMenus.ParticipantList & ".tpp") Then
 
                     If FileExtension = "tpl" Then 'Participant lists, check for both tpl and tpp
@@ -37,11 +37,11 @@ Public Class frmDelete
                         ' FileExtension must be given lowercase and without the dot, e.g. "tpl".
                         If sFullName.Substring(sFullName.Length - 3).ToLower = FileExtension OrElse _
                             sFullName.Substring(sFullName.Length - 3).ToLower = "tpp" Then
-                            lstFiles.Items.Add(sFullName.Substring(sFullName.LastIndexOf("\") + 1))
+                            lstFiles.Items.Add(IO.Path.GetFileName(sFullName))
                         End If
                     Else
                         If sFullName.Substring(sFullName.Length - 3).ToLower = FileExtension Then
-                            lstFiles.Items.Add(sFullName.Substring(sFullName.LastIndexOf("\") + 1))
+                            lstFiles.Items.Add(IO.Path.GetFileName(sFullName))
                         End If
                     End If
 

@@ -335,7 +335,7 @@ Public Class frmQuickExport
                     ' A file name with no dot makes Substring(-1) throw, and the empty Catch skips
                     ' that file.
                     If sessionFiles(count).Substring(sessionFiles(count).LastIndexOf(".")) = ".tpz" Then
-                        newListItem = .Items.Add(sessionFiles(count).Substring(sessionFiles(count).LastIndexOf("\") + 1), 10)
+                        newListItem = .Items.Add(Path.GetFileName(sessionFiles(count)), 10)
                         ' The item key is set equal to its display text.
                         newListItem.Name = newListItem.Text
                         newListItem.SubItems.Add(File.GetCreationTime(sessionFiles(count)).ToShortDateString)

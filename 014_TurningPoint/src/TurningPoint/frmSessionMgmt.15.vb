@@ -54,8 +54,8 @@ Partial Public Class frmSessionMgmt
         Dim sBackupSaveName As String
         Dim sTmp As String
         sSaveName = SaveFileDialog1.FileName
-        ' The file name is everything after the last backslash.
-        sTmp = sSaveName.Substring(sSaveName.LastIndexOf("\") + 1)
+        ' The file name without its folder.
+        sTmp = Path.GetFileName(sSaveName)
         sBackupSaveName = m_sMyDocs & "\Sessions\Backup\" & sTmp
         ' A backup is made only the first time a name is overwritten, so the backup keeps the
         ' earliest saved version.

@@ -1185,6 +1185,7 @@ Partial Public Class frmSessionMgmt
         Me.txtScale5.Name = "txtScale5"
         Me.txtScale5.Size = New System.Drawing.Size(56, 21)
         Me.txtScale5.TabIndex = 11
+        Me.txtScale5.Text = "100"
         '
         'Label14
         '

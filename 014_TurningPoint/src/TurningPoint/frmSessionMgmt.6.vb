@@ -75,7 +75,7 @@ Partial Public Class frmSessionMgmt
                         ' The array is sized one past the count, so its last slot stays empty. For
                         ' example, two presentations give slots 0 to 2, and slot 2 is Nothing.
                         ReDim Preserve sPPTList(iIterator)
-                        sPPTList(iIterator - 1) = spptFiles(iTempFiles).Substring(spptFiles(iTempFiles).LastIndexOf("\") + 1)
+                        sPPTList(iIterator - 1) = IO.Path.GetFileName(spptFiles(iTempFiles))
                         bHasPPTs = True
                     End If
                 Next iTempFiles

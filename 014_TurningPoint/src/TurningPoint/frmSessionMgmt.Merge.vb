@@ -97,7 +97,7 @@ Partial Public Class frmSessionMgmt
                 oQ.SetAttribute("order", n)
             Next
             CType(oMaster.DocumentElement.SelectSingleNode("questions"), XmlElement).SetAttribute("count", n)
-            Dim sName As String = sSaveName.Substring(sSaveName.LastIndexOf("\") + 1)
+            Dim sName As String = Path.GetFileName(sSaveName)
             If sName.ToLower.EndsWith(".tpz") Then sName = sName.Substring(0, sName.Length - 4)
             oMaster.DocumentElement.SetAttribute("name", sName)
             oMaster.Save(sTemp & "\Master\TPSession.xml")

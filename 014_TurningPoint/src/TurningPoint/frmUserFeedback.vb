@@ -126,8 +126,9 @@ Public Class frmUserFeedback
 
         oSMTP = New System.Net.Mail.SmtpClient(m_sUserFeedbackSMTP)
 
-        ' The server is reached with the current Windows user's credentials.
-        oSMTP.UseDefaultCredentials = True
+        ' The server is reached with the current Windows user's credentials (the credentials
+        ' UseDefaultCredentials = True sends, which Mono refuses with NotImplementedException).
+        oSMTP.Credentials = System.Net.CredentialCache.DefaultNetworkCredentials
 
         Try
 
@@ -296,7 +297,7 @@ Public Class frmUserFeedback
                 Dim oAttach As New System.Net.Mail.Attachment(TheDialog.FileNames(i))
                 m_oMail.Attachments.Add(oAttach)
                 ' The path is cut to the bare name, e.g. "C:\Sessions\Quiz1.tpz" gives "Quiz1; ".
-                sTmp = sTmp.Substring(sTmp.LastIndexOf("\") + 1)
+                sTmp = IO.Path.GetFileName(sTmp)
                 sTmp = sTmp.Remove(sTmp.LastIndexOf(".")) & "; "
                 txtFiles.Text &= sTmp
 
