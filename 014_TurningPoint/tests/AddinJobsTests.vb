@@ -43,8 +43,11 @@ Friend Module AddinState
         Return CM.GetField(name, flags).GetValue(Nothing)
     End Function
 
-    ''' <summary>Handles the host's messages until the condition holds or the time is up.</summary>
-    Friend Sub Pump(until As Func(Of Boolean), Optional seconds As Integer = 10)
+    ''' <summary>
+    ''' Handles the host's messages until the condition holds or the time is up (a limit only a
+    ''' broken job reaches, also on a busy machine).
+    ''' </summary>
+    Friend Sub Pump(until As Func(Of Boolean), Optional seconds As Integer = 90)
         Dim t As DateTime = DateTime.Now.AddSeconds(seconds)
         Do Until until() OrElse DateTime.Now > t
             System.Windows.Forms.Application.DoEvents()

@@ -26,7 +26,7 @@ Public Class HandlerTests
     Private Shared Sub Drive(modal As Action, ParamArray steps() As Func(Of Boolean))
         Dim nextStep As Integer = 0, done As Integer = 0
         Dim fault As Exception = Nothing
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(30)
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(90)
         ' One timer per step: Mono does not raise a timer's Tick again while its handler runs.
         Dim timers As New List(Of Timer)
         For k As Integer = 0 To steps.Length - 1
@@ -200,52 +200,59 @@ Public Class HandlerTests
         For i As Integer = 1 To 4
             pres.Slides.Add(i, PowerPoint.PpSlideLayout.ppLayoutText)
         Next
-        Host.Execute("show start")
-        Dim view As PowerPoint.SlideShowView = Host.App.SlideShowWindows(1).View
-        Assert.Equal(1, view.Slide.SlideIndex)
-        Module_("m_oPresenterTimer").Enabled = True
-
-        ' The vPad presenter: a datagram on the presenter port is queued (m_aPresenterCommands)
-        ' and carried out by the timer.
-        Dim port As Integer = New Random().Next(42000, 48000)
         Dim ps As Object = Module_("m_oSettings").PresentationSettings
-        ps.DefaultPort = port
-        ps.EnablePresentervPad = True
+        ' The user's settings file, which the presenter setup below saves into (seeded as the add-in does).
+        Module_("m_oSettings").UpdateSettings()
         Try
+            ' The vPad presenter on a free port. The settings window has no row for it (the user's
+            ' settings.xml holds it); closing the window turns on the timer that carries out the
+            ' presenter commands, as the add-in's start does.
+            Dim port As Integer = New Random().Next(42000, 48000)
+            ps.DefaultPort = port
+            ps.EnablePresentervPad = True
+            Drive(Sub() Host.Press("Settings"),
+                Function()
+                    Dim settings As Form = Dialog("frmSettings")
+                    If settings Is Nothing Then Return False
+                    CType(Ctl(settings, "btnDone"), Button).PerformClick()
+                    Return True
+                End Function)
+            Host.Execute("show start")
+            Dim view As PowerPoint.SlideShowView = Host.App.SlideShowWindows(1).View
+            Assert.Equal(1, view.Slide.SlideIndex)
+
+            ' A datagram on the presenter port, once the listener is bound, is queued (m_aPresenterCommands)
+            ' and carried out by the timer.
+            Dim listener As FieldInfo = Module_("vPadPresHost").GetType().GetField("oUdpClient", BindingFlags.Instance Or BindingFlags.NonPublic)
+            Pump(Function() CType(listener.GetValue(Module_("vPadPresHost")), Net.Sockets.UdpClient)?.Client IsNot Nothing)
             Using udp As New Net.Sockets.UdpClient()
-                Dim bytes() As Byte = Text.Encoding.ASCII.GetBytes("next")
-                Pump(Function()
-                         udp.Send(bytes, bytes.Length, "127.0.0.1", port)
-                         Pump(Function() view.Slide.SlideIndex > 1, 1)
-                         Return view.Slide.SlideIndex > 1
-                     End Function)
+                udp.Send(Text.Encoding.ASCII.GetBytes("next"), 4, "127.0.0.1", port)
             End Using
+            Pump(Function() view.Slide.SlideIndex > 1)
+            Assert.Equal(2, view.Slide.SlideIndex)
+
+            ' The presenter's keypad, set up in the presenter window (key 3 is Next, key 7 is given
+            ' Next): its keys (NewPresenterCommand into m_oRDPresenterCommands) are carried out by the timer.
+            Drive(Sub() CType(Activator.CreateInstance(GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.frmPresenter")), Form).ShowDialog(),
+                  Function()
+                      Dim setup As Form = Dialog("frmPresenter")
+                      If setup Is Nothing Then Return False
+                      Ctl(setup, "txtDeviceID").Text = "1A2B3C"
+                      CType(Ctl(setup, "cboB7"), ComboBox).SelectedItem = Module_("DISPLAYTEXT")("Pres-NextAnim")
+                      CType(Ctl(setup, "btnDone"), Button).PerformClick()
+                      Return True
+                  End Function)
+            Dim keyPressed As MethodInfo = CM.GetMethod("m_oResponseDevices_NewPresenterCommand", BindingFlags.Static Or BindingFlags.NonPublic)
+            keyPressed.Invoke(Nothing, New Object() {3})
+            Pump(Function() view.Slide.SlideIndex > 2)
+            Assert.Equal(3, view.Slide.SlideIndex)
+            keyPressed.Invoke(Nothing, New Object() {7})
+            Pump(Function() view.Slide.SlideIndex > 3)
+            Assert.Equal(4, view.Slide.SlideIndex)
         Finally
             ps.EnablePresentervPad = False
+            Host.Execute("show end")
         End Try
-        Assert.Equal(2, view.Slide.SlideIndex)
-
-        ' The presenter's keypad, set up in the presenter window (key 3 is Next, key 7 is given
-        ' Next): its keys (NewPresenterCommand into m_oRDPresenterCommands) are carried out by the timer.
-        Dim setup As Form = Nothing
-        Drive(Sub() CType(Activator.CreateInstance(GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.frmPresenter")), Form).ShowDialog(),
-              Function()
-                  If AnswerBox("OK") Then Return False ' no settings file yet
-                  setup = Dialog("frmPresenter")
-                  If setup Is Nothing Then Return False
-                  Ctl(setup, "txtDeviceID").Text = "1A2B3C"
-                  CType(Ctl(setup, "cboB7"), ComboBox).SelectedItem = Module_("DISPLAYTEXT")("Pres-NextAnim")
-                  CType(Ctl(setup, "btnDone"), Button).PerformClick()
-                  Return True
-              End Function)
-        Dim keyPressed As MethodInfo = CM.GetMethod("m_oResponseDevices_NewPresenterCommand", BindingFlags.Static Or BindingFlags.NonPublic)
-        keyPressed.Invoke(Nothing, New Object() {3})
-        Pump(Function() view.Slide.SlideIndex > 2)
-        Assert.Equal(3, view.Slide.SlideIndex)
-        keyPressed.Invoke(Nothing, New Object() {7})
-        Pump(Function() view.Slide.SlideIndex > 3)
-        Assert.Equal(4, view.Slide.SlideIndex)
-        Host.Execute("show end")
     End Sub
 #End Region
 

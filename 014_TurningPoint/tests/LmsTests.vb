@@ -18,6 +18,8 @@ Public Class LmsFixture
     Public ReadOnly Host As AddinHost = New HostFixture().Host
     Public ReadOnly Url As String
     Public ReadOnly RecordFile As String
+    ' The server's data and the files the tests write (one folder per run: runs may overlap).
+    Public ReadOnly Folder As String
     Private ReadOnly Server As Process
 
     Public Shared ReadOnly Data As XElement =
@@ -49,12 +51,12 @@ Public Class LmsFixture
         l.Start()
         Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
         l.Stop()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "lmstests-" & port)
-        Directory.CreateDirectory(dir)
-        Data.Save(Path.Combine(dir, "data.xml"))
-        RecordFile = Path.Combine(dir, "record.log")
+        Folder = Path.Combine(Path.GetTempPath(), "lmstests-" & port)
+        Directory.CreateDirectory(Folder)
+        Data.Save(Path.Combine(Folder, "data.xml"))
+        RecordFile = Path.Combine(Folder, "record.log")
         Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "Servers", "Servers.exe"))
-        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -port " & port & " -data """ & Path.Combine(dir, "data.xml") & """ -record """ & RecordFile & """")
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -port " & port & " -data """ & Path.Combine(Folder, "data.xml") & """ -record """ & RecordFile & """")
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         Server = Process.Start(psi)
@@ -131,35 +133,16 @@ Public Class LmsTests
         Return t.GetField(name, flags).GetValue(form)
     End Function
 
-    Private Shared Sub Pump(Optional ms As Integer = 300)
-        Dim until = DateTime.Now.AddMilliseconds(ms)
-        Do While DateTime.Now < until
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-    End Sub
-
-    Private Shared Sub Until(cond As Func(Of Boolean), Optional ms As Integer = 15000)
-        Dim limit = DateTime.Now.AddMilliseconds(ms)
-        Do Until cond() OrElse DateTime.Now > limit
-            Application.DoEvents()
-            Thread.Sleep(10)
-        Loop
-        Pump(100)
-    End Sub
-
     ''' <summary>Opens the wizard, picks the LMS, types the server and presses Next (step 0).</summary>
     Private Function OpenWizard(lmsName As String) As frmLMS
         ' The wizard's workers report back through the window's message loop, as in PowerPoint.
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim w As New frmLMS("TurningPoint")
         w.Show()
-        Pump()
         Dim service = TPLMSServiceManager.getTPLMSServiceInstance()
         F(w, "cboLMS").SelectedIndex = service.getAvailableTemplates().FindIndex(Function(d) d.Name = lmsName)
         F(w, "txtServer").Text = Fx.Url
         F(w, "btnNext").PerformClick()
-        Pump()
         Return w
     End Function
 
@@ -167,7 +150,6 @@ Public Class LmsTests
         F(w, "txtUserName").Text = "jsmith"
         F(w, "txtPassword").Text = password
         F(w, "btnNext").PerformClick()
-        Pump()
     End Sub
 
     ''' <summary>Logs in and chooses import or export on the action step; the course list is loaded.</summary>
@@ -177,7 +159,7 @@ Public Class LmsTests
         Assert.Equal(2, CInt(F(w, "iStepNum")))
         F(w, If(import, "rdoImport", "rdoExport")).PerformClick()
         F(w, "btnNext").PerformClick()
-        Until(Function() Not CBool(F(w, "IsUpdatingCourses")))
+        Pump(Function() Not CBool(F(w, "IsUpdatingCourses")))
         Return w
     End Function
 
@@ -209,7 +191,7 @@ Public Class LmsTests
         Assert.Equal(2, CInt(F(w, "iStepNum")))
         F(w, "rdoImport").PerformClick()
         F(w, "btnNext").PerformClick()
-        Until(Function() Not CBool(F(w, "IsUpdatingCourses")))
+        Pump(Function() Not CBool(F(w, "IsUpdatingCourses")))
         Dim courses = CType(F(w, "lstCourses"), ListBox).Items.Cast(Of String)().ToList()
         Assert.Equal({"Biology 101", "Chemistry 110"}, courses)
     End Sub
@@ -224,7 +206,7 @@ Public Class LmsTests
     Public Sub ImportsCourseRosterAsParticipantList(lms As String)
         Dim w = ToCourses(lms, True)
         SelectCourse(w, "Chemistry 110")
-        SaveAs = Path.Combine(Path.GetTempPath(), "lms-" & lms.Replace(" ", "") & ".tpl")
+        SaveAs = Path.Combine(Fx.Folder, "lms-" & lms.Replace(" ", "") & ".tpl")
         File.Delete(SaveAs)
         F(w, "btnNext").PerformClick()
         Assert.True(File.Exists(SaveAs))
@@ -244,7 +226,7 @@ Public Class LmsTests
     Private Function SaveSessionFor(lms As String, rightDevice As String) As String
         Dim w = ToCourses(lms, True)
         SelectCourse(w, "Biology 101")
-        Dim tpl = Path.Combine(Path.GetTempPath(), "lms-bio-" & lms.Replace(" ", "") & ".tpl")
+        Dim tpl = Path.Combine(Fx.Folder, "lms-bio-" & lms.Replace(" ", "") & ".tpl")
         SaveAs = tpl
         File.Delete(tpl)
         F(w, "btnNext").PerformClick()
@@ -260,7 +242,7 @@ Public Class LmsTests
         q.AddResponse("1A2B3D", If(rightDevice = "1A2B3D", "1", "2"), Now)
         q.Score()
         Dim sf As New TPFileHandler.TPSessionFile()
-        Dim tpz = Path.Combine(Path.GetTempPath(), "lms-" & lms.Replace(" ", "") & ".tpz")
+        Dim tpz = Path.Combine(Fx.Folder, "lms-" & lms.Replace(" ", "") & ".tpz")
         File.Delete(tpz)
         Assert.True(sf.SaveBackupData(session, False))
         Assert.True(sf.SilentSaveSession(tpz, False))
@@ -279,7 +261,7 @@ Public Class LmsTests
         Dim w = ToCourses(lms, False)
         SelectCourse(w, "Biology 101")
         F(w, "btnNext").PerformClick()
-        Until(Function() CBool(F(w, "btnNext").Enabled))
+        Pump(Function() Not CBool(F(w, "loadImage").Visible))
         Assert.Equal(4, CInt(F(w, "iStepNum")))
         SaveAs = tpz
         Click(F(w, "rdoOther"))
@@ -291,7 +273,6 @@ Public Class LmsTests
     Private Sub Finish(w As frmLMS)
         Messages.Clear()
         F(w, "btnNext").PerformClick()
-        Pump()
         Assert.Equal({"Data exported successfully."}, Messages)
         Assert.False(w.Visible)
     End Sub

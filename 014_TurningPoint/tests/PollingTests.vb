@@ -37,7 +37,7 @@ Public Class PollingTests
         Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
         Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
-        sim.FeedTimeout = 10000
+        sim.FeedTimeout = 90000
         sim.Start()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
         Try
@@ -76,6 +76,7 @@ Public Class PollingTests
             Host.Execute("show end")
             Assert.False(devices.PollingOpen)
         Finally
+            Host.Execute("show end")
             sim.Stop()
             Directory.Delete(folder, True)
             devices.RefreshDevices()

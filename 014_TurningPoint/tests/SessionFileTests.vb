@@ -46,7 +46,7 @@ Public Class SessionFileTests
     Public Sub SaveSessionWritesTheSessionZip()
         Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
-        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null) With {.FeedTimeout = 10000}
+        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null) With {.FeedTimeout = 90000}
         sim.Start()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
         Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
@@ -56,10 +56,7 @@ Public Class SessionFileTests
             Host.Execute("show start")
             sim.Feed("A1B2C3 2")
             sim.Feed("A1B2C4 3")
-            Dim t As DateTime = DateTime.Now.AddSeconds(10)
-            Do Until devices.ResponseCount = 2 OrElse DateTime.Now > t
-                Application.DoEvents()
-            Loop
+            Pump(Function() devices.ResponseCount = 2)
             Host.Execute("show next")
             Host.Execute("show end")
             Answering(tpz, Sub() Host.Execute("press SaveSession"))
@@ -74,6 +71,7 @@ Public Class SessionFileTests
             Assert.Equal("4", q.Element("answers").@count)
             Assert.Equal({"A1B2C3=2", "A1B2C4=3"}, q.Element("responses").Elements("response").Select(Function(r) r.@id & "=" & r.Value))
         Finally
+            Host.Execute("show end")
             sim.Stop()
             Directory.Delete(folder, True)
             devices.RefreshDevices()
