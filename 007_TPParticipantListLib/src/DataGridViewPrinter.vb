@@ -59,24 +59,34 @@ Public Class DataGridViewPrinter
     ''' Draws the next page. Returns True while rows are left for another page.
     ''' </summary>
     Public Function DrawDataGridView(ByVal g As Graphics) As Boolean
+        ' Under Mono a printer's Graphics places text in points whatever PageUnit is and sizes it
+        ' as the screen does; lines follow PageUnit. On paper the page is measured as the preview
+        ' measures it (on a screen bitmap) and drawn in points scaled to hundredths of an inch, so
+        ' that text and lines land where the preview shows them.
+        Dim gMeasure As Graphics = g
+        If Not mDocument.PrintController.IsPreview AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+            gMeasure = Graphics.FromImage(New Bitmap(1, 1))
+            g.PageUnit = GraphicsUnit.Point
+            g.Transform = New Drawing2D.Matrix(0.72F, 0, 0, 0.72F, 0, 0)
+        End If
         Dim rcPage As Rectangle = mDocument.DefaultPageSettings.Bounds
         Dim oMargins As Margins = mDocument.DefaultPageSettings.Margins
         Dim fLeft As Single = rcPage.Left + oMargins.Left
         Dim fTop As Single = rcPage.Top + oMargins.Top
         Dim fWidth As Single = rcPage.Width - oMargins.Left - oMargins.Right
         Dim fBottom As Single = rcPage.Bottom - oMargins.Bottom
-        Dim fRowHeight As Single = mCellFont.GetHeight(g) + 6
-        Dim fHeaderHeight As Single = mHeaderFont.GetHeight(g) + 6
+        Dim fRowHeight As Single = mCellFont.GetHeight(gMeasure) + 6
+        Dim fHeaderHeight As Single = mHeaderFont.GetHeight(gMeasure) + 6
         Dim oFormat As New StringFormat(StringFormatFlags.NoWrap)
         oFormat.Trimming = StringTrimming.EllipsisCharacter
         oFormat.LineAlignment = StringAlignment.Center
 
-        If mPage = 0 Then MeasureColumns(g, fWidth)
+        If mPage = 0 Then MeasureColumns(gMeasure, fWidth)
         mPage += 1
 
         ' Title and date on every page.
         g.DrawString(mTitle, mTitleFont, Brushes.Black, fLeft, fTop)
-        fTop += mTitleFont.GetHeight(g) + 2
+        fTop += mTitleFont.GetHeight(gMeasure) + 2
         g.DrawString(Language.DISPLAYTEXT("PrintedOn:") & " " & Now.ToString, mCellFont, Brushes.Black, fLeft, fTop)
         fTop += fRowHeight + 4
 
@@ -108,6 +118,7 @@ Public Class DataGridViewPrinter
 
         ' Page number at the bottom.
         g.DrawString(CStr(mPage), mCellFont, Brushes.Black, fLeft + fWidth / 2, fBottom)
+        If gMeasure IsNot g Then gMeasure.Dispose()
 
         Return mNextRow < mGrid.Rows.Count
     End Function

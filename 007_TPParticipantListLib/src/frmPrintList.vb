@@ -135,7 +135,7 @@ Public Class frmPrintList
     Dim int As Integer
     Dim DispIndex As Integer
 
-    GridView = New DataGridView
+    GridView = New DataGridView With {.AllowUserToAddRows = False}
     ReDim DataList(mGrid.Columns.Count - 1)
     Dim InArray(mGrid.Rows.Count - 1) As DataGridViewRow
     mGrid.Rows.CopyTo(InArray, 0)
@@ -159,12 +159,11 @@ Public Class frmPrintList
 
     GridView.Columns.AddRange(DataList)
 
-    If Not InArray.Length <= 1 Then
+    If Not InArray.Length < 1 Then
 
-      ' A new grid already has its one blank new row, so adding Length - 1 rows gives one row per
-      ' source row. For example, 5 source rows give 1 + 4 = 5. Rows.Add needs a count of at least
-      ' 1, hence the guard.
-      GridView.Rows.Add(InArray.Length - 1)
+      ' One row per source row; the grid has no blank new row (under Mono values written into it
+      ' are lost). Rows.Add needs a count of at least 1, hence the guard.
+      GridView.Rows.Add(InArray.Length)
 
     End If
 
