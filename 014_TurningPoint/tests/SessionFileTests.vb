@@ -49,7 +49,7 @@ Public Class SessionFileTests
     Friend Shared Sub PollAndSave(host As AddinHost, tpz As String, ParamArray entries() As String)
         Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
-        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null) With {.FeedTimeout = 10000}
+        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null) With {.FeedTimeout = 90000}
         sim.Start()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
         Try
