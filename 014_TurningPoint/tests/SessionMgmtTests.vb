@@ -29,7 +29,7 @@ Public Class SessionMgmtFixture
             CloseAll(Host) ' One open presentation: the session keeps a copy of each.
             Host.Execute("new")
             Answering("", Sub() Host.Execute("press Session")) ' Reset: a new session
-            ' Participants > Import Participant List (the second time: not again), then in the
+            ' Participants > Import Participant List (the second time it is not copied over again), then in the
             ' participant pane: choose the list, Use Selected List.
             Answering(list, Sub() Host.Execute("press ImportPartList"))
             Dim pane As String = "pane" & (Host.TaskPanes.Panes.FindLastIndex(Function(p) p.ContentControl.GetType().Name = "PartTaskPane") + 1)
