@@ -5,6 +5,8 @@
 //   tplicman.asmx  - the licence/roster web service of 010_LicenseManager (LicenseManagerService.cs)
 //   webpadhost.asmx - the web-polling service of 014's WebPadHost (WebPadService.cs)
 //   the learning-management-system services of 014's LMS adapters (LmsData.cs and Lms*Services.cs)
+//   standardsdownload.asmx - the standards download service of 014's Standards editor (StandardsService.cs)
+//   requestupdate.asmx - the update service of 014's Check for Update (UpdateService.cs)
 // More services are added by writing a SoapService subclass and listing it below.
 //
 // Start: mono Servers.exe [-port 8090] [-data ServerData.xml] [-record ServerRecord.log]
@@ -49,7 +51,9 @@ namespace Servers
                 new PerformanceMattersService(lms, "tests.cfc"),
                 new D2LAuthenticationService(lms), new D2LUserService(lms), new D2LGradeService(lms), new D2LRegistrationService(lms),
                 new WebCTService(lms, "Context"), new WebCTService(lms, "Calendar"), new WebCTService(lms, "GradeBook"),
-                new WebCTService(lms, "Mail"), new BlackboardService(lms));
+                new WebCTService(lms, "Mail"), new BlackboardService(lms),
+                new StandardsService(data.Element("Standards") ?? new XElement("Standards")),
+                new UpdateService(data.Element("Updates") ?? new XElement("Updates")));
             lms.BaseUrl = host.BaseUrl.TrimEnd('/');
             lms.StateFile = recordFile + ".lms.xml";
             host.Start();

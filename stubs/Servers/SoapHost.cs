@@ -1,6 +1,7 @@
 // Part of the stand-in servers (see Program.cs): the HTTP side. Listens on 127.0.0.1, hands each SOAP
 // POST to the service whose path ends the request's URL, writes the SOAP response or fault, answers
-// GET with 200 (alive checks) and appends every call to the record file.
+// GET with a file a service serves there, else with 200 (alive checks), and appends every call to the
+// record file.
 using System;
 using System.IO;
 using System.Linq;
@@ -29,6 +30,7 @@ namespace Servers
             this.recordFile = recordFile;
             BaseUrl = "http://127.0.0.1:" + port + "/";
             listener.Prefixes.Add(BaseUrl);
+            foreach (SoapService s in services) s.BaseUrl = BaseUrl;
         }
 
         public void Start()
@@ -55,6 +57,13 @@ namespace Servers
             string path = context.Request.Url.AbsolutePath;
             SoapService service = services.FirstOrDefault(s => path.EndsWith("/" + s.Path, StringComparison.OrdinalIgnoreCase));
 
+            byte[] file = context.Request.HttpMethod == "GET" ? services.Select(s => s.Get(path.TrimStart('/'))).FirstOrDefault(f => f != null) : null;
+            if (file != null)
+            {
+                context.Response.ContentLength64 = file.Length;
+                context.Response.OutputStream.Write(file, 0, file.Length);
+                return;
+            }
             if (context.Request.HttpMethod != "POST")
             {
                 Write(context.Response, 200, "text/plain",

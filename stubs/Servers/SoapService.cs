@@ -18,6 +18,9 @@ namespace Servers
     {
         public abstract string Path { get; }
         public abstract XNamespace Ns { get; }
+        // The server's address (http://127.0.0.1:PORT/), set by the host: a service's answers may name
+        // a file it serves there.
+        public string BaseUrl { get; set; }
         protected readonly Dictionary<string, Func<XElement, object>> Operations =
             new Dictionary<string, Func<XElement, object>>(StringComparer.Ordinal);
 
@@ -44,6 +47,9 @@ namespace Servers
                 default: return Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture);
             }
         }
+
+        // The file this service serves by GET at BaseUrl + path, or null when it has none there.
+        public virtual byte[] Get(string path) => null;
 
         // The text of a request parameter ("" when it was not sent).
         protected static string Arg(XElement call, string name) =>

@@ -328,7 +328,7 @@ Partial Public Class frmUpdateNotify2
                     DisplayUpdateError()
                 Else
                     If (System.IO.File.Exists(m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\TPUpdater.exe") = True) Then
-                        m_oUpdaterProc.StartInfo.FileName = m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\TPUpdater.exe"
+                        m_oUpdaterProc.StartInfo.FileName = IO.Path.Combine(m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath), "TPUpdater.exe")
                         m_oUpdaterProc.StartInfo.Arguments = """" & sLocalDir & "\" & _Filename & """ """ & m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\TurningPoint.exe"" " & """" & _Parameters & """"
                         m_oUpdaterProc.Start()
 
