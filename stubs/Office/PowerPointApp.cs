@@ -973,6 +973,7 @@ namespace Microsoft.Office.Interop.PowerPoint
         private readonly SlideShowWindow w;
         private int position;          // 1-based index into the presentation's slides
         private int click;             // builds done on the current slide
+        private int clicks = -1;       // the current slide's builds, as the show took them at its first click
         private int lastViewed;
         internal bool Ended;
         internal SlideShowView(SlideShowWindow win) { w = win; }
@@ -998,7 +999,7 @@ namespace Microsoft.Office.Interop.PowerPoint
             while (index <= Slides.Count && Slides[index - 1].SlideShowTransition.Hidden == MsoTriState.msoTrue) index++;
             if (index > Slides.Count) { Exit(); return; }
             if (position != 0) lastViewed = position;
-            position = index; click = 0; SlideElapsedTime = 0;
+            position = index; click = 0; clicks = -1; SlideElapsedTime = 0;
             App.OnSlideShowNextSlide(w);
         }
 
@@ -1009,7 +1010,10 @@ namespace Microsoft.Office.Interop.PowerPoint
             App.OnSlideShowOnNext(w);
             if (Ended) return;
             var s = Slide;
-            if (s != null && click < s.TimeLine.MainSequence.ClickCount)
+            // The show plays the builds the slide had when it was entered (effects added on entering are
+            // in, an effect removed while it plays is still counted), as PowerPoint does.
+            if (s != null && clicks < 0) clicks = s.TimeLine.MainSequence.ClickCount;
+            if (s != null && click < clicks)
             {
                 click++;
                 App.OnSlideShowNextBuild(w);
@@ -1037,7 +1041,7 @@ namespace Microsoft.Office.Interop.PowerPoint
             if (Ended) return;
             if (Index < 1 || Index > Slides.Count) throw new System.Runtime.InteropServices.COMException("SlideShowView.GotoSlide : Integer out of range.");
             if (position != 0) lastViewed = position;
-            position = Index; click = 0;
+            position = Index; click = 0; clicks = -1;
             App.OnSlideShowNextSlide(w);
         }
         public void First() => GotoSlide(1);

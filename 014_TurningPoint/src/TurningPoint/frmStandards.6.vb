@@ -164,7 +164,7 @@ Partial Public Class frmStandards
         Dim retStr As String
 
         If oNode.Name.ToUpper = "SUBJECT" Then
-            Return oNode.Attributes.Item("code").Value & " - " & oNode.InnerText
+            Return oNode.Attributes("code").Value & " - " & oNode.InnerText
         End If
 
         If oNode.HasChildNodes Then
