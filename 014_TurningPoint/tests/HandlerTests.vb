@@ -23,7 +23,7 @@ Public Class HandlerTests
     ''' Runs a modal call while a timer carries out the steps in turn; a step returns False while
     ''' its window is not there yet. A step that opens another modal window is answered by the next.
     ''' </summary>
-    Private Shared Sub Drive(modal As Action, ParamArray steps() As Func(Of Boolean))
+    Friend Shared Sub Drive(modal As Action, ParamArray steps() As Func(Of Boolean))
         Dim nextStep As Integer = 0, done As Integer = 0
         Dim fault As Exception = Nothing
         Dim deadline As DateTime = DateTime.Now.AddSeconds(30)
@@ -72,25 +72,25 @@ Public Class HandlerTests
     End Sub
 
     ''' <summary>The open modal window of the given type, or Nothing.</summary>
-    Private Shared Function Dialog(typeName As String) As Form
+    Friend Shared Function Dialog(typeName As String) As Form
         Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
     End Function
 
     ''' <summary>Presses a button of the newest message box; False while none is open.</summary>
-    Private Shared Function AnswerBox(button As String) As Boolean
+    Friend Shared Function AnswerBox(button As String) As Boolean
         Dim box As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
         If box Is Nothing Then Return False
         CType(Ctl(box, button), Button).PerformClick()
         Return True
     End Function
 
-    Private Shared Function Ctl(root As Control, name As String) As Control
+    Friend Shared Function Ctl(root As Control, name As String) As Control
         Dim c As Control = root.Controls.Find(name, True).FirstOrDefault()
         If c IsNot Nothing Then Return c
         Return All(root).First(Function(x) x.Text.Replace("&", "") = name)
     End Function
 
-    Private Shared Iterator Function All(root As Control) As IEnumerable(Of Control)
+    Friend Shared Iterator Function All(root As Control) As IEnumerable(Of Control)
         For Each c As Control In root.Controls
             Yield c
             For Each d As Control In All(c)
@@ -100,7 +100,7 @@ Public Class HandlerTests
     End Function
 
     ''' <summary>Raises a control's protected On... event method, as a user's input does.</summary>
-    Private Shared Sub Raise(c As Control, method As String, e As EventArgs)
+    Friend Shared Sub Raise(c As Control, method As String, e As EventArgs)
         c.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public, Nothing, New Type() {e.GetType()}, Nothing).Invoke(c, New Object() {e})
     End Sub
 

@@ -1,0 +1,276 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports System.Xml.Linq
+Imports Microsoft.Office.Interop
+Imports PowerPointHost
+Imports ReceiverSim
+Imports TurningPoint.Tests.HandlerTests
+
+''' <summary>
+''' The stand-in servers (licence/roster, standards, update) on a free port with the data written
+''' here, and the add-in's service settings pointed at them as PowerPoint's configuration would.
+''' </summary>
+Public Class ToolsFixture
+    Implements IDisposable
+    Public ReadOnly Host As AddinHost = New HostFixture().Host
+    Public ReadOnly Url As String
+    ' The install folder the update's installer (009's InstallInfo.exe) is given as its parameter.
+    Public ReadOnly InstallPath As String = Path.Combine(Path.GetTempPath(), "tools-install-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly Server As Process
+
+    Public Sub New()
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim installer As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "bin", "InstallInfo.exe"))
+        Dim data As XElement =
+            <Servers>
+                <LicenseManager privateKey="PLACEHOLDER_PRIVATE_KEY">
+                    <Faculty id="jsmith" password="teach123"/>
+                    <Class code="1001" name="Biology 101" faculty="jsmith">
+                        <Student device="1A2B3C" firstName="Ann" lastName="Lee" email="alee@example.edu" studentId="S1001"/>
+                    </Class>
+                    <Class code="1002" name="Biology 201" faculty="jsmith">
+                        <Student device="2B3C4D" firstName="Dan" lastName="Kim" email="dkim@example.edu" studentId="S2001"/>
+                        <Student device="2B3C4E" firstName="Eve" lastName="Novak" email="enovak@example.edu" studentId="S2002"/>
+                    </Class>
+                </LicenseManager>
+                <Standards>
+                    <Set state="WY" file="WY_Science.xml">
+                        <standards>
+                            <TITLE>Content Standards</TITLE>
+                            <SUBJECT code="SCI">Science</SUBJECT>
+                            <YEAR>2010</YEAR>
+                            <STANDARD>
+                                <GRADE code="9">Grade 9</GRADE>
+                                <TOPIC linkable="N"><![CDATA[Cell Biology]]>
+                                    <TOPIC linkable="Y" id="101" state_num="1.a"><![CDATA[Cells are enclosed by a membrane]]></TOPIC>
+                                </TOPIC>
+                            </STANDARD>
+                        </standards>
+                    </Set>
+                </Standards>
+                <Updates>
+                    <Update product="TurningPoint" version="9.1.0.0" date="2024-05-02" file="TPSetup.exe"
+                        parameters=<%= InstallPath %> releaseNotes="" source=<%= installer %>/>
+                </Updates>
+            </Servers>
+        Dim dataFile As String = Path.Combine(Path.GetTempPath(), "tools-" & port & ".xml")
+        data.Save(dataFile)
+        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "Servers", "Servers.exe"))
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -port " & port & " -data """ & dataFile & """ -record """ & dataFile & ".log""")
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Server = Process.Start(psi)
+        Server.StandardOutput.ReadLine() ' "Listening on ..."
+        Url = "http://127.0.0.1:" & port
+        Dim settings As Configuration.ApplicationSettingsBase = GetType(TurningPoint.Connect).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
+        settings("TurningPoint_WSStandards_StandardsDownload") = Url & "/standardsdownload.asmx"
+        settings("TurningPoint_TPUpdater_RequestUpdate") = Url & "/ttupdates/requestupdate.asmx"
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Server.HasExited Then Server.Kill()
+    End Sub
+End Class
+
+''' <summary>
+''' Issue 22's Tools jobs in the running host, from the ribbon (or Connect's callbacks that no
+''' ribbon control names), answered as a user would: host commands and the forms' own controls
+''' from a timer (HandlerTests.Drive).
+''' </summary>
+Public Class ToolsTests
+    Implements IClassFixture(Of ToolsFixture)
+    Private ReadOnly Fx As ToolsFixture
+    Private ReadOnly Host As AddinHost
+
+    Public Sub New(f As ToolsFixture)
+        Fx = f
+        Host = f.Host
+        Host.Execute("new")
+    End Sub
+
+    ''' <summary>The newest open modal window (the host's "dialog").</summary>
+    Private Shared Function Top() As Form
+        Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
+    End Function
+
+    ''' <summary>True when the newest modal window has this name or title.</summary>
+    Private Shared Function TopIs(nameOrTitle As String) As Boolean
+        Dim t As Form = Top()
+        Return t IsNot Nothing AndAlso (t.Name = nameOrTitle OrElse t.Text = nameOrTitle)
+    End Function
+
+    Private Function Run(ParamArray commands() As String) As Boolean
+        For Each c As String In commands
+            Host.Execute(c)
+        Next
+        Return True
+    End Function
+
+    <Fact>
+    Public Sub StandardsDownloadedListedAndAssignedToSlides()
+        Dim folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlvaTra", "Standards")
+        Dim userData As String = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.TPSessionManagementOther").GetField("USERAPPDATA").GetValue(Nothing)
+        Dim downloaded As String = Path.Combine(folder, "WY_Science.xml")
+        File.Delete(downloaded)
+        Host.Execute("press FourAnswer")
+        Host.Execute("press FourAnswer")
+        Try
+            Drive(Sub() Host.Press("Standards"),
+                  Function()
+                      If Dialog("frmStandards") Is Nothing Then Return False
+                      ' The window system activates a shown dialog (Xvfb without a window manager does not).
+                      Raise(Dialog("frmStandards"), "OnActivated", EventArgs.Empty)
+                      Return Run("click dialog Add/Remove")
+                  End Function,
+                  Function() Dialog("StandardsSelection") IsNot Nothing AndAlso Run("click dialog Wyoming", "click dialog Done"),
+                  Function()
+                      If Not TopIs("frmStandards") Then Return False
+                      Run("set dialog cboState WY - Wyoming")
+                      Assert.Equal("SCI - Science 2010", Ctl(Top(), "cboSubject").Text)
+                      Assert.Equal("9 - Grade 9", Ctl(Top(), "cboGrade").Text)
+                      Dim tree As TreeView = Ctl(Top(), "tvwStans")
+                      tree.SelectedNode = tree.Nodes(0).Nodes(0).Nodes(0)
+                      Raise(tree, "OnDoubleClick", EventArgs.Empty)
+                      Return Run("click dialog Done")
+                  End Function)
+            Assert.True(File.Exists(downloaded))
+            For Each s As PowerPoint.Slide In Host.App.ActivePresentation.Slides
+                Assert.Equal("1.a - Cells are enclosed by a membrane" & Module_("m_oSettings").DEL3 & "101", s.Tags("TPStandards"))
+            Next
+            Assert.Equal("WY - Wyoming", XDocument.Load(Path.Combine(userData, "Standards.xml")).Root.Element("DefaultState").Value)
+        Finally
+            File.Delete(downloaded)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UpdateDownloadedAndInstalledByTPUpdater()
+        Dim info As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Northwind Devices", "DraleZa", "Common", "info.xml")
+        Dim clicked As Boolean = False
+        Try
+            ' The check runs on its own thread; its window opens on the host's.
+            Drive(Sub()
+                      Host.Press("CheckForUpdate")
+                      Pump(Function() clicked AndAlso Dialog("frmUpdateNotify2") Is Nothing, 60)
+                  End Sub,
+                  Function()
+                      If Dialog("frmUpdateNotify2") Is Nothing Then Return False
+                      Assert.Equal("9.1.0.0", Ctl(Top(), "lblversion2").Text)
+                      clicked = Run("click dialog btnUpdate")
+                      Return clicked
+                  End Function)
+            ' TPUpdater (003) runs the downloaded installer with the update's parameters.
+            Pump(Function() File.Exists(info) AndAlso File.ReadAllText(info).Contains(Fx.InstallPath), 60)
+            Assert.Contains("<installpath>" & Fx.InstallPath & "</installpath>", File.ReadAllText(info))
+        Finally
+            Try
+                Module_("m_oUpdaterProc").Kill()
+            Catch ex As Exception
+            End Try
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EnterpriseManagerImportsTheClassRoster()
+        Dim tpl As String = Path.Combine(Path.GetTempPath(), "em-" & Guid.NewGuid().ToString("N") & ".tpl")
+        Dim refused As String = Nothing
+        Drive(Sub() Host.Press("controlEnterpriseManager"),
+              Function()
+                  If Dialog("frmEntMan") Is Nothing Then Return False
+                  Run("set dialog server " & Fx.Url, "set dialog uname jsmith", "set dialog pass wrong", "click dialog Next")
+                  refused = Ctl(Top(), "lblBad").Text
+                  Return Run("set dialog pass teach123", "click dialog Next", "set dialog cboList 1002 Biology 201", "click dialog Finish")
+              End Function,
+              Function()
+                  If Dialog("DialogForm") Is Nothing Then Return False
+                  All(Top()).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = tpl
+                  Return Run("click dialog Save")
+              End Function,
+              Function() AnswerBox("OK"))
+        Try
+            Assert.Equal(Module_("DISPLAYTEXT")("EntMan-ConnectFail"), refused)
+            Assert.Equal({"2B3C4D Kim Dan", "2B3C4E Novak Eve"},
+                         XDocument.Load(tpl).Descendants("participant").Select(Function(p) p.@id & " " & p.<lastname>.Value & " " & p.<firstname>.Value))
+        Finally
+            File.Delete(tpl)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ParticipantListToggleShowsAndHidesThePane()
+        Dim pane = Host.TaskPanes.Panes.Last(Function(p) p.ContentControl.GetType().Name = "PartTaskPane")
+        Dim shown As Boolean = pane.Visible
+        Host.Press("controlParticipantList")
+        Assert.Equal(Not shown, pane.Visible)
+        Host.Press("controlParticipantList")
+        Assert.Equal(shown, pane.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ResponseDeviceWizardOpensTheSettings()
+        Drive(Sub() Host.Press("controlResponseDeviceWizard"), Function() Dialog("frmSettings") IsNot Nothing AndAlso Run("click dialog Done"))
+    End Sub
+
+    ''' <summary>The log-in encrypts with the first commit's all-zero DES key (kept): it ends in the code's own message.</summary>
+    <Fact>
+    Public Sub ZalveFenLoginEndsInTheCodesMessage()
+        Dim message As String = Nothing
+        Drive(Sub() Host.Press("controlZalveFen"),
+              Function() Dialog("frmZalveFen") IsNot Nothing AndAlso
+                  Run("set dialog txtServer " & Fx.Url, "set dialog txtUsername jsmith", "set dialog txtPassword teach123", "click dialog Login", "click dialog Cancel"),
+              Function()
+                  If Dialog("MessageBoxForm") Is Nothing Then Return False
+                  message = Top().GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Top())
+                  Return AnswerBox("OK")
+              End Function)
+        Assert.Equal(Module_("DISPLAYTEXT")("VntPnt-NotFound"), message)
+    End Sub
+
+    ''' <summary>
+    ''' A rule built in the Conditional Branching window (majority for "No" on slide 1 goes to slide
+    ''' 3): with the keypads' majority for No the show goes from slide 1 to slide 3.
+    ''' </summary>
+    <Fact>
+    Public Sub ConditionalBranchingRuleSendsTheShowToItsSlide()
+        Host.Execute("press YesNo")
+        Host.Execute("press FourAnswer")
+        Host.Execute("press FourAnswer")
+        Drive(Sub() Host.Press("ConditionalBranching"),
+              Function() Dialog("frmBranchingRules") IsNot Nothing AndAlso Run("set dialog cboSlides 1 Do you agree?", "click dialog Add"),
+              Function() TopIs("Condition") AndAlso Run("set dialog ListBox Majority Rules", "click dialog OK"),
+              Function() TopIs("frmBranchingRules") AndAlso Run("click dialog Majority Rules"),
+              Function() TopIs("Compound Condition") AndAlso Run("click dialog Selected Answer"),
+              Function() TopIs("Answer Selection") AndAlso Run("set dialog ListView 2 No", "click dialog OK"),
+              Function() TopIs("Compound Condition") AndAlso Run("click dialog OK"),
+              Function() TopIs("frmBranchingRules") AndAlso Run("click dialog Slide Selection"),
+              Function() TopIs("Slide Selection") AndAlso Run("set dialog ListView 3 Make a selection", "click dialog OK"),
+              Function() TopIs("frmBranchingRules") AndAlso Run("click dialog bOK"))
+
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
+        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
+        sim.Start()
+        Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
+        Try
+            Drive(Sub() devices.RefreshDevices(), Function() AnswerBox("OK"))
+            Host.Execute("show start")
+            For Each entry As String In {"A1B2C3 2", "A1B2C4 2", "A1B2C5 1"}
+                sim.Feed(entry)
+            Next
+            Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
+            Pump(Function() devices.DeviceData.DeviceIDs.Count = 3)
+            Host.Execute("show next")
+            Assert.Equal("2;2;1;", slide.Tags("Responses"))
+            Host.Execute("show next")
+            Assert.Equal(3, Host.App.SlideShowWindows(1).View.Slide.SlideIndex)
+        Finally
+            If Host.App.SlideShowWindows.Count > 0 Then Host.Execute("show end")
+            sim.Stop()
+            Directory.Delete(folder, True)
+            devices.RefreshDevices()
+        End Try
+    End Sub
+End Class
