@@ -9,16 +9,46 @@ Imports TurningPoint.LMS.API
 Imports TurningPoint.TPSessionLibrary
 
 ''' <summary>
-''' The LMS stand-in (stubs/Servers, out/stubs/Servers/Servers.exe) on a free port with the data
-''' written here, and the add-in started in the host example (the LMS wizard reads its settings).
+''' The stand-in servers (stubs/Servers, out/stubs/Servers/Servers.exe) on a free port with the
+''' given data; Dispose stops them.
 ''' </summary>
-Public Class LmsFixture
+Public Class StandInServers
     Implements IDisposable
-    ' The one add-in host of the test process (HostFixture): the add-in's module state is process-wide.
-    Public ReadOnly Host As AddinHost = New HostFixture().Host
     Public ReadOnly Url As String
     Public ReadOnly RecordFile As String
     Private ReadOnly Server As Process
+
+    Public Sub New(name As String, data As XElement)
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), name & "-" & port)
+        Directory.CreateDirectory(dir)
+        data.Save(Path.Combine(dir, "data.xml"))
+        RecordFile = Path.Combine(dir, "record.log")
+        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "Servers", "Servers.exe"))
+        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -port " & port & " -data """ & Path.Combine(dir, "data.xml") & """ -record """ & RecordFile & """")
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        Server = Process.Start(psi)
+        Server.StandardOutput.ReadLine() ' "Listening on ..."
+        Url = "http://127.0.0.1:" & port
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not Server.HasExited Then Server.Kill()
+    End Sub
+End Class
+
+''' <summary>
+''' The LMS stand-in with the data written here, and the add-in started in the host example (the
+''' LMS wizard reads its settings).
+''' </summary>
+Public Class LmsFixture
+    Inherits StandInServers
+    ' The one add-in host of the test process (HostFixture): the add-in's module state is process-wide.
+    Public ReadOnly Host As AddinHost = New HostFixture().Host
 
     Public Shared ReadOnly Data As XElement =
         <ServerData>
@@ -45,25 +75,7 @@ Public Class LmsFixture
         </ServerData>
 
     Public Sub New()
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "lmstests-" & port)
-        Directory.CreateDirectory(dir)
-        Data.Save(Path.Combine(dir, "data.xml"))
-        RecordFile = Path.Combine(dir, "record.log")
-        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "Servers", "Servers.exe"))
-        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -port " & port & " -data """ & Path.Combine(dir, "data.xml") & """ -record """ & RecordFile & """")
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        Server = Process.Start(psi)
-        Server.StandardOutput.ReadLine() ' "Listening on ..."
-        Url = "http://127.0.0.1:" & port
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Server.HasExited Then Server.Kill()
+        MyBase.New("lmstests", Data)
     End Sub
 End Class
 

@@ -7,71 +7,53 @@ Imports ReceiverSim
 Imports TurningPoint.Tests.HandlerTests
 
 ''' <summary>
-''' The stand-in servers (licence/roster, standards, update) on a free port with the data written
-''' here, and the add-in's service settings pointed at them as PowerPoint's configuration would.
+''' The stand-in servers (licence/roster, standards, update) with the data written here, and the
+''' add-in's service settings pointed at them as PowerPoint's configuration would.
 ''' </summary>
 Public Class ToolsFixture
-    Implements IDisposable
+    Inherits StandInServers
     Public ReadOnly Host As AddinHost = New HostFixture().Host
-    Public ReadOnly Url As String
     ' The install folder the update's installer (009's InstallInfo.exe) is given as its parameter.
-    Public ReadOnly InstallPath As String = Path.Combine(Path.GetTempPath(), "tools-install-" & Guid.NewGuid().ToString("N"))
-    Private ReadOnly Server As Process
+    Public Shared ReadOnly InstallPath As String = Path.Combine(Path.GetTempPath(), "tools-install-" & Guid.NewGuid().ToString("N"))
+    Private Shared ReadOnly Installer As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "bin", "InstallInfo.exe"))
+    Private Shared ReadOnly Data As XElement =
+        <Servers>
+            <LicenseManager privateKey="PLACEHOLDER_PRIVATE_KEY">
+                <Faculty id="jsmith" password="teach123"/>
+                <Class code="1001" name="Biology 101" faculty="jsmith">
+                    <Student device="1A2B3C" firstName="Ann" lastName="Lee" email="alee@example.edu" studentId="S1001"/>
+                </Class>
+                <Class code="1002" name="Biology 201" faculty="jsmith">
+                    <Student device="2B3C4D" firstName="Dan" lastName="Kim" email="dkim@example.edu" studentId="S2001"/>
+                    <Student device="2B3C4E" firstName="Eve" lastName="Novak" email="enovak@example.edu" studentId="S2002"/>
+                </Class>
+            </LicenseManager>
+            <Standards>
+                <Set state="WY" file="WY_Science.xml">
+                    <standards>
+                        <TITLE>Content Standards</TITLE>
+                        <SUBJECT code="SCI">Science</SUBJECT>
+                        <YEAR>2010</YEAR>
+                        <STANDARD>
+                            <GRADE code="9">Grade 9</GRADE>
+                            <TOPIC linkable="N"><![CDATA[Cell Biology]]>
+                                <TOPIC linkable="Y" id="101" state_num="1.a"><![CDATA[Cells are enclosed by a membrane]]></TOPIC>
+                            </TOPIC>
+                        </STANDARD>
+                    </standards>
+                </Set>
+            </Standards>
+            <Updates>
+                <Update product="TurningPoint" version="9.1.0.0" date="2024-05-02" file="TPSetup.exe"
+                    parameters=<%= InstallPath %> releaseNotes="" source=<%= Installer %>/>
+            </Updates>
+        </Servers>
 
     Public Sub New()
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim port As Integer = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Dim installer As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "bin", "InstallInfo.exe"))
-        Dim data As XElement =
-            <Servers>
-                <LicenseManager privateKey="PLACEHOLDER_PRIVATE_KEY">
-                    <Faculty id="jsmith" password="teach123"/>
-                    <Class code="1001" name="Biology 101" faculty="jsmith">
-                        <Student device="1A2B3C" firstName="Ann" lastName="Lee" email="alee@example.edu" studentId="S1001"/>
-                    </Class>
-                    <Class code="1002" name="Biology 201" faculty="jsmith">
-                        <Student device="2B3C4D" firstName="Dan" lastName="Kim" email="dkim@example.edu" studentId="S2001"/>
-                        <Student device="2B3C4E" firstName="Eve" lastName="Novak" email="enovak@example.edu" studentId="S2002"/>
-                    </Class>
-                </LicenseManager>
-                <Standards>
-                    <Set state="WY" file="WY_Science.xml">
-                        <standards>
-                            <TITLE>Content Standards</TITLE>
-                            <SUBJECT code="SCI">Science</SUBJECT>
-                            <YEAR>2010</YEAR>
-                            <STANDARD>
-                                <GRADE code="9">Grade 9</GRADE>
-                                <TOPIC linkable="N"><![CDATA[Cell Biology]]>
-                                    <TOPIC linkable="Y" id="101" state_num="1.a"><![CDATA[Cells are enclosed by a membrane]]></TOPIC>
-                                </TOPIC>
-                            </STANDARD>
-                        </standards>
-                    </Set>
-                </Standards>
-                <Updates>
-                    <Update product="TurningPoint" version="9.1.0.0" date="2024-05-02" file="TPSetup.exe"
-                        parameters=<%= InstallPath %> releaseNotes="" source=<%= installer %>/>
-                </Updates>
-            </Servers>
-        Dim dataFile As String = Path.Combine(Path.GetTempPath(), "tools-" & port & ".xml")
-        data.Save(dataFile)
-        Dim exe As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "stubs", "Servers", "Servers.exe"))
-        Dim psi As New ProcessStartInfo("mono", """" & exe & """ -port " & port & " -data """ & dataFile & """ -record """ & dataFile & ".log""")
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        Server = Process.Start(psi)
-        Server.StandardOutput.ReadLine() ' "Listening on ..."
-        Url = "http://127.0.0.1:" & port
+        MyBase.New("toolstests", Data)
         Dim settings As Configuration.ApplicationSettingsBase = GetType(TurningPoint.Connect).Assembly.GetType("My.MySettings").GetProperty("Default").GetValue(Nothing)
         settings("TurningPoint_WSStandards_StandardsDownload") = Url & "/standardsdownload.asmx"
         settings("TurningPoint_TPUpdater_RequestUpdate") = Url & "/ttupdates/requestupdate.asmx"
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not Server.HasExited Then Server.Kill()
     End Sub
 End Class
 
@@ -163,8 +145,8 @@ Public Class ToolsTests
                       Return clicked
                   End Function)
             ' TPUpdater (003) runs the downloaded installer with the update's parameters.
-            Pump(Function() File.Exists(info) AndAlso File.ReadAllText(info).Contains(Fx.InstallPath), 60)
-            Assert.Contains("<installpath>" & Fx.InstallPath & "</installpath>", File.ReadAllText(info))
+            Pump(Function() File.Exists(info) AndAlso File.ReadAllText(info).Contains(ToolsFixture.InstallPath), 60)
+            Assert.Contains("<installpath>" & ToolsFixture.InstallPath & "</installpath>", File.ReadAllText(info))
         Finally
             Try
                 Module_("m_oUpdaterProc").Kill()
