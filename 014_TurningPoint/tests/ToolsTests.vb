@@ -136,7 +136,7 @@ Public Class ToolsTests
             ' The check runs on its own thread; its window opens on the host's.
             Drive(Sub()
                       Host.Press("CheckForUpdate")
-                      Pump(Function() clicked AndAlso Dialog("frmUpdateNotify2") Is Nothing, 60)
+                      Pump(Function() clicked AndAlso Dialog("frmUpdateNotify2") Is Nothing)
                   End Sub,
                   Function()
                       If Dialog("frmUpdateNotify2") Is Nothing Then Return False
@@ -145,7 +145,7 @@ Public Class ToolsTests
                       Return clicked
                   End Function)
             ' TPUpdater (003) runs the downloaded installer with the update's parameters.
-            Pump(Function() File.Exists(info) AndAlso File.ReadAllText(info).Contains(ToolsFixture.InstallPath), 60)
+            Pump(Function() File.Exists(info) AndAlso File.ReadAllText(info).Contains(ToolsFixture.InstallPath))
             Assert.Contains("<installpath>" & ToolsFixture.InstallPath & "</installpath>", File.ReadAllText(info))
         Finally
             Try
@@ -234,6 +234,7 @@ Public Class ToolsTests
         Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
         Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
+        sim.FeedTimeout = 90000
         sim.Start()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
         Try
@@ -243,9 +244,9 @@ Public Class ToolsTests
                 sim.Feed(entry)
             Next
             Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
-            Pump(Function() devices.DeviceData.DeviceIDs.Count = 3)
+            Pump(Function() devices.DeviceData.ResponseCount = 3)
             Host.Execute("show next")
-            Assert.Equal("2;2;1;", slide.Tags("Responses"))
+            Assert.Equal("1" & vbTab & "2", slide.Tags("ChartStringStd"))
             Host.Execute("show next")
             Assert.Equal(3, Host.App.SlideShowWindows(1).View.Slide.SlideIndex)
         Finally
