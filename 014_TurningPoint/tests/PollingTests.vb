@@ -32,17 +32,33 @@ Public Class PollingTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub KeypadAnswersReachChartCounterAndSession()
+    ''' <summary>
+    ''' A simulated receiver in a folder of its own (RECEIVER_HID_DIR). The receivers are read again,
+    ''' as after an activation; the unlicensed one is announced (answered OK).
+    ''' </summary>
+    Friend Shared Function StartReceiver() As SimulatedReceiver
         Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
         Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
         sim.FeedTimeout = 90000
         sim.Start()
+        AnsweringOK(Sub() CType(Module_("m_oResponseDevices"), TurningPoint.ResponseDevices).RefreshDevices())
+        Return sim
+    End Function
+
+    ''' <summary>Ends the show and the receiver (its folder deleted); the add-in reads the devices again.</summary>
+    Friend Shared Sub StopReceiver(host As AddinHost, sim As SimulatedReceiver)
+        host.Execute("show end")
+        sim.Stop()
+        Directory.Delete(Environment.GetEnvironmentVariable("RECEIVER_HID_DIR"), True)
+        CType(Module_("m_oResponseDevices"), TurningPoint.ResponseDevices).RefreshDevices()
+    End Sub
+
+    <Fact>
+    Public Sub KeypadAnswersReachChartCounterAndSession()
+        Dim sim As SimulatedReceiver = StartReceiver()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
         Try
-            ' The receivers are read again, as after an activation; the unlicensed one is announced.
-            AnsweringOK(Sub() devices.RefreshDevices())
             Host.Execute("press FourAnswer")
             Host.Execute("select slide 1")
             Host.Execute("press Tube")
@@ -76,10 +92,7 @@ Public Class PollingTests
             Host.Execute("show end")
             Assert.False(devices.PollingOpen)
         Finally
-            Host.Execute("show end")
-            sim.Stop()
-            Directory.Delete(folder, True)
-            devices.RefreshDevices()
+            StopReceiver(Host, sim)
         End Try
     End Sub
 End Class

@@ -231,14 +231,9 @@ Public Class ToolsTests
               Function() TopIs("Slide Selection") AndAlso Run("set dialog ListView 3 Make a selection", "click dialog OK"),
               Function() TopIs("frmBranchingRules") AndAlso Run("click dialog bOK"))
 
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
-        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
-        sim.FeedTimeout = 90000
-        sim.Start()
+        Dim sim As SimulatedReceiver = PollingTests.StartReceiver()
         Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
         Try
-            Drive(Sub() devices.RefreshDevices(), Function() AnswerBox("OK"))
             Host.Execute("show start")
             For Each entry As String In {"A1B2C3 2", "A1B2C4 2", "A1B2C5 1"}
                 sim.Feed(entry)
@@ -250,10 +245,7 @@ Public Class ToolsTests
             Host.Execute("show next")
             Assert.Equal(3, Host.App.SlideShowWindows(1).View.Slide.SlideIndex)
         Finally
-            If Host.App.SlideShowWindows.Count > 0 Then Host.Execute("show end")
-            sim.Stop()
-            Directory.Delete(folder, True)
-            devices.RefreshDevices()
+            PollingTests.StopReceiver(Host, sim)
         End Try
     End Sub
 End Class
