@@ -90,7 +90,7 @@ Public Class HandlerTests
         Return All(root).First(Function(x) x.Text.Replace("&", "") = name)
     End Function
 
-    Private Shared Iterator Function All(root As Control) As IEnumerable(Of Control)
+    Friend Shared Iterator Function All(root As Control) As IEnumerable(Of Control)
         For Each c As Control In root.Controls
             Yield c
             For Each d As Control In All(c)
