@@ -101,22 +101,14 @@ Public Class ToolsTests
         Host.Execute("press FourAnswer")
         Try
             Drive(Sub() Host.Press("Standards"),
-                  Function()
-                      If Dialog("frmStandards") Is Nothing Then Return False
-                      ' The window system activates a shown dialog (Xvfb without a window manager does not).
-                      Raise(Dialog("frmStandards"), "OnActivated", EventArgs.Empty)
-                      Return Run("click dialog Add/Remove")
-                  End Function,
+                  Function() Dialog("frmStandards") IsNot Nothing AndAlso Run("click dialog Add/Remove"),
                   Function() Dialog("StandardsSelection") IsNot Nothing AndAlso Run("click dialog Wyoming", "click dialog Done"),
                   Function()
                       If Not TopIs("frmStandards") Then Return False
                       Run("set dialog cboState WY - Wyoming")
                       Assert.Equal("SCI - Science 2010", Ctl(Top(), "cboSubject").Text)
                       Assert.Equal("9 - Grade 9", Ctl(Top(), "cboGrade").Text)
-                      Dim tree As TreeView = Ctl(Top(), "tvwStans")
-                      tree.SelectedNode = tree.Nodes(0).Nodes(0).Nodes(0)
-                      Raise(tree, "OnDoubleClick", EventArgs.Empty)
-                      Return Run("click dialog Done")
+                      Return Run("set dialog tvwStans 1.a - Cells are enclosed by a membrane", "click dialog Add the selected standard", "click dialog Done")
                   End Function)
             Assert.True(File.Exists(downloaded))
             For Each s As PowerPoint.Slide In Host.App.ActivePresentation.Slides

@@ -3,12 +3,14 @@
 // program) and calls it as PowerPoint does: OnConnection, OnAddInsUpdate, GetCustomUI, the ribbon's
 // onLoad, CTPFactoryAvailable, OnStartupComplete; at the end OnBeginShutdown and OnDisconnection.
 // Ribbon callbacks are called by name (case-insensitive, as Office matches them) with a RibbonControl
-// whose Id is the control's id. Execute() carries out one typed command (see Help).
+// whose Id is the control's id. Execute() carries out one typed command (see Help). WindowActivation
+// stands in for the desktop's window manager (a shown window becomes the active one).
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using System.Xml.Linq;
 using Extensibility;
@@ -27,6 +29,51 @@ namespace PowerPointHost
         public string Attr(string name) => (string)Element.Attribute(name);
     }
 
+    /// <summary>
+    /// Stands in for the window manager of a desktop (Xvfb has none): a window that is shown becomes the
+    /// active one, as on Windows before anything else reaches it. When Mono shows a form (its FormAdded),
+    /// the window is named in the root window's _NET_ACTIVE_WINDOW, as a window manager does (Form.ActiveForm,
+    /// the last window's Deactivate), and the form gets its WM_ACTIVATE first thing (its Activated).
+    /// </summary>
+    public class WindowActivation
+    {
+        [DllImport("libX11")] private static extern IntPtr XOpenDisplay(IntPtr name);
+        [DllImport("libX11")] private static extern IntPtr XDefaultRootWindow(IntPtr display);
+        [DllImport("libX11")] private static extern IntPtr XInternAtom(IntPtr display, string name, bool onlyIfExists);
+        [DllImport("libX11")] private static extern int XChangeProperty(IntPtr display, IntPtr w, IntPtr property, IntPtr type, int format, int mode, ref IntPtr data, int count);
+        [DllImport("libX11")] private static extern int XWarpPointer(IntPtr display, IntPtr src, IntPtr dest, int srcX, int srcY, uint srcWidth, uint srcHeight, int destX, int destY);
+        [DllImport("libX11")] private static extern int XSync(IntPtr display, bool discard);
+        private const int XA_WINDOW = 33, WM_ACTIVATE = 6, WA_ACTIVE = 1;
+        private readonly IntPtr display = XOpenDisplay(IntPtr.Zero);
+        private readonly HashSet<Form> shown = new HashSet<Form>();
+
+        public WindowActivation()
+        {
+            typeof(Application).GetEvent("FormAdded", BindingFlags.Static | BindingFlags.NonPublic).GetAddMethod(true)
+                .Invoke(null, new object[] { new EventHandler((s, e) => Activate((Form)s)) });
+            // The pointer rests in the screen's corner, off the windows (Xvfb puts it at the centre, over
+            // the dialogs, where an active window's LinkLabel without link areas throws on Mono's mouse move).
+            var screen = Screen.PrimaryScreen.Bounds;
+            XWarpPointer(display, IntPtr.Zero, XDefaultRootWindow(display), 0, 0, 0, 0, screen.Right - 1, screen.Bottom - 1);
+            XSync(display, false);
+        }
+
+        private void Activate(Form f)
+        {
+            // Once each time it is shown (Mono also reports a form when it becomes active).
+            shown.RemoveWhere(x => !x.Visible);
+            if (!f.Visible || !shown.Add(f)) return;
+            IntPtr w = f.Handle;
+            XChangeProperty(display, XDefaultRootWindow(display), XInternAtom(display, "_NET_ACTIVE_WINDOW", false), (IntPtr)XA_WINDOW, 32, 0, ref w, 1);
+            XSync(display, false);
+            f.BeginInvoke(new Action(() =>
+            {
+                var m = Message.Create(f.Handle, WM_ACTIVATE, (IntPtr)WA_ACTIVE, IntPtr.Zero);
+                f.WindowTarget.OnMessage(ref m);
+            }));
+        }
+    }
+
     public class AddinHost
     {
         public const string AddinProgId = "TurningPoint.Connect";
@@ -41,6 +88,7 @@ namespace PowerPointHost
         /// <summary>Starts PowerPoint with the add-in, in PowerPoint's order of calls.</summary>
         public void Start(string addinFolder = null)
         {
+            new WindowActivation();
             App = new PowerPoint.Application();
             Addin = CreateAddin(addinFolder ?? AppDomain.CurrentDomain.BaseDirectory);
             var ext = (IDTExtensibility2)Addin;
@@ -273,6 +321,7 @@ namespace PowerPointHost
   panes | pane<n> show|hide   task panes                  forms        open windows
   controls <target>           controls of dialog | pane<n> | form<n>
   click <target> <name|text>  set <target> <name|text> <value>   close <target>
+                              (click: also a toolbar button by name or tooltip; set: a list's item, a tree's node)
   wait <ms>                   let timers run              running      commands still waiting for a dialog
   echo <text>                 quit";
 
@@ -398,6 +447,8 @@ namespace PowerPointHost
                     : c is ComboBox co ? " items=" + string.Join("|", co.Items.Cast<object>().Select(o => co.GetItemText(o)))
                     : c is ListBox lb ? " items=" + string.Join("|", lb.Items.Cast<object>().Select(o => lb.GetItemText(o)))
                     : c is ListView lv ? " items=" + string.Join("|", lv.Items.Cast<ListViewItem>().Select(i => i.Text))
+                    : c is TreeView tv ? " nodes=" + string.Join("|", Nodes(tv.Nodes).Select(n => n.Text))
+                    : c is ToolBar tb ? " buttons=" + string.Join("|", tb.Buttons.Cast<ToolBarButton>().Select(b => b.Name + " \"" + b.ToolTipText + "\""))
                     : c is LinkLabel ll ? " links=" + string.Join("|", Links(ll).Select(k => k.Value)) : "";
                 Out.WriteLine(indent + c.GetType().Name + " " + c.Name + " \"" + Short(c.Text, 40) + "\"" + (c.Visible ? "" : " (hidden)") + (c.Enabled ? "" : " (disabled)") + value);
                 PrintControls(c, indent + "  ");
@@ -409,9 +460,20 @@ namespace PowerPointHost
             l.Links.Cast<LinkLabel.Link>().Where(k => k.Start + k.Length <= l.Text.Length)
                 .Select(k => new KeyValuePair<LinkLabel.Link, string>(k, l.Text.Substring(k.Start, k.Length)));
 
+        /// <summary>The nodes of a tree, each before its children.</summary>
+        private static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) =>
+            nodes.Cast<TreeNode>().SelectMany(n => new[] { n }.Concat(Nodes(n.Nodes)));
+
         private static void Click(Control root, string key)
         {
-            // A link of a LinkLabel by its text, or a control by its name or text.
+            // A toolbar's button by its name or tooltip, a link of a LinkLabel by its text, or a control by its name or text.
+            var button = All(root).OfType<ToolBar>().SelectMany(t => t.Buttons.Cast<ToolBarButton>())
+                .FirstOrDefault(b => string.Equals(b.Name, key, StringComparison.OrdinalIgnoreCase) || string.Equals(Plain(b.ToolTipText), Plain(key), StringComparison.OrdinalIgnoreCase));
+            if (button != null)
+            {
+                typeof(ToolBar).GetMethod("OnButtonClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(button.Parent, new object[] { new ToolBarButtonClickEventArgs(button) });
+                return;
+            }
             var link = All(root).OfType<LinkLabel>().SelectMany(l => Links(l).Select(k => new { l, k = k.Key, text = k.Value }))
                 .FirstOrDefault(x => string.Equals(Plain(x.text), Plain(key), StringComparison.OrdinalIgnoreCase));
             var c = link?.l ?? FindControl(root, key);
@@ -445,6 +507,7 @@ namespace PowerPointHost
                 case ListView lv:
                     foreach (ListViewItem it in lv.Items) it.Selected = it.Text == value;
                     break;
+                case TreeView tv: tv.SelectedNode = Nodes(tv.Nodes).First(n => n.Text == value); break;
                 default: c.Text = value; break;
             }
         }
