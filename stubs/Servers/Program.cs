@@ -5,6 +5,8 @@
 //   tplicman.asmx  - the licence/roster web service of 010_LicenseManager (LicenseManagerService.cs)
 //   webpadhost.asmx - the web-polling service of 014's WebPadHost (WebPadService.cs)
 //   the learning-management-system services of 014's LMS adapters (LmsData.cs and Lms*Services.cs)
+//   standardsdownload.asmx - the standards download service of 014's Standards editor (StandardsService.cs)
+//   requestupdate.asmx - the update service of 014's Check for Update (UpdateService.cs)
 // More services are added by writing a SoapService subclass and listing it below.
 //
 // Start: mono Servers.exe [-port 8090] [-data ServerData.xml] [-record ServerRecord.log]
@@ -24,6 +26,7 @@ namespace Servers
             string port = ConfigurationManager.AppSettings["Port"] ?? "8090";
             string dataFile = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ConfigurationManager.AppSettings["DataFile"] ?? "ServerData.xml");
             string recordFile = ConfigurationManager.AppSettings["RecordFile"] ?? "ServerRecord.log";
+            string smtpPort = null, mailFolder = "Mail";
             for (int i = 0; i + 1 < args.Length; i += 2)
             {
                 switch (args[i].TrimStart('-', '/').ToLowerInvariant())
@@ -31,6 +34,8 @@ namespace Servers
                     case "port": port = args[i + 1]; break;
                     case "data": dataFile = args[i + 1]; break;
                     case "record": recordFile = args[i + 1]; break;
+                    case "smtp": smtpPort = args[i + 1]; break;
+                    case "mail": mailFolder = args[i + 1]; break;
                     default:
                         Console.Error.WriteLine("Usage: Servers.exe [-port N] [-data file.xml] [-record file.log]");
                         return 2;
@@ -49,10 +54,13 @@ namespace Servers
                 new PerformanceMattersService(lms, "tests.cfc"),
                 new D2LAuthenticationService(lms), new D2LUserService(lms), new D2LGradeService(lms), new D2LRegistrationService(lms),
                 new WebCTService(lms, "Context"), new WebCTService(lms, "Calendar"), new WebCTService(lms, "GradeBook"),
-                new WebCTService(lms, "Mail"), new BlackboardService(lms));
+                new WebCTService(lms, "Mail"), new BlackboardService(lms),
+                new StandardsService(data.Element("Standards") ?? new XElement("Standards")),
+                new UpdateService(data.Element("Updates") ?? new XElement("Updates")));
             lms.BaseUrl = host.BaseUrl.TrimEnd('/');
             lms.StateFile = recordFile + ".lms.xml";
             host.Start();
+            if (smtpPort != null) new SmtpServer(int.Parse(smtpPort), mailFolder).Start();
             Console.WriteLine("Listening on " + host.BaseUrl);
             Console.Out.Flush();
             Thread.Sleep(Timeout.Infinite);
