@@ -71,13 +71,14 @@ Public Class PollingJobsTests
         CType(Module_("m_oKeystrokes"), Keystrokes).PreFilterMessage(m)
     End Sub
 
-    ''' <summary>Input source back to the receivers: Yes to reset the session, No to saving it.</summary>
-    Private Sub ToReceivers()
+    ''' <summary>Chooses the input source (0 receivers, 1 keyboard, 2 simulated); with answers in the session the add-in
+    ''' asks to reset it (Yes) and to save it first (No).</summary>
+    Private Sub InputSource(index As Integer)
         Dim reset As Boolean = False
         Using t As New Timer With {.Interval = 100}
             AddHandler t.Tick, Sub() reset = HandlerTests.AnswerBox(If(reset, "No", "Yes")) OrElse reset
             t.Start()
-            Host.Execute("press InputSource 0")
+            Host.Execute("press InputSource " & index)
         End Using
     End Sub
 
@@ -126,7 +127,7 @@ Public Class PollingJobsTests
                            End Function)
         Slide(1).Shapes("TPAnswers").TextFrame.TextRange.Text = "Red" & vbCr & "Green"
         Try
-            Host.Execute("press InputSource 2")
+            InputSource(2)
             Host.Execute("show start")
             ' Thirty simulated keypads, two ranks each; without duplicates each ranks both answers.
             Pump(Function() Devices.GetResponses().Split(";"c).Count(Function(r) r.Length = 2) = 30, 120)
@@ -137,7 +138,7 @@ Public Class PollingJobsTests
             Assert.Equal("True", CType(Module_("m_oData").CurrentSession, Xml.XmlDocument).SelectSingleNode("//question[@slideid='" & Slide(1).Tags("SlideGUID") & "']/@priorityranking").Value)
         Finally
             Host.Execute("show end")
-            ToReceivers()
+            InputSource(0)
         End Try
     End Sub
 
@@ -167,7 +168,7 @@ Public Class PollingJobsTests
                                Return True
                            End Function)
         Try
-            Host.Execute("press InputSource 1")
+            InputSource(1)
             Host.Execute("show start")
             ' Each key is the next keypad: teams 1 1 2 2, then the two questions.
             For Each keys As String In {"1122", "1223", "2243"}
@@ -188,7 +189,7 @@ Public Class PollingJobsTests
                          Slide(5).Tags("CompCountString").Split({vbCrLf}, StringSplitOptions.None).Skip(1).SelectMany(Function(l) l.Split(vbTab(0))))
         Finally
             Host.Execute("show end")
-            ToReceivers()
+            InputSource(0)
         End Try
     End Sub
     Private Const MsoTriStateTrue As Integer = -1
@@ -197,13 +198,8 @@ Public Class PollingJobsTests
 #Region "Special slides from keypads"
     <Fact>
     Public Sub NumericEssayAndMomentToMomentFromKeypads()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "rx" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        Environment.SetEnvironmentVariable("RECEIVER_HID_DIR", folder)
-        Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
-        sim.FeedTimeout = 10000
-        sim.Start()
+        Dim sim As SimulatedReceiver = PollingTests.StartReceiver()
         Try
-            HandlerTests.Drive(Sub() Devices.RefreshDevices(), Function() HandlerTests.AnswerBox("OK"))
             HandlerTests.Drive(Sub() Host.Execute("press NumericResponse"),
                                Function()
                                    Dim f As Form = HandlerTests.Dialog("frmNumericResponse")
@@ -233,10 +229,7 @@ Public Class PollingJobsTests
             Dim m2m As Xml.XmlNode = CType(Module_("m_oData").CurrentSession, Xml.XmlDocument).SelectSingleNode("//question[@slideid='" & Slide(3).Tags("SlideGUID") & "']/responses/m2mdata")
             Assert.EndsWith(vbTab & "3", m2m.InnerText)
         Finally
-            Host.Execute("show end")
-            sim.Stop()
-            Directory.Delete(folder, True)
-            Devices.RefreshDevices()
+            PollingTests.StopReceiver(Host, sim)
         End Try
     End Sub
 #End Region
