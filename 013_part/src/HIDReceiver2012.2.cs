@@ -89,6 +89,8 @@ public partial class HIDReceiver2012
             case 0x6D:
                 if (_InMultiAnswerMode)
                     BuildMultiDigitMsg(Buffer);
+                else if (AdvReceiveMode > 0)
+                    BuildAlphaDataNXTMsg(Buffer);
                 else
                     BuildLargePacketMsg(0x6D, Buffer, 0, 0);
                 break;

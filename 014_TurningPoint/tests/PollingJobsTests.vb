@@ -115,8 +115,8 @@ Public Class PollingJobsTests
 #End Region
 
 #Region "Keyboard and simulated input"
-    <Fact>
-    Public Sub SimulatedKeypadsRankWithoutRepeats()
+    ''' <summary>Inserts a Priority Ranking slide ranking two answers, Red and Green.</summary>
+    Private Sub PriorityRankingSlide()
         HandlerTests.Drive(Sub() Host.Execute("press PriorityRanking"),
                            Function()
                                Dim f As Form = HandlerTests.Dialog("TPInputBox")
@@ -126,6 +126,11 @@ Public Class PollingJobsTests
                                Return True
                            End Function)
         Slide(1).Shapes("TPAnswers").TextFrame.TextRange.Text = "Red" & vbCr & "Green"
+    End Sub
+
+    <Fact>
+    Public Sub SimulatedKeypadsRankWithoutRepeats()
+        PriorityRankingSlide()
         Try
             InputSource(2)
             Host.Execute("show start")
@@ -228,6 +233,23 @@ Public Class PollingJobsTests
             Host.Execute("show next")
             Dim m2m As Xml.XmlNode = CType(Module_("m_oData").CurrentSession, Xml.XmlDocument).SelectSingleNode("//question[@slideid='" & Slide(3).Tags("SlideGUID") & "']/responses/m2mdata")
             Assert.EndsWith(vbTab & "3", m2m.InnerText)
+        Finally
+            PollingTests.StopReceiver(Host, sim)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub KeypadsRankOnAPriorityRankingSlide()
+        Dim sim As SimulatedReceiver = PollingTests.StartReceiver()
+        Try
+            PriorityRankingSlide()
+            Host.Execute("show start")
+            sim.Feed("A1B2C3 12")
+            sim.Feed("A1B2C4 21")
+            Pump(Function() Devices.ResponseCount = 2)
+            Host.Execute("show next")
+            ' A multi-digit entry is kept newest key first.
+            Assert.Equal({"A1B2C3=21", "A1B2C4=12"}, SessionAnswers(Slide(1)))
         Finally
             PollingTests.StopReceiver(Host, sim)
         End Try
