@@ -264,9 +264,14 @@ Public Class SessionMgmtTests
         ' The mail server's port comes from the configuration (system.net/mailSettings), its address from Tools > Change SMTP Server.
         Dim smtp As New Servers.SmtpServer(CType(Configuration.ConfigurationManager.GetSection("system.net/mailSettings/smtp"), Net.Configuration.SmtpSection).Network.Port, mail)
         smtp.Start()
+        ' The add-in leaves the closed dialog undisposed; Mono's finalizer would dispose it at unload and fail there.
+        Dim feedback As Form = Nothing
         Try
             Drive(Sub() Fx.Host.Execute("press SendSession"),
-                  OnForm("frmUserFeedback", Sub(f) Menu(f, "ToolsToolStripMenuItem", "ChangeSMTPSeverToolStripMenuItem").PerformClick()),
+                  OnForm("frmUserFeedback", Sub(f)
+                                                feedback = f
+                                                Menu(f, "ToolsToolStripMenuItem", "ChangeSMTPSeverToolStripMenuItem").PerformClick()
+                                            End Sub),
                   OnForm("TPInputBox", Sub(f)
                                            Ctl(f, "txtInput").Text = "127.0.0.1"
                                            CType(Ctl(f, "btnOk"), Button).PerformClick()
@@ -283,6 +288,7 @@ Public Class SessionMgmtTests
                   Function() AnswerBox("OK"),
                   OnForm("frmUserFeedback", Click("btnClose")))
         Finally
+            If feedback IsNot Nothing Then feedback.Dispose()
             smtp.Stop()
         End Try
         Assert.Contains("To: teacher@school.example", IO.File.ReadAllText(Path.Combine(mail, "1.eml")))
