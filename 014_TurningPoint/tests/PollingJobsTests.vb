@@ -232,6 +232,37 @@ Public Class PollingJobsTests
             PollingTests.StopReceiver(Host, sim)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub QuestionAfterAHorseRaceGetsKeypadAnswers()
+        Dim sim As SimulatedReceiver = PollingTests.StartReceiver()
+        Try
+            For Each control As String In {"TeamAssignmentSlide", "HorseRaceSlide", "FourAnswer", "FourAnswer"}
+                Host.Execute("press " & control)
+            Next
+            Host.Execute("show start")
+            ' Two keypads a team, then on through the race slide and its racers' builds to the question.
+            For Each entry As String In {"A1B2C3 1", "A1B2C4 1", "A1B2C5 2", "A1B2C6 2"}
+                sim.Feed(entry)
+            Next
+            Pump(Function() Devices.ResponseCount = 4)
+            Do
+                Host.Execute("show next")
+            Loop Until Host.App.SlideShowWindows(1).View.Slide.SlideIndex = 3
+            Assert.True(CBool(Module_("m_bRaceStarted")))
+            For Each entry As String In {"A1B2C3 1", "A1B2C4 2", "A1B2C5 2", "A1B2C6 4"}
+                sim.Feed(entry)
+            Next
+            Pump(Function() Devices.ResponseCount = 4)
+            Host.Execute("show next")
+            Assert.Equal("1" & vbTab & "2" & vbTab & "0" & vbTab & "1", Slide(3).Tags("ChartStringStd"))
+            Assert.Equal({"A1B2C3=1", "A1B2C4=2", "A1B2C5=2", "A1B2C6=4"}, SessionAnswers(Slide(3)))
+        Finally
+            PollingTests.StopReceiver(Host, sim)
+            ' The race lasts until Reset Session: on a later show's last slide it would insert the finish line.
+            CM.GetField("m_bRaceStarted").SetValue(Nothing, False)
+        End Try
+    End Sub
 #End Region
 
 #Region "Presenter"
