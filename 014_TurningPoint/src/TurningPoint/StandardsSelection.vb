@@ -138,7 +138,7 @@ Public Class StandardsSelection
                         Dim iStandardLoop As Integer = 0
                         Dim sCurrStandardAbbrev As String
                         For iStandardLoop = 0 To asStandards.Length - 1
-                            sCurrStandardAbbrev = asStandards(iStandardLoop).Substring(asStandards(iStandardLoop).LastIndexOfAny("\/".ToCharArray) + 1, 2).ToUpper()
+                            sCurrStandardAbbrev = IO.Path.GetFileName(asStandards(iStandardLoop)).Substring(0, 2).ToUpper()
                             If sCurrStandardAbbrev = sAbbrev Then
                                 bStandardExist = True
                                 Exit For
@@ -212,7 +212,7 @@ Public Class StandardsSelection
         If IO.Directory.Exists(sStandardsDirectory) Then
             Dim asStandards() As String = IO.Directory.GetFiles(sStandardsDirectory)
             For iLoop = 0 To asStandards.Length - 1
-                Select Case asStandards(iLoop).Substring(asStandards(iLoop).LastIndexOfAny("\/".ToCharArray) + 1, 2).ToUpper()
+                Select Case IO.Path.GetFileName(asStandards(iLoop)).Substring(0, 2).ToUpper()
                     Case "CC" : ckbCommonCore.Checked = True
                     Case "AL" : ckbAlabama.Checked = True
                     Case "AK" : ckbAlaska.Checked = True
@@ -420,7 +420,7 @@ Public Class StandardsSelection
             Dim asStandards() As String = IO.Directory.GetFiles(sStandardsDirectory)
 
             For iStandardLoop = 0 To asStandards.Length - 1
-                If (asStandards(iStandardLoop).Substring(asStandards(iStandardLoop).LastIndexOfAny("\/".ToCharArray) + 1, 2).ToUpper() = sAbbrev) Then
+                If (IO.Path.GetFileName(asStandards(iStandardLoop)).Substring(0, 2).ToUpper() = sAbbrev) Then
                     Try
                         IO.File.Delete(asStandards(iStandardLoop))
                     Catch ex As Exception

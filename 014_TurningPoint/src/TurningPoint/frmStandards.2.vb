@@ -216,7 +216,7 @@ Partial Public Class frmStandards
                 If files(count).Substring(files(count).Length - 3).ToLower = "xml" Then
                     ' The first two characters of the file name are the region code, so
                     ' "ca_math.xml" gives "ca". Duplicates are dropped.
-                    Dim sTempState As String = files(count).Substring(files(count).LastIndexOfAny("\/".ToCharArray) + 1, 2)
+                    Dim sTempState As String = IO.Path.GetFileName(files(count)).Substring(0, 2)
                     If states.Contains(sTempState) = False Then
                         states.Add(sTempState)
                     End If

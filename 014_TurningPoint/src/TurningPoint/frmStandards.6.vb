@@ -71,7 +71,7 @@ Partial Public Class frmStandards
             ' A file belongs to the state when the first two characters of its file name match the
             ' first two characters of the state item. The state item must therefore be at least
             ' two characters long.
-            If cboState.SelectedItem.ToString.Substring(0, 2) = filePaths(i).Substring(filePaths(i).LastIndexOfAny("\/".ToCharArray) + 1, 2) Then
+            If cboState.SelectedItem.ToString.Substring(0, 2) = IO.Path.GetFileName(filePaths(i)).Substring(0, 2) Then
                 oDoc.Load(filePaths(i))
                 'Pull out the Type/Topic
                 sTitle = ExtractType(oDoc.DocumentElement)
