@@ -17,13 +17,25 @@ Public Class HostFixture
         End Get
     End Property
 
+    ''' <summary>The vPad presenter's port in the settings the add-in reads at start.</summary>
+    Public Shared ReadOnly PresenterPort As Integer = FreeUdpPort()
+
+    Private Shared Function FreeUdpPort() As Integer
+        Using u As New Net.Sockets.UdpClient(0)
+            Return CType(u.Client.LocalEndPoint, Net.IPEndPoint).Port
+        End Using
+    End Function
+
     Private Shared Function StartHost() As AddinHost
-        ' The shared settings an install puts beside the add-in (default team count, point values ...).
+        ' The shared settings an install puts beside the add-in (default team count, point values ...),
+        ' with the vPad presenter enabled; the user is new: the add-in makes his settings.xml.
         Dim common As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlvaTra", "TurningPoint")
         Directory.CreateDirectory(common)
-        If Not File.Exists(Path.Combine(common, "settings.xml")) Then
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CommonAppData", "settings.xml"), Path.Combine(common, "settings.xml"))
-        End If
+        Dim installed As XDocument = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CommonAppData", "settings.xml"))
+        installed.Root.Element("enablepresentervpad").Value = "True"
+        installed.Root.Element("defaultport").Value = PresenterPort.ToString()
+        installed.Save(Path.Combine(common, "settings.xml"))
+        File.Delete(UserSettings)
         Dim h As New AddinHost()
         h.Out = TextWriter.Null
         h.Start(AppDomain.CurrentDomain.BaseDirectory)
@@ -33,6 +45,8 @@ End Class
 
 ''' <summary>The add-in's module state and the host's message loop, as the tests reach them.</summary>
 Friend Module AddinState
+    ''' <summary>The user's settings.xml: read at start, kept by the add-in's settings.</summary>
+    Friend ReadOnly UserSettings As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "AlvaTra", "TurningPoint", "settings.xml")
     Friend ReadOnly CM As Type = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.ControlModule")
 
     ''' <summary>A member of the add-in's ControlModule (a Friend module).</summary>

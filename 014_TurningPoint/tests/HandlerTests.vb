@@ -180,6 +180,13 @@ Public Class HandlerTests
                 Return True
             End Function)
 
+        ' The presentation's own value and the user's settings.xml (what a restarted add-in reads) keep
+        ' it, and so does the deck saved and reopened.
+        Assert.Equal(seconds, pres.Tags("CountdownSeconds"))
+        Assert.Equal(seconds, Xml.Linq.XDocument.Load(UserSettings).Root.Element("countdownseconds").Value)
+        Dim saved As String = Path.GetTempFileName()
+        Host.Execute("save " & saved)
+        Host.Execute("open " & saved)
         ' Reopened, the window shows what was applied.
         Drive(Sub() Host.Press("Settings"),
             Function()
@@ -201,34 +208,25 @@ Public Class HandlerTests
             pres.Slides.Add(i, PowerPoint.PpSlideLayout.ppLayoutText)
         Next
         Dim ps As Object = Module_("m_oSettings").PresentationSettings
-        ' The user's settings file, which the presenter setup below saves into (seeded as the add-in does).
-        Module_("m_oSettings").UpdateSettings()
         Try
-            ' The vPad presenter on a free port. The settings window has no row for it (the user's
-            ' settings.xml holds it); closing the window turns on the timer that carries out the
-            ' presenter commands, as the add-in's start does.
-            Dim port As Integer = New Random().Next(42000, 48000)
-            ps.DefaultPort = port
-            ps.EnablePresentervPad = True
-            Drive(Sub() Host.Press("Settings"),
-                Function()
-                    Dim settings As Form = Dialog("frmSettings")
-                    If settings Is Nothing Then Return False
-                    CType(Ctl(settings, "btnDone"), Button).PerformClick()
-                    Return True
-                End Function)
+            ' The vPad presenter is enabled on its port in the settings read at start (HostFixture):
+            ' a datagram on the port is queued (m_aPresenterCommands) and carried out by the timer;
+            ' an unknown word is passed over.
             Host.Execute("show start")
             Dim view As PowerPoint.SlideShowView = Host.App.SlideShowWindows(1).View
             Assert.Equal(1, view.Slide.SlideIndex)
-
-            ' A datagram on the presenter port, once the listener is bound, is queued (m_aPresenterCommands)
-            ' and carried out by the timer.
             Dim listener As FieldInfo = Module_("vPadPresHost").GetType().GetField("oUdpClient", BindingFlags.Instance Or BindingFlags.NonPublic)
-            Pump(Function() CType(listener.GetValue(Module_("vPadPresHost")), Net.Sockets.UdpClient)?.Client IsNot Nothing)
+            Dim bound As Func(Of Boolean) = Function() CType(listener.GetValue(Module_("vPadPresHost")), Net.Sockets.UdpClient)?.Client IsNot Nothing
+            Pump(bound)
+            Assert.True(bound(), "nothing listens on the presenter port")
             Using udp As New Net.Sockets.UdpClient()
-                udp.Send(Text.Encoding.ASCII.GetBytes("next"), 4, "127.0.0.1", port)
+                For Each word As String In {"next", "jump", "next", "previous"}
+                    udp.Send(Text.Encoding.ASCII.GetBytes(word), word.Length, "127.0.0.1", HostFixture.PresenterPort)
+                    If word = "jump" Then Continue For
+                    Dim before As Integer = view.Slide.SlideIndex
+                    Pump(Function() view.Slide.SlideIndex <> before)
+                Next
             End Using
-            Pump(Function() view.Slide.SlideIndex > 1)
             Assert.Equal(2, view.Slide.SlideIndex)
 
             ' The presenter's keypad, set up in the presenter window (key 3 is Next, key 7 is given

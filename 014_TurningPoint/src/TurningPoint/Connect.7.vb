@@ -26,6 +26,8 @@ Partial Public Class Connect
     Public Sub OnStartupComplete(ByRef custom As Array) Implements IDTExtensibility2.OnStartupComplete
         m_bInOnStartupComplete = True
         Try
+            ' A new user's settings.xml is made from the settings read at start; the setters keep it from then on.
+            m_oSettings.UpdateSettings()
             m_oMainForm = New frmMain
             ' The window handle receives the device-change messages (USB receivers plugged in or out).
             m_oMainForm.CreateControl()

@@ -209,7 +209,10 @@ Partial Module ControlModule
     Public m_oEMI As New LMWebService
 
 
-    Public WithEvents vPadPresHost As New ResponseDevices.vPadUDP
+    ' The settings (m_oSettings above) are read before this host exists: their port and switch are applied here.
+    Public WithEvents vPadPresHost As New ResponseDevices.vPadUDP With {.LocalPort = m_oSettings.PresentationSettings.DefaultPort,
+        .RemotePort = m_oSettings.PresentationSettings.DefaultPort, .AcceptData = m_oSettings.PresentationSettings.EnablePresentervPad,
+        .Active = m_oSettings.PresentationSettings.EnablePresentervPad}
     Public m_frmMag As frmMagnify
 
 #End Region
