@@ -288,13 +288,14 @@ Public Class PartTaskPane
 
     ''' <summary>
     ''' Creates the watcher on first use and points it at the current save folder. FileName covers
-    ''' deletes and renames, and Size covers content changes.
+    ''' deletes and renames, and Size covers content changes. GetFullPath turns the folder's
+    ''' backslashes into slashes under MONO_IOMAP=all, since Mono's watcher does not map them.
     ''' </summary>
     Public Sub EnableFileWatcher()
         If m_oFileWatcher Is Nothing Then
             m_oFileWatcher = New IO.FileSystemWatcher
         End If
-        m_oFileWatcher.Path = m_sPartPath
+        m_oFileWatcher.Path = IO.Path.GetFullPath(m_sPartPath)
         m_oFileWatcher.Filter = "*.*"
         m_oFileWatcher.NotifyFilter = IO.NotifyFilters.FileName Or IO.NotifyFilters.DirectoryName Or IO.NotifyFilters.Size
         AddHandler m_oFileWatcher.Changed, AddressOf OnChanged
@@ -849,8 +850,9 @@ Public Class PartTaskPane
     ''' <summary>
     ''' The settings file under the user's application data takes precedence over the one under
     ''' common application data. If neither exists, or the file cannot be read, the Documents
-    ''' fallback is used. A tpsavepath that is empty or names a missing folder leaves m_sPartPath
-    ''' unchanged.
+    ''' fallback is used. tpsavepath is the root folder (as in 014's SetPath), and the participants
+    ''' folder is TurningPoint\Participants under it. A tpsavepath that is empty, or whose
+    ''' participants folder is missing, leaves m_sPartPath unchanged.
     ''' </summary>
     Public Sub SetPartPath()
         Dim myearlydoc As New XmlDocument
@@ -870,8 +872,8 @@ Public Class PartTaskPane
                 ' A missing settings or tpsavepath element throws here, and the Catch block
                 ' applies the fallback folder.
                 settingsFile = earlyRoster.SelectSingleNode("tpsavepath").InnerText
-                If settingsFile <> "" AndAlso System.IO.Directory.Exists(settingsFile) Then
-                    m_sPartPath = settingsFile
+                If settingsFile <> "" AndAlso System.IO.Directory.Exists(settingsFile & "\TurningPoint\Participants") Then
+                    m_sPartPath = settingsFile & "\TurningPoint\Participants"
                 End If
             Else
                 m_sPartPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Participants"

@@ -57,12 +57,12 @@ Friend Module PaneHost
     End Sub
 
     ''' <summary>
-    ''' Points the panes' settings.xml (user application data) at a new participants folder
-    ''' holding the given roster files.
+    ''' Points the panes' settings.xml (user application data) at a new root folder, whose
+    ''' TurningPoint\Participants folder holds the given roster files. Returns that folder.
     ''' </summary>
     Function NewParticipantsFolder(ByVal ParamArray rosters() As String) As String
         Dim root As String = Path.Combine(Path.GetTempPath(), "ctp-" & Guid.NewGuid.ToString("N"))
-        Dim folder As String = Path.Combine(root, "Participants")
+        Dim folder As String = Path.Combine(root, "TurningPoint", "Participants")
         Directory.CreateDirectory(folder)
         For Each r As String In rosters
             File.WriteAllText(Path.Combine(folder, r), "Device ID" & vbTab & "Last Name" & vbCrLf & "1A2B3C" & vbTab & "Smith" & vbCrLf)
@@ -70,7 +70,7 @@ Friend Module PaneHost
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(root, "config"))
         Dim settingsDir As String = Path.Combine(root, "config", "AlvaTra", "TurningPoint")
         Directory.CreateDirectory(settingsDir)
-        File.WriteAllText(Path.Combine(settingsDir, "settings.xml"), "<settings><tpsavepath>" & folder & "</tpsavepath></settings>")
+        File.WriteAllText(Path.Combine(settingsDir, "settings.xml"), "<settings><tpsavepath>" & root & "</tpsavepath></settings>")
         Return folder
     End Function
 

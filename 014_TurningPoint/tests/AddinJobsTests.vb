@@ -31,14 +31,20 @@ Public Class HostFixture
         ' with the vPad presenter enabled; the user is new: the add-in makes his settings.xml.
         Dim common As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlvaTra", "TurningPoint")
         Directory.CreateDirectory(common)
-        Dim installed As XDocument = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CommonAppData", "settings.xml"))
+        Dim install As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CommonAppData", "settings.xml")
+        Dim installed As XDocument = XDocument.Load(install)
         installed.Root.Element("enablepresentervpad").Value = "True"
         installed.Root.Element("defaultport").Value = PresenterPort.ToString()
         installed.Save(Path.Combine(common, "settings.xml"))
         File.Delete(UserSettings)
         Dim h As New AddinHost()
         h.Out = TextWriter.Null
-        h.Start(AppDomain.CurrentDomain.BaseDirectory)
+        Try
+            h.Start(AppDomain.CurrentDomain.BaseDirectory)
+        Finally
+            ' Read at start: the install's own file is put back.
+            File.Copy(install, Path.Combine(common, "settings.xml"), True)
+        End Try
         Return h
     End Function
 End Class

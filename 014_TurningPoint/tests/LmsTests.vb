@@ -208,6 +208,26 @@ Public Class LmsTests
         Assert.Equal({"Biology 101", "Chemistry 110"}, courses)
     End Sub
 
+    ''' <summary>
+    ''' "Save this information" keeps the LMS and user name in the user's settings.xml (what the next
+    ''' start reads) and fills them in the next wizard; a log-in without it clears them.
+    ''' </summary>
+    <Fact>
+    Public Sub LoginKeepsTheLmsInfoOnlyWhenAsked()
+        Dim w = OpenWizard("Moodle")
+        F(w, "chkSaveInfo").Checked = True
+        Login(w, "teach123")
+        Dim saved = Xml.Linq.XDocument.Load(UserSettings).Root
+        Assert.Equal({"jsmith", "True"}, {saved.Element("lmsusername").Value, saved.Element("lmssavelmsinfo").Value})
+        w.Close()
+        w = OpenWizard("Moodle")
+        Assert.Equal("jsmith", F(w, "txtUserName").Text)
+        F(w, "chkSaveInfo").Checked = False
+        Login(w, "teach123")
+        saved = Xml.Linq.XDocument.Load(UserSettings).Root
+        Assert.Equal({"", "False"}, {saved.Element("lmsusername").Value, saved.Element("lmssavelmsinfo").Value})
+    End Sub
+
     <Theory>
     <InlineData("Blackboard")>
     <InlineData("WebCT")>

@@ -7,11 +7,11 @@ Class TPLMSSettings
     Private iSettings As Integration = New Integration()
 
     ''' <summary>
-    ''' Only forwards to m_oSettings.UpdateSettings with True; it reads nothing from iSettings
-    ''' itself.
+    ''' Only forwards to m_oSettings.UpdateSettings with False, which rewrites the user's file; it reads
+    ''' nothing from iSettings itself.
     ''' </summary>
     Public Sub UpdateSettingsXML()
-        m_oSettings.UpdateSettings(True)
+        m_oSettings.UpdateSettings(False)
     End Sub
 
     Public ReadOnly Property IntegrationSettings() As Integration
