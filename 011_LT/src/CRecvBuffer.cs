@@ -55,11 +55,11 @@ partial class CRecvBuffer : IDisposable
         }
         // On entry *length is the caller's capacity, and it must exceed the frame size to fit the
         // appended zero byte.
-        if (indexEOT < this.eobIndex && foundSOH >= 0 && indexEOT > foundSOH && indexEOT + 1 < *length)
+        if (indexEOT < this.eobIndex && foundSOH >= 0 && indexEOT > foundSOH && indexEOT - foundSOH + 1 < *length)
         {
-            Module1.memmove_s(buffer, (uint)(*length), recvBufferOffset, (uint)(indexEOT + 1));
-            *length = indexEOT + 1;
-            buffer[indexEOT + 1] = 0;
+            Module1.memmove_s(buffer, (uint)(*length), recvBufferOffset, (uint)(indexEOT - foundSOH + 1));
+            *length = indexEOT - foundSOH + 1;
+            buffer[indexEOT - foundSOH + 1] = 0;
             // A trailing acknowledge or reject byte is consumed with the frame.
             if (this.eobIndex > indexEOT + 1 && (this.recvbuffer[indexEOT + 1] == 6 || this.recvbuffer[indexEOT + 1] == 21))
             {
@@ -74,6 +74,18 @@ partial class CRecvBuffer : IDisposable
         }
         else
         {
+            // A frame that can never be delivered is dropped so later frames are still reached.
+            if (indexEOT <= foundSOH || indexEOT < this.eobIndex)
+            {
+                if (indexEOT <= foundSOH)
+                {
+                    indexEOT = foundSOH;
+                }
+                Module1.memmove_s(this.recvbuffer, (uint)this.bufferlength, this.recvbuffer + indexEOT + 1, (uint)(this.eobIndex - indexEOT));
+                this.eobIndex -= indexEOT + 1;
+                this.recvbuffer[this.eobIndex] = 0;
+                this.spaceremaining = this.bufferlength - this.eobIndex;
+            }
             *length = 0;
             return false;
         }

@@ -69,6 +69,8 @@ public class RFTests : IDisposable
         oRF.ReceiveMode = 1;
         Assert.True(oRF.StartPolling(0));
         Assert.Equal("n/a", oRF.Channel);
+        // A frame whose length byte came through as zero is dropped; the next frames still arrive
+        oSim.Send(new byte[] { 2, 0x6B, 0, 3 });
         oSim.Feed("000001 1");
         oSim.Feed("000002 B");
         oSim.Feed("000003 0");
