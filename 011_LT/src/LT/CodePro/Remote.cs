@@ -451,6 +451,8 @@ namespace LT.CodePro
             try
             {
                 data = System.Text.Encoding.ASCII.GetBytes(command);
+                // Clears a signal left by a reply that arrived after an earlier wait ended.
+                commandComplete.Reset();
                 //This does the actual writing.
                 remote.Send(data);
             }
@@ -504,8 +506,8 @@ namespace LT.CodePro
                     break;
                 case 'z':
                     OnRespError(data);
-                    // An error reply also releases the waiting sender, but commandResponse keeps
-                    // its earlier value, so the sender can read a stale reply.
+                    // An error reply also releases the waiting sender, which reads the error reply.
+                    commandResponse = data;
                     commandComplete.Set();
                     break;
                 default:
@@ -554,7 +556,7 @@ namespace LT.CodePro
             Debug.WriteLine(data);
 
             // No conversion problem should exist.
-            LastError = (RIError)Convert.ToInt32(data[1]);
+            LastError = (RIError)(data[1] - '0');
         }
 
 
