@@ -113,7 +113,7 @@ Partial Public Class Charts
         ' When toggling, the caller's format is used; otherwise the slide's ValueFormat tag is
         ' used, falling back to the presentation setting when the tag is empty.
         If Not bToggleChart Then
-            If Not CStr(oSlide.Tags("ValueFormat")) = "" Then
+            If Not oSlide.Tags("ValueFormat") = "" Then
                 oWorksheet.Range("B2:K11").NumberFormat = oSlide.Tags("ValueFormat")
             Else
                 oWorksheet.Range("B2:K11").NumberFormat = m_oSettings.PresentationSettings.ChartValueFormat

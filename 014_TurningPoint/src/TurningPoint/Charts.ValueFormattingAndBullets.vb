@@ -31,7 +31,7 @@ Partial Public Class Charts
         Dim iSerCount As Integer
         Dim iSerPtsCount As Integer
         'Get number of series
-        iSerCount = CType(CurChart.SeriesCollection, Object).Count
+        iSerCount = CurChart.SeriesCollection.Count
         ' carray must have at least 12 entries, because entry 11 is the highlight colour used for
         ' each chart type below.
         carray = Split(ColorIndices, ",")
@@ -46,7 +46,7 @@ Partial Public Class Charts
                 CurChart.SeriesCollection(i).Fill.ForeColor.schemecolor = -4105
             Else
                 'Number of points
-                iSerPtsCount = CType(CType(CurChart.SeriesCollection(i), Object).Points, Object).Count
+                iSerPtsCount = CurChart.SeriesCollection(i).Points.Count
                 If UBound(conversion) < iSerPtsCount - 1 Then
                     ReDim Preserve conversion(iSerPtsCount - 1)
                 End If
@@ -68,8 +68,8 @@ Partial Public Class Charts
                     Case TPChartType.Pie, TPChartType.DisPie, TPChartType.Doughnut
                         ' Legend entries are numbered like answers, so the changed answer's entry
                         ' takes the highlight font colour.
-                        If CurChart.HasLegend Then CType(CurChart.Legend.LegendEntries(iAnswerChanged), Object).Font.ColorIndex = carray(11)
-                        Dim oSer As Object = CType(CurChart.SeriesCollection(i), Object).Points(iAnswerChanged)
+                        If CurChart.HasLegend Then CurChart.Legend.LegendEntries(iAnswerChanged).Font.ColorIndex = carray(11)
+                        Dim oSer As Object = CurChart.SeriesCollection(i).Points(iAnswerChanged)
                         oSer.Fill.visible = False
                         oSer.Fill.ForeColor.SchemeColor = -4142
                         oSer.Fill.BackColor.SchemeColor = -4105
@@ -107,7 +107,7 @@ Partial Public Class Charts
         Dim bTrimBullets As Boolean
 
         'Set TextRange = Shape containing Answers
-        qTextRange = CType(CurSlide, PowerPoint.Slide).Shapes("TPAnswers").TextFrame.TextRange
+        qTextRange = CurSlide.Shapes("TPAnswers").TextFrame.TextRange
         bIsImage = False
         sFormattedBullets = ""
         sFormattedValues = ""
@@ -257,7 +257,7 @@ Partial Public Class Charts
         Dim Culture As Boolean
 
         'Set TextRange = Shape containing Answers
-        qTextRange = CType(CurSlide, PowerPoint.Slide).Shapes("TPAnswers").TextFrame.TextRange
+        qTextRange = CurSlide.Shapes("TPAnswers").TextFrame.TextRange
         Culture = SetCulture()
         DataSheet = oGraph.Application.DataSheet
         bIsImage = False

@@ -95,10 +95,10 @@ Partial Public Class Charts2008
         Try
 
             'Don't allow the view to be in Slide Sorter view 
-            If (CType(PPApp.ActiveWindow, DocumentWindow).ViewType = PowerPoint.PpViewType.ppViewSlideSorter) Then
+            If (PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewSlideSorter) Then
                 ' Shapes cannot be edited in Slide Sorter view, so the window is switched to
                 ' Normal first.
-                CType(PPApp.ActiveWindow, DocumentWindow).ViewType() = PowerPoint.PpViewType.ppViewNormal
+                PPApp.ActiveWindow.ViewType() = PowerPoint.PpViewType.ppViewNormal
             End If
 
             'Clear out empty paragraphs if this is the FIRST_TIME only.

@@ -40,7 +40,7 @@ Partial Public Class frmStandards
                             ' throws, the raw text is shown instead, so plain and encrypted files
                             ' both load.
                             If (Not oNode.Attributes("linkable") Is Nothing) Then
-                                If CType(oNode.Attributes("linkable").Value, String).ToUpper = "Y" Then
+                                If oNode.Attributes("linkable").Value.ToUpper = "Y" Then
                                     Try
                                         oIdentNode = oTreeNode.Nodes.Add(stateNum + DES.Decrypt(oNode.ChildNodes(i).InnerText))
                                     Catch ex As Exception
@@ -62,7 +62,7 @@ Partial Public Class frmStandards
                         Me.RecurseStandTree(oIdentNode, oChildNode)
                     Next
                     If (Not oNode.Attributes("linkable") Is Nothing) Then
-                        If CType(oNode.Attributes("linkable").Value, String).ToUpper = "Y" Then
+                        If oNode.Attributes("linkable").Value.ToUpper = "Y" Then
                             Try
                                 ' The Tag is "Standard" followed by the id, decrypted when
                                 ' possible and raw otherwise. Code that adds to the list strips
@@ -212,7 +212,7 @@ Partial Public Class frmStandards
                         OKtoAdd = True
                         For Each oLViewItem In StanView.Items
                             ' Duplicates are detected by displayed text only, not by id.
-                            If CType(tvwStans.SelectedNode.Text, String).Equals(oLViewItem.Text) Then
+                            If tvwStans.SelectedNode.Text.Equals(oLViewItem.Text) Then
                                 'can't have duplicates so don't add anything
                                 OKtoAdd = False
                             End If
@@ -480,7 +480,7 @@ Partial Public Class frmStandards
                 Dim OKtoAdd As Boolean = True
                 Dim oLViewItem As ListViewItem
                 For Each oLViewItem In StanView.Items
-                    If CType(tvwStans.SelectedNode.Text, String).Equals(oLViewItem.Text) Then
+                    If tvwStans.SelectedNode.Text.Equals(oLViewItem.Text) Then
                         OKtoAdd = False
                     End If
                 Next
