@@ -374,7 +374,7 @@ Partial Public Class Charts
             'column and so forth. Finally, we got to just write that string in here
 
 
-            ' Changed "Tab" to "return" to resolve Atlas bug 106695
+            ' Returns, not tabs, separate the values.
             CSVString = "5" & vbCr & "3" & vbCr & "4" & vbCr & "2" & vbCr & "5" & vbCr & "4.5" & vbCr & "5" & vbCr & "4" _
                      & vbCr & "1" & vbCr & "3" & vbCr & "4" & vbCr & "4"
 

@@ -506,7 +506,7 @@ Partial Public Class ResponseReminders
         'changed style via the options dialog)
         oShpRC.Tags.Add("Style", Style)
 
-        ' Fix for Bug# 7978:  Align Shapes based on text direction
+        ' Align Shapes based on text direction
         Call RTLAlignShape(oSlide, oShpRC)
 
         ReleaseCOMObjects(oShape)
