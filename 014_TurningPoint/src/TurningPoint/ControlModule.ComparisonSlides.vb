@@ -20,7 +20,7 @@ Partial Module ControlModule
         Dim iMainQuestionIndex As Integer = -1
         Dim strDemoSlideID As String
         strDemoSlideID = _
-            CStr(CurSlide.Tags("DCDemoGUID"))
+            CurSlide.Tags("DCDemoGUID")
         Dim Answers As String()
         Dim strQuestionSlideID As String
 
@@ -31,7 +31,7 @@ Partial Module ControlModule
 
 
         strQuestionSlideID = _
-            CStr(CurSlide.Tags("DCSlideGUID"))
+            CurSlide.Tags("DCSlideGUID")
 
         Dim strCurAnswerString As String
         Dim strAnswerString() As String
@@ -54,7 +54,7 @@ Partial Module ControlModule
             ' Here the indexes are 1-based slide numbers, and the lowest matching slide wins. -1
             ' stays the "not found" value in both modes.
             For Index = 1 To PPApp.ActivePresentation.Slides.Count
-                strCurAnswerString = CStr(PPApp.ActivePresentation.Slides(Index).Tags("SlideGUID"))
+                strCurAnswerString = PPApp.ActivePresentation.Slides(Index).Tags("SlideGUID")
                 If iIndex = -1 And _
                     strCurAnswerString = strDemoSlideID Then iIndex = Index
                 If iMainQuestionIndex = -1 And _
@@ -93,7 +93,7 @@ Partial Module ControlModule
                 End If
 
                 If Not PPApp.ActivePresentation.Slides(iMainQuestionIndex) Is Nothing Then
-                    If (CStr(PPApp.ActivePresentation.Slides(iMainQuestionIndex).Tags("PriorityRanking"))) = "True" Then _
+                    If (PPApp.ActivePresentation.Slides(iMainQuestionIndex).Tags("PriorityRanking")) = "True" Then _
                         CorrectAnswerExists = True
                 End If
             End If
@@ -209,7 +209,7 @@ Partial Module ControlModule
         Dim iMainQuestionIndex As Integer = -1
 
         strDemoSlideID = _
-            CStr(CurSlide.Tags("DCDemoGUID"))
+            CurSlide.Tags("DCDemoGUID")
         Dim DemoIndex As Integer
         Dim Demos As String()
 
@@ -223,7 +223,7 @@ Partial Module ControlModule
 
 
         strQuestionSlideID = _
-            CStr(CurSlide.Tags("DCSlideGUID"))
+            CurSlide.Tags("DCSlideGUID")
 
         Dim strCurAnswerString As String
         Dim strAnswerString() As String
@@ -240,7 +240,7 @@ Partial Module ControlModule
             Next
         Else
             For iIndex = 1 To PPApp.ActivePresentation.Slides.Count
-                strCurAnswerString = CStr(PPApp.ActivePresentation.Slides(iIndex).Tags("SlideGUID"))
+                strCurAnswerString = PPApp.ActivePresentation.Slides(iIndex).Tags("SlideGUID")
                 If iIndex2 = -1 And strCurAnswerString = strDemoSlideID Then iIndex2 = iIndex
                 If iMainQuestionIndex = -1 And strCurAnswerString = strQuestionSlideID Then iMainQuestionIndex = iIndex
 
@@ -411,9 +411,9 @@ Partial Module ControlModule
         Dim strSlideID2 As String
         Dim Answers As String()
         strSlideID1 = _
-            CStr(CurSlide.Tags("CompSlideGUID"))
+            CurSlide.Tags("CompSlideGUID")
         strSlideID2 = _
-            CStr(CurSlide.Tags("CompLinkToGUID"))
+            CurSlide.Tags("CompLinkToGUID")
         Dim Index2 As Integer
 
         Dim strAnswerString As String
@@ -438,7 +438,7 @@ Partial Module ControlModule
             Next
         Else
             For Index = 1 To PPApp.ActivePresentation.Slides.Count
-                strCurAnswerString = CStr(PPApp.ActivePresentation.Slides(Index).Tags("SlideGUID"))
+                strCurAnswerString = PPApp.ActivePresentation.Slides(Index).Tags("SlideGUID")
                 If iIndex1 = -1 And _
                     strCurAnswerString = strSlideID1 Then iIndex1 = Index
                 If iIndex2 = -1 And _
@@ -509,10 +509,10 @@ Partial Module ControlModule
                         ' A slot is filled only when ResponsesGathered is exactly "True";
                         ' otherwise it stays Nothing and its row ends up as the label and a tab
                         ' with no values.
-                        If Not CStr(PPApp.ActivePresentation.Slides(Index2).Tags("ResponsesGathered")) = "" Then
-                            If CStr(PPApp.ActivePresentation.Slides(Index2).Tags("ResponsesGathered")) = "True" Then
-                                strChartArray(Index) = CStr(PPApp.ActivePresentation.Slides(Index2).Tags("ChartStringStd"))
-                                strPercentChartArray(Index) = CStr(PPApp.ActivePresentation.Slides(Index2).Tags("ChartStringStdPer"))
+                        If Not PPApp.ActivePresentation.Slides(Index2).Tags("ResponsesGathered") = "" Then
+                            If PPApp.ActivePresentation.Slides(Index2).Tags("ResponsesGathered") = "True" Then
+                                strChartArray(Index) = PPApp.ActivePresentation.Slides(Index2).Tags("ChartStringStd")
+                                strPercentChartArray(Index) = PPApp.ActivePresentation.Slides(Index2).Tags("ChartStringStdPer")
                             End If
                         End If
                     End If

@@ -428,7 +428,7 @@ Partial Module ControlModule
                         If Not m_oCurrentShowSlide.Tags.Item("ResponsesOnly") = "true" Then
                             If m_oCurrentShowSlide.Tags.Item("SlideType") <> "F" Then
                                 Dim AutoAdv As Boolean = m_oSettings.PresentationSettings.AutoAdvance
-                                If Not CStr(m_oCurrentShowSlide.Tags.Item("AutoAdvance")) = "" Then
+                                If Not m_oCurrentShowSlide.Tags.Item("AutoAdvance") = "" Then
                                     AutoAdv = CBool(m_oCurrentShowSlide.Tags.Item("AutoAdvance"))
                                 End If
 

@@ -191,7 +191,7 @@ Partial Module ControlModule
                     Dim nTotFIB As Double = 0
                     For i = 0 To oVals.Length - 1
 
-                        oVals(i) = CStr(Results(i, 0))
+                        oVals(i) = Results(i, 0)
                         oRVals(i) = CDbl(Results(i, 1))
                         nTotFIB += oRVals(i)
 

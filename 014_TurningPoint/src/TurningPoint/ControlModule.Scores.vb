@@ -425,7 +425,7 @@ Partial Module ControlModule
                     End If
                 End If
                 iCurGroupScores(iCIdx).Points = dGroupScore(iSIdx)
-                iCurGroupScores(iCIdx).GroupName = CType(m_oData.m_oGroupInfo.GroupIndex(iSIdx), String)
+                iCurGroupScores(iCIdx).GroupName = m_oData.m_oGroupInfo.GroupIndex(iSIdx)
                 iCIdx = iCIdx + 1
             End If
         Next iSIdx

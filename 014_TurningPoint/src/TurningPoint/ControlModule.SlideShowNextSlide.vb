@@ -203,7 +203,7 @@ Partial Module ControlModule
 
                         ' Any other RaceType value leaves m_eRaceType as it was from an earlier
                         ' race slide.
-                        Select Case CStr(Wn.View.Slide.Tags.Item("RaceType"))
+                        Select Case Wn.View.Slide.Tags.Item("RaceType")
                             Case "H"
                                 m_eRaceType = RaceType.Horse
                             Case "C"
@@ -338,7 +338,7 @@ Partial Module ControlModule
                         End If
 
                     Case "DC" 'Demo Compare
-                        Dim strValueFormat As String = CStr(m_oCurrentShowSlide.Tags.Item("ValueFormat"))
+                        Dim strValueFormat As String = m_oCurrentShowSlide.Tags.Item("ValueFormat")
                         Dim strDCValue As String
                         ' An empty ValueFormat tag falls back to the presentation chart format;
                         ' "0" selects the count string, any other format the percent string.
@@ -354,7 +354,7 @@ Partial Module ControlModule
                         End If
                         m_oCharts.PopulateDemoCompareChart(m_oCurrentShowSlide.Shapes.Item("TPChart"), m_oCurrentShowSlide.Tags.Item("DCTitle"), strDCValue, strValueFormat, False)
                     Case "CL" 'Comparative Link
-                        Dim strValueFormat As String = CStr(m_oCurrentShowSlide.Tags.Item("ValueFormat"))
+                        Dim strValueFormat As String = m_oCurrentShowSlide.Tags.Item("ValueFormat")
                         Dim strCLValue As String
                         If strValueFormat = "" Then
                             strValueFormat = m_oSettings.PresentationSettings.ChartValueFormat
@@ -652,7 +652,7 @@ Partial Module ControlModule
             m_oData.WriteFeedback("", Now.ToLongTimeString, DISPLAYTEXT.Item("CtlMod-Slide") & " " & Wn.View.Slide.SlideIndex & " " & DISPLAYTEXT.Item("CtlMod-Displayed"))
             Dim ResponsesGathered As String = "True"
             Try
-                ResponsesGathered = CStr(m_oCurrentShowSlide.Tags("ResponsesGathered"))
+                ResponsesGathered = m_oCurrentShowSlide.Tags("ResponsesGathered")
             Catch ex As Exception
 
             End Try

@@ -567,7 +567,7 @@ Partial Public Class ResponseDevices
                 Return sEOL
             End Get
             Set(ByVal value As String)
-                sEOL = CStr(value)
+                sEOL = value
             End Set
         End Property
 

@@ -258,7 +258,7 @@ Partial Public Class ResponseDevices
     Public Function GetSlideQuestion(ByVal CurSlide As Microsoft.Office.Interop.PowerPoint.Slide) As String
         If CurSlide Is Nothing Then Return ""
         Try
-            If CStr(CurSlide.Tags.Item("QuestionAlias")) <> "" Then Return CStr(CurSlide.Tags.Item("QuestionAlias"))
+            If CurSlide.Tags.Item("QuestionAlias") <> "" Then Return CurSlide.Tags.Item("QuestionAlias")
             Return CurSlide.Shapes.Item("TPQuestion").TextFrame.TextRange.Text.Replace(vbCr, " ").Trim
         Catch ex As Exception
             Return ""

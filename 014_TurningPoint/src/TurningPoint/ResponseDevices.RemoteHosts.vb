@@ -296,12 +296,12 @@ Partial Public Class ResponseDevices
             If (m_oCurrentShowSlide IsNot Nothing) Then
                 ' NumericResponse="TRUE" takes precedence over SlideType. Any exception while
                 ' reading the tags leaves QuestionType at None.
-                NumericResponse = CType(m_oCurrentShowSlide.Tags.Item("NumericResponse"), String).ToUpper
+                NumericResponse = m_oCurrentShowSlide.Tags.Item("NumericResponse").ToUpper
                 If NumericResponse = "TRUE" Then
                     QuestionType = TextPollMode.Numeric
-                ElseIf CType(m_oCurrentShowSlide.Tags.Item("SlideType"), String).ToUpper = "F" Then
+                ElseIf m_oCurrentShowSlide.Tags.Item("SlideType").ToUpper = "F" Then
                     QuestionType = TextPollMode.FIB
-                ElseIf CType(m_oCurrentShowSlide.Tags.Item("SlideType"), String).ToUpper = "E" Then
+                ElseIf m_oCurrentShowSlide.Tags.Item("SlideType").ToUpper = "E" Then
                     QuestionType = TextPollMode.Essay
                 Else
                     QuestionType = TextPollMode.None

@@ -825,15 +825,15 @@ Partial Public Class ZipParser
 
             'If colors are user defined make sure 
             If m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.UserDefined Then
-                m_oCharts.SetChartColors(cc, Val(CStr(tpSld.Shapes.Item("TPChart").Tags("ChartType"))), chartColor, 0)
+                m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                 tpSld.Tags.Add("ChartColors", 1)
             ElseIf m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.ColorScheme Then
-                m_oCharts.SetChartColors(cc, Val(CStr(tpSld.Shapes.Item("TPChart").Tags("ChartType"))), "", 0)
+                m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), "", 0)
                 tpSld.Tags.Add("ChartColors", 0)
             ElseIf m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.CorrectIncorrect Then
                 ' SetCorrectPoints reads the Values tag, so the Values tag must already be written
                 ' above before this runs.
-                m_oCharts.SetCorrectPoints(cc, tpSld.Tags("Values"), Val(CStr(tpSld.Shapes.Item("TPChart").Tags("ChartType"))), chartColor, 0)
+                m_oCharts.SetCorrectPoints(cc, tpSld.Tags("Values"), Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                 tpSld.Tags.Add("ChartColors", 2)
             End If
 
@@ -841,13 +841,13 @@ Partial Public Class ZipParser
             If m_bQuestionPoint Then
                 Select Case m_sChartColors
                     Case "Color Scheme"
-                        m_oCharts.SetChartColors(cc, Val(CStr(tpSld.Shapes.Item("TPChart").Tags("ChartType"))), "", 0)
+                        m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), "", 0)
                         tpSld.Tags.Add("ChartColors", 0)
                     Case "Correct Incorrect"
-                        m_oCharts.SetCorrectPoints(cc, tpSld.Tags("Values"), Val(CStr(tpSld.Shapes.Item("TPChart").Tags("ChartType"))), chartColor, 0)
+                        m_oCharts.SetCorrectPoints(cc, tpSld.Tags("Values"), Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                         tpSld.Tags.Add("ChartColors", 2)
                     Case "User Defined"
-                        m_oCharts.SetChartColors(cc, Val(CStr(tpSld.Shapes.Item("TPChart").Tags("ChartType"))), chartColor, 0)
+                        m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                         tpSld.Tags.Add("ChartColors", 1)
                 End Select
 

@@ -308,7 +308,7 @@ Partial Public Class ZipParser
                             tmpRange.ActionSettings(PpMouseActivation.ppMouseClick).Action = PpActionType.ppActionHyperlink
                             tmpRange.ActionSettings(PpMouseActivation.ppMouseClick).Hyperlink.Address = srcStr    'assign hyperlink
                             tmpRange = Nothing
-                        Else 'issue 328
+                        Else
                             ' Only title text records image sources. The list is created on first
                             ' use, so it stays Nothing when no image is found.
                             If bTitle Then
@@ -322,7 +322,7 @@ Partial Public Class ZipParser
                         End If
                     Case "!--"
                         tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, endIndex - startIndex + 1)
-                        tmpRange.Replace(CStr(tmpRange.Characters(0, tmpRange.Text.Length).Text), "")
+                        tmpRange.Replace(tmpRange.Characters(0, tmpRange.Text.Length).Text, "")
                         tmpRange = Nothing
                     Case "a"
                         vTemp = -1
