@@ -319,7 +319,7 @@ Partial Module ControlModule
         If (m_oCurShowSlideInfo.HasTable Or (Not m_oCurShowSlideInfo.ResponseGrid Is Nothing)) Then
             Dim oNewResponse As NewResp
             Do While m_aNewResponses.Count > 0
-                oNewResponse = CType(m_aNewResponses.Item(0), NewResp)
+                oNewResponse = m_aNewResponses.Item(0)
                 m_aNewResponses.RemoveAt(0)
                 If Not m_oCurShowSlideInfo.ResponseGrid Is Nothing Then
                     m_oCurShowSlideInfo.ResponseGrid.MarkResponse(oNewResponse.DeviceID, oNewResponse.Response)

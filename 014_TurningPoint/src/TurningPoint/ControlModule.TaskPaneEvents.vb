@@ -90,7 +90,7 @@ Partial Module ControlModule
                     Dim oxlchart As Excel.Chart
                     Try
                         oWorkbook = CType(oTPSelect.SlideRange(1).Shapes("TPChart").OLEFormat.Object, Excel.Workbook)
-                        oxlchart = CType(oWorkbook.ActiveChart, Excel.Chart)
+                        oxlchart = oWorkbook.ActiveChart
                         Dim sChartCIndices As String
                         If oTPSelect.SlideRange(1).Tags("ChartColorIndices") <> "" Then
                             sChartCIndices = oTPSelect.SlideRange(1).Tags("ChartColorIndices")

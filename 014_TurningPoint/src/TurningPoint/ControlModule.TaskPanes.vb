@@ -32,7 +32,7 @@ Partial Module ControlModule
                     If Val(PPApp.Version) = 14 Then
 
                         CTP = m_oCTPFactoryInst.CreateCTP("ContextTaskPane.TPActionPane", "TurningPoint 2008", Missing.Value)
-                        m_oAnsTaskPane = CType(CTP, Microsoft.Office.Core.CustomTaskPane).ContentControl
+                        m_oAnsTaskPane = CTP.ContentControl
                         'Note: For 2007, need to save the units to hashtables, keyed by presentation path
                         'so we don't lose these task panes when we change active presentations. 2003
                         'module level properties can be kept for just the actively displayed task pane.
@@ -44,7 +44,7 @@ Partial Module ControlModule
                         oCTPPanes.Add(sTPKey, CTP)
 
                         PTP = m_oCTPFactoryInst.CreateCTP("ContextTaskPane.PartTaskPane", "TurningPoint 2008 - " & DISPLAYTEXT("TaskPane-PartLists"), Missing.Value)
-                        m_oPartTaskPane = CType(PTP, Microsoft.Office.Core.CustomTaskPane).ContentControl
+                        m_oPartTaskPane = PTP.ContentControl
                         If oPartTaskPanes Is Nothing Then oPartTaskPanes = New SortedList
                         oPartTaskPanes.Add(sTPKey, m_oPartTaskPane)
                         If oPTPPanes Is Nothing Then oPTPPanes = New SortedList
