@@ -378,7 +378,7 @@ Partial Module ControlModule
         Dim iSIdx As Integer
         Dim iCIdx As Integer = 0
         Dim dGroupScore() As Double
-        Dim iGromCount As Integer
+        Dim iGroupRow As Integer
         Dim iMaxGroupCount As Integer
         If ForRacingGame Then
             ' The racing game lists every team rather than one leaderboard page.
@@ -433,7 +433,7 @@ Partial Module ControlModule
         'Sort the Scoreboards from highest score to lowest score.
         Array.Sort(iCurGroupScores, oSBComparer)
         If Not ForRacingGame Then
-            iGromCount = iMaxGroupCount - 1         ' index for the final results
+            iGroupRow = iMaxGroupCount - 1         ' index for the final results
             ' Pages through the sorted teams from the last entry downward, one leaderboard page
             ' per call. A negative index starts over. Example with 7 teams and 3 rows: the calls
             ' show entries 6-4, then 3-1, then 0 alone in the last row. The fourth call starts
@@ -445,9 +445,9 @@ Partial Module ControlModule
             ' lands in the last row.
             For iSIdx = m_iCurTeamIndex To m_iCurTeamIndex - (iMaxGroupCount - 1) Step -1
                 If iSIdx < 0 Then Exit For ' done
-                asGroupData(iGromCount, 0) = Math.Round(iCurGroupScores(iSIdx).Points, 2, MidpointRounding.AwayFromZero)
-                asGroupData(iGromCount, 1) = iCurGroupScores(iSIdx).GroupName
-                iGromCount -= 1
+                asGroupData(iGroupRow, 0) = Math.Round(iCurGroupScores(iSIdx).Points, 2, MidpointRounding.AwayFromZero)
+                asGroupData(iGroupRow, 1) = iCurGroupScores(iSIdx).GroupName
+                iGroupRow -= 1
             Next iSIdx
             m_iCurTeamIndex -= iMaxGroupCount
         Else

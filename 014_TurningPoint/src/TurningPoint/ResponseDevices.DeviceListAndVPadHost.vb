@@ -162,13 +162,13 @@ Partial Public Class ResponseDevices
 
                 i = DeviceIDs.IndexOf(DeviceID)
 
-                Dim nSimilarSwapparti As Integer '// holds device info structure index based on informed user ID
+                Dim nLikeUserIndex As Integer '// holds device info structure index based on informed user ID
                 ' Values is read as 1 = first name, 2 = last name and 3 = user ID, so it needs at
                 ' least four elements.
-                nSimilarSwapparti = FindLikeUserDatas(Values(3))
-                If nSimilarSwapparti <> -1 Then
+                nLikeUserIndex = FindLikeUserDatas(Values(3))
+                If nLikeUserIndex <> -1 Then
                     ' From here i is an index into ParticipantInfoList, not into DeviceInfoList.
-                    i = nSimilarSwapparti
+                    i = nLikeUserIndex
                     Dim Info1 As Integer = -1
                     Dim Info2 As Integer = -1
                     Dim oldinfo1 As String = ""
@@ -633,10 +633,10 @@ Partial Public Class ResponseDevices
                     If Not m_oNetworkInterface.GetIPProperties.GetIPv4Properties Is Nothing And _
                         m_oNetworkInterface.GetIPProperties.GatewayAddresses.Count > 0 AndAlso _
                         m_oNetworkInterface.GetIPProperties.GatewayAddresses.Item(0).Address.ToString() <> "0.0.0.0" Then
-                        Dim oiPadd As NetworkInformation.UnicastIPAddressInformation
-                        For Each oiPadd In m_oNetworkInterface.GetIPProperties.UnicastAddresses
-                            If oiPadd.Address.AddressFamily = AddressFamily.InterNetwork Then
-                                Return oiPadd.Address.ToString
+                        Dim oUnicastAddress As NetworkInformation.UnicastIPAddressInformation
+                        For Each oUnicastAddress In m_oNetworkInterface.GetIPProperties.UnicastAddresses
+                            If oUnicastAddress.Address.AddressFamily = AddressFamily.InterNetwork Then
+                                Return oUnicastAddress.Address.ToString
                             End If
                         Next
                     End If

@@ -107,7 +107,7 @@ Partial Public Class ResponseDevices
                     ' quietly, without raising OnError.
                     iConnectionID = iCounter
 
-                    Dim bTheyReUsed As Boolean = False
+                    Dim bIdFromCounter As Boolean = False
 
                     'accepts the connection
                     Dim sTmpIn As System.Net.Sockets.Socket = CType(ar.AsyncState, System.Net.Sockets.Socket).EndAccept(ar)
@@ -115,11 +115,11 @@ Partial Public Class ResponseDevices
                     ' Freed ids are reused oldest first. Fresh ids come from iCounter in order,
                     ' and iCounter only advances when no freed id was taken.
                     If oFreedConnIds.Count > 0 Then
-                        bTheyReUsed = False
+                        bIdFromCounter = False
                         iConnectionID = CType(oFreedConnIds.Item(0), Integer)
                         oFreedConnIds.RemoveAt(0)
                     Else
-                        bTheyReUsed = True
+                        bIdFromCounter = True
                     End If
 
                     'we are now semi-running on a different thread
@@ -142,9 +142,9 @@ Partial Public Class ResponseDevices
                     oArg.description = "0K"
                     oArg.statusCode = 0
 
-                    ' bTheyReUsed is True only when the id came from iCounter, so iCounter moves
+                    ' bIdFromCounter is True only when the id came from iCounter, so iCounter moves
                     ' past it here. A reused id leaves iCounter unchanged.
-                    If bTheyReUsed = True Then
+                    If bIdFromCounter = True Then
                         iCounter = iCounter + 1
                     End If
 

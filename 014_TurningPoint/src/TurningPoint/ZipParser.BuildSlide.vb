@@ -335,16 +335,16 @@ Partial Public Class ZipParser
 
                 End Try
             End While
-            Dim grapgstart As Integer
+            Dim graphstart As Integer
             Dim graphend As Integer
             While (s.TextFrame.TextRange.Text.IndexOf("<graph") >= 0)
                 Try
-                    grapgstart = s.TextFrame.TextRange.Text.IndexOf("<graph")
-                    graphend = s.TextFrame.TextRange.Text.IndexOf("</graph>", grapgstart)
+                    graphstart = s.TextFrame.TextRange.Text.IndexOf("<graph")
+                    graphend = s.TextFrame.TextRange.Text.IndexOf("</graph>", graphstart)
                     ' The added 8 is the length of "</graph>", so the whole graph element and its
                     ' content go, not only the opening tag. Example: "<graph" at 10 and "</graph>"
                     ' at 30 give a length of 28, which covers indexes 10 to 37.
-                    parrAns = s.TextFrame.TextRange.Text.Substring(grapgstart, graphend - grapgstart + 8)
+                    parrAns = s.TextFrame.TextRange.Text.Substring(graphstart, graphend - graphstart + 8)
                     parrAns.Replace("'", Chr(34))
                     rTempRange = s.TextFrame.TextRange.Find(parrAns, 0)
                     rTempRange.Text = ""
