@@ -487,15 +487,11 @@ Public Class ConvertImage
     ''' GetPictureFromIPicture used here and below.
     ''' </summary>
     Public Shared Function ImageToIPicture(ByVal Image As Drawing.Image) As stdole.IPictureDisp
-        Dim iPictureDisp As stdole.IPictureDisp
-        iPictureDisp = GetIPictureFromPicture(Image)
-        Return iPictureDisp
+        Return GetIPictureFromPicture(Image)
     End Function
 
     Public Shared Function IPictureToImage(ByVal Image As stdole.IPictureDisp) As Drawing.Image
-        Dim oImage As Drawing.Image
-        oImage = GetPictureFromIPicture(Image)
-        Return oImage
+        Return GetPictureFromIPicture(Image)
     End Function
 End Class
 End Namespace

@@ -719,10 +719,7 @@ Partial Public Class ResponseDevices
 #Region " --- Poll Methods"
 
 	Public Function GetResponses() As String
-		Dim Responses As String
-
-		Responses = DeviceData.GetResponses
-		Return Responses
+		Return DeviceData.GetResponses
 	End Function
 
 	''' <summary>
