@@ -107,7 +107,7 @@ Public Class frmPartMerge
             Catch ex As Exception
                 Return False
             End Try
-            'FB1060: Check for participant list
+            'Check for participant list
             If oXmlDoc.SelectSingleNode("session").SelectSingleNode("participantlist") IsNot Nothing Then
                 'Grab participant list used in session
                 oXmlNode = CType(oXmlDoc.SelectSingleNode("session").SelectSingleNode("participantlist").SelectSingleNode("headeritems"), XmlElement)
@@ -138,7 +138,7 @@ Public Class frmPartMerge
                 Catch ex As Exception
                     Return False
                 End Try
-                'FB1060: Check for participant list
+                'Check for participant list
                 If oXmlDoc.SelectSingleNode("session").SelectSingleNode("participantlist") IsNot Nothing Then
                     'Grab participant list used in session
                     oXmlNode = CType(oXmlDoc.SelectSingleNode("session").SelectSingleNode("participantlist").SelectSingleNode("headeritems"), XmlElement)
@@ -542,7 +542,6 @@ Public Class frmPartMerge
                 cols += 1
             End If
 
-            'Bug #1439,1440
             For intCount = 0 To ColumnList.Count - 1
                 strData &= ColumnList(intCount) & ControlChars.Tab
                 cols += 1
@@ -606,12 +605,12 @@ Public Class frmPartMerge
             ' row 6.
             rows = 6
 
-            'FB1060: Spool all the participant data
+            'Spool all the participant data
             For intCount = 0 To oMasterPList.TotalParticipants - 1
                 ' A participant with a blank search value still takes a row, filled with dashes,
                 ' so the rows below keep their positions.
                 If oMasterPList.Participant(intCount).SearchFieldValue <> "" Then
-                    'FB1060: Spool in the rest of the participant data
+                    'Spool in the rest of the participant data
                     strData = strData & oMasterPList.Participant(intCount).SearchFieldValue & ControlChars.Tab
                     strData = strData & oMasterPList.Participant(intCount).LastName & ControlChars.Tab
                     strData = strData & oMasterPList.Participant(intCount).FirstName & ControlChars.NewLine
@@ -656,7 +655,6 @@ Public Class frmPartMerge
                 End If
             End If
 
-            'FB1060:
             'Apply the border formatting
             'sCol sets to the se column as the last participant header
             oRange = oSheet.Range("A6:" & sCol & CStr(rows - 1))
@@ -667,7 +665,7 @@ Public Class frmPartMerge
                 .Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Excel.XlLineStyle.xlContinuous
             End With
 
-            'FB1060: Shift column back 1 because the first column is the merge column.
+            'Shift column back 1 because the first column is the merge column.
             cols = cols - ColumnList.Count
 
             ' After the shift, cols points at the first merge column. For example, with last and
@@ -689,7 +687,7 @@ Public Class frmPartMerge
                     ' Totals are reset once per column, so sessions in the same column are
                     ' combined into one result.
                     oSessionTotals.Init()
-                    'FB1060: Combine participant data from sessions within the same merge category
+                    'Combine participant data from sessions within the same merge category
                     For Each oTreeNode2 In oTreeNode.Nodes
                         If m_bCancelMerge = True Then
                             CancelMerge(oExcel, oSheet, oRange, oXmlDoc)
@@ -744,7 +742,7 @@ Public Class frmPartMerge
                                     ' total column, so 1 of 2 plus 9 of 10 totals 10 of 12 =
                                     ' 83.33%, not the 70% average of the two percentages.
                                     strData &= Math.Round(CDbl(oSessionTotals.TotalCorrect(intIndex) / oSessionTotals.TotalQuestions(intIndex)) * 100, 2) & "%" & ControlChars.NewLine
-                                    'FB1553: change the way totals are calculated
+                                    'Change the way totals are calculated
                                     intQuestCorrectCnt(intCount) += oSessionTotals.TotalCorrect(intIndex)
                                     intQuestCnt(intCount) += oSessionTotals.TotalQuestions(intIndex)
                                 Else    'No quiz data
@@ -789,7 +787,7 @@ Public Class frmPartMerge
         ' The total column goes at cols, just past the last merge column written. It has one line
         ' per master search value, starting at row 6.
         If m_bContainsQuestionData = True Then
-            If optPerc.Checked = True Then  'FB1431: show percentages in place of points
+            If optPerc.Checked = True Then  'Show percentages in place of points
                 For intCount = 0 To oMasterPList.SearchFieldList.Count - 1
                     If intQuestCnt(intCount) > 0 Then
                         strData &= Math.Round(intQuestCorrectCnt(intCount) / intQuestCnt(intCount) * 100, 2) & "%" & ControlChars.NewLine
@@ -818,7 +816,7 @@ Public Class frmPartMerge
             ' When there is no quiz data, the header and participant rows pasted earlier are
             ' removed and a single message replaces them.
             oSheet.UsedRange.Clear()
-            'FB1060 - Create intro text for report when no quizzes exist.
+            'Create intro text for report when no quizzes exist.
             oRange = oSheet.Range("A5:I5")
             With oRange
                 .Merge()
@@ -1414,7 +1412,7 @@ Public Class frmPartMerge
                 If Directory.Exists(PARTMERGEDATA & "\" & tvColumns.SelectedNode.Parent.Text & "\" & tvColumns.SelectedNode.Text) = True Then
                     Directory.Delete(PARTMERGEDATA & "\" & tvColumns.SelectedNode.Parent.Text & "\" & tvColumns.SelectedNode.Text, True)
                 End If
-                'FB1060: Remove the session from the merge list
+                'Remove the session from the merge list
                 RemoveSearchFieldFromList(tvColumns.SelectedNode.Name)
                 tvColumns.SelectedNode.Remove()
                 m_SessionCount = m_SessionCount - 1
