@@ -266,7 +266,7 @@ Public Module TPSessionManagementOther
                             ' Without an entry, the name attribute is used.
                             sKey = CStr(m_oHeaderDefs.Item(nxtB.Name))
                         Else
-                            sKey = CStr(nxtB.GetAttribute("name"))
+                            sKey = nxtB.GetAttribute("name")
                         End If
 
                         ' A key missing from HeaderNameHash yields Nothing, which CInt turns into

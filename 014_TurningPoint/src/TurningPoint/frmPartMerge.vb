@@ -741,7 +741,7 @@ Public Class frmPartMerge
                                     ' 7 of 9 gives 77.78%. The raw counts are also summed for the
                                     ' total column, so 1 of 2 plus 9 of 10 totals 10 of 12 =
                                     ' 83.33%, not the 70% average of the two percentages.
-                                    strData &= Math.Round(CDbl(oSessionTotals.TotalCorrect(intIndex) / oSessionTotals.TotalQuestions(intIndex)) * 100, 2) & "%" & ControlChars.NewLine
+                                    strData &= Math.Round(oSessionTotals.TotalCorrect(intIndex) / oSessionTotals.TotalQuestions(intIndex) * 100, 2) & "%" & ControlChars.NewLine
                                     'Change the way totals are calculated
                                     intQuestCorrectCnt(intCount) += oSessionTotals.TotalCorrect(intIndex)
                                     intQuestCnt(intCount) += oSessionTotals.TotalQuestions(intIndex)
@@ -1126,7 +1126,7 @@ Public Class frmPartMerge
         Dim targetNode As TreeNode
         ' The target is the node selected during DragOver, and it is Nothing when the pointer is
         ' over empty space.
-        targetNode = CType(tvColumns.SelectedNode, TreeNode)
+        targetNode = tvColumns.SelectedNode
         'A node has been dragged from the Listview to the TreeView 
         If e.Data.GetDataPresent("System.Windows.Forms.ListViewItem", True) Then
 

@@ -850,7 +850,7 @@ Closed:
                         oElement.SetAttribute("feedback", m_oResponseDevices.FeedbackList.Count)
 
                         If PPApp.SlideShowWindows.Count > 0 Then
-                            oElement.SetAttribute("index", CType(PPApp.SlideShowWindows.Item(1).View.Slide, PowerPoint.Slide).SlideNumber - 1)
+                            oElement.SetAttribute("index", PPApp.SlideShowWindows.Item(1).View.Slide.SlideNumber - 1)
                             oElement.SetAttribute("count", PPApp.ActivePresentation.Slides.Count)
                         End If
                     Else
@@ -870,7 +870,7 @@ Closed:
                     End If
 
                     If PPApp.SlideShowWindows.Count > 0 Then
-                        oElement.SetAttribute("index", CType(PPApp.SlideShowWindows.Item(1).View.Slide, PowerPoint.Slide).SlideNumber - 1)
+                        oElement.SetAttribute("index", PPApp.SlideShowWindows.Item(1).View.Slide.SlideNumber - 1)
                         oElement.SetAttribute("count", PPApp.ActivePresentation.Slides.Count)
                     End If
                 End If
@@ -1029,21 +1029,21 @@ Closed:
         If Me.oClient.Authenticated Then
             If PPApp.SlideShowWindows.Count > 0 Then
                 If Not PPApp.SlideShowWindows(1).View.Slide Is Nothing Then
-                    Dim oSlideType As String = CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("SlideType")
+                    Dim oSlideType As String = PPApp.SlideShowWindows(1).View.Slide.Tags("SlideType")
                     Dim oPresSettings As TPPresentationSettings.TPMultiRespDivisor
                     Try
                         If oSlideType = "Q" Then
-                            k = CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(,).Count
+                            k = PPApp.SlideShowWindows(1).View.Slide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(,).Count
                             ReDim iResults(k)
                             iNumResp = m_oSettings.PresentationSettings.NumResponses
                             sResults = m_oResponseDevices.GetResponses
                             sResultsArray = Split(sResults, ";")
 
-                            If CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("PriorityRanking") = "True" Then
+                            If PPApp.SlideShowWindows(1).View.Slide.Tags("PriorityRanking") = "True" Then
                                 bTemp = True
                             End If
-                            If CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("ResponseWeight") <> "" Then
-                                sTemp = Split(CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("ResponseWeight"), ",")
+                            If PPApp.SlideShowWindows(1).View.Slide.Tags("ResponseWeight") <> "" Then
+                                sTemp = Split(PPApp.SlideShowWindows(1).View.Slide.Tags("ResponseWeight"), ",")
                             Else
                                 ReDim sTemp(9)
                                 sTemp(0) = m_oSettings.PresentationSettings.PRResponse1
@@ -1092,13 +1092,13 @@ Closed:
                                     Next
                                 End If
                             Next p
-                            If CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("NumResponses") <> "" Then
-                                iNumResp = Val(CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("NumResponses"))
+                            If PPApp.SlideShowWindows(1).View.Slide.Tags("NumResponses") <> "" Then
+                                iNumResp = Val(PPApp.SlideShowWindows(1).View.Slide.Tags("NumResponses"))
                             End If
                             If iNumResp > 1 Then
                                 oPresSettings = m_oSettings.PresentationSettings.MultiRespDivisor
-                                If CType(PPApp.SlideShowWindows(1).View.Slide, PowerPoint.Slide).Tags("MultiRespDivisor") <> "" Then
-                                    oPresSettings = Val(CType(PPApp.SlideShowWindows.Item(1).View.Slide, PowerPoint.Slide).Tags("MultiRespDivisor"))
+                                If PPApp.SlideShowWindows(1).View.Slide.Tags("MultiRespDivisor") <> "" Then
+                                    oPresSettings = Val(PPApp.SlideShowWindows.Item(1).View.Slide.Tags("MultiRespDivisor"))
                                 End If
                                 If oPresSettings = TPPresentationSettings.TPMultiRespDivisor.Devices Then
                                     If m_oToolBarMenus.InputSourceIndex = 1 Then
@@ -1258,7 +1258,7 @@ Closed:
                     If PPApp.SlideShowWindows.Item(1).View.State = PowerPoint.PpSlideShowState.ppSlideShowDone Then
                         PPApp.SlideShowWindows.Item(1).View.GotoSlide(iCount, Microsoft.Office.Core.MsoTriState.msoTrue)
                     Else
-                        If iCount <> CType(PPApp.SlideShowWindows.Item(1).View.Slide, PowerPoint.Slide).SlideIndex Then
+                        If iCount <> PPApp.SlideShowWindows.Item(1).View.Slide.SlideIndex Then
                             Try
                                 PPApp.SlideShowWindows.Item(1).View.GotoSlide(iCount, Microsoft.Office.Core.MsoTriState.msoTrue)
                             Catch ex As Exception
