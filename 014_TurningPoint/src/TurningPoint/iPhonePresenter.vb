@@ -1202,7 +1202,7 @@ Closed:
                 If Not bWriteTitle Then
                     For iShapeCount = 1 To PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Count
                         Try
-                            If PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Item(iShapeCount).PlaceholderFormat.Type = 1 OrElse PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Item(iShapeCount).PlaceholderFormat.Type = 3 Then
+                            If PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Item(iShapeCount).PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderTitle OrElse PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Item(iShapeCount).PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderCenterTitle Then
                                 bWriteTitle = True
                                 If Len(PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Item(iShapeCount).TextFrame.TextRange.Text) > 0 Then
                                     sTitle = PPApp.SlideShowWindows(1).Presentation.Slides(iCount).Shapes.Item(iShapeCount).TextFrame.TextRange.Text
