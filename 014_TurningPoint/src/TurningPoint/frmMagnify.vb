@@ -74,11 +74,11 @@ Public Class frmMagnify
             ' equals BackColor, so the orange glow blends into the background across the lower
             ' half.
             oPath.AddEllipse(-20, Me.Height \ 2, Me.Width * 2, Me.Height)
-            Dim myPath As New System.Drawing.Drawing2D.PathGradientBrush(oPath)
+            Dim oBrush As New System.Drawing.Drawing2D.PathGradientBrush(oPath)
             Colours(0) = Color.FromArgb(246, 172, 103)
-            myPath.SurroundColors = Colours
-            myPath.CenterColor = Color.FromArgb(240, 118, 0)
-            e.Graphics.FillPath(myPath, oPath)
+            oBrush.SurroundColors = Colours
+            oBrush.CenterColor = Color.FromArgb(240, 118, 0)
+            e.Graphics.FillPath(oBrush, oPath)
         Catch ex As Exception
 
         End Try

@@ -1007,17 +1007,17 @@ Closed:
         Dim sResults As String
         Dim iResults() As Integer
         Dim iCount As Integer
-        Dim bTemp As Boolean = False
+        Dim bPriorityRanking As Boolean = False
 
         Dim iNumResp As Integer
         Dim iResp As Integer
         Dim iVotingWeightIndex As Integer
         Dim iDeviceIndex As Integer
-        Dim iUserFieldIndex As Integer
-        Dim iSleep As Integer
+        Dim iVotingWeight As Integer
+        Dim iExtraWeight As Integer
         Dim iTotalResp As Integer
 
-        Dim sTemp() As String
+        Dim sResponseWeights() As String
         Dim k As Integer
         Dim p As Integer
 
@@ -1030,7 +1030,7 @@ Closed:
             If PPApp.SlideShowWindows.Count > 0 Then
                 If Not PPApp.SlideShowWindows(1).View.Slide Is Nothing Then
                     Dim oSlideType As String = PPApp.SlideShowWindows(1).View.Slide.Tags("SlideType")
-                    Dim oPresSettings As TPPresentationSettings.TPMultiRespDivisor
+                    Dim eMultiRespDivisor As TPPresentationSettings.TPMultiRespDivisor
                     Try
                         If oSlideType = "Q" Then
                             k = PPApp.SlideShowWindows(1).View.Slide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(,).Count
@@ -1040,25 +1040,25 @@ Closed:
                             sResultsArray = Split(sResults, ";")
 
                             If PPApp.SlideShowWindows(1).View.Slide.Tags("PriorityRanking") = "True" Then
-                                bTemp = True
+                                bPriorityRanking = True
                             End If
                             If PPApp.SlideShowWindows(1).View.Slide.Tags("ResponseWeight") <> "" Then
-                                sTemp = Split(PPApp.SlideShowWindows(1).View.Slide.Tags("ResponseWeight"), ",")
+                                sResponseWeights = Split(PPApp.SlideShowWindows(1).View.Slide.Tags("ResponseWeight"), ",")
                             Else
-                                ReDim sTemp(9)
-                                sTemp(0) = m_oSettings.PresentationSettings.PRResponse1
-                                sTemp(1) = m_oSettings.PresentationSettings.PRResponse2
-                                sTemp(2) = m_oSettings.PresentationSettings.PRResponse3
-                                sTemp(3) = m_oSettings.PresentationSettings.PRResponse4
-                                sTemp(4) = m_oSettings.PresentationSettings.PRResponse5
-                                sTemp(5) = m_oSettings.PresentationSettings.PRResponse6
-                                sTemp(6) = m_oSettings.PresentationSettings.PRResponse7
-                                sTemp(7) = m_oSettings.PresentationSettings.PRResponse8
-                                sTemp(8) = m_oSettings.PresentationSettings.PRResponse9
-                                sTemp(9) = m_oSettings.PresentationSettings.PRResponse10
+                                ReDim sResponseWeights(9)
+                                sResponseWeights(0) = m_oSettings.PresentationSettings.PRResponse1
+                                sResponseWeights(1) = m_oSettings.PresentationSettings.PRResponse2
+                                sResponseWeights(2) = m_oSettings.PresentationSettings.PRResponse3
+                                sResponseWeights(3) = m_oSettings.PresentationSettings.PRResponse4
+                                sResponseWeights(4) = m_oSettings.PresentationSettings.PRResponse5
+                                sResponseWeights(5) = m_oSettings.PresentationSettings.PRResponse6
+                                sResponseWeights(6) = m_oSettings.PresentationSettings.PRResponse7
+                                sResponseWeights(7) = m_oSettings.PresentationSettings.PRResponse8
+                                sResponseWeights(8) = m_oSettings.PresentationSettings.PRResponse9
+                                sResponseWeights(9) = m_oSettings.PresentationSettings.PRResponse10
                             End If
 
-                            iSleep = 0
+                            iExtraWeight = 0
                             If m_oData.m_oCurrentParticipantList.HasParticipants Then
                                 iVotingWeightIndex = m_oData.m_oCurrentParticipantList.HeaderIndex.IndexOf("Voting Weight")
                             End If
@@ -1071,23 +1071,23 @@ Closed:
                                             iDeviceIndex = m_oData.m_oCurrentParticipantList.DeviceIDs.IndexOf(m_oResponseDevices.DeviceData.DeviceIDs(p))
                                         End If
                                         If iDeviceIndex <> -1 And iVotingWeightIndex <> -1 Then
-                                            iUserFieldIndex = Val(m_oData.m_oCurrentParticipantList.GetParticipantInfo(iDeviceIndex).UserFields(iVotingWeightIndex))
-                                            If iUserFieldIndex < 1 Then iUserFieldIndex = 1
+                                            iVotingWeight = Val(m_oData.m_oCurrentParticipantList.GetParticipantInfo(iDeviceIndex).UserFields(iVotingWeightIndex))
+                                            If iVotingWeight < 1 Then iVotingWeight = 1
                                         Else
-                                            iUserFieldIndex = 1
+                                            iVotingWeight = 1
                                         End If
                                     Else
-                                        iUserFieldIndex = 1
+                                        iVotingWeight = 1
                                     End If
                                     For j = 1 To Len(sResultsArray(p))
                                         iResp = Val(Mid$(sResultsArray(p), j, 1))
-                                        iResults(iResp) = iResults(iResp) + iUserFieldIndex
-                                        iTotalResp = iTotalResp + iUserFieldIndex
-                                        iSleep = iSleep + (iUserFieldIndex - 1)
-                                        If bTemp Then
-                                            iResults(iResp) = iResults(iResp) + ((Val(sTemp(sResultsArray(p).Length - j)) - 1) * iUserFieldIndex)
-                                            iTotalResp = iTotalResp + ((Val(sTemp(sResultsArray(p).Length - j)) - 1) * iUserFieldIndex)
-                                            iSleep = iSleep + (Val(sTemp(sResultsArray(p).Length - j)) - 1)
+                                        iResults(iResp) = iResults(iResp) + iVotingWeight
+                                        iTotalResp = iTotalResp + iVotingWeight
+                                        iExtraWeight = iExtraWeight + (iVotingWeight - 1)
+                                        If bPriorityRanking Then
+                                            iResults(iResp) = iResults(iResp) + ((Val(sResponseWeights(sResultsArray(p).Length - j)) - 1) * iVotingWeight)
+                                            iTotalResp = iTotalResp + ((Val(sResponseWeights(sResultsArray(p).Length - j)) - 1) * iVotingWeight)
+                                            iExtraWeight = iExtraWeight + (Val(sResponseWeights(sResultsArray(p).Length - j)) - 1)
                                         End If
                                     Next
                                 End If
@@ -1096,15 +1096,15 @@ Closed:
                                 iNumResp = Val(PPApp.SlideShowWindows(1).View.Slide.Tags("NumResponses"))
                             End If
                             If iNumResp > 1 Then
-                                oPresSettings = m_oSettings.PresentationSettings.MultiRespDivisor
+                                eMultiRespDivisor = m_oSettings.PresentationSettings.MultiRespDivisor
                                 If PPApp.SlideShowWindows(1).View.Slide.Tags("MultiRespDivisor") <> "" Then
-                                    oPresSettings = Val(PPApp.SlideShowWindows.Item(1).View.Slide.Tags("MultiRespDivisor"))
+                                    eMultiRespDivisor = Val(PPApp.SlideShowWindows.Item(1).View.Slide.Tags("MultiRespDivisor"))
                                 End If
-                                If oPresSettings = TPPresentationSettings.TPMultiRespDivisor.Devices Then
+                                If eMultiRespDivisor = TPPresentationSettings.TPMultiRespDivisor.Devices Then
                                     If m_oToolBarMenus.InputSourceIndex = 1 Then
-                                        iTotalResp = m_oResponseDevices.ResponseCount + iSleep
+                                        iTotalResp = m_oResponseDevices.ResponseCount + iExtraWeight
                                     Else
-                                        iTotalResp = m_oKeySim.ResponseCount + iSleep
+                                        iTotalResp = m_oKeySim.ResponseCount + iExtraWeight
                                     End If
                                 End If
                             End If
@@ -1146,7 +1146,7 @@ Closed:
         oRootElement = Nothing
         sResultsArray = Nothing
         tcpSendBuffer = Nothing
-        sTemp = Nothing
+        sResponseWeights = Nothing
         iResults = Nothing
 
     End Sub
