@@ -153,11 +153,7 @@ Public Class frmExvImp
         openFileD.CheckFileExists = True
         openFileD.Multiselect = False
 
-        Dim dlgResult As DialogResult
-
-        dlgResult = openFileD.ShowDialog
-
-        If dlgResult = Windows.Forms.DialogResult.OK Then
+        If openFileD.ShowDialog = Windows.Forms.DialogResult.OK Then
 
             Me.Cursor = Cursors.WaitCursor
 
