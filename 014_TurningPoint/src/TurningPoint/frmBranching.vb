@@ -105,7 +105,7 @@ Public Class frmBranching
         End If
     End Sub
 
-    Private Sub frmSettings_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
+    Private Sub frmBranching_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Activated
         ''  var declarations
         Dim where As Integer ' control variable for locating the item in the combo box
         ''@Description
