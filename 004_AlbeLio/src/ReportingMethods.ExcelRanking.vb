@@ -125,7 +125,6 @@ Partial Public Module ReportingMethods
 					If m_bCancelReport Then
 						m_bCancelReport = False
 
-						''#1556
 						oExcel.ActiveWorkbook.Close(False)
 						oExcel.Quit()
 						m_frmMain.PBar.Value = 0
@@ -373,7 +372,6 @@ Partial Public Module ReportingMethods
 							.MaximumScale = Val(ranks(i).AxisScale)
 						End With
 
-						''#5868 changes here
 
 						If CType(oExcel.Application.Version, Double) > 11 Then
 
@@ -421,7 +419,6 @@ Partial Public Module ReportingMethods
 
 						Next
 
-						''#5868 changes here
 
 						If CType(oExcel.Application.Version, Double) <= 11 Then
 
@@ -448,7 +445,6 @@ Partial Public Module ReportingMethods
 
 						oChart.Chart.PlotArea.Interior.ColorIndex = Excel.Constants.xlNone
 
-						''#2173
 						With oChart.Chart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).Border
 							.Weight = 1
 							.LineStyle = Excel.Constants.xlAutomatic
@@ -480,8 +476,7 @@ Partial Public Module ReportingMethods
 
 						End If
 
-						''#2173
-						If ranks(i).AxisTitles(2) <> "" Then ''# 2851
+						If ranks(i).AxisTitles(2) <> "" Then
 
 							With oChart.Chart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).Border
 								.Weight = 1
