@@ -821,7 +821,7 @@ Public Module Language
 
             If reportsElement Is Nothing Then
                 reportsElement = langVar.CreateElement("reports")
-                DirectCast(langVar.DocumentElement, XmlElement).AppendChild(reportsElement)
+                langVar.DocumentElement.AppendChild(reportsElement)
             End If
 
             ' If the file does not exist in the path, the create the Language xml.

@@ -223,7 +223,7 @@ Partial Public Module ReportingMethods
                             attXHeader += Language.DISPLAYTEXT("AttColHead")
                             att2Check += 1
 
-                            .Cells(6, 1).formular1c1 = CStr(attXHeader)
+                            .Cells(6, 1).formular1c1 = attXHeader
                             ' The header goes into A6 as one tab-joined string and is split across
                             ' row 6 by its tabs.
                             .Cells(6, 1).TextToColumns(DataType:=Excel.XlTextParsingType.xlDelimited, _

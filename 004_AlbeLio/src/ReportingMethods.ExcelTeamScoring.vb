@@ -335,7 +335,7 @@ Partial Public Module ReportingMethods
                                             End If
                                         Else
                                             'add to group, need to check if device is in group
-                                            If Array.IndexOf(AllGroups.Groups(iGroupIndex).Device, CStr(ValueString)) = -1 Then
+                                            If Array.IndexOf(AllGroups.Groups(iGroupIndex).Device, ValueString) = -1 Then
                                                 ReDim Preserve AllGroups.Groups(iGroupIndex).Device(UBound(AllGroups.Groups(iGroupIndex).Device) + 1)
                                                 'does the group member devices exists before????
                                                 AllGroups.Groups(iGroupIndex).Device(UBound(AllGroups.Groups(iGroupIndex).Device)) = ValueString

@@ -119,11 +119,11 @@ Partial Public Module ReportingMethods
                                 ' TotalResponses.
                                 For participantindex = 1 To Len(sAns)
                                     Try
-                                        QuestionLink.AnswersCount(Val(Mid(sAns, participantindex, 1))) += CInt(VoteWeigt)
+                                        QuestionLink.AnswersCount(Val(Mid(sAns, participantindex, 1))) += VoteWeigt
                                     Catch ex
 
                                     End Try
-                                    QuestionLink.TotalResponses += CInt(VoteWeigt)
+                                    QuestionLink.TotalResponses += VoteWeigt
                                 Next
                                 ' With ten or more answer slots, the count for digit 0 is copied
                                 ' into slot 10.

@@ -56,10 +56,10 @@ Partial Public Module ReportingMethods
         Dim AnswerKeywords, AnswerText, RText, ResponseText As String
         Dim ResponseKeywords() As String
         Dim AnswerLength, elevations As Integer
-        Dim engCulture As Boolean
+        Dim bCultureChanged As Boolean
 
         '' This was added to preserve culture using the system ' inside the xml file. User and locale setting do not matter
-        engCulture = TPReportsOther.SetCulture(Excel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        bCultureChanged = TPReportsOther.SetCulture(Excel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
         XMLd = New XmlDocument
         Cursor.Current = Cursors.WaitCursor
@@ -219,7 +219,7 @@ Partial Public Module ReportingMethods
                                         XMLd = Nothing
                                         GC.Collect()
                                         Cursor.Current = Cursors.Default
-                                        If engCulture Then TPReportsOther.RestoreCulture()
+                                        If bCultureChanged Then TPReportsOther.RestoreCulture()
                                         Exit Sub
                                     End If
                                     TPReportsOther.m_frmMain.PBar.Value = StartLine
@@ -285,7 +285,7 @@ Partial Public Module ReportingMethods
                                                 If NR Then
                                                     Newstr = Newstr & " " & Language.DISPLAYTEXT("NumericResponse")
                                                 Else
-                                                    Newstr = CStr(String.Concat(Newstr, " ", CStr(Language.DISPLAYTEXT("FillBlank"))))
+                                                    Newstr = String.Concat(Newstr, " ", CStr(Language.DISPLAYTEXT("FillBlank")))
                                                 End If
                                             ElseIf Text = "Q" Then
                                                 Newstr = Newstr & " " & CStr(IIf(PR, Language.DISPLAYTEXT("PRank"), Language.DISPLAYTEXT("MultChoice")))
@@ -807,7 +807,7 @@ Partial Public Module ReportingMethods
         ' The cursor and culture are reset here and on the cancel path; every exit must do both.
         Cursor.Current = Cursors.Default
         ' restore any culture change made
-        If engCulture Then TPReportsOther.RestoreCulture()
+        If bCultureChanged Then TPReportsOther.RestoreCulture()
     End Sub
 
 #End Region
