@@ -29,12 +29,12 @@ Partial Public Module ReportingMethods
         Dim ka() As String
         Dim scs As String
         Dim cnt As Integer
-        Dim SessLangDetails As Boolean
+        Dim bCultureChanged As Boolean
         Dim IsZeroBased As Boolean
 
         ' SetCulture receives Excel's UI language id. Its result decides whether RestoreCulture
         ' runs at both exits.
-        SessLangDetails = SetCulture(oXL.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        bCultureChanged = SetCulture(oXL.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
         xmlR = New Xml.XmlDocument
 
@@ -198,7 +198,7 @@ Partial Public Module ReportingMethods
                             xmlR = Nothing
                             GC.Collect()
                             Cursor.Current = Cursors.Default
-                            If SessLangDetails = True Then
+                            If bCultureChanged = True Then
                                 RestoreCulture()
                             End If
                             Exit Sub
@@ -1041,7 +1041,7 @@ Partial Public Module ReportingMethods
         Cursor.Current = Cursors.Default
         ' The culture is restored only when SetCulture reported a change, matching the cancel
         ' path.
-        If SessLangDetails = True Then
+        If bCultureChanged = True Then
             RestoreCulture()
         End If
     End Sub

@@ -37,9 +37,9 @@ Partial Public Module ReportingMethods
 
         Dim exAppExcel As New Microsoft.Office.Interop.Excel.Application
         Dim f As Integer
-        ' cultureWasUS decides whether RestoreCulture runs. Both the cancel exit and the normal
+        ' bCultureChanged decides whether RestoreCulture runs. Both the cancel exit and the normal
         ' exit must check it.
-        Dim cultureWasUS As Boolean = SetCulture(exAppExcel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(exAppExcel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
 
         Dim xDoc As XmlDocument = New XmlDocument
@@ -317,7 +317,7 @@ Partial Public Module ReportingMethods
                     xDoc = Nothing
                     System.GC.Collect()
                     Cursor.Current = Cursors.Default
-                    If cultureWasUS Then
+                    If bCultureChanged Then
                         RestoreCulture()
                     End If
                     Exit Sub
@@ -708,7 +708,7 @@ Partial Public Module ReportingMethods
 
         Cursor.Current = Cursors.Default
 
-        If cultureWasUS Then
+        If bCultureChanged Then
             RestoreCulture()
         End If
 

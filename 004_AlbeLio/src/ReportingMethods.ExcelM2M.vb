@@ -26,7 +26,7 @@ Partial Public Module ReportingMethods
         Dim xlM2MSeries As Excel.Series
         ' Culture is switched to Excel's UI language for the duration. It is restored on exit only
         ' if this call reports that it was stored.
-        Dim bCultureStored As Boolean = SetCulture(xlApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(xlApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
         Dim strLetters As String
         Dim SheetCount As Integer
         Dim bM2M As Boolean = False
@@ -158,7 +158,7 @@ Partial Public Module ReportingMethods
                         xlApp = Nothing : xlM2MSheet = Nothing : xlM2MRange = Nothing : ChartM2M = Nothing : xlM2MSeries = Nothing
                         GC.Collect()
                         System.Windows.Forms.Cursor.Current = Cursors.Default
-                        If bCultureStored Then RestoreCulture()
+                        If bCultureChanged Then RestoreCulture()
                         Exit Sub
                     End If
                 Catch
@@ -325,7 +325,7 @@ Partial Public Module ReportingMethods
         xlApp = Nothing : xlM2MSheet = Nothing : xlM2MRange = Nothing : ChartM2M = Nothing : xlM2MSeries = Nothing
         GC.Collect()
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        If bCultureStored Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
     End Sub
 
 

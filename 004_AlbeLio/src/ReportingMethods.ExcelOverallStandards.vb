@@ -20,7 +20,7 @@ Partial Public Module ReportingMethods
         Dim bIsCorrect As Boolean
         Dim bAnonymous As Boolean
         Dim bZeroBased As Boolean
-        Dim bNumericResponse, bGotCurrentCulture As Boolean
+        Dim bNumericResponse, bCultureChanged As Boolean
         Dim oType As String
         Dim iSeparator, iCorrectResponse As Integer
         Dim partInfo As TPReportsOther.ParticipantList
@@ -38,7 +38,7 @@ Partial Public Module ReportingMethods
         Dim sSheetname, sSheetnamedesc As String
         ' SetCulture is given Excel's UI language. RestoreCulture runs at both exits, but only
         ' when SetCulture returned True.
-        bGotCurrentCulture = SetCulture(xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        bCultureChanged = SetCulture(xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
         Dim sStandards As New System.Collections.ArrayList
         al = New System.Collections.ArrayList
         counter = 0
@@ -202,7 +202,7 @@ Partial Public Module ReportingMethods
                     docu = Nothing
                     GC.Collect()
                     Cursor.Current = Cursors.Default
-                    If bGotCurrentCulture Then RestoreCulture()
+                    If bCultureChanged Then RestoreCulture()
                     Exit Sub
                 End If
 
@@ -895,7 +895,7 @@ skipIsCorrect:
         docu = Nothing
         GC.Collect()
         Cursor.Current = Cursors.Default
-        If bGotCurrentCulture Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
     End Sub
 
 #End Region

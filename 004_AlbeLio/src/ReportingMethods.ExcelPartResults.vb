@@ -25,12 +25,12 @@ Partial Public Module ReportingMethods
 
         Dim DisplayInColumns As Integer
         Dim aResponses() As Boolean
-        Dim IsCulture As Boolean
+        Dim bCultureChanged As Boolean
 
 
         ' When SetCulture returns True, RestoreCulture must run before every exit. That happens on
         ' the no-questions path, the cancel path and the normal end.
-        IsCulture = SetCulture(oApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        bCultureChanged = SetCulture(oApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
         ' aResponses gets one slot per participant looped over, since each pass adds one at the
         ' end. The last slot always belongs to the current participant, so a non-attendee flag
@@ -275,7 +275,7 @@ Partial Public Module ReportingMethods
                     oXML = Nothing
                     GC.Collect()
                     System.Windows.Forms.Cursor.Current = Cursors.Default
-                    If IsCulture = True Then
+                    If bCultureChanged = True Then
                         RestoreCulture()
                     End If
                     Exit Sub
@@ -329,7 +329,7 @@ Partial Public Module ReportingMethods
                             oXML = Nothing
                             GC.Collect()
                             System.Windows.Forms.Cursor.Current = Cursors.Default
-                            If IsCulture = True Then
+                            If bCultureChanged = True Then
                                 RestoreCulture()
                             End If
                             Exit Sub
@@ -700,7 +700,7 @@ Partial Public Module ReportingMethods
         oXML = Nothing
         GC.Collect()
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        If IsCulture = True Then
+        If bCultureChanged = True Then
             RestoreCulture()
         End If
 

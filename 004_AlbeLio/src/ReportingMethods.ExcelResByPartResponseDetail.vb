@@ -54,7 +54,7 @@ Partial Public Module ReportingMethods
         Dim excelApp As New Excel.Application
         ' SetCulture is given the Excel UI language. Its result decides whether RestoreCulture
         ' runs on each exit path.
-        Dim curLanguageId As Boolean = SetCulture(excelApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(excelApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
         Dim part_xdoc As XmlDocument = New XmlDocument()
         Dim bPartHasResp As Boolean = False
         Dim bIncorrect As Boolean = False
@@ -163,7 +163,7 @@ Partial Public Module ReportingMethods
                         part_xdoc = Nothing
                         GC.Collect()
                         System.Windows.Forms.Cursor.Current = Cursors.Default
-                        If curLanguageId Then
+                        If bCultureChanged Then
                             RestoreCulture()
                         End If
                         Exit Sub
@@ -1108,7 +1108,7 @@ Partial Public Module ReportingMethods
         part_xdoc = Nothing
         GC.Collect()
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        If curLanguageId Then
+        If bCultureChanged Then
             RestoreCulture()
         End If
     End Sub

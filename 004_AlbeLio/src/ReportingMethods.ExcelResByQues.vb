@@ -20,10 +20,10 @@ Partial Public Module ReportingMethods
     ''' </summary>
     Public Sub ExcelResByQues(ByVal Path As String, Optional ByVal Bundled As Boolean = False)
         Dim iRowNum, i, lngPctNum, iNumResps As Integer
-        Dim strXL As New Microsoft.Office.Interop.Excel.Application
+        Dim xlApp As New Microsoft.Office.Interop.Excel.Application
         ' Switches the thread culture to match Excel's UI language. The returned flag decides
         ' whether RestoreCulture runs on both exit paths.
-        Dim bCurrentCultureUS As Boolean = SetCulture(strXL.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
         Dim pList As TPReportsOther.ParticipantList
         Dim xmlSession As New Xml.XmlDocument
         Dim lngIDs() As Long, strArray(0) As String
@@ -39,7 +39,7 @@ Partial Public Module ReportingMethods
         Dim shtname, shtnumname, shtmapname As String
         Dim shtremap As Integer
         Dim reportTermSeries As String
-        With strXL
+        With xlApp
             .Workbooks.Add()
 
             ' The same shortened name renames the first sheet and then looks it up again below, so
@@ -66,7 +66,7 @@ Partial Public Module ReportingMethods
             ' compatibility checker from prompting when the workbook is later saved as .xls.
             If Val(.Version) > 11 Then .ActiveWorkbook.CheckCompatibility = False
         End With
-        Dim xls As Excel.Worksheet = strXL.ActiveWorkbook.Sheets(reportTermSeries)
+        Dim xls As Excel.Worksheet = xlApp.ActiveWorkbook.Sheets(reportTermSeries)
 
         If frmMain.m_bRightToLeft = False Then
             xls.Cells.HorizontalAlignment = Excel.Constants.xlLeft
@@ -180,16 +180,16 @@ Partial Public Module ReportingMethods
                         If m_bCancelReport = True Then
                             m_bCancelReport = False
 
-                            strXL.ActiveWorkbook.Close(False)
-                            strXL.Quit()
+                            xlApp.ActiveWorkbook.Close(False)
+                            xlApp.Quit()
 
                             m_frmMain.PBar.Value = 0
                             ReleaseCOMObjects(rg)
                             ReleaseCOMObjects(xls)
-                            ReleaseCOMObjects(strXL)
+                            ReleaseCOMObjects(xlApp)
                             rg = Nothing
                             xls = Nothing
-                            strXL = Nothing
+                            xlApp = Nothing
                             cNode = Nothing
                             hdr = Nothing
                             elem = Nothing
@@ -198,7 +198,7 @@ Partial Public Module ReportingMethods
 
                             GC.Collect()
                             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                            If bCurrentCultureUS = True Then
+                            If bCultureChanged = True Then
                                 RestoreCulture()
                             End If
 
@@ -933,27 +933,27 @@ Partial Public Module ReportingMethods
 
         End Try
         ' Tags the workbook with its report type as a custom document property.
-        strXL.ActiveWorkbook.CustomDocumentProperties.Add(Language.DISPLAYTEXT("TurnRepType"), False, Microsoft.Office.Core.MsoDocProperties.msoPropertyTypeString, Language.DISPLAYTEXT("ResByQues"))
-        strXL.ActiveWindow.DisplayGridlines = False
+        xlApp.ActiveWorkbook.CustomDocumentProperties.Add(Language.DISPLAYTEXT("TurnRepType"), False, Microsoft.Office.Core.MsoDocProperties.msoPropertyTypeString, Language.DISPLAYTEXT("ResByQues"))
+        xlApp.ActiveWindow.DisplayGridlines = False
         If Bundled Then
             ' OrElse matters here: Excel8CompatibilityMode exists only from version 12 on, so it
             ' must not be read on older Excel. Older versions save .xls by default. Newer ones in
             ' compatibility mode must name the xlExcel8 format explicitly to save .xls. All others
             ' save .xlsx.
-            If Val(strXL.Version) < 12 OrElse strXL.ActiveWorkbook.Excel8CompatibilityMode Then
-                If Val(strXL.Version) < 12 Then
-                    strXL.ActiveWorkbook.SaveAs(filename:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls")
+            If Val(xlApp.Version) < 12 OrElse xlApp.ActiveWorkbook.Excel8CompatibilityMode Then
+                If Val(xlApp.Version) < 12 Then
+                    xlApp.ActiveWorkbook.SaveAs(filename:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls")
                 Else
-                    strXL.ActiveWorkbook.SaveAs(filename:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", FileFormat:=Excel.XlFileFormat.xlExcel8)
+                    xlApp.ActiveWorkbook.SaveAs(filename:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", FileFormat:=Excel.XlFileFormat.xlExcel8)
                 End If
             Else
-                strXL.ActiveWorkbook.SaveAs(filename:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
+                xlApp.ActiveWorkbook.SaveAs(filename:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
             End If
             ' The bundled copy is closed once it is saved under the bundle number.
-            strXL.ActiveWorkbook.Close()
+            xlApp.ActiveWorkbook.Close()
         Else
             ' Excel stays open for the user. The references released below do not close it.
-            strXL.Visible = True
+            xlApp.Visible = True
         End If
         m_frmMain.PBar.Value = 0
         ' Releases the range, the sheet and then the application. GC.Collect then finalises any
@@ -961,10 +961,10 @@ Partial Public Module ReportingMethods
         ' method.
         ReleaseCOMObjects(rg)
         ReleaseCOMObjects(xls)
-        ReleaseCOMObjects(strXL)
+        ReleaseCOMObjects(xlApp)
         rg = Nothing
         xls = Nothing
-        strXL = Nothing
+        xlApp = Nothing
         cNode = Nothing
         hdr = Nothing
         elem = Nothing
@@ -973,7 +973,7 @@ Partial Public Module ReportingMethods
 
         GC.Collect()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-        If bCurrentCultureUS = True Then
+        If bCultureChanged = True Then
             RestoreCulture()
         End If
     End Sub

@@ -15,7 +15,7 @@ Partial Public Module ReportingMethods
         Dim objExcel As New Excel.Application
 
         'set culture
-        Dim bCult As Boolean = SetCulture(objExcel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(objExcel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
         Dim responsenode As XmlElement
         Dim questionnode As XmlElement
@@ -204,7 +204,7 @@ Partial Public Module ReportingMethods
                                 GC.Collect()
 
                                 Cursor.Current = Cursors.Default
-                                If bCult Then
+                                If bCultureChanged Then
                                     RestoreCulture()
                                 End If
 
@@ -1090,7 +1090,7 @@ Partial Public Module ReportingMethods
         GC.Collect()
 
         Cursor.Current = Cursors.Default
-        If bCult Then
+        If bCultureChanged Then
             RestoreCulture()
         End If
 

@@ -24,7 +24,7 @@ Partial Public Module ReportingMethods
         Dim xApp As New Microsoft.Office.Interop.Excel.Application
         ' The culture now matches Excel's UI language. Both exit paths must call RestoreCulture
         ' when this is True.
-        Dim bCultureUsed As Boolean = SetCulture(xApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))  'set lang to the same as the Excel lang version
+        Dim bCultureChanged As Boolean = SetCulture(xApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))  'set lang to the same as the Excel lang version
         Dim xDoc As New Xml.XmlDocument
         Dim xSheet As Microsoft.Office.Interop.Excel.Worksheet
         Dim sSheetName As String
@@ -119,7 +119,7 @@ Partial Public Module ReportingMethods
                     xDoc = Nothing
                     GC.Collect()
                     Cursor.Current = Cursors.Default
-                    If bCultureUsed Then RestoreCulture()
+                    If bCultureChanged Then RestoreCulture()
                     Exit Sub
                 End If
 
@@ -249,7 +249,7 @@ Partial Public Module ReportingMethods
 
         GC.Collect()
         Cursor.Current = Cursors.Default
-        If bCultureUsed Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
     End Sub
 
     ''' <summary>

@@ -12,9 +12,9 @@ Partial Public Module ReportingMethods
         'Summary: This method will create a report for results by Group and output to Excel by participant.
 
         Dim m_xlApp As Microsoft.Office.Interop.Excel.Application = New Microsoft.Office.Interop.Excel.Application
-        ' The report text follows the Excel UI language. m_bCultureSet records whether a culture
+        ' The report text follows the Excel UI language. bCultureChanged records whether a culture
         ' was set, so both exit paths restore it only in that case.
-        Dim m_bCultureSet As Boolean = SetCulture(m_xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(m_xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
         Dim m_xmlSession As New Xml.XmlDocument
         Dim Groups As New GroupsStruct
@@ -221,7 +221,7 @@ Partial Public Module ReportingMethods
                         m_xmlSession = Nothing
                         GC.Collect()
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                        If m_bCultureSet Then
+                        If bCultureChanged Then
                             RestoreCulture()
                         End If
                         Exit Sub
@@ -613,7 +613,7 @@ Partial Public Module ReportingMethods
 
         GC.Collect()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-        If m_bCultureSet Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
 
     End Sub
 

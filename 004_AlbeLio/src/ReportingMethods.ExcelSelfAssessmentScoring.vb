@@ -15,9 +15,9 @@ Partial Public Module ReportingMethods
     Public Sub ExcelSelfAssessmentScoring(ByVal Path As String, Optional ByVal Bundled As Boolean = False)
         ' Each exit from this method must release this Excel instance; see 158 and 644.
         Dim xlApp As New Excel.Application
-        ' xlUnsuc is True when the culture must be put back. Both the cancel exit and the normal
+        ' bCultureChanged is True when the culture must be put back. Both the cancel exit and the normal
         ' exit check it.
-        Dim xlUnsuc As Boolean = SetCulture(xlApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
+        Dim bCultureChanged As Boolean = SetCulture(xlApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
         Dim xlSheet As Excel.Worksheet
         Dim xlResultsTbl As Excel.Range
         Dim xlRes As Excel.Range
@@ -188,7 +188,7 @@ Partial Public Module ReportingMethods
                         xmlDoc = Nothing
                         System.GC.Collect()
                         Cursor.Current = Cursors.Default
-                        If xlUnsuc Then RestoreCulture()
+                        If bCultureChanged Then RestoreCulture()
                         Exit Sub
                     End If
                     ' This gives -1 when the participant has no responses. Such participants, and
@@ -765,7 +765,7 @@ Partial Public Module ReportingMethods
         System.GC.Collect()
         Cursor.Current = Cursors.Default
 
-        If xlUnsuc Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
     End Sub
 
 End Module
