@@ -314,8 +314,7 @@ Partial Public Module ReportingMethods
                             ' Fill-in questions take their answer from the keywords, so they are
                             ' listed even without an answers node.
                             If Not oElemAnswers Is Nothing Or m_sType = "F" Then
-                                Dim strAnsType As String = m_sType
-                                Select Case strAnsType
+                                Select Case m_sType
                                     Case "F"
                                         ' For numeric response questions, keystr is swapped for
                                         ' its formatted display form only while the cell is
