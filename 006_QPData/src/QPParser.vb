@@ -154,8 +154,7 @@ Public Class QPParser
             End If
             If Not (oGString Is Nothing) Then
                 For Each oGrp In oGString.ChildNodes
-                    Dim nQGrp As QPQuestionGroup = New QPQuestionGroup(oGrp)
-                    QuestionList.AddQuestionGroup(nQGrp)
+                    QuestionList.AddQuestionGroup(New QPQuestionGroup(oGrp))
                 Next
             End If
             Return QPError.QP_NoErrors

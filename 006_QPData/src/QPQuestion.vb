@@ -442,8 +442,7 @@ Public Class QPQuestion
                 Case "answers"
                     _AnswersAllImages = oChild.Attributes("allimages").Value
                     For Each oAns As XmlNode In oChild.ChildNodes
-                        Dim oAnswer As QPAnswer = New QPAnswer(oAns)
-                        _Answers.Add(oAnswer)
+                        _Answers.Add(New QPAnswer(oAns))
                     Next
                 Case "numericanswer"
                     _NumericAnswer = New QPNumericAnswer(oChild)
