@@ -855,9 +855,9 @@ Public Class PartTaskPane
     ''' participants folder is missing, leaves m_sPartPath unchanged.
     ''' </summary>
     Public Sub SetPartPath()
-        Dim myearlydoc As New XmlDocument
+        Dim settingsDoc As New XmlDocument
         ' With no resolver, loading the file does not fetch external DTDs or entities.
-        myearlydoc.XmlResolver = Nothing
+        settingsDoc.XmlResolver = Nothing
         Dim settingsFile As String = ""
         If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\TurningPoint\settings.xml") Then
             settingsFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\AlvaTra\TurningPoint\settings.xml"
@@ -866,12 +866,12 @@ Public Class PartTaskPane
         End If
         Try
             If settingsFile <> "" AndAlso Not IsNothing(settingsFile) Then
-                Dim earlyRoster As XmlElement
-                myearlydoc.Load(settingsFile)
-                earlyRoster = myearlydoc.SelectSingleNode("settings")
+                Dim settingsRoot As XmlElement
+                settingsDoc.Load(settingsFile)
+                settingsRoot = settingsDoc.SelectSingleNode("settings")
                 ' A missing settings or tpsavepath element throws here, and the Catch block
                 ' applies the fallback folder.
-                settingsFile = earlyRoster.SelectSingleNode("tpsavepath").InnerText
+                settingsFile = settingsRoot.SelectSingleNode("tpsavepath").InnerText
                 If settingsFile <> "" AndAlso System.IO.Directory.Exists(settingsFile & "\TurningPoint\Participants") Then
                     m_sPartPath = settingsFile & "\TurningPoint\Participants"
                 End If
@@ -882,7 +882,7 @@ Public Class PartTaskPane
             m_sPartPath = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Participants"
             Exit Sub
         End Try
-        myearlydoc = Nothing
+        settingsDoc = Nothing
     End Sub
 
     ''' <summary>
