@@ -885,7 +885,7 @@ Public Class frmPList
 
     Private Sub tbrAddRemove_ButtonClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolBarButtonClickEventArgs) Handles tbrAddRemove.ButtonClick
         Dim i As Integer
-        Dim where As Object
+        Dim selectedField As Object
         Dim j As Integer
         m_bModified = True
         Select Case tbrAddRemove.Buttons.IndexOf(e.Button)
@@ -893,10 +893,10 @@ Public Class frmPList
                 For j = 0 To lstFields.SelectedItems.Count - 1
                     ' The moved item leaves the selection, so item 0 is always the next one to
                     ' move. A field with a group's name stops the whole batch at that point.
-                    where = lstFields.SelectedItems(0)
+                    selectedField = lstFields.SelectedItems(0)
                     'ensure that the new field is not an empty string and that it is not a duplicate entry
-                    If ContainsGroup(CType(where, String)) = True Then
-                        TPMessageBox(DISPLAYTEXT("plwiz-MsgGrpExists1") & " """ & where & """.  " & _
+                    If ContainsGroup(CType(selectedField, String)) = True Then
+                        TPMessageBox(DISPLAYTEXT("plwiz-MsgGrpExists1") & " """ & selectedField & """.  " & _
                             DISPLAYTEXT("plwiz-MsgFieldExists2"), "TurningPoint" & " - " & _
                             DISPLAYTEXT("plwiz-PListWiz"), MessageBoxButtons.OK, _
                             MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
