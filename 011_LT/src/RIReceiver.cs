@@ -902,16 +902,16 @@ internal partial class RIReceiver : IDisposable
     [return:MarshalAs(UnmanagedType.U1)]
     unsafe private bool WakeUpReceiveThread()
     {
-      bool gotWater = false;
+      bool started = false;
       unsafe { SetEvent( startEvent ); }
             
       // WaitForSingleObject returns 0 (WAIT_OBJECT_0) only when runningEvent is signalled. A
       // timeout after 5000 ms or a failed wait takes the else branch and records InternalError.
-      unsafe { if (WaitForSingleObject( runningEvent , 5000 ) == 0 )
+      unsafe { if (WaitForSingleObject( runningEvent , 5000 ) == WAIT_OBJECT_0 )
                {
                   if (lastDeviceError == RIError.Success)
                   {
-                    gotWater = true;
+                    started = true;
                   }
                }
                else
@@ -921,7 +921,7 @@ internal partial class RIReceiver : IDisposable
         }             
 
       
-      return gotWater;
+      return started;
     }
     #endregion
 
