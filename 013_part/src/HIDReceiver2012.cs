@@ -565,7 +565,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                 oMessage = MyEncoding.GetString(buffer, 13, IRBufferCount - 13);
 
                 // More of a direct mode answer process
-                HIDResponseEventArgs Response = new HIDResponseEventArgs(serialNumber, oName, oCode, oMessage, (int) 0);
+                HIDResponseEventArgs Response = new HIDResponseEventArgs(serialNumber, oName, oCode, oMessage, 0);
 
                 // Transform the event to the parent form
                 SingleDigitTestData(Response);
@@ -623,7 +623,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         byte* bufEnhFeature = Buffer + 3;
         do
         {
-            Data[i] = (byte) bufEnhFeature[i];
+            Data[i] = bufEnhFeature[i];
             i = i + 1;
         } while (i < 6);
 
@@ -633,7 +633,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         byte* BufEnhData = Buffer + 11;
         do
         {
-            TempNum[i] = (byte) BufEnhData[i];
+            TempNum[i] = BufEnhData[i];
             i = i + 1;
         } while (i < 16);
 
@@ -817,7 +817,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         string strOut;
 
         // Need to get the status of the send
-        int iLocation = (int)((Buffer[9] * 256) + Buffer[10]);
+        int iLocation = (Buffer[9] * 256) + Buffer[10];
 
         // Grab the code used to differentiate the time component
         i = 0;
@@ -961,20 +961,20 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             // Calculate the checksum when the packet is complete.
             if (iPacket.PacketCount != -1)
             {
-                for (i = 0; i < (int)iPacket.FinalLength; i++)
+                for (i = 0; i < iPacket.FinalLength; i++)
                 {
                     iComp = iPacket.Buffer[i] + iComp;
                 }
 
                 // Now mod it so that it works as a 256 byte packet checksum.
-                iComp = (int) (iComp % 256);
+                iComp = iComp % 256;
             }
 
             // Only if the checksum matches.
             if ((iComp == (int) TempNum[3]) && iPacket.PacketCount != -1 && (!_FailCRC))
             {
                 NXTTestResponseEventArgs NXTEvent = new NXTTestResponseEventArgs(serialNumber, strOut, iPacket.Buffer,
-                (byte)0x01, (int) iPacket.FinalLength);
+                (byte)0x01, iPacket.FinalLength);
                 NXTTestSend(NXTEvent);
 
                 // Send complete.
@@ -1079,13 +1079,13 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         int i;
         PacketData iPacket = null;
         string oCode;
-        int iLocation = (int)((Buffer[9] * 100) + Buffer[10]);
+        int iLocation = (Buffer[9] * 100) + Buffer[10];
 
         // Grab the code used to differentiate the time component
         i = 0;
         do
         {
-            TempNum[i] = (byte)Buffer[3 + i];
+            TempNum[i] = Buffer[3 + i];
             i = i + 1;
         } while (i < 6);
         string sCode = Encoding.ASCII.GetString(TempNum, 0, 6);
@@ -1204,7 +1204,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                         do
                         {
                             // Transfer over the buffer
-                            iPacket.Buffer[decrypt + i] = (byte) TempNum[i];
+                            iPacket.Buffer[decrypt + i] = TempNum[i];
                             i = i + 1;
                         } while (i < 16);
                         iPacket.Length = iPacket.Length + 16;
@@ -1409,13 +1409,13 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         PacketData iPacket = null;
         byte[] TempNum = new byte[16];
         string FinalValue;
-        int iLocation = (int)((Buffer[9] * 100) + Buffer[10]);
+        int iLocation = (Buffer[9] * 100) + Buffer[10];
 
         // Decode the option code, 6 bytes, get the option code
         i = 0;
         do
         {
-            TempNum[i] = (byte)Buffer[3 + i];
+            TempNum[i] = Buffer[3 + i];
             i = i + 1;
         } while (i < 6);
         string method = Encoding.ASCII.GetString(TempNum, 0, 6);
@@ -1588,7 +1588,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         int i;
         PacketData iPacket = null;
         string oCode;
-        int iLocation = (int)((Buffer[9] * 100) + Buffer[10]);
+        int iLocation = (Buffer[9] * 100) + Buffer[10];
 
         // Grab the code used to differentiate the time component
         byte[] iBuffer = new byte[24];
@@ -1662,7 +1662,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             if (iCheckSum == Buffer[14] && iPacket.PacketCount != -1 && (!_FailCRC))
             {
                 oCode = Encoding.ASCII.GetString(iPacket.Buffer, 0, iPacket.FinalLength);
-                HIDResponseEventArgs Response = new HIDResponseEventArgs(serialNumber, sCode, oCode, iPacket.Code, (int)0);
+                HIDResponseEventArgs Response = new HIDResponseEventArgs(serialNumber, sCode, oCode, iPacket.Code, 0);
 
                 SingleDigitTestData(Response);
             }
@@ -1720,7 +1720,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         string answer;
         string oCode;
         string sCode;
-        int iLocation = (int)((Buffer[9] * 100) + Buffer[10]);
+        int iLocation = (Buffer[9] * 100) + Buffer[10];
 
         // Grab the code used to differentiate the time component
         iBuffer = new byte[24];
@@ -1885,7 +1885,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             byte* bufSubBuffer = Buffer + 2;
             do
             {
-                oRet[i] = (byte) bufSubBuffer[i];
+                oRet[i] = bufSubBuffer[i];
                 i = i + 1;
             } while (i < Length);
         }
@@ -1909,7 +1909,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             byte* bufSubBuffer = Buffer + 2;
             do
             {
-                oRet[i] = (byte) bufSubBuffer[i];
+                oRet[i] = bufSubBuffer[i];
                 i = i + 1;
             } while (i < Length);
         }
