@@ -1965,7 +1965,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         // Release the receiver resources.
         if (disposing)
         {
-            qw();
+            CloseDevice();
         }
     }
 

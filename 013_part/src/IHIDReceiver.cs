@@ -182,7 +182,7 @@ public abstract class IHIDReceiver
     }
 
     /// <summary>Closes the device; the reader and writer end.</summary>
-    protected unsafe void qw()
+    protected unsafe void CloseDevice()
     {
         if (Closed)
             return;
