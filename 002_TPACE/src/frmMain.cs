@@ -75,9 +75,9 @@ namespace TPACE
             ret = GetVolumeInformation(ref DriveLetter, ref VolumeName, Strings.Len(VolumeName), VolumeSerialNumber, MaxComponentLength, Flags, ref FileSystemInfo, Strings.Len(FileSystemInfo));
             //Strip off trailing chars
             FileSystemInfo = FileSystemInfo.Trim();
-            FileSystemInfo = FileSystemInfo.Remove(Convert.ToInt32(FileSystemInfo.Length - 1), 1);
+            FileSystemInfo = FileSystemInfo.Remove(FileSystemInfo.Length - 1, 1);
             Console.WriteLine(FileSystemInfo.Length);
-            return Convert.ToString(FileSystemInfo);
+            return FileSystemInfo;
         }
 
         public static void SetACL() 
@@ -105,9 +105,9 @@ namespace TPACE
             Drive = Drive + @":\\";
             ret = GetVolumeInformation(ref Drive,ref VolName, Strings.Len(VolName), VolSerial, MaxLength, ret, ref FileSystemInfo, Strings.Len(FileSystemInfo));
             FileSystemInfo = FileSystemInfo.Trim();
-            FileSystemInfo = FileSystemInfo.Remove(Convert.ToInt32(FileSystemInfo.Length - 1), 1);
+            FileSystemInfo = FileSystemInfo.Remove(FileSystemInfo.Length - 1, 1);
             Console.WriteLine(FileSystemInfo.Length);
-            return Convert.ToString(FileSystemInfo);
+            return FileSystemInfo;
         }
 
     }
