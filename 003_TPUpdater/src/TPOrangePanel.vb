@@ -34,12 +34,12 @@ Public Class TPOrangePanel
 
         ' UserPaint with AllPaintingInWmPaint sends all background drawing through
         ' OnPaintBackground; double buffering keeps the redraw from flickering.
-        Call Me.SetStyle(CType(ControlStyles.OptimizedDoubleBuffer Or _
+        Call Me.SetStyle(ControlStyles.OptimizedDoubleBuffer Or _
             ControlStyles.ResizeRedraw Or _
             ControlStyles.UserPaint Or _
             ControlStyles.AllPaintingInWmPaint Or _
             ControlStyles.Selectable Or _
-            ControlStyles.StandardClick, ControlStyles), True)
+            ControlStyles.StandardClick, True)
         'Add any initialization after the InitializeComponent() call.
 
     End Sub
