@@ -78,7 +78,7 @@ Public Class QPParser
         QP_FileNotLoaded
         QP_NoQuestions
         QP_Other
-        ' The names 014's importer (zipparser.2.vb) reads, for the same values.
+        ' The names 014's importer (ZipParser.QPAndExamView.vb) reads, for the same values.
         success = QP_NoErrors
         flnf = QP_FileNotFound
         flformat = QP_FileNotLoaded
