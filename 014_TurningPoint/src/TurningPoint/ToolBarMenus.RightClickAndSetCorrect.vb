@@ -17,7 +17,7 @@ Partial Public Class ToolBarMenus
     Public Sub DeleteRightClickItems()
         ' Any bar name that is not found raises, and the resets after it are then skipped.
         Try
-            If CType(Val(PPApp.Version), Double) > 9 Then ' PPT 2007+ drops the cmdbar and uses the ribbon
+            If Val(PPApp.Version) > 9 Then ' PPT 2007+ drops the cmdbar and uses the ribbon
                 PPApp.CommandBars("Thumbnails").Reset()
             Else
                 PPApp.CommandBars("Slide Miniature").Reset()
@@ -126,7 +126,7 @@ Partial Public Class ToolBarMenus
             ' A shape named like "Picture Choice 3" gives iShapeIndex 2 from its trailing number.
             ' Any other selection takes the second branch, which reads TPAnswers from the selected
             ' shapes.
-            If CStr(objSelection.ShapeRange(1).Name).Contains("Picture Choice") Then
+            If objSelection.ShapeRange(1).Name.Contains("Picture Choice") Then
                 ' Get the index of this shape in the pics collection
                 iShapeIndex = CInt(Val(objSelection.ShapeRange(1).Name.Substring(objSelection.ShapeRange(1).Name.LastIndexOf(" ") + 1)) - 1)
 
@@ -134,7 +134,7 @@ Partial Public Class ToolBarMenus
                 If objSelection.SlideRange.Count = 1 Then
                     Dim iSlideNumber As Integer = objSelection.SlideRange.SlideIndex
 
-                    Dim oSlide As PowerPoint.Slide = CType(PPApp.ActivePresentation, PowerPoint.Presentation).Slides(iSlideNumber)
+                    Dim oSlide As PowerPoint.Slide = PPApp.ActivePresentation.Slides(iSlideNumber)
                     Dim sChartClrs As String
 
                     arrUseChoices = Split(oSlide.Tags.Item("Values"), CStr(m_oSettings.DEL1))
@@ -204,7 +204,7 @@ Partial Public Class ToolBarMenus
                              Charts.TPChartType), sClrIndices, 0)
                             ' Refresh and DoEvents run only when the version's leading number is
                             ' above 11, e.g. "12.0" gives 12.
-                            If CType(Val(PPApp.Version), Double) > 11 Then
+                            If Val(PPApp.Version) > 11 Then
                                 graphChart.Refresh()
                                 System.Windows.Forms.Application.DoEvents()
                             End If
@@ -274,7 +274,7 @@ Partial Public Class ToolBarMenus
 
                         m_oCharts.SetCorrectPoints(graphChart, objSelection.SlideRange(1).Tags.Item("Values"), CType(Val(objSelection.SlideRange(1).Shapes("TPChart").Tags.Item("ChartType")),  _
                          Charts.TPChartType), sClrIndices, iCurAnswers)
-                        If CType(Val(PPApp.Version), Double) > 11 Then
+                        If Val(PPApp.Version) > 11 Then
                             graphChart.Refresh()
                             System.Windows.Forms.Application.DoEvents()
                         End If

@@ -19,10 +19,10 @@ Partial Public Class frmSessionMgmt
             ' Non-numeric text is replaced by the lower neighbour plus one. That value then passes
             ' the range check below unchanged.
             If Not IsNumeric(txtScale5.Text) Then
-                txtScale5.Text = CDbl(Val(txtScale4.Text) + 1)
+                txtScale5.Text = Val(txtScale4.Text) + 1
             End If
             If Val(txtScale5.Text) <= Val(txtScale4.Text) Then
-                txtScale5.Text = CDbl(Val(txtScale4.Text) + 1)
+                txtScale5.Text = Val(txtScale4.Text) + 1
             End If
         End If
     End Sub
@@ -34,15 +34,15 @@ Partial Public Class frmSessionMgmt
     Private Sub txtScale4_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtScale4.Leave
         If txtScale5.Text <> "" And txtScale5.Text <> "" Then
             If Not IsNumeric(txtScale4.Text) Then
-                txtScale4.Text = CDbl(Val(txtScale3.Text) + 1)
+                txtScale4.Text = Val(txtScale3.Text) + 1
             End If
             If Val(txtScale4.Text) >= Val(txtScale5.Text) Then
-                txtScale4.Text = CDbl(Val(txtScale5.Text) - 1)
+                txtScale4.Text = Val(txtScale5.Text) - 1
             End If
             ' This check runs last, so box 4 always ends above box 3, even if it then equals or
             ' passes box 5.
             If Val(txtScale4.Text) <= Val(txtScale3.Text) Then
-                txtScale4.Text = CDbl(Val(txtScale3.Text) + 1)
+                txtScale4.Text = Val(txtScale3.Text) + 1
             End If
         End If
     End Sub
@@ -50,13 +50,13 @@ Partial Public Class frmSessionMgmt
     Private Sub txtScale3_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtScale3.Leave
         If txtScale4.Text <> "" And txtScale4.Text <> "" Then
             If Not IsNumeric(txtScale3.Text) Then
-                txtScale3.Text = CDbl(Val(txtScale2.Text) + 1)
+                txtScale3.Text = Val(txtScale2.Text) + 1
             End If
             If Val(txtScale3.Text) >= Val(txtScale4.Text) Then
-                txtScale3.Text = CDbl(Val(txtScale4.Text) - 1)
+                txtScale3.Text = Val(txtScale4.Text) - 1
             End If
             If Val(txtScale3.Text) <= Val(txtScale2.Text) Then
-                txtScale3.Text = CDbl(Val(txtScale2.Text) + 1)
+                txtScale3.Text = Val(txtScale2.Text) + 1
             End If
         End If
     End Sub
@@ -64,13 +64,13 @@ Partial Public Class frmSessionMgmt
     Private Sub txtScale2_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtScale2.Leave
         If txtScale3.Text <> "" And txtScale3.Text <> "" Then
             If Not IsNumeric(txtScale2.Text) Then
-                txtScale2.Text = CDbl(Val(txtScale1.Text) + 1)
+                txtScale2.Text = Val(txtScale1.Text) + 1
             End If
             If Val(txtScale2.Text) >= Val(txtScale3.Text) Then
-                txtScale2.Text = CDbl(Val(txtScale3.Text) - 1)
+                txtScale2.Text = Val(txtScale3.Text) - 1
             End If
             If Val(txtScale2.Text) <= Val(txtScale1.Text) Then
-                txtScale2.Text = CDbl(Val(txtScale1.Text) + 1)
+                txtScale2.Text = Val(txtScale1.Text) + 1
             End If
         End If
     End Sub
@@ -82,13 +82,13 @@ Partial Public Class frmSessionMgmt
     Private Sub txtScale1_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtScale1.Leave
         If txtScale2.Text <> "" And txtScale2.Text <> "" Then
             If Not IsNumeric(txtScale1.Text) Then
-                txtScale1.Text = CDbl(Val(txtScale2.Text) - 1)
+                txtScale1.Text = Val(txtScale2.Text) - 1
             End If
             If Val(txtScale1.Text) >= Val(txtScale2.Text) Then
-                txtScale1.Text = CDbl(Val(txtScale2.Text) - 1)
+                txtScale1.Text = Val(txtScale2.Text) - 1
             End If
             If Val(txtScale1.Text) <= Val(txtScale0.Text) Then
-                txtScale1.Text = CDbl(Val(txtScale0.Text) + 1)
+                txtScale1.Text = Val(txtScale0.Text) + 1
             End If
         End If
     End Sub
@@ -102,7 +102,7 @@ Partial Public Class frmSessionMgmt
                 txtScale0.Text = 0
             End If
             If Val(txtScale0.Text) >= Val(txtScale1.Text) Then
-                txtScale0.Text = CDbl(Val(txtScale1.Text) - 1)
+                txtScale0.Text = Val(txtScale1.Text) - 1
             End If
         End If
     End Sub

@@ -229,7 +229,7 @@ Partial Public Class frmSettings
                 CType(m_oSelectedSlide, _Slide).Tags.Add("PriorityRanking", CStr(Value))
                 ' Val takes the leading number of the version string, for example "14.0" gives 14.
                 ' The answer task pane is only touched above 11.
-                If CDbl(Val(CType(PPApp, _Application).Version)) > 11 Then
+                If Val(CType(PPApp, _Application).Version) > 11 Then
                     If m_oAnsTaskPane.m_bSettingsOpened Then
                         ' The pane is updated only when it is showing this same slide, matched by
                         ' the SlideGUID tag.
@@ -294,7 +294,7 @@ Partial Public Class frmSettings
                             ' paragraph 1 shows 0 and paragraph 10 shows 9.
                             CType(m_oSelectedSlide, _Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(ix, ).ParagraphFormat.Bullet.Character = 47 + ix
                         Next
-                        If CDbl(Val(CType(PPApp, _Application).Version)) > 11 Then
+                        If Val(CType(PPApp, _Application).Version) > 11 Then
                             m_oAnsTaskPane.setLabels(CType(m_oSelectedSlide, _Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(, ).Count, True)
                         End If
                     Else
@@ -365,7 +365,7 @@ Partial Public Class frmSettings
                 If CType(m_oSelectedSlide, _Slide).Tags.Item("RaceSlideCustomPoints") <> "" Then
                     ' Val only reads '.' as a decimal separator, so a stored fraction reads back
                     ' whole only if it was written with '.'.
-                    Return CDbl(Val(CType(m_oSelectedSlide, _Slide).Tags.Item("RaceSlideCustomPoints")))
+                    Return Val(CType(m_oSelectedSlide, _Slide).Tags.Item("RaceSlideCustomPoints"))
                 Else
                     Return 100
                 End If
@@ -389,7 +389,7 @@ Partial Public Class frmSettings
                 ' and the task pane are left unchanged. CDbl parses with the current culture.
                 If CDbl(Value) >= -10000 And CDbl(Value) <= 10000 Then
                     CType(m_oSelectedSlide, _Slide).Tags.Add("CorrectPointValue", CStr(Value))
-                    If CDbl(Val(CType(PPApp, _Application).Version)) > 11 Then
+                    If Val(CType(PPApp, _Application).Version) > 11 Then
                         If m_oAnsTaskPane.m_bSettingsOpened Then
                             If m_oAnsTaskPane.GetCurrentSlideGUID() = CType(m_oSelectedSlide, _Slide).Tags.Item("SlideGUID") Then
                                 If Value = "" Then Value = m_oSettings.PresentationSettings.CorrectPointValue
@@ -416,7 +416,7 @@ Partial Public Class frmSettings
                 ' The same -10000 to 10000 rule as CorrectPointValue applies.
                 If CDbl(Value) >= -10000 And CDbl(Value) <= 10000 Then
                     CType(m_oSelectedSlide, _Slide).Tags.Add("IncorrectPointValue", CStr(Value))
-                    If CDbl(Val(CType(PPApp, _Application).Version)) > 11 Then
+                    If Val(CType(PPApp, _Application).Version) > 11 Then
                         If m_oAnsTaskPane.m_bSettingsOpened Then
                             If m_oAnsTaskPane.GetCurrentSlideGUID() = CType(m_oSelectedSlide, _Slide).Tags.Item("SlideGUID") Then
                                 If Value = "" Then Value = m_oSettings.PresentationSettings.IncorrectPointValue
@@ -456,7 +456,7 @@ Partial Public Class frmSettings
             End Get
             Set(ByVal Value As Boolean)
                 CType(m_oSelectedSlide, _Slide).Tags.Add("Demographic", CStr(Value))
-                If CDbl(Val(CType(PPApp, _Application).Version)) > 11 Then
+                If Val(CType(PPApp, _Application).Version) > 11 Then
                     m_oAnsTaskPane.setDemographic(Value)
                 End If
             End Set
