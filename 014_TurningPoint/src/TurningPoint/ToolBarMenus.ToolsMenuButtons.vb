@@ -24,28 +24,28 @@ Partial Public Class ToolBarMenus
             ' identical to the texts given to the menu buttons.
             Select Case sButtonText
                 Case "Export Session"
-                    frmSessionMgmt = New frmSessionMgmt(1, "", False)
+                    frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExportSession, "", False)
                     frmSessionMgmt.ShowDialog()
                     frmSessionMgmt = Nothing
 
                     Exit Try
 
                 Case "Merge Sessions"
-                    frmSessionMgmt = New frmSessionMgmt(2, m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\Reports", False) 'Default to the Reports folder for merge files
+                    frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.MergeSession, m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\Reports", False) 'Default to the Reports folder for merge files
                     frmSessionMgmt.ShowDialog()
                     frmSessionMgmt = Nothing
 
                     Exit Try
 
                 Case "Extract PList"
-                    frmSessionMgmt = New frmSessionMgmt(3, "", False)
+                    frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExtractPList, "", False)
                     frmSessionMgmt.ShowDialog()
                     frmSessionMgmt = Nothing
 
                     Exit Try
 
                 Case "Extract PPT"
-                    frmSessionMgmt = New frmSessionMgmt(4, "", False)
+                    frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExtractPPT, "", False)
                     frmSessionMgmt.ShowDialog()
                     frmSessionMgmt = Nothing
 
@@ -54,7 +54,7 @@ Partial Public Class ToolBarMenus
 
 
                 Case "Extract XML"
-                    frmSessionMgmt = New frmSessionMgmt(5, "", False)
+                    frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExtractXML, "", False)
                     frmSessionMgmt.ShowDialog()
                     frmSessionMgmt = Nothing
 
@@ -70,7 +70,7 @@ Partial Public Class ToolBarMenus
                     Exit Try
 
                 Case "Edit Session"
-                    frmSessionMgmt = New frmSessionMgmt(7, "", False)
+                    frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.EditSession, "", False)
                     frmSessionMgmt.ShowDialog()
                     frmSessionMgmt = Nothing
 

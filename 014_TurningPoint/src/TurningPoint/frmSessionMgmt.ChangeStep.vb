@@ -57,7 +57,7 @@ Partial Public Class frmSessionMgmt
                 End If
 
                 Select Case m_ButtonVal
-                    Case 1 'Export Session Data 
+                    Case SessionMgmtFunctions.ExportSession 'Export Session Data 
 
                         TabData.SelectedTab = tabQuestions
                         txtExample.Clear()
@@ -194,7 +194,7 @@ Partial Public Class frmSessionMgmt
                             Exit Sub
                         End If
 
-                    Case 6 'Send Session Files
+                    Case SessionMgmtFunctions.SendSession 'Send Session Files
 
                         EmailSessionView.Items.Clear()
 
@@ -236,7 +236,7 @@ Partial Public Class frmSessionMgmt
                             btnNext.Enabled = False
                             btnFinish.Visible = True
                         End If
-                    Case 7 'Edit Session Data
+                    Case SessionMgmtFunctions.EditSession 'Edit Session Data
 
                         Dim bgiven As Boolean
                         bgiven = False
@@ -377,7 +377,7 @@ Partial Public Class frmSessionMgmt
                 pnlSendSessionFiles.Visible = False
 
                 Select Case m_ButtonVal
-                    Case 1 'export
+                    Case SessionMgmtFunctions.ExportSession 'export
                         If pnlExportStep1.Visible = True Then
                             pnlExportStep1.Visible = False
                             pnlSessions.Visible = True
@@ -402,10 +402,10 @@ Partial Public Class frmSessionMgmt
                             Exit Sub
                         End If
 
-                    Case 6 'email
+                    Case SessionMgmtFunctions.SendSession 'email
                         btnNext.Enabled = True
                         btnBack.Enabled = False
-                    Case 7 'edit session
+                    Case SessionMgmtFunctions.EditSession 'edit session
                         btnNext.Enabled = True
                         btnBack.Enabled = False
                         pnlEditSession.Visible = False
