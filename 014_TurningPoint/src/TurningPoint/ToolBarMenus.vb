@@ -51,7 +51,6 @@ Partial Public Class ToolBarMenus
 
     Private oProcess As System.Diagnostics.Process
 
-    'RM#11930
     Private oSlde As PowerPoint.Slide
     Private bBull As Boolean
 
