@@ -14,9 +14,7 @@ Partial Public Class ToolBarMenus
         ' the bar built here.
         DeleteCommandbar()
 
-        ''***E6** Bug Fix TTP-4639
         Dim bNonTouchSimulator As Boolean
-        ''** E6 **end
 
         Dim TPBar As CommandBar
         ' setIcon is called with a number and a set name, and the numbers repeat across sets (0

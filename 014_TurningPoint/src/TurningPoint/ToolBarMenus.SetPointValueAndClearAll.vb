@@ -28,7 +28,6 @@ Partial Public Class ToolBarMenus
             Dim tValues() As String
             sSel = PPApp.ActiveWindow.Selection
 
-            'TP-09
             If sSel.ShapeRange(1).Name.Contains("Picture Choice") Then
                 ' The choice number is taken from the text after the last space in the shape name,
                 ' minus one. For example, "Picture Choice 3" gives index 2. If that text is not

@@ -300,7 +300,7 @@ Partial Public Class frmSessionMgmt
 				End If
 			Next
 		End If
-		'15.1.1 QPC-282 - Fixed: Blank lines being inserted in the export file when not selected in options
+		'15.1.1 - Fixed: Blank lines being inserted in the export file when not selected in options
 		If Not Example Then
 			'Write extra info that was selected during incremental export to file.
 			Dim sExtraExportInfo As String = ConvertGridToString

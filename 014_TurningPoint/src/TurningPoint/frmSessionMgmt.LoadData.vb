@@ -326,7 +326,7 @@ Partial Public Class frmSessionMgmt
                                     For iRspNum = 1 To Len(sResponse)
                                         iCount = Val(Mid(sResponse, iRspNum, 1))
 
-                                        'FAQ 1158-if instructor set question to be unscored, this could cause code to break
+                                        'If instructor set question to be unscored, this could cause code to break
                                         If m_tQnA(iQCount).ZeroBased = False AndAlso iCount = 0 Then
                                             iCount = 10
                                         End If
@@ -519,7 +519,7 @@ Partial Public Class frmSessionMgmt
 
                 If Not m_tCurPartList.Participant Is Nothing Then
                     For iPartCount = 0 To UBound(m_tCurPartList.Participant, 1)
-                        'FAQ 7336-Only display results for first 100 participants
+                        'Only display results for first 100 participants
                         If iPartCount = 100 Then
                             Exit For
                         End If
@@ -540,7 +540,7 @@ Partial Public Class frmSessionMgmt
                 If Not m_tCurPartList.Participant Is Nothing Then
                     'Runs loop to fill Devices that responded
                     For iPartCount = 0 To UBound(m_tCurPartList.Participant, 1)
-                        'FAQ 7336-Only display results for first 100 participants
+                        'Only display results for first 100 participants
                         If iPartCount = 100 Then
                             Exit For
                         End If

@@ -45,17 +45,17 @@ Partial Public Class frmSettings
         SettingsView.Groups.Add("M2MGroup", DISPLAYTEXT("m2msettings"))
         SettingsView.Groups.Add("PresvPadGroup", "vPad Presenter " & DISPLAYTEXT("Settings-Settings"))
         SettingsView.Groups.Add("PriorityRankGroup", DISPLAYTEXT("TBar-PriorityRank"))
-        SettingsView.Groups.Add("RacingGroup", DISPLAYTEXT("RacingGroup"))  'CQ 4903
+        SettingsView.Groups.Add("RacingGroup", DISPLAYTEXT("RacingGroup"))
         SettingsView.Groups.Add("RankingGroup", DISPLAYTEXT("rankingsettings"))
         SettingsView.Groups.Add("RespRemindGroup", DISPLAYTEXT("rrsettings"))
         SettingsView.Groups.Add("RespGridGroup", DISPLAYTEXT("gridsettings"))
         SettingsView.Groups.Add("ShowbarGroup", DISPLAYTEXT("showbarsettings"))
         SettingsView.Groups.Add("ResultsGroup", DISPLAYTEXT("resultssettings"))
-        SettingsView.Groups.Add("WagerGroup", DISPLAYTEXT("WagerGroup")) 'CP-737
+        SettingsView.Groups.Add("WagerGroup", DISPLAYTEXT("WagerGroup"))
 
         ' Racing rows appear only for racing slides. Each of the two rows has its own test, and
         ' rows within a group appear in the order they are added.
-        If SettingType = SettingTypes.RacingSlideSettings Then 'CQ 4903
+        If SettingType = SettingTypes.RacingSlideSettings Then
             lvi = SettingsView.Items.Add(DISPLAYTEXT("RaceSlideEnd"))
             lvi.Name = ("RaceSlideEnd")
             lvi.Group = SettingsView.Groups("RacingGroup")
@@ -68,7 +68,7 @@ Partial Public Class frmSettings
             lvi.Tag = "combo"
         End If
 
-        If SettingType = SettingTypes.RacingSlideSettings Then 'CQ 4903
+        If SettingType = SettingTypes.RacingSlideSettings Then
             lvi = SettingsView.Items.Add(DISPLAYTEXT("RaceSlideCustomPoints"))
             lvi.Name = ("RaceSlideCustomPoints")
             lvi.Group = SettingsView.Groups("RacingGroup")
@@ -617,7 +617,7 @@ Partial Public Class frmSettings
         End If
 
         ' ZeroBased is the only MiscGroup row that also appears for wager slides.
-        If SettingType = SettingTypes.SlideSettings OrElse SettingType = SettingTypes.WagerSlideSettings Then 'CP-737
+        If SettingType = SettingTypes.SlideSettings OrElse SettingType = SettingTypes.WagerSlideSettings Then
             lvi = SettingsView.Items.Add(DISPLAYTEXT("ZeroBased"))
             lvi.Name = "ZeroBased"
             lvi.Group = SettingsView.Groups("MiscGroup")
