@@ -21,7 +21,7 @@ Partial Public Class ToolBarMenus
             Dim iPicAnswerNum As Integer
             Dim sSel As PowerPoint.Selection
 
-            Dim bss As Boolean
+            Dim bInvalidValue As Boolean
             Dim lpage As Integer
             Dim oSlide As PowerPoint.Slide
             Dim sChartColors As String
@@ -53,7 +53,7 @@ Partial Public Class ToolBarMenus
                     If UBound(tValues) < iPicAnswerNum Then
                         ReDim Preserve tValues(iPicAnswerNum)
                     End If
-                    bss = False
+                    bInvalidValue = False
                     sValue = TurningPoint.TPInputBox.ShowForm("TurningPoint", ControlModule.DISPLAYTEXT("Tbar-EnterPointVal"), "", False)
                     Try
                         If IsNumeric(sValue) Then
@@ -61,16 +61,16 @@ Partial Public Class ToolBarMenus
                             ' so Val only range-checks numeric text. Cancelling gives empty text,
                             ' which exits without a message.
                             If Val(sValue) < -10000 Or Val(sValue) > 10000 Then
-                                bss = True
+                                bInvalidValue = True
                             Else
                                 ' The typed text is stored as entered, so "5.0" stays "5.0" in the
                                 ' tag.
                                 sPtVal = sValue
                             End If
                         Else
-                            bss = True
+                            bInvalidValue = True
                         End If
-                        If bss Then
+                        If bInvalidValue Then
                             sSel = Nothing
                             If sValue <> "" Then
                                 TPMessageBox(ControlModule.DISPLAYTEXT("InvalidPointVal"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -144,19 +144,19 @@ Partial Public Class ToolBarMenus
                 End Try
 
                 'Get new answer value from user
-                bss = False
+                bInvalidValue = False
                 sValue = TurningPoint.TPInputBox.ShowForm("TurningPoint", ControlModule.DISPLAYTEXT("Tbar-EnterPointVal"), "", False)
                 Try
                     If IsNumeric(sValue) Then
                         If Val(sValue) < -10000 Or Val(sValue) > 10000 Then
-                            bss = True
+                            bInvalidValue = True
                         Else
                             sPtVal = sValue
                         End If
                     Else
-                        bss = True
+                        bInvalidValue = True
                     End If
-                    If bss Then
+                    If bInvalidValue Then
                         sSel = Nothing
                         If sValue <> "" Then
                             TPMessageBox(ControlModule.DISPLAYTEXT("InvalidPointVal"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
