@@ -256,7 +256,7 @@ Partial Public Class ToolBarMenus
                 If sChartClrs = "2" Then
                     Dim graphChart As Graph.Chart = Nothing
                     Try
-                        graphChart = CType(CType(objSelection.SlideRange(1), PowerPoint.Slide).Shapes("TPChart").OLEFormat.Object, Graph.Chart)
+                        graphChart = CType(objSelection.SlideRange(1).Shapes("TPChart").OLEFormat.Object, Graph.Chart)
                         Dim sClrIndices As String
                         If objSelection.SlideRange(1).Tags.Item("ChartColorIndices") <> "" Then
                             sClrIndices = objSelection.SlideRange(1).Tags.Item("ChartColorIndices")
