@@ -4,7 +4,7 @@ Imports Microsoft.Office.Interop
 Imports PowerPointHost
 
 ''' <summary>
-''' Issue 15's jobs in the running host: the settings window, the backup list of session
+''' The jobs in the running host: the settings window, the backup list of session
 ''' management and the presenter commands during a slide show. Modal windows are answered from a
 ''' WinForms timer (Drive).
 ''' </summary>

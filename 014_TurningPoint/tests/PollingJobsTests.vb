@@ -6,7 +6,7 @@ Imports ReceiverSim
 Imports TurningPoint
 
 ''' <summary>
-''' Issue 20's polling jobs in the running host: vPad connections, the keyboard and simulated input
+''' The polling jobs in the running host: vPad connections, the keyboard and simulated input
 ''' sources, the presenter listener, the special slides during a show and the Insert Slide pies.
 ''' Modal windows are answered with HandlerTests.Drive.
 ''' </summary>

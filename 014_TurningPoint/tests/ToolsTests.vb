@@ -58,7 +58,7 @@ Public Class ToolsFixture
 End Class
 
 ''' <summary>
-''' Issue 22's Tools jobs in the running host, from the ribbon (or Connect's callbacks that no
+''' The Tools jobs in the running host, from the ribbon (or Connect's callbacks that no
 ''' ribbon control names), answered as a user would: host commands and the forms' own controls
 ''' from a timer (HandlerTests.Drive).
 ''' </summary>

@@ -286,7 +286,6 @@ Partial Public Class Charts2008
         End Try
         'END try #1
 
-        ' 5/16/08 - TP2008-326
         ' If we're dealing with a horizontal chart, then we know we probably have a large list.
         ' Let's see if the text in the answer placeholder needs to be resized smaller since it
         ' may have grown larger than the original size set for it.
@@ -527,7 +526,7 @@ Partial Public Class Charts2008
                 End If
             Else
                 If firstTime Then
-                    ' 11/10/09 - TP2007-273 - Default to a chart size of 350w x 400h to match Powerpoint 2003-2007
+                    ' 11/10/09 - Default to a chart size of 350w x 400h to match Powerpoint 2003-2007
                     '    regardless if it's Powerpoint 2010 or Powerpoint 2013.
                     '    Otherwise leave it alone and let the user manipulate it as they see fit.
                     '    This also prevents the aspect ratio issue from getting impacted by this.
@@ -924,7 +923,6 @@ Partial Public Class Charts2008
             If oColors = TPPresentationSettings.TPChartColors.ColorScheme Then
                 sIndices = ""
                 SetChartColors(oChart, ChartType, sIndices, oldAnswers)
-                ' 7/7/08 - TP2008-454
                 If ChartType = TPChartType.Horizontal And Ans > 5 Then
 
                     'Fix Horizontal Chart Bar Color:  

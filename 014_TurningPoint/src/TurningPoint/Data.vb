@@ -1653,7 +1653,7 @@ Public Class Data
 
         Try
 
-            ' TP-5705 - the session participant list may already
+            ' The session participant list may already
             '   be populated, so remove anything already in the session that would be replaced
             '   by this P/List. Especially if loading a P/List on a Save As.
             RemoveParticipantList()

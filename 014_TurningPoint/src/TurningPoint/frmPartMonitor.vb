@@ -631,7 +631,7 @@ Partial Public Class frmPartMonitor
                                         If IsNumeric(CType(htAnswers(sRespChars), String)) AndAlso CDbl(htAnswers(sRespChars)) > 0 Then
                                             ' Allow to continue execution of the for loop.
                                         ElseIf sQuesType = "F" AndAlso IsNumeric(CType(htAnswers(sRespChars.ToUpper), String)) Then
-                                            'FB5341 Even though the answer option can be 0 after this change, it should help from crashing the polling
+                                            'Even though the answer option can be 0 after this change, it should help from crashing the polling
                                         Else
                                             Continue For
                                         End If
@@ -1069,7 +1069,7 @@ Partial Public Class frmPartMonitor
                                                                 End If
                                                             End If
 
-                                                            ' FB 2027 if the answers are Correct and Incorrect the second clause ored with the first
+                                                            ' If the answers are Correct and Incorrect the second clause ored with the first
                                                             If m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).AnswersValuesList(m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).AnswersList.IndexOf(CInt(sPartIndResp))).ToUpper = "INCORRECT" OrElse (IsNumeric(m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).AnswersValuesList(m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).AnswersList.IndexOf(CInt(sPartIndResp)))) AndAlso m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).AnswersValuesList(m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).AnswersList.IndexOf(CInt(sPartIndResp))) <= 0) Then
                                                                 sTotVal = "INCORRECT"
                                                                 Exit For
