@@ -2461,7 +2461,7 @@ Public Class Data
                                                     ' 1-based answer position, so only positions 1 to 9
                                                     ' can match. A response of "13" matches answers 1
                                                     ' and 3.
-                                                    For iAnswerIndex = 0 To CInt(Len(sAnswerValue) - 1)
+                                                    For iAnswerIndex = 0 To Len(sAnswerValue) - 1
                                                         'response data
                                                         If IsNumeric(sAnswerValue.Substring(iAnswerIndex, 1)) Then
                                                             If CDbl(sAnswerValue.Substring(iAnswerIndex, 1)) = iCountAnswers Then
@@ -2641,7 +2641,7 @@ Public Class Data
                 i = i + (Val(sValue(Count)) * (Count + 1))
             Next
 
-            ValueTemp = IIf(iCountTotal > 0, CDbl(i / iCountTotal), 0)
+            ValueTemp = IIf(iCountTotal > 0, i / iCountTotal, 0)
         Else
             If m_oRanking.Group(iGroupIndex).Item Is Nothing OrElse UBound(m_oRanking.Group(iGroupIndex).Item) < Item2Index Then
                 ReDim Preserve m_oRanking.Group(iGroupIndex).Item(Item2Index)

@@ -105,7 +105,7 @@ Public Class Parser
 
                 ' The template is opened without a window. A visible presentation is added first
                 ' so that ActivePresentation exists when it is read after the template closes.
-                If CType(PPApp.Presentations.Count, Integer) = 0 Then
+                If PPApp.Presentations.Count = 0 Then
                     PPApp.Presentations.Add(MsoTriState.msoTrue)
                 End If
 
@@ -168,7 +168,7 @@ Public Class Parser
             If Not IO.File.Exists(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt") Then
                 Dim oTempPres As Presentation
 
-                If CType(PPApp.Presentations.Count, Integer) = 0 Then
+                If PPApp.Presentations.Count = 0 Then
                     PPApp.Presentations.Add(MsoTriState.msoTrue)
                 End If
 
@@ -775,7 +775,7 @@ Public Class Parser
             Dim SlideHeight As Integer
             Dim SlideWidth As Integer
 
-            If CType(PPApp.Presentations.Count, Integer) > 0 Then 'If there is at least one presentation
+            If PPApp.Presentations.Count > 0 Then 'If there is at least one presentation
                 SlideHeight = PPApp.ActivePresentation.PageSetup.SlideHeight
                 SlideWidth = PPApp.ActivePresentation.PageSetup.SlideWidth
             End If
@@ -886,7 +886,7 @@ Public Class Parser
 
             If nodeTemp.HasChildNodes Then
 
-                If CType(PPApp.Presentations.Count, Integer) > 0 Then
+                If PPApp.Presentations.Count > 0 Then
                     'Ask user if they want to add the file to this presentation or create a new presentation
                     Button = TPMessageBox(DISPLAYTEXT("Parser-MsgAddToEnd"), "TurningPoint", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
 
@@ -996,13 +996,13 @@ Public Class Parser
         Dim oDoc As Microsoft.Office.Interop.Word.Document = Nothing
         Dim iTotal, iStartSlide, iBuilt As Integer
         Dim sTemp As frmProgress = New frmProgress
-        CurPath = sFilename.Substring(0, CType(sFilename.LastIndexOf("\") + 1, Integer))
+        CurPath = sFilename.Substring(0, sFilename.LastIndexOf("\") + 1)
 
         Try
             oDoc = obj.Documents.Open(sFilename)
             Dim sLines As New List(Of String)
             For i As Integer = 1 To oDoc.Paragraphs.Count
-                sLines.Add(CStr(oDoc.Paragraphs(i).Range.Text).Replace(vbCr, "").Replace(vbLf, "").Replace(Chr(7), "").Trim)
+                sLines.Add(oDoc.Paragraphs(i).Range.Text.Replace(vbCr, "").Replace(vbLf, "").Replace(Chr(7), "").Trim)
             Next
             sLines.Add("")
 
@@ -1106,7 +1106,7 @@ Public Class Parser
         iStartSlide = 0
         CurChar = "A" 'string variable with val 'A' for the first letter used to select first column of data sheet
         Dim sTemp As frmProgress = New frmProgress
-        CurPath = sFilename.Substring(0, CType(sFilename.LastIndexOf("\") + 1, Integer))
+        CurPath = sFilename.Substring(0, sFilename.LastIndexOf("\") + 1)
 
         Try 'open excel to retrieve the data sheet appropriate fields
             myActiveSpreadsheet = obj.Workbooks.Open(sFilename, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing, missing) 'Set new object as active excel Spreadsheet object
@@ -1115,7 +1115,7 @@ Public Class Parser
 
             ' An empty A1 is taken to mean the sheet has no questions.
             If Not CurSheet.Rows.Range("A1").Value = "" Then 'If the first row isn't empty
-                If CType(PPApp.Presentations.Count, Integer) > 0 Then 'If there is at least one presentation
+                If PPApp.Presentations.Count > 0 Then 'If there is at least one presentation
 
                     'Ask user if they want to add the file to this presentation or create a new one
                     DialogResult = TPMessageBox(DISPLAYTEXT("Parser-MsgAddToEnd"), "TurningPoint", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
@@ -1888,7 +1888,7 @@ Public Class Parser
             If Not sLabelAlias = "" And Not (CurSlideInfo.SType = "F" Or CurSlideInfo.SType = "E") Then
                 ' Drops the trailing vbNewLine, which is 2 characters, before the aliases are
                 ' joined with DEL1.
-                sLabelAlias = sLabelAlias.Substring(0, sLabelAlias.Length - CInt(2))
+                sLabelAlias = sLabelAlias.Substring(0, sLabelAlias.Length - 2)
                 PPApp.ActivePresentation.Slides.Item(CountStart).Tags.Add("AnswersAlias", sLabelAlias.Replace(vbNewLine, m_oSettings.DEL1))
             Else
                 If Not PicShape Is Nothing And Not PicShape.TextFrame.TextRange.Text = "" Then
