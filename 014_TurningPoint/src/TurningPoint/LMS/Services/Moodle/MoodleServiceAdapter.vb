@@ -270,10 +270,10 @@ Namespace TurningPoint.LMS.Services.Moodle
                 userId = tpparticipant.Header("Moodle User Id")
                 loginId = tpparticipant.Header("Moodle Login Id")
 
-                Dim bbstudent As MoodleLMSStudent = New MoodleLMSStudent(userId, deviceId, firstName, lastName, loginId)
-                bbstudent.Score = tpparticipant.CalculatePoints()
+                Dim moodleStudent As MoodleLMSStudent = New MoodleLMSStudent(userId, deviceId, firstName, lastName, loginId)
+                moodleStudent.Score = tpparticipant.CalculatePoints()
 
-                students.Add(CType(bbstudent, API.ILMSStudent))
+                students.Add(moodleStudent)
             Next
             Return students
         End Function

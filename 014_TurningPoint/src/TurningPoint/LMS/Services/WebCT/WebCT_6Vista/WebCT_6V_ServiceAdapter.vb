@@ -131,7 +131,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
             Else
                 iLI = New List(Of TurningPoint.LMS.API.ILMSInstitution)
                 For Idx = 0 To ctxtList.Length - 1
-                    iLI.Add(CType(New WebCTLMSInstitution(ctxtList(Idx).glcID.ToString, ctxtList(Idx).name), TurningPoint.LMS.API.ILMSInstitution))
+                    iLI.Add(New WebCTLMSInstitution(ctxtList(Idx).glcID.ToString, ctxtList(Idx).name))
                 Next
                 Return iLI
             End If
@@ -250,8 +250,8 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
 
             For Each tmpVO As PersonData In member
                 Dim student As WebCTLMSStudent = Nothing
-                For Each stuent As TurningPoint.LMS.API.ILMSStudent In students
-                    Dim candidate As WebCTLMSStudent = CType(stuent, WebCTLMSStudent)
+                For Each lmsStudent As TurningPoint.LMS.API.ILMSStudent In students
+                    Dim candidate As WebCTLMSStudent = CType(lmsStudent, WebCTLMSStudent)
                     If (Convert.ToString(tmpVO.personId) = candidate.Id) Then
                         student = candidate
                         Exit For
