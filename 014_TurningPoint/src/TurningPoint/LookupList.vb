@@ -29,8 +29,7 @@ Namespace TurningPoint
         Public Function Contains(ByVal item As String) As Boolean Implements ICollection(Of String).Contains
             Try
                 ' ContainsKey throws on Nothing, and the catch turns that into False.
-                Dim found As Boolean = oData.ContainsKey(item)
-                Return found
+                Return oData.ContainsKey(item)
             Catch ex As Exception
                 Return False
             End Try

@@ -18,16 +18,14 @@ Namespace TurningPoint.LMS.Services.Blackboard
             If Not LMS.Common.LMSUtil.IsAlive(lmsType.URL) Then
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
-            Dim url As String = Nothing
-            Return url
+            Return Nothing
         End Function
 
         Public Function getLogoutURL(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor) As String Implements TurningPoint.LMS.Services.ILMSServiceAdapter.getLogoutURL
             If Not LMS.Common.LMSUtil.IsAlive(lmsType.URL) Then
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
-            Dim url As String = Nothing
-            Return url
+            Return Nothing
         End Function
 
         Public Function getParticipantList(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor, ByVal institution As TurningPoint.LMS.API.ILMSInstitution, ByVal course As TurningPoint.LMS.API.ILMSCourse) As TurningPoint.TPSessionLibrary.TPParticipantList Implements TurningPoint.LMS.Services.ILMSServiceAdapter.getParticipantList

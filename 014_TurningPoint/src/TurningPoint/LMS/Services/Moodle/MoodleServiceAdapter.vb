@@ -43,8 +43,7 @@ Namespace TurningPoint.LMS.Services.Moodle
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
 
-            Dim url As String = Nothing
-            Return url
+            Return Nothing
         End Function
 
         ''' <summary>
@@ -57,8 +56,7 @@ Namespace TurningPoint.LMS.Services.Moodle
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
 
-            Dim url As String = Nothing
-            Return url
+            Return Nothing
         End Function
 
         ''' <summary>

@@ -34,16 +34,14 @@ Namespace TurningPoint.LMS.Services.PerformanceMatters
             If (LMS.Common.LMSUtil.IsAlive(lmsType.URL) = False) Then
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
-            Dim url As String = Nothing
-            Return url
+            Return Nothing
         End Function
 
         Public Function getLogoutURL(ByVal lmsType As ILMSDescriptor) As String Implements ILMSServiceAdapter.getLogoutURL
             If (LMS.Common.LMSUtil.IsAlive(lmsType.URL) = False) Then
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
-            Dim url As String = Nothing
-            Return url
+            Return Nothing
         End Function
 
         Public Function getInstitutions(ByVal lmsType As ILMSDescriptor) As System.Collections.Generic.List(Of ILMSInstitution) Implements ILMSServiceAdapter.getInstitutions
