@@ -2029,13 +2029,13 @@ Public Class Data
                     If m_oCurrentParticipantList.HeaderNameHash.Contains("User ID") Then
                         iUserIDHeaderIndex = CType(m_oCurrentParticipantList.HeaderNameHash("User ID"), Integer)
                     End If
-                    Dim iOLList As Xml.XmlElement = DirectCast(oPListNode.SelectSingleNode("headeritems"), Xml.XmlElement)
+                    Dim oHeaderItems As Xml.XmlElement = DirectCast(oPListNode.SelectSingleNode("headeritems"), Xml.XmlElement)
 
                     ' These tests look for the exact markup this class writes, so a header item
                     ' with a different attribute order, quoting or case counts as absent.
-                    If iOLList.InnerXml.Contains("<item type=" & """field""" & ">First Name</item>") Then bHasFirstName = True
-                    If iOLList.InnerXml.Contains("<item type=" & """field""" & ">Last Name</item>") Then bHasLastName = True
-                    If iOLList.InnerXml.Contains("<item type=" & """field""" & ">User ID</item>") Then bHasUserID = True
+                    If oHeaderItems.InnerXml.Contains("<item type=" & """field""" & ">First Name</item>") Then bHasFirstName = True
+                    If oHeaderItems.InnerXml.Contains("<item type=" & """field""" & ">Last Name</item>") Then bHasLastName = True
+                    If oHeaderItems.InnerXml.Contains("<item type=" & """field""" & ">User ID</item>") Then bHasUserID = True
 
                     Dim iCount As Integer
                     Dim oDeviceData As ResponseDevices.DeviceInfo

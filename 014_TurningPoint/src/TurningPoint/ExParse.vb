@@ -2016,7 +2016,7 @@ Public Class ExParse
     'Parses Node(Recursive)
     Public Sub ProcessNodes(ByRef node As XmlNode)
         Dim rNodes() As XmlNode
-        Dim statent As String
+        Dim statement As String
         Dim stand As String
         Dim ln As Integer = 0
         Dim tn As XmlNode
@@ -2077,16 +2077,16 @@ Public Class ExParse
                     ' once for the whole file; sldStans keeps each once per question.
                     For Each nodeAttrib As Xml.XmlAttribute In tn.Attributes
                         If nodeAttrib.Name = "state" Then
-                            statent = "" & nodeAttrib.Value & " - "
+                            statement = "" & nodeAttrib.Value & " - "
                         End If
                     Next
-                    statent = statent & tn.InnerText
-                    If Not Stans.Contains(statent) Then
-                        Stans.Add(statent)
+                    statement = statement & tn.InnerText
+                    If Not Stans.Contains(statement) Then
+                        Stans.Add(statement)
                     End If
                     ReDim Preserve sldStans(curQues)
                     If sldStans(curQues) Is Nothing Then sldStans(curQues) = New ArrayList
-                    If Not sldStans(curQues).Contains(statent) Then sldStans(curQues).Add(statent)
+                    If Not sldStans(curQues).Contains(statement) Then sldStans(curQues).Add(statement)
                 ElseIf tn.Name = "local-standard" Then
                     stand = tn.InnerText
                     If Not Stans.Contains(stand) Then

@@ -513,11 +513,11 @@ Public Class D2LServiceAdapter
 
         'Adding the grades
 
-        Dim error_Renamed As String
+        Dim failedNames As String
         Dim userId As New D2LGradeWS.Identifier()
         Dim grdId As New D2LGradeWS.Identifier()
 
-        error_Renamed = ""
+        failedNames = ""
         userId.Source = SOURCE_D2L
         grdId.Id = gradeObjectId
         grdId.Source = SOURCE_D2L
@@ -551,15 +551,15 @@ Public Class D2LServiceAdapter
                     ' Only participants whose result carries BusinessErrors are named.
                     ' Participants without a Student ID are skipped without being reported.
                     If response.BusinessErrors Is Nothing = False Then
-                        error_Renamed &= part.FirstName & " " & part.LastName & vbCrLf
+                        failedNames &= part.FirstName & " " & part.LastName & vbCrLf
                     End If
                 End If
             End If
         Next
 
-        If error_Renamed IsNot String.Empty Then
+        If failedNames IsNot String.Empty Then
             ' All failed names are shown together in one message after the loop, one per line.
-            ControlModule.TPMessageBox(ControlModule.DISPLAYTEXT("LMSServices-UnableExportGrades") & vbCrLf & vbCrLf & error_Renamed, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            ControlModule.TPMessageBox(ControlModule.DISPLAYTEXT("LMSServices-UnableExportGrades") & vbCrLf & vbCrLf & failedNames, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         End If
 
         Return Nothing
