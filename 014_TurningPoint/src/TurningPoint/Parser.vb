@@ -112,35 +112,35 @@ Public Class Parser
                 oTempPres = PPApp.Presentations.Add(MsoTriState.msoFalse)
                 oTempPres.Tags.Add("ParserTemplate", "True")
 
-                Dim sTemp As New frmProgress
+                Dim oProgress As New frmProgress
 
-                sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgressConfig")
-                sTemp.PBar.Maximum = 10
-                sTemp.Show()
+                oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgressConfig")
+                oProgress.PBar.Maximum = 10
+                oProgress.Show()
                 System.Windows.Forms.Application.DoEvents()
 
-                sTemp.PBar.Value = 1
+                oProgress.PBar.Value = 1
                 ' The k-th template slide is built with k + 1 as the second argument, so the
                 ' slides cover 2 to 10 answers. buildSlide picks one by AnswerCount - 1, so the
                 ' order of these calls has to stay as it is.
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 2
+                oProgress.PBar.Value = 2
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 3
+                oProgress.PBar.Value = 3
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 4
+                oProgress.PBar.Value = 4
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 5
+                oProgress.PBar.Value = 5
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 6
+                oProgress.PBar.Value = 6
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 7
+                oProgress.PBar.Value = 7
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 8
+                oProgress.PBar.Value = 8
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 9
+                oProgress.PBar.Value = 9
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 10
+                oProgress.PBar.Value = 10
                 m_sCurrentTPKey = oTempPres.Tags("taskpanekey")
 
                 m_bIgnoreActivate = True 'Temporarily ignore PresentationActivate events
@@ -153,7 +153,7 @@ Public Class Parser
                 ReleaseCOMObjects(oTempPres)
                 ' The attribute is set after SaveAs, because the file must exist first.
                 IO.File.SetAttributes(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", IO.FileAttributes.Hidden)
-                sTemp.Close()
+                oProgress.Close()
 
                 ' bViewNormal records that this method switched away from slide sorter view.
                 If bViewNormal Then
@@ -175,32 +175,32 @@ Public Class Parser
                 oTempPres = PPApp.Presentations.Add(MsoTriState.msoFalse)
                 oTempPres.Tags.Add("ParserTemplate", "True")
 
-                Dim sTemp As New frmProgress
+                Dim oProgress As New frmProgress
 
-                sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgressConfig")
-                sTemp.PBar.Maximum = 10
-                sTemp.Show()
+                oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgressConfig")
+                oProgress.PBar.Maximum = 10
+                oProgress.Show()
                 System.Windows.Forms.Application.DoEvents()
 
-                sTemp.PBar.Value = 1
+                oProgress.PBar.Value = 1
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 2, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 2
+                oProgress.PBar.Value = 2
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 3, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 3
+                oProgress.PBar.Value = 3
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 4, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 4
+                oProgress.PBar.Value = 4
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 5, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 5
+                oProgress.PBar.Value = 5
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 6, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 6
+                oProgress.PBar.Value = 6
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 7, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 7
+                oProgress.PBar.Value = 7
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 8, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 8
+                oProgress.PBar.Value = 8
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 9, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 9
+                oProgress.PBar.Value = 9
                 m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, 10, False, "", "", 0, oTempPres, True, True)
-                sTemp.PBar.Value = 10
+                oProgress.PBar.Value = 10
                 m_sCurrentTPKey = oTempPres.Tags("taskpanekey")
                 m_bIgnoreActivate = True 'Temporarily ignore PresentationActivate events
                 oTempPres.SaveAs(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", PpSaveAsFileType.ppSaveAsDefault, MsoTriState.msoTriStateMixed)
@@ -210,7 +210,7 @@ Public Class Parser
 
                 ReleaseCOMObjects(oTempPres)
                 IO.File.SetAttributes(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", IO.FileAttributes.Hidden)
-                sTemp.Close()
+                oProgress.Close()
 
                 If bViewNormal Then
                     If Val(PPApp.Version) > 11 Then
@@ -765,7 +765,7 @@ Public Class Parser
         ' The parameter is overridden here, so GetNodeInfo always reads element content rather
         ' than the alias attribute.
         UseAlias = False
-        Dim sTemp As frmProgress = New frmProgress
+        Dim oProgress As frmProgress = New frmProgress
 
         Dim CurViewType As Microsoft.Office.Interop.PowerPoint.PpViewType
 
@@ -790,7 +790,7 @@ Public Class Parser
             If oDoc Is Nothing Then
                 ' CurPath keeps the trailing backslash: C:\q\set.xml gives C:\q\.
                 CurPath = filename.Substring(0, filename.LastIndexOf("\") + 1)
-                ExVParser = New ExParse(sTemp)
+                ExVParser = New ExParse(oProgress)
                 SessionID = ""
 
                 ' DOCTYPE lines are dropped while the file is read. If neither of the first two
@@ -915,10 +915,10 @@ Public Class Parser
 
                 Dim NodeList As System.Xml.XmlNodeList = nodeTemp.ChildNodes
 
-                sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
-                sTemp.PBar.Value = 0
-                sTemp.PBar.Maximum = 10
-                sTemp.Show()
+                oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
+                oProgress.PBar.Value = 0
+                oProgress.PBar.Maximum = 10
+                oProgress.Show()
                 System.Windows.Forms.Application.DoEvents()
 
                 ' buildSlide always writes to PPApp.ActivePresentation, not to oPres. The
@@ -943,10 +943,10 @@ Public Class Parser
                     ' The slide total is not known in advance, so the bar's maximum grows by 25
                     ' each time it is reached. Example: after 10 nodes the maximum becomes 35,
                     ' then 60.
-                    If CountCur = sTemp.PBar.Maximum Then
-                        sTemp.PBar.Maximum = sTemp.PBar.Maximum + 25
+                    If CountCur = oProgress.PBar.Maximum Then
+                        oProgress.PBar.Maximum = oProgress.PBar.Maximum + 25
                     End If
-                    sTemp.PBar.Value = CountCur
+                    oProgress.PBar.Value = CountCur
                     System.Windows.Forms.Application.DoEvents()
                 Next TempNode
                 If iSkipped > 0 Then
@@ -972,8 +972,8 @@ Public Class Parser
             TPMessageBox(DISPLAYTEXT("Parser-MsgErrorOccured"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
         Finally
 
-            sTemp.PBar.Value = sTemp.PBar.Maximum
-            sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
+            oProgress.PBar.Value = oProgress.PBar.Maximum
+            oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
 
             ' The format timer ticks on the UI thread through the message loop. Pumping DoEvents
             ' here lets m_tmrFormat_Tick run and set m_bDone. Every early exit above sets m_bDone
@@ -981,8 +981,8 @@ Public Class Parser
             Do While m_bDone = False
                 System.Windows.Forms.Application.DoEvents()
             Loop
-            sTemp.Close()
-            sTemp = Nothing
+            oProgress.Close()
+            oProgress = Nothing
             m_bWSCExit = False
         End Try
     End Sub
@@ -995,7 +995,7 @@ Public Class Parser
         Dim obj As New Microsoft.Office.Interop.Word.Application
         Dim oDoc As Microsoft.Office.Interop.Word.Document = Nothing
         Dim iTotal, iStartSlide, iBuilt As Integer
-        Dim sTemp As frmProgress = New frmProgress
+        Dim oProgress As frmProgress = New frmProgress
         CurPath = sFilename.Substring(0, sFilename.LastIndexOf("\") + 1)
 
         Try
@@ -1017,10 +1017,10 @@ Public Class Parser
                 iTotal = oPres.Slides.Count
                 iStartSlide = iTotal + 1
 
-                sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
-                sTemp.PBar.Value = 0
-                sTemp.PBar.Maximum = 10
-                sTemp.Show()
+                oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
+                oProgress.PBar.Value = 0
+                oProgress.PBar.Maximum = 10
+                oProgress.Show()
                 System.Windows.Forms.Application.DoEvents()
 
                 For Each sLine As String In sLines
@@ -1032,8 +1032,8 @@ Public Class Parser
                             m_iStart = iStartSlide
                             m_iStop = PPApp.ActivePresentation.Slides.Count
                             m_tmrFormat.Start()
-                            If iBuilt = sTemp.PBar.Maximum Then sTemp.PBar.Maximum += 25
-                            sTemp.PBar.Value = iBuilt
+                            If iBuilt = oProgress.PBar.Maximum Then oProgress.PBar.Maximum += 25
+                            oProgress.PBar.Value = iBuilt
                         End If
                     ElseIf CurSlideInfo.QuesText = "" Then
                         Dim sQuestion As String = sLine
@@ -1072,13 +1072,13 @@ Public Class Parser
         ReleaseCOMObjects(oDoc)
         ReleaseCOMObjects(obj)
 
-        sTemp.PBar.Value = sTemp.PBar.Maximum
-        sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
+        oProgress.PBar.Value = oProgress.PBar.Maximum
+        oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
         Do While m_bDone = False
             System.Windows.Forms.Application.DoEvents()
         Loop
-        sTemp.Close()
-        sTemp = Nothing
+        oProgress.Close()
+        oProgress = Nothing
         m_bWSCExit = False
     End Sub
 
@@ -1105,7 +1105,7 @@ Public Class Parser
         iTotal = 0
         iStartSlide = 0
         CurChar = "A" 'string variable with val 'A' for the first letter used to select first column of data sheet
-        Dim sTemp As frmProgress = New frmProgress
+        Dim oProgress As frmProgress = New frmProgress
         CurPath = sFilename.Substring(0, sFilename.LastIndexOf("\") + 1)
 
         Try 'open excel to retrieve the data sheet appropriate fields
@@ -1134,10 +1134,10 @@ Public Class Parser
                 iTotal = oPres.Slides.Count
                 iStartSlide = iTotal + 1
 
-                sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
-                sTemp.PBar.Value = 0
-                sTemp.PBar.Maximum = 10
-                sTemp.Show() 'Show the progress report
+                oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgressBuild")
+                oProgress.PBar.Value = 0
+                oProgress.PBar.Maximum = 10
+                oProgress.Show() 'Show the progress report
                 System.Windows.Forms.Application.DoEvents()
 
                 Do While iBlankCount < 2 'Check to see if we looped through twice without finding another question
@@ -1171,10 +1171,10 @@ Public Class Parser
                                 m_iStart = iStartSlide
                                 m_iStop = iTotal
                                 m_tmrFormat.Start()
-                                If iBlankQues = sTemp.PBar.Maximum Then
-                                    sTemp.PBar.Maximum = sTemp.PBar.Maximum + 25
+                                If iBlankQues = oProgress.PBar.Maximum Then
+                                    oProgress.PBar.Maximum = oProgress.PBar.Maximum + 25
                                 End If
-                                sTemp.PBar.Value = iBlankQues
+                                oProgress.PBar.Value = iBlankQues
                             End If
                             ' iLoc has already moved past the blank row, so the column scan for it
                             ' is skipped.
@@ -1340,14 +1340,14 @@ Public Class Parser
         ReleaseCOMObjects(CellRange)
         ReleaseCOMObjects(CurRange)
 
-        sTemp.PBar.Value = sTemp.PBar.Maximum
-        sTemp.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
+        oProgress.PBar.Value = oProgress.PBar.Maximum
+        oProgress.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
 
         Do While m_bDone = False
             System.Windows.Forms.Application.DoEvents()
         Loop
-        sTemp.Close()
-        sTemp = Nothing
+        oProgress.Close()
+        oProgress = Nothing
         m_bWSCExit = False
         obj = Nothing
         myActiveSpreadsheet = Nothing
