@@ -138,16 +138,16 @@ Public Class Slides
 
         ' Centres the table across the slide. For example, a slide 720 wide and a table 700 wide
         ' give Left = 10.
-        oResShape.Left = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideWidth / 2 - oResShape.Width / 2
+        oResShape.Left = PPApp.ActivePresentation.PageSetup.SlideWidth / 2 - oResShape.Width / 2
         ' The top edge sits 350 points above the slide's bottom. AddKeywordsShape uses the same
         ' position when no results table is shown.
-        oResShape.Top = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideHeight - 350
+        oResShape.Top = PPApp.ActivePresentation.PageSetup.SlideHeight - 350
         oResShape.Fill.Visible = Office.MsoTriState.msoTrue
         oResShape.Tags.Add("IsResults", "True")
 
         ' The right-to-left placement overrides the centring above, so it has to come after it.
         If oResTable.TableDirection = PowerPoint.PpDirection.ppDirectionRightToLeft Then 'for Hebrew
-            oResShape.Left = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideWidth - 45
+            oResShape.Left = PPApp.ActivePresentation.PageSetup.SlideWidth - 45
         End If
         ' Versions below 12 with right-to-left text instead pin the table at Left = 10 and tag it
         ' RTLAligned.
@@ -214,7 +214,7 @@ Public Class Slides
             Next
         End If
 
-        oKeyWordsShape.Left = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideWidth / 2 - oKeyWordsShape.Width / 2
+        oKeyWordsShape.Left = PPApp.ActivePresentation.PageSetup.SlideWidth / 2 - oKeyWordsShape.Width / 2
         ' The slide's own FIBDisplayResults tag wins over the settings. An empty tag falls back to
         ' the presentation setting.
         If CurSlide.Tags("FIBDisplayResults") <> "" Then 'Not missing from older saved pres
@@ -225,14 +225,14 @@ Public Class Slides
         ' When the results table is shown, it occupies the spot 350 points above the bottom, so
         ' the keywords table moves down to 160 points above the bottom.
         If DisplayKeywords Then
-            oKeyWordsShape.Top = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideHeight - 160
+            oKeyWordsShape.Top = PPApp.ActivePresentation.PageSetup.SlideHeight - 160
         Else
-            oKeyWordsShape.Top = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideHeight - 350
+            oKeyWordsShape.Top = PPApp.ActivePresentation.PageSetup.SlideHeight - 350
         End If
         oKeyWordsShape.Tags.Add("IsKeywords", "True")
         oKeyWordsShape.Fill.Visible = Office.MsoTriState.msoTrue
         If oKeyWordsTable.TableDirection = PowerPoint.PpDirection.ppDirectionRightToLeft Then 'for Hebrew
-            oKeyWordsShape.Left = CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideWidth - 45
+            oKeyWordsShape.Left = PPApp.ActivePresentation.PageSetup.SlideWidth - 45
         End If
         If m_bRightToLeft And Val(PPApp.Version) < 12 Then 'for Arabic
             oKeyWordsShape.Left = 10
@@ -325,8 +325,8 @@ Public Class Slides
 
         If CurPres Is Nothing Then
             If PPApp.Presentations.Count < 1 Then PPApp.Presentations.Add(Office.MsoTriState.msoTrue)
-            iBottom = CInt(CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideHeight)
-            iWidth = CInt(CType(PPApp.ActivePresentation, PowerPoint.Presentation).PageSetup.SlideWidth)
+            iBottom = CInt(PPApp.ActivePresentation.PageSetup.SlideHeight)
+            iWidth = CInt(PPApp.ActivePresentation.PageSetup.SlideWidth)
             Try
                 ' From the show bar during a slide show, the new slide follows the slide on
                 ' screen. Otherwise it follows the slide selected in the editing window, or goes
@@ -344,24 +344,24 @@ Public Class Slides
                     If Not bFromParser Then
                         iSlideIndex = PPApp.ActiveWindow.View.Slide.SlideIndex
                     Else
-                        iSlideIndex = CType(PPApp.ActivePresentation, PowerPoint.Presentation).Slides.Count
+                        iSlideIndex = PPApp.ActivePresentation.Slides.Count
                     End If
                 End If
             Catch ex As Exception
                 ' If the current slide cannot be read, the new slide is appended at the end.
                 If Not bFromParser Then
-                    iSlideIndex = CType(PPApp.ActivePresentation, PowerPoint.Presentation).Slides.Count
+                    iSlideIndex = PPApp.ActivePresentation.Slides.Count
                 Else
-                    iSlideIndex = CType(PPApp.ActivePresentation, PowerPoint.Presentation).Slides.Count
+                    iSlideIndex = PPApp.ActivePresentation.Slides.Count
                 End If
             End Try
 
             ' The responses-only type needs the two-column layout. Its third placeholder becomes
             ' the percentage column further down.
             If CurType = TPSlideType.ResponsesOnly Then
-                NewSlide = CType(PPApp.ActivePresentation, PowerPoint.Presentation).Slides.Add(iSlideIndex + 1, PowerPoint.PpSlideLayout.ppLayoutTwoColumnText)
+                NewSlide = PPApp.ActivePresentation.Slides.Add(iSlideIndex + 1, PowerPoint.PpSlideLayout.ppLayoutTwoColumnText)
             Else
-                NewSlide = CType(PPApp.ActivePresentation, PowerPoint.Presentation).Slides.Add(iSlideIndex + 1, PowerPoint.PpSlideLayout.ppLayoutText)
+                NewSlide = PPApp.ActivePresentation.Slides.Add(iSlideIndex + 1, PowerPoint.PpSlideLayout.ppLayoutText)
             End If
         Else
             If Not bFromParser Then
@@ -921,7 +921,7 @@ Public Class Slides
                             Case 4
                                 AnimationSpeed = 1.75
                         End Select
-                        With CType(PPApp.ActivePresentation.Slides(NewSlide.SlideIndex), PowerPoint.Slide).TimeLine.MainSequence
+                        With PPApp.ActivePresentation.Slides(NewSlide.SlideIndex).TimeLine.MainSequence
                             For hCntr = 3 To 4
                                 .AddEffect(NewSlide.Shapes(hCntr), PowerPoint.MsoAnimEffect.msoAnimEffectPathRight, PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, PowerPoint.MsoAnimTriggerType.msoAnimTriggerWithPrevious)
                                 With .Item(.Count).Behaviors(1)
@@ -942,7 +942,7 @@ Public Class Slides
                         NewSlide.Shapes(2).Name = "TPRacingWinner"
                 End Select
 
-                NewSlide.Shapes.AddTextbox(Office.MsoTextOrientation.msoTextOrientationHorizontal, oQuestion.Left, CType(PPApp.ActivePresentation, PowerPoint.Presentation). _
+                NewSlide.Shapes.AddTextbox(Office.MsoTextOrientation.msoTextOrientationHorizontal, oQuestion.Left, PPApp.ActivePresentation. _
                                            PageSetup.SlideHeight - (oQuestion.Height + 10), oQuestion.Width, oQuestion.Height)
                 ' Shows TopTwoRacers(0, 1) in a box at the slide's bottom. A finish-line slide
                 ' needs TopTwoRacers to be supplied.
@@ -952,7 +952,7 @@ Public Class Slides
                 ' Effects play in this order: the winner picture (on click for horse races, with
                 ' the previous effect for balloon races), then the title, then the name box just
                 ' added.
-                With CType(PPApp.ActivePresentation.Slides(NewSlide.SlideIndex), PowerPoint.Slide).TimeLine.MainSequence
+                With PPApp.ActivePresentation.Slides(NewSlide.SlideIndex).TimeLine.MainSequence
                     Select Case m_eRaceType
                         Case RaceType.Balloon
                             .AddEffect(NewSlide.Shapes("TPRacingWinner"), PowerPoint.MsoAnimEffect.msoAnimEffectCrawl, PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, PowerPoint.MsoAnimTriggerType.msoAnimTriggerWithPrevious)
@@ -1672,13 +1672,13 @@ Public Class Slides
                     ' the answer "LNT", with 0 vowels and 3 consonants.
                     For i As Integer = 0 To sValue.Length - 1
                         If i Mod 2 = 0 Then
-                            sScramble = (sScramble + CStr(sValue.Substring(i, 1).ToUpper))
+                            sScramble = (sScramble + sValue.Substring(i, 1).ToUpper)
                         Else
                             If Not Char.IsLetter(sValue.Chars(i)) Then
-                                sScramble = sScramble + CStr(sValue.Substring(i, 1).ToUpper)
+                                sScramble = sScramble + sValue.Substring(i, 1).ToUpper
                             Else
                                 sScramble = (sScramble & "_")
-                                sAnswer = (sAnswer + CStr(sValue.Substring(i, 1).ToUpper))
+                                sAnswer = (sAnswer + sValue.Substring(i, 1).ToUpper)
                                 If VOWELS.IndexOf(sValue.Substring(i, 1).ToUpper) <> -1 Then
                                     iNumVowels += 1
                                 Else

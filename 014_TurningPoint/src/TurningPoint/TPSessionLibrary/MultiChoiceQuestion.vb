@@ -507,7 +507,7 @@ Public Class MultiChoiceQuestion
 
             ' Subtracting 48, the character code of "0", turns key characters "0".."9" into 0..9.
             ' For example, "7" gives 7.
-            nResponse = CInt(Asc(C)) - 48
+            nResponse = Asc(C) - 48
 
             ' With normal bullets, key 1 is answer 0 and key 0 is answer 9, which matches
             ' AnswerLookup.

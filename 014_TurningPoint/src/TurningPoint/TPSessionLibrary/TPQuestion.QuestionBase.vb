@@ -367,10 +367,10 @@ Namespace TurningPoint.TPSessionLibrary
             oText = oNode.OwnerDocument.CreateElement("date")
             ' Date and time are written in the current culture's short date and long time formats.
             ' LoadChild reads them back with CDate, so both sides depend on the same culture.
-            oText.InnerText = CStr(Me.TimeStamp.Date.ToShortDateString)
+            oText.InnerText = Me.TimeStamp.Date.ToShortDateString
             oNode.AppendChild(oText)
             oText = oNode.OwnerDocument.CreateElement("time")
-            oText.InnerText = CStr(Me.TimeStamp.ToLongTimeString)
+            oText.InnerText = Me.TimeStamp.ToLongTimeString
             oNode.AppendChild(oText)
 
         End Sub
@@ -588,9 +588,9 @@ Namespace TurningPoint.TPSessionLibrary
                 ' other styles give "1234". Other styles allow at most 10 answers before Substring
                 ' throws.
                 If Me.BulletStyle = eBulletStyle.Zero Then
-                    Return kVALID.Substring(0, CInt(AnswerCount))
+                    Return kVALID.Substring(0, AnswerCount)
                 Else
-                    Return kVALID.Substring(1, CInt(AnswerCount))
+                    Return kVALID.Substring(1, AnswerCount)
                 End If
             End Get
         End Property

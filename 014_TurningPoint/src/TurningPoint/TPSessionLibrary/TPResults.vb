@@ -104,7 +104,7 @@ Namespace TurningPoint.TPSessionLibrary
         ''' <remarks></remarks>
         ReadOnly Property Results(ByVal sAnswer As String) As TPResult
             Get
-                If oResults.ContainsKey(sAnswer) Then Return CType(oResults.Item(sAnswer), TPResult)
+                If oResults.ContainsKey(sAnswer) Then Return oResults.Item(sAnswer)
                 Return EmptyResult
             End Get
         End Property
