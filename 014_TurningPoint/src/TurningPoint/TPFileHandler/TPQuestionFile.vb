@@ -59,9 +59,7 @@ Public Class TPQuestionFile
                     ' in the file.
                     oDoc.XmlResolver = Nothing
                     oDoc.Load(Dialog.FileName)
-                    Dim NewSession As TurningPoint.TPSessionLibrary.TPSession
-                    NewSession = TurningPoint.TPSessionLibrary.TPSession.LoadQuestionList(oDoc, Nothing)
-                    Return NewSession
+                    Return TurningPoint.TPSessionLibrary.TPSession.LoadQuestionList(oDoc, Nothing)
                 Catch ex As Exception
                     Return Nothing
                 End Try
