@@ -17,7 +17,7 @@ Public Module ReceiverDetection
         Dim oSearch As New Management.ManagementObjectSearcher
         Dim instance As Management.ManagementObject
         Dim query As Management.ObjectQuery = Nothing
-        Dim decimalValueOfID As String
+        Dim deviceID As String
         Dim mc As Management.ManagementObjectCollection = Nothing
         ' On the first call the list is empty, so any receiver found reports a change.
         DevicesChanged = False 'Assume no change
@@ -36,37 +36,37 @@ Public Module ReceiverDetection
             mc = oSearch.Get
             For Each instance In mc
                 If CStr(instance.Properties("DeviceID").Value).StartsWith("USB\VID_0403&PID_DB12") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                 ElseIf CStr(instance.Properties("DeviceID").Value).StartsWith("HID\VID_04D8&PID_FEAF") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                 ElseIf CStr(instance.Properties("DeviceID").Value).StartsWith("HID\VID_04D8&PID_FF2A") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                 ElseIf CStr(instance.Properties("DeviceID").Value).StartsWith("HID\VID_2047&PID_FFBF") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                 ElseIf CStr(instance.Properties("DeviceID").Value).StartsWith("HID\VID_2047&PID_FFBE") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                 ElseIf CStr(instance.Properties("DeviceID").Value).StartsWith("HID\VID_2798&PID_0002") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                 ElseIf CStr(instance.Properties("DeviceID").Value).StartsWith("HID\VID_2798&PID_0001") Then
-                    decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                    deviceID = instance.Properties("DeviceID").Value.ToString
                     ' This ID only counts when the Caption has the expected prefix; a missing
                     ' Caption throws here and drops the device.
                     Try
                         If CStr(instance.Properties("Caption").Value).StartsWith("SelreTec") Then
-                            decimalValueOfID = instance.Properties("DeviceID").Value.ToString
+                            deviceID = instance.Properties("DeviceID").Value.ToString
                         Else
-                            decimalValueOfID = ""
+                            deviceID = ""
                         End If
                     Catch
-                        decimalValueOfID = ""
+                        deviceID = ""
                     End Try
                 End If
 
-                If decimalValueOfID <> "" Then
-                    If oDevices.ContainsKey(decimalValueOfID) Then
-                        oDevices(decimalValueOfID) = True
+                If deviceID <> "" Then
+                    If oDevices.ContainsKey(deviceID) Then
+                        oDevices(deviceID) = True
                     Else
-                        oDevices.Add(decimalValueOfID, True)
+                        oDevices.Add(deviceID, True)
                         DevicesChanged = True
                     End If
                 End If
