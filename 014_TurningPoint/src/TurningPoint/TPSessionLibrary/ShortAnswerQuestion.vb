@@ -188,11 +188,11 @@ Public Class ShortAnswerQuestion
         ' 1. The loop below depends on that order.
         Dim sOther As String = DISPLAYTEXT("Other")
 
-        Dim o_sa As New SortedList(Of String, String)
+        Dim oKeywordTexts As New SortedList(Of String, String)
         For Each ans In Me.oAnswers
             ' Keys are uppercased, so keywords must be unique ignoring case. SortedList.Add throws
             ' on a duplicate key.
-            o_sa.Add(UCase(ans.Text), ans.Text)
+            oKeywordTexts.Add(UCase(ans.Text), ans.Text)
         Next
 
         Dim Response As TPResponse
@@ -207,7 +207,7 @@ Public Class ShortAnswerQuestion
         For Each Response In Me.oResponses.Values
             Dim objResult As TPResult
             If CaseSensitive Then
-                If Not o_sa.ContainsKey(Response.Response) Then
+                If Not oKeywordTexts.ContainsKey(Response.Response) Then
                     objResult = e_results.oUnSortedResults(1)
                     objResult.Count += 1
                 Else
@@ -215,7 +215,7 @@ Public Class ShortAnswerQuestion
                     objResult.Count += 1
                 End If
             Else
-                If Not o_sa.ContainsKey(UCase(Response.Response)) Then
+                If Not oKeywordTexts.ContainsKey(UCase(Response.Response)) Then
                     objResult = e_results.oUnSortedResults(1)
                     objResult.Count += 1
                 Else

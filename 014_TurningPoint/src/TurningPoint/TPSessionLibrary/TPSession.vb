@@ -514,9 +514,9 @@ Public Class TPSession
     End Function
 
     Public Function CopyQuestion(ByVal oSource As TPQuestion) As TPQuestion
-        Dim skNew As TPQuestion = AddQuestion(oSource.TPQuestionType)
-        skNew.CopyQuestion(oSource)
-        Return skNew
+        Dim oNewQuestion As TPQuestion = AddQuestion(oSource.TPQuestionType)
+        oNewQuestion.CopyQuestion(oSource)
+        Return oNewQuestion
     End Function
     ''' <summary>
     ''' NewIndex is a position in the list after the question is taken out. With [A,B,C,D],
