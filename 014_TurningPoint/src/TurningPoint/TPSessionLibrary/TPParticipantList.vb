@@ -426,9 +426,9 @@ Namespace TurningPoint.TPSessionLibrary
             Dim oPartList As XmlElement = CType(oDoc.GetElementsByTagName("participantlist").Item(0), XmlElement)
             ' A missing plistversion attribute marks the 2006 format.
             If GetAttrValue(oPartList.Attributes("plistversion")) Is Nothing Then
-                Dim i As Boolean = Load2006(oDoc)
-                If i Then Fix2006()
-                Return i
+                Dim bLoaded As Boolean = Load2006(oDoc)
+                If bLoaded Then Fix2006()
+                Return bLoaded
             End If
             For Each oNode As XmlNode In oPartList.ChildNodes
                 Select Case oNode.Name
