@@ -132,7 +132,7 @@ Public Class Slides
             For i = 1 To oResTable.Columns.Count
                 oResTable.Cell(1, i).Shape.Fill.ForeColor.RGB = &HF4EDE9 'BGR(r=233, g=237, b=244)
                 oResTable.Cell(1, i).Shape.TextFrame.TextRange.Font.Color.RGB = 0
-                oResTable.Cell(1, i).Shape.TextFrame.TextRange.Font.Bold = 0 'MsoTriState.msoFalse
+                oResTable.Cell(1, i).Shape.TextFrame.TextRange.Font.Bold = Office.MsoTriState.msoFalse
             Next
         End If
 
@@ -210,7 +210,7 @@ Public Class Slides
             For j = 1 To oKeyWordsTable.Columns.Count
                 oKeyWordsTable.Cell(1, j).Shape.Fill.ForeColor.RGB = &HF4EDE9 'BGR(r=233, g=237, b=244)
                 oKeyWordsTable.Cell(1, j).Shape.TextFrame.TextRange.Font.Color.RGB = 0
-                oKeyWordsTable.Cell(1, j).Shape.TextFrame.TextRange.Font.Bold = 0 'MsoTriState.msoFalse
+                oKeyWordsTable.Cell(1, j).Shape.TextFrame.TextRange.Font.Bold = Office.MsoTriState.msoFalse
             Next
         End If
 
@@ -622,7 +622,7 @@ Public Class Slides
                     For hCol = 1 To oTeamTable.Columns.Count
                         oTeamTable.Cell(1, hCol).Shape.Fill.ForeColor.RGB = &HF4EDE9 'BGR(r=233, g=237, b=244)
                         oTeamTable.Cell(1, hCol).Shape.TextFrame.TextRange.Font.Color.RGB = 0 'Black
-                        oTeamTable.Cell(1, hCol).Shape.TextFrame.TextRange.Font.Bold = 0 'MsoTriState.msoFalse
+                        oTeamTable.Cell(1, hCol).Shape.TextFrame.TextRange.Font.Bold = Office.MsoTriState.msoFalse
                     Next hCol
                     oScores.Left = 10
                     oScores.Top = 120
