@@ -144,10 +144,10 @@ Public Class frmFeedback
 
             'Send the message, based on criteria
             If rdAll.Checked Then
-                ' CTG-652 Moving send message call to Response Device Class
+                ' Moving send message call to Response Device Class
                 m_oResponseDevices.SendTextMessage(txtSend.Text, "")
             Else
-                ' CTG-652 Moving send message call to Response Device Class
+                ' Moving send message call to Response Device Class
                 m_oResponseDevices.SendTextMessage(txtSend.Text, LTrimZeros(txtPadID.Text))
             End If
 

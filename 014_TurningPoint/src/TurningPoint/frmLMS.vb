@@ -77,7 +77,7 @@ Public Class frmLMS
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
 
-        'Adjusting the tab keys for the main LMS combo box SLW-161
+        'Adjusting the tab keys for the main LMS combo box
         If keyData = Keys.Tab And cboLMS.Focused Then
             ' Re-running the selection handler refreshes server and login state even when Tab
             ' leaves the index unchanged. The function then ends with its default False, so Tab

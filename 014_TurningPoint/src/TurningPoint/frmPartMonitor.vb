@@ -600,8 +600,8 @@ Partial Public Class frmPartMonitor
                                     End If
                                 End If
                             Else
-                                ' F5355: a fill-in-the-blank answer with no keyword is marked as "-"
-                                If oResponse.IsNumericResponse Then ' F6003
+                                ' A fill-in-the-blank answer with no keyword is marked as "-"
+                                If oResponse.IsNumericResponse Then
                                     ' With neither a correct answer nor a range set, every
                                     ' numeric-response answer counts.
                                     If oResponse.NRCorrectAnswer = "" AndAlso oResponse.RangeMax = "" Then
@@ -959,7 +959,6 @@ Partial Public Class frmPartMonitor
                             If iResponseIndex >= 0 Then
                                 sPartResponse = StripVBChars(m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).Responses(iResponseIndex), " ", True, True)
                                 iResponseStartTime = m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).ParticipantTimes(iResponseIndex)
-                                'Modified for F4224
                                 If m_oData.m_oSessionData.m_oQuestionData(oSessionIndex).Type = "Q" AndAlso sPartResponse = "" Then
                                     sPartResponse = "-"
                                 End If
