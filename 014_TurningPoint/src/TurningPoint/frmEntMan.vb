@@ -354,7 +354,7 @@ Namespace TurningPoint
                 parentNode = xmlDoc.CreateElement("TPEM")
                 serverNode = xmlDoc.CreateElement("ip")
 
-                serverNode.InnerText = CStr(server.Text)
+                serverNode.InnerText = server.Text
                 parentNode.AppendChild(serverNode)
 
                 xmlDoc.DocumentElement.AppendChild(parentNode)

@@ -703,7 +703,7 @@ Public Class frmGrid
         End If
 
         For lCount = 0 To iEndingParticipant - iStartingParticipant
-            oCells(lCount).Text = CStr(m_oDeviceList(lCount + iStartingParticipant).Name)
+            oCells(lCount).Text = m_oDeviceList(lCount + iStartingParticipant).Name
             If _NonResponders Then
                 If m_oDeviceList(lCount + iStartingParticipant).Response Is Nothing Then
                     oCells(lCount).Visible = True
@@ -733,7 +733,7 @@ Public Class frmGrid
         Call Language.RTLAlignForm(Me)
 
         ' The stored font size is rounded to a whole number.
-        m_sFont = CInt(m_oSettings.PresentationSettings.GridFontSize)
+        m_sFont = m_oSettings.PresentationSettings.GridFontSize
         SetCellSize()
         Me.DoubleBuffered = True
 

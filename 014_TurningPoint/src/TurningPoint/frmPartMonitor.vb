@@ -651,7 +651,7 @@ Partial Public Class frmPartMonitor
         If Not sQuesType = "M" AndAlso Not sQuesType = "E" Then
             ' Correct over counted responses, rounded half to even: 7 of 9 gives 77.78%. When
             ' nothing was counted both are 0, and Double division gives NaN, shown as NaN%.
-            oListItem.SubItems.Add(CType(Math.Round((iParticipantResponseCounter / iTotalResponseCount) * 100, 2) & "%", String))
+            oListItem.SubItems.Add(Math.Round((iParticipantResponseCounter / iTotalResponseCount) * 100, 2) & "%")
             ' The points total is rounded half away from zero, unlike the percent above.
             oListItem.SubItems.Add(CType(Math.Round(iCurrentQUes, 2, MidpointRounding.AwayFromZero), String))
         Else
@@ -920,7 +920,7 @@ Partial Public Class frmPartMonitor
                                     ' that have been displayed at least once since they were
                                     ' added.
                                     If m_oData.m_oSessionData.m_oQuestionData(iSessionCount).Gradeable Then
-                                        QuesView.Items(CInt(m_oData.m_oSessionData.m_oQuestionData(iSessionCount).QuestionNumber) - 1).Tag = "Include"
+                                        QuesView.Items(m_oData.m_oSessionData.m_oQuestionData(iSessionCount).QuestionNumber - 1).Tag = "Include"
                                     End If
 
                                 End If
@@ -951,7 +951,7 @@ Partial Public Class frmPartMonitor
                                 ' the list has one, where Val gives 0 for a blank cell. The format
                                 ' keeps at least two decimals: 175 shows as 175.00 and 12.125 as
                                 ' 12.125.
-                                sTotPointValue = CType(String.Format("{0:0.00##################}", m_oResponseDevices.DeviceData.GetDeviceInfo(sDeviceID).TotalPoints + IIf(m_oData.m_oCurrentParticipantList.HeaderIndex.IndexOf(DISPLAYTEXT("FieldInitPts")) >= 0, Val(m_oData.m_oCurrentParticipantList.GetParticipantInfo(sDeviceID).UserFields(m_oData.m_oCurrentParticipantList.HeaderIndex.IndexOf(DISPLAYTEXT("FieldInitPts")))), 0)), String)
+                                sTotPointValue = String.Format("{0:0.00##################}", m_oResponseDevices.DeviceData.GetDeviceInfo(sDeviceID).TotalPoints + IIf(m_oData.m_oCurrentParticipantList.HeaderIndex.IndexOf(DISPLAYTEXT("FieldInitPts")) >= 0, Val(m_oData.m_oCurrentParticipantList.GetParticipantInfo(sDeviceID).UserFields(m_oData.m_oCurrentParticipantList.HeaderIndex.IndexOf(DISPLAYTEXT("FieldInitPts")))), 0))
                                 oItem.SubItems(4).Text = sTotPointValue
 
                             End If
