@@ -1837,14 +1837,14 @@ Public Class frmBranchingRules
                         ' placeholder into two, joined by the localized operator. A rule with n
                         ' records thus ends with n condition placeholders in record order.
                         If Me.m_acrtCurrent(iLoop).iCount > 1 Then
-                            Dim loopiety As Integer
-                            For loopiety = 0 To Me.m_acrtCurrent(iLoop).oRule.Length - 1
-                                If Me.m_acrtCurrent(iLoop).oRule(loopiety).iLogOp = 1 Then
+                            Dim iRule As Integer
+                            For iRule = 0 To Me.m_acrtCurrent(iLoop).oRule.Length - 1
+                                If Me.m_acrtCurrent(iLoop).oRule(iRule).iLogOp = 1 Then
                                     start = m_acrtCurrent(iLoop).sTemplate.LastIndexOf("""^" & ControlModule.DISPLAYTEXT("Branch-lblCond") & """")
                                     m_acrtCurrent(iLoop).sTemplate = m_acrtCurrent(iLoop).sTemplate.Remove(start, 12)
                                     m_acrtCurrent(iLoop).sTemplate = m_acrtCurrent(iLoop).sTemplate.Insert(start, """^" & ControlModule.DISPLAYTEXT("Branch-lblCond") & """ " & ControlModule.DISPLAYTEXT("CtlMod-and") & " ""^" & ControlModule.DISPLAYTEXT("Branch-lblCond") & """")
                                     createLabel()
-                                ElseIf Me.m_acrtCurrent(iLoop).oRule(loopiety).iLogOp = 2 Then
+                                ElseIf Me.m_acrtCurrent(iLoop).oRule(iRule).iLogOp = 2 Then
                                     start = m_acrtCurrent(iLoop).sTemplate.LastIndexOf("""^" & ControlModule.DISPLAYTEXT("Branch-lblCond") & """")
                                     m_acrtCurrent(iLoop).sTemplate = m_acrtCurrent(iLoop).sTemplate.Remove(start, 12)
                                     m_acrtCurrent(iLoop).sTemplate = m_acrtCurrent(iLoop).sTemplate.Insert(start, """^" & ControlModule.DISPLAYTEXT("Branch-lblCond") & """ " & ControlModule.DISPLAYTEXT("Setup-or") & " ""^" & ControlModule.DISPLAYTEXT("Branch-lblCond") & """")

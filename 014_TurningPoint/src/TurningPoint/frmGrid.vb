@@ -61,9 +61,9 @@ Public Class frmGrid
     Private Class Sorter
         Implements IComparer
         Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
-            Dim Notification1 As CellInformation = CType(x, CellInformation)
-            Dim Notification2 As CellInformation = CType(y, CellInformation)
-            If Notification1.DeviceID < Notification2.DeviceID Then
+            Dim oCell1 As CellInformation = CType(x, CellInformation)
+            Dim oCell2 As CellInformation = CType(y, CellInformation)
+            If oCell1.DeviceID < oCell2.DeviceID Then
                 Return -1
             Else
                 Return 1
