@@ -42,8 +42,7 @@ Public Class frmCompareSlide
             For Each oSlide In PPApp.ActivePresentation.Slides
                 ' Only slides that carry a SlideGUID tag and have SlideType "Q" are listed.
                 If oSlide.Tags("SlideGUID") <> "" Then
-                    Dim s As String = oSlide.Tags("SlideType")
-                    If s = "Q" Then
+                    If oSlide.Tags("SlideType") = "Q" Then
                         m_bHasSlides = True
                         Try
                             ' Both lists get the same text in the same order, so an equal

@@ -434,8 +434,7 @@ Public Class frmLMS
             chkSaveInfo.Checked = True
         End If
 
-        Dim strFilePath As String = m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath)
-        sWorkingDirectory = System.IO.Path.GetFullPath(strFilePath)
+        sWorkingDirectory = System.IO.Path.GetFullPath(m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath))
 
 
     End Sub
