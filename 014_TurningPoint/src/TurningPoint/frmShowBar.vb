@@ -560,9 +560,9 @@ Friend Class frmShowBar
         End If
 
         If Not ControlModule.m_oCurShowSlideInfo.SlideType = "R" Then
-            ControlModule.m_oCurShowSlideInfo.CurrentFormat = CStr(ControlModule.m_oCurrentShowSlide.Tags("CurrentSlideFormat"))
+            ControlModule.m_oCurShowSlideInfo.CurrentFormat = ControlModule.m_oCurrentShowSlide.Tags("CurrentSlideFormat")
             If ControlModule.m_oCurShowSlideInfo.CurrentFormat = "" Then
-                ControlModule.m_oCurShowSlideInfo.CurrentFormat = CStr(ControlModule.m_oCurrentShowSlide.Tags("ValueFormat"))
+                ControlModule.m_oCurShowSlideInfo.CurrentFormat = ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")
                 If ControlModule.m_oCurShowSlideInfo.CurrentFormat = "" Then
                     ControlModule.m_oCurShowSlideInfo.CurrentFormat = ControlModule.m_oSettings.PresentationSettings.ChartValueFormat
                 End If
@@ -662,7 +662,7 @@ Friend Class frmShowBar
                 If ControlModule.m_oDataSlicing.SelectedAnswer > -1 Or ControlModule.m_oDataSlicing.SelectedQuestion > -1 Or ControlModule.m_oDataSlicing.SelectedGroup <> "" Then
                     ' Slicing always starts from the slide's base ValueFormat, not from the
                     ' toggled CurrentSlideFormat.
-                    Dim sFormat As String = CType(ControlModule.m_oCurrentShowSlide.Tags("ValueFormat"), String)
+                    Dim sFormat As String = ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")
                     If sFormat = "" Then
                         sFormat = ControlModule.m_oSettings.PresentationSettings.ChartValueFormat
                     End If
@@ -711,9 +711,9 @@ Friend Class frmShowBar
             ' bar are left as they are.
             If Val(ControlModule.m_oCurrentShowSlide.Tags("TotalResponses")) > 0 Then
                 Dim iFormatValue As String
-                iFormatValue = CStr(ControlModule.m_oCurrentShowSlide.Tags("ValueFormat"))
+                iFormatValue = ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")
                 If iFormatValue = "" Then
-                    iFormatValue = CStr(ControlModule.m_oSettings.PresentationSettings.ChartValueFormat)
+                    iFormatValue = ControlModule.m_oSettings.PresentationSettings.ChartValueFormat
                 End If
                 ControlModule.m_oCurShowSlideInfo.CurrentFormat = iFormatValue
                 ' Resets the toggled format to the base format, so the next percent/count toggle
@@ -957,7 +957,7 @@ Friend Class frmShowBar
             Dim SlideStrings As String = ""
 
             'Handles case in which polling has closed
-            If CStr(ControlModule.m_oCurrentShowSlide.Tags("ResponseCount")) <> "" Then
+            If ControlModule.m_oCurrentShowSlide.Tags("ResponseCount") <> "" Then
                 iResponseCount = CLng(Val(ControlModule.m_oCurrentShowSlide.Tags("ResponseCount")))
             End If
 
@@ -967,20 +967,20 @@ Friend Class frmShowBar
                 ' Which tag family is read depends on whether the Sliced tag is "True".
                 Select Case Format
                     Case "0"
-                        SlideStrings = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStd"))
+                        SlideStrings = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStd")
                     Case Else
-                        SlideStrings = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer"))
+                        SlideStrings = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer")
                 End Select
             Else
                 Select Case Format
                     Case "0"
-                        SlideStrings = CStr(ControlModule.m_oCurrentShowSlide.Tags("SliceStringStd"))
+                        SlideStrings = ControlModule.m_oCurrentShowSlide.Tags("SliceStringStd")
                     Case Else
-                        SlideStrings = CStr(ControlModule.m_oCurrentShowSlide.Tags("SliceStringStdPer"))
+                        SlideStrings = ControlModule.m_oCurrentShowSlide.Tags("SliceStringStdPer")
                 End Select
             End If
 
-            Call ControlModule.PopulatePercentages(ControlModule.m_oCurrentShowSlide, CStr(SlideStrings), Format)
+            Call ControlModule.PopulatePercentages(ControlModule.m_oCurrentShowSlide, SlideStrings, Format)
         Catch ex As Exception
 
         End Try
@@ -1009,7 +1009,7 @@ Friend Class frmShowBar
                 Dim iResponseCount As Long = ControlModule.m_oResponseDevices.ResponseCount
 
                 'Handles case in which polling has closed
-                If CStr(ControlModule.m_oCurrentShowSlide.Tags("ResponseCount")) <> "" Then
+                If ControlModule.m_oCurrentShowSlide.Tags("ResponseCount") <> "" Then
                     iResponseCount = CLng(Val(ControlModule.m_oCurrentShowSlide.Tags("ResponseCount")))
                 End If
 
@@ -1020,19 +1020,19 @@ Friend Class frmShowBar
                             ' Horizontal and Offset charts read the Rev variants of the strings;
                             ' every other type reads Std.
                             If iChartType = Charts.TPChartType.Horizontal Or iChartType = Charts.TPChartType.Offset Then
-                                ChartString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringRev"))
+                                ChartString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringRev")
                             Else
-                                ChartString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStd"))
+                                ChartString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStd")
                             End If
                         Case Else
                             If iChartType = Charts.TPChartType.Horizontal Or iChartType = Charts.TPChartType.Offset Then
-                                ChartString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringRevPer"))
+                                ChartString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringRevPer")
                             Else
-                                ChartString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer"))
+                                ChartString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer")
                             End If
                     End Select
                     'This condition handles the comparative links that are not sliced
-                    If CStr(ControlModule.m_oCurrentShowSlide.Tags("ComparativeLinks")) <> "" Then
+                    If ControlModule.m_oCurrentShowSlide.Tags("ComparativeLinks") <> "" Then
                         ' On slides with comparative links, the chosen string is replaced by the
                         ' combined link string before the chart is filled.
                         Dim strCLString As String = ControlModule.GetLinkChartStrings(ControlModule.m_oCurrentShowSlide, iChartType, Format, ChartString)
@@ -1044,15 +1044,15 @@ Friend Class frmShowBar
                     Select Case Format
                         Case "0"
                             If iChartType = Charts.TPChartType.Horizontal Or iChartType = Charts.TPChartType.Offset Then
-                                ControlModule.m_oCharts.PopulateChart(Shape, CStr(ControlModule.m_oCurrentShowSlide.Tags("SliceStringRev")), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
+                                ControlModule.m_oCharts.PopulateChart(Shape, ControlModule.m_oCurrentShowSlide.Tags("SliceStringRev"), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
                             Else
-                                ControlModule.m_oCharts.PopulateChart(Shape, CStr(ControlModule.m_oCurrentShowSlide.Tags("SliceStringStd")), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
+                                ControlModule.m_oCharts.PopulateChart(Shape, ControlModule.m_oCurrentShowSlide.Tags("SliceStringStd"), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
                             End If
                         Case Else
                             If iChartType = Charts.TPChartType.Horizontal Or iChartType = Charts.TPChartType.Offset Then
-                                ControlModule.m_oCharts.PopulateChart(Shape, CStr(ControlModule.m_oCurrentShowSlide.Tags("SliceStringRevPer")), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
+                                ControlModule.m_oCharts.PopulateChart(Shape, ControlModule.m_oCurrentShowSlide.Tags("SliceStringRevPer"), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
                             Else
-                                ControlModule.m_oCharts.PopulateChart(Shape, CStr(ControlModule.m_oCurrentShowSlide.Tags("SliceStringStdPer")), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
+                                ControlModule.m_oCharts.PopulateChart(Shape, ControlModule.m_oCurrentShowSlide.Tags("SliceStringStdPer"), Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
                             End If
                     End Select
                 End If 'If ControlModule.m_oCurrentShowSlide.Tags("Sliced") <> "True" Then
@@ -1639,20 +1639,20 @@ Friend Class frmShowBar
         Try
 
 
-            If CStr(ControlModule.m_oCurrentShowSlide.Tags("ResponseCount")) <> "" Then
+            If ControlModule.m_oCurrentShowSlide.Tags("ResponseCount") <> "" Then
                 lResponseCount = CLng(Val(ControlModule.m_oCurrentShowSlide.Tags("ResponseCount")))
             End If
 
-            If CStr(ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")) <> "" Then
-                sValueFormat = CStr(ControlModule.m_oCurrentShowSlide.Tags("ValueFormat"))
+            If ControlModule.m_oCurrentShowSlide.Tags("ValueFormat") <> "" Then
+                sValueFormat = ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")
                 If sValueFormat = "0" Then
-                    sSlideString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStd"))
+                    sSlideString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStd")
                 Else
-                    sSlideString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer"))
+                    sSlideString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer")
                 End If
             Else
                 sValueFormat = ControlModule.m_oSettings.PresentationSettings.ChartValueFormat
-                sSlideString = CStr(ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer"))
+                sSlideString = ControlModule.m_oCurrentShowSlide.Tags("ChartStringStdPer")
             End If
             Dim bSuccess As Boolean
             ' Set only while the chart dialog is open. It is cleared after the dialog and again in
