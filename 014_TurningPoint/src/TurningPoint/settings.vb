@@ -556,12 +556,10 @@ Class Settings
                             PresentationSettings.AddInAlwaysLoaded = CBool(nodeXML.InnerText)
                         Case "checkforupdates"
                             PresentationSettings.CheckForUpdates = CBool(nodeXML.InnerText)
-                            '[3.14.1.2738][IR00728] 
                         Case "usesecondarymonitor"
                             PresentationSettings.UseSecondaryMonitor = CBool(nodeXML.InnerText)
                         Case "zerobased"
                             PresentationSettings.ZeroBased = CBool(nodeXML.InnerText)
-                            '[4.0.1.2788][IR01372] 
                         Case "autoadjustpartrange"
                             PresentationSettings.AutoAdjustPartRange = CBool(nodeXML.InnerText)
                         Case "chartscale"
@@ -989,17 +987,14 @@ Class Settings
             nodeNew.InnerText = PresentationSettings.CheckForUpdates
             nodeRoot.AppendChild(nodeNew)
 
-            '[3.14.1.2739][IR00728] 
             nodeNew = docXML.CreateElement("usesecondarymonitor")
             nodeNew.InnerText = PresentationSettings.UseSecondaryMonitor
             nodeRoot.AppendChild(nodeNew)
 
-            '[4.0.1.2788][IR01372]
             nodeNew = docXML.CreateElement("zerobased")
             nodeNew.InnerText = PresentationSettings.ZeroBased
             nodeRoot.AppendChild(nodeNew)
 
-            '[3.14.1.2842][IR01525] 
             nodeNew = docXML.CreateElement("autoadjustpartrange")
             nodeNew.InnerText = PresentationSettings.AutoAdjustPartRange
             nodeRoot.AppendChild(nodeNew)
