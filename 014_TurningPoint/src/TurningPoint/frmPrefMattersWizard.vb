@@ -1468,7 +1468,7 @@ Public Class frmPrefMattersWizard
         ' terminator added when the string is marshalled, ends a list of one path.
         op.pFrom = sPath & vbNullChar
         op.pTo = "" & vbNullChar
-        op.fFlags = CType(FOF_ALLOWUNDO + FOF_NOCONFIRMATION, Short)
+        op.fFlags = FOF_ALLOWUNDO + FOF_NOCONFIRMATION
 
         op.lpszProgressTitle = DISPLAYTEXT.Item("PrefMattersExp-Sending") & " " & sPath & " " & DISPLAYTEXT.Item("PrefMattersExp-MsgRecycleBin")
 
