@@ -1035,8 +1035,7 @@ Friend Class frmShowBar
                     If ControlModule.m_oCurrentShowSlide.Tags("ComparativeLinks") <> "" Then
                         ' On slides with comparative links, the chosen string is replaced by the
                         ' combined link string before the chart is filled.
-                        Dim strCLString As String = ControlModule.GetLinkChartStrings(ControlModule.m_oCurrentShowSlide, iChartType, Format, ChartString)
-                        ChartString = strCLString
+                        ChartString = ControlModule.GetLinkChartStrings(ControlModule.m_oCurrentShowSlide, iChartType, Format, ChartString)
                     End If
 
                     ControlModule.m_oCharts.PopulateChart(Shape, ChartString, Format, iResponseCount, ControlModule.m_oCurrentShowSlide, True)
