@@ -139,7 +139,7 @@ Partial Public Class frmSettings
 
                 ' NUL characters are stripped and the text trimmed before the emptiness test. A
                 ' response that is only NULs or spaces adds no row and changes no existing row.
-                oItem.Response = ControlModule.ReplaceSpecialChars(oItem.Response.Replace(Chr(0), "")).Trim()
+                oItem.Response = ControlModule.ReplaceSpecialChars(oItem.Response.Replace(vbNullChar, "")).Trim()
                 ' Write this device's response to the list
                 If oItem.Response IsNot Nothing AndAlso Not Trim(oItem.Response) = "" Then
 

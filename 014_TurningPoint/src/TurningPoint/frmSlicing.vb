@@ -62,12 +62,12 @@ Public Class frmSlicing
             For i = 0 To m_oDataSlicing.Count - 1
                 ' Line breaks, vertical tabs and tabs become spaces so each node shows on one
                 ' line.
-                nodQ = nodRoot.Nodes.Add(m_oDataSlicing.Questions(i).Question.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(Chr(11), " ").Replace(vbTab, " "))
+                nodQ = nodRoot.Nodes.Add(m_oDataSlicing.Questions(i).Question.Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbVerticalTab, " ").Replace(vbTab, " "))
                 nodQ.Tag = i.ToString
                 nodQ.ImageIndex = 1
                 nodQ.SelectedImageIndex = 1
                 For j = 0 To UBound(m_oDataSlicing.Questions(i).Answers)
-                    nodA = nodQ.Nodes.Add(m_oDataSlicing.Questions(i).Answers(j).Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(Chr(11), " ").Replace(vbTab, " "))
+                    nodA = nodQ.Nodes.Add(m_oDataSlicing.Questions(i).Answers(j).Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbVerticalTab, " ").Replace(vbTab, " "))
                     nodA.Tag = j.ToString
                     nodA.ImageIndex = 2
                     nodA.SelectedImageIndex = 2

@@ -1222,8 +1222,8 @@ Closed:
                     End If
                 End If
 
-                sTitle = Replace(sTitle, Chr(13) & Chr(10), "")
-                sTitle = Replace(sTitle, Chr(13), "")
+                sTitle = Replace(sTitle, vbCrLf, "")
+                sTitle = Replace(sTitle, vbCr, "")
                 sTitle = Replace(sTitle, Chr(10), "")
                 sTitle = Replace(sTitle, Chr(11), "")
                 sTitle = Replace(sTitle, Chr(9), "")
