@@ -710,29 +710,29 @@ Friend Class frmShowBar
             ' Only slides with responses are restored. With none, slicing state and the display
             ' bar are left as they are.
             If Val(ControlModule.m_oCurrentShowSlide.Tags("TotalResponses")) > 0 Then
-                Dim iFormatValue As String
-                iFormatValue = ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")
-                If iFormatValue = "" Then
-                    iFormatValue = ControlModule.m_oSettings.PresentationSettings.ChartValueFormat
+                Dim sFormatValue As String
+                sFormatValue = ControlModule.m_oCurrentShowSlide.Tags("ValueFormat")
+                If sFormatValue = "" Then
+                    sFormatValue = ControlModule.m_oSettings.PresentationSettings.ChartValueFormat
                 End If
-                ControlModule.m_oCurShowSlideInfo.CurrentFormat = iFormatValue
+                ControlModule.m_oCurShowSlideInfo.CurrentFormat = sFormatValue
                 ' Resets the toggled format to the base format, so the next percent/count toggle
                 ' starts from the original chart.
-                ControlModule.m_oCurrentShowSlide.Tags.Add("CurrentSlideFormat", iFormatValue)
+                ControlModule.m_oCurrentShowSlide.Tags.Add("CurrentSlideFormat", sFormatValue)
                 If ControlModule.m_oCurShowSlideInfo.SlideType = "DC" Then
                     If ControlModule.m_oCurShowSlideInfo.CurrentFormat = "0" Then
                         ChartString = ControlModule.m_oCurrentShowSlide.Tags("DCCountString")
                     Else
                         ChartString = ControlModule.m_oCurrentShowSlide.Tags("DCPercentString")
                     End If
-                    ControlModule.m_oCharts.PopulateDemoCompareChart(ControlModule.m_oCurrentShowSlide.Shapes("TPChart"), ControlModule.m_oCurrentShowSlide.Tags("DCTitle"), ChartString, iFormatValue, False)
+                    ControlModule.m_oCharts.PopulateDemoCompareChart(ControlModule.m_oCurrentShowSlide.Shapes("TPChart"), ControlModule.m_oCurrentShowSlide.Tags("DCTitle"), ChartString, sFormatValue, False)
                 Else
                     ' Forces TogglePercentages and ToggleChart to pick the unsliced strings.
                     ControlModule.m_oCurrentShowSlide.Tags.Add("Sliced", "False")
                     If ControlModule.m_oCurShowSlideInfo.ResponsesOnly Then 'we only changing responses not chart
-                        TogglePercentages(iFormatValue)
+                        TogglePercentages(sFormatValue)
                     Else
-                        ToggleChart(iFormatValue)
+                        ToggleChart(sFormatValue)
                     End If
                 End If
                 ControlModule.m_oDisplayBar.Visible = False
@@ -1605,32 +1605,32 @@ Friend Class frmShowBar
         Dim sChartPath As String
         Dim sSlideString As String
         Dim sValueFormat As String
-        Dim sStringValue As Integer
+        Dim iChartType As Integer
         Dim lResponseCount As Long = iResponseCount
 
         Select Case sDescriptionText
             Case "3D Column Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Column3D.swf"
-                sStringValue = 50
+                iChartType = Charts.TPChartType.ThreeDColumn
             Case "2D Column Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Column2D.swf"
-                sStringValue = 51
+                iChartType = Charts.TPChartType.TwoDColumn
             Case "3D Pie Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Pie3D.swf"
-                sStringValue = 52
+                iChartType = Charts.TPChartType.ThreeDPie
             Case "2D Pie Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Pie2D.swf"
-                sStringValue = 53
+                iChartType = Charts.TPChartType.TwoDPie
             Case "3D Doughnut Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Doughnut3D.swf"
-                sStringValue = 54
+                iChartType = Charts.TPChartType.ThreeDDoughnut
             Case "2D Doughnut Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Doughnut2D.swf"
-                sStringValue = 55
+                iChartType = Charts.TPChartType.TwoDDoughnut
             Case "2D Bar Chart"
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Bar2D.swf"
-                sStringValue = 56
-            ' Case Else keeps the 3D column file and leaves sStringValue at 0.
+                iChartType = Charts.TPChartType.TwoDBar
+            ' Case Else keeps the 3D column file and leaves iChartType at 0.
             Case Else
                 sChartPath = ControlModule.m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) + "\Column3D.swf"
         End Select
@@ -1657,8 +1657,8 @@ Friend Class frmShowBar
             ' Set only while the chart dialog is open. It is cleared after the dialog and again in
             ' Catch.
             ControlModule.m_bFusionChartsDisplayed = True
-            Dim ofrmFusionCharts As New frmFusionCharts(False, sStringValue)
-            ControlModule.m_oCharts.PopulateFusionChartNETForm(ofrmFusionCharts.oFusionChart, sSlideString, sValueFormat, lResponseCount, ControlModule.m_oCurrentShowSlide, sChartPath, False, sStringValue)
+            Dim ofrmFusionCharts As New frmFusionCharts(False, iChartType)
+            ControlModule.m_oCharts.PopulateFusionChartNETForm(ofrmFusionCharts.oFusionChart, sSlideString, sValueFormat, lResponseCount, ControlModule.m_oCurrentShowSlide, sChartPath, False, iChartType)
             ofrmFusionCharts.ShowDialog()
             ' Read before Close. When true, the show advances one step; otherwise it only gets
             ' focus back.
