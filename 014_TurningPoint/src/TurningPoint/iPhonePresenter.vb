@@ -1029,10 +1029,10 @@ Closed:
         If Me.oClient.Authenticated Then
             If PPApp.SlideShowWindows.Count > 0 Then
                 If Not PPApp.SlideShowWindows(1).View.Slide Is Nothing Then
-                    Dim oSlideType As String = PPApp.SlideShowWindows(1).View.Slide.Tags("SlideType")
+                    Dim sSlideType As String = PPApp.SlideShowWindows(1).View.Slide.Tags("SlideType")
                     Dim eMultiRespDivisor As TPPresentationSettings.TPMultiRespDivisor
                     Try
-                        If oSlideType = "Q" Then
+                        If sSlideType = "Q" Then
                             k = PPApp.SlideShowWindows(1).View.Slide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(,).Count
                             ReDim iResults(k)
                             iNumResp = m_oSettings.PresentationSettings.NumResponses
