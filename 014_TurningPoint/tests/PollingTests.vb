@@ -42,6 +42,9 @@ Public Class PollingTests
         Dim sim As New SimulatedReceiver(folder, "123456", "041", "2.3", TextWriter.Null)
         sim.FeedTimeout = 90000
         sim.Start()
+        ' Keypads of earlier tests stay in the session's device list until Reset Session, and an
+        ' unlicensed receiver takes five at most: each receiver test starts with an empty list.
+        CType(Module_("m_oResponseDevices"), TurningPoint.ResponseDevices).DeviceData.Initialize()
         AnsweringOK(Sub() CType(Module_("m_oResponseDevices"), TurningPoint.ResponseDevices).RefreshDevices())
         Return sim
     End Function

@@ -196,12 +196,12 @@ Partial Public Class frmSessionMgmt
     Private Sub optCI_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optCI.CheckedChanged
         'Exports on a confidence interval
         txtTotpoints.Enabled = False
-        m_tExport.CalculateType = 1
+        m_tExport.CalculateType = CALCS.Correct
     End Sub
 
     Private Sub optPVALS_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optPVALS.CheckedChanged
         'export on percentages
-        m_tExport.CalculateType = 2
+        m_tExport.CalculateType = CALCS.Points
         txtTotpoints.Enabled = True
         txtTotpoints.Focus()
     End Sub
