@@ -12,7 +12,8 @@ Public Class PrintTests
     <Fact>
     Public Sub PrintListPreviewsAndPrintsChosenColumnsInChosenOrientation()
         Dim start As Date = Now
-        Dim sTitle As String = "Members " & Guid.NewGuid.ToString("N").Substring(0, 6)
+        ' A title of digits: letter pairs such as "ff" print as one ligature, which the PDF's text does not spell out.
+        Dim sTitle As String = "Members " & New Random().Next(100000, 1000000).ToString()
         Dim sPath As String = EditorTests.WriteList(sTitle & ".tpl", 3)
         Ui.Run(Sub()
                    Dim dlg As TPParticipantListLib.TPPartInfoDialog = EditorTests.OpenEditor(sPath)
