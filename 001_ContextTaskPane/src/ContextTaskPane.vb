@@ -215,7 +215,9 @@ Partial Public Class TPActionPane
                 For i = 0 To m_iIndices.Length - 1
                     If (i <> index - 1) Then
                         If m_iIndices(i) = 1 Then
+                            m_bUpdating = True
                             objCombo.SelectedIndex = m_iIndices(index - 1)
+                            m_bUpdating = False
                             Exit Sub
                         End If
                     End If
@@ -466,7 +468,7 @@ Partial Public Class TPActionPane
         If Language.m_bRightToLeft = True Then
             Return (System.Windows.Forms.MessageBox.Show(text, caption, buttons, icon, defaultButton, System.Windows.Forms.MessageBoxOptions.RtlReading, False))
         Else
-            Return (System.Windows.Forms.MessageBox.Show(text, caption, buttons, icon, defaultButton, System.Windows.Forms.MessageBoxOptions.ServiceNotification, False))
+            Return (System.Windows.Forms.MessageBox.Show(text, caption, buttons, icon, defaultButton))
         End If
 
     End Function
