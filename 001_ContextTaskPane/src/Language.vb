@@ -164,10 +164,10 @@ Module Language
                     ' Get Language Text Strings
                     Dim oText As String
 
-                    ' Each child of "taskpane" is cast to XmlElement, so a comment node in the
-                    ' file raises an exception; a missing "taskpane" node does too. The catch
-                    ' below then discards the whole file and reverts to English text.
-                    For Each nl1 In xmlDoc.DocumentElement.SelectSingleNode("taskpane").ChildNodes()
+                    ' Only element children of "taskpane" are read, so comments are skipped. A
+                    ' missing "taskpane" node raises an exception; the catch below then discards
+                    ' the whole file and reverts to English text.
+                    For Each nl1 In xmlDoc.DocumentElement.SelectSingleNode("taskpane").SelectNodes("*")
                         oText = nl1.GetAttribute("Key")
                         ' Assignment adds or overwrites, so a duplicate Key in the file leaves the
                         ' last entry's text.
@@ -180,6 +180,7 @@ Module Language
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
                 SetEnglish()
+                m_eLangSelection = LangSelection.English
                 ' After a failed user file the shared file is not tried either.
                 Exit Sub
             End Try
@@ -233,7 +234,7 @@ Module Language
                     ' Get Language Text Strings
                     Dim oText As String
 
-                    For Each nl1 In xmlDoc.DocumentElement.SelectSingleNode("taskpane").ChildNodes()
+                    For Each nl1 In xmlDoc.DocumentElement.SelectSingleNode("taskpane").SelectNodes("*")
                         oText = nl1.GetAttribute("Key")
                         DISPLAYTEXT(oText) = nl1.InnerText
                     Next
@@ -242,6 +243,7 @@ Module Language
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
                 SetEnglish()
+                m_eLangSelection = LangSelection.English
                 Exit Sub
             End Try
         End If
@@ -318,7 +320,7 @@ Module Language
             xmlDoc.AppendChild(xmlElem)
 
             ' Save the start element
-            TPTaskPane = xmlDoc.CreateElement("activate")
+            TPTaskPane = xmlDoc.CreateElement("taskpane")
             xmlElem.AppendChild(TPTaskPane)
 
         End If
