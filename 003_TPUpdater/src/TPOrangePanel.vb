@@ -71,6 +71,7 @@ Public Class TPOrangePanel
         ' The 18-pixel pen is centred on the edge, so only about 9 pixels of it fall inside the
         ' panel.
         oG.DrawRectangle(oPen, oRect)
+        oPen.Dispose()
 
         'Draw a light orange line inside the border
         oPen = New Pen(Color.FromArgb(244, 149, 59))
@@ -79,6 +80,7 @@ Public Class TPOrangePanel
         ' Example: a 529x226 panel gives a 516x213 outline starting 6 px in, lying over the orange
         ' band.
         DrawRoundedRectangle(oG, 6, 6, Me.ClientRectangle.Width - 13, Me.ClientRectangle.Height - 13, 25, oPen)
+        oPen.Dispose()
 
     End Sub
     ''' <summary>
