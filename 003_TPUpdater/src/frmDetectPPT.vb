@@ -36,6 +36,7 @@ Public Class frmDetectPPT
 
             'Show the confirmation message
             confirmMessageBox = New frmConfirm()
+            Me.oPPTDetectTimer.Stop()
             confirmMessageBox.ShowDialog()
 
             If confirmMessageBox.DialogResult = Windows.Forms.DialogResult.Yes Then
@@ -46,8 +47,11 @@ Public Class frmDetectPPT
 
                 'If the user wishes to continue, cancel the close and return to waiting
                 e.Cancel = True
+                Me.oPPTDetectTimer.Start()
 
             End If
+
+            confirmMessageBox.Dispose()
 
         End If
 
