@@ -80,10 +80,13 @@ Public Class frmUpdater
             frm = New frmConfirm
             ' A No answer keeps the form open and the detect timer running; any other result lets
             ' the close go ahead.
+            oPPTDetectTimer.Stop()
             frm.ShowDialog()
             If frm.DialogResult = Windows.Forms.DialogResult.No Then
                 e.Cancel = True
+                oPPTDetectTimer.Start()
             End If
+            frm.Dispose()
         End If
 
     End Sub
@@ -131,8 +134,8 @@ Public Class frmUpdater
         Else 'PPT is not open. You're good to go.
             ShowProgress()
 
-            'begin the install
-            InstallUpdate()
+            'begin the install once the form is shown
+            oPPTDetectTimer.Start()
         End If
 
     End Sub
@@ -185,6 +188,7 @@ Public Class frmUpdater
             oPPTDetectTimer.Start()
         Else
             ShowProgress()
+            Me.Refresh()
 
             'begin the install
             InstallUpdate()
