@@ -40,11 +40,21 @@ Partial Public Module ReportingMethods
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
-            ' Path is the session folder holding TPSession.xml. A load failure is only shown in a
-            ' message, and the method carries on.
+            ' Path is the session folder holding TPSession.xml. A load failure is shown in a
+            ' message, then Excel is closed and the method returns.
             xmlR.Load(Path & "\" & "TPSession.xml")
         Catch ex As Exception
             TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            oXL.Quit()
+            ReleaseCOMObjects(oXL)
+            oXL = Nothing
+            xmlR = Nothing
+            GC.Collect()
+            Cursor.Current = Cursors.Default
+            If bCultureChanged = True Then
+                RestoreCulture()
+            End If
+            Exit Sub
         End Try
 
         oXL.Workbooks.Add()
@@ -1014,8 +1024,9 @@ Partial Public Module ReportingMethods
             Else
                 oXL.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
             End If
-            ' Only the workbook is closed here. The Excel references are released below.
+            ' The workbook is closed and Excel quits here. The Excel references are released below.
             oXL.ActiveWorkbook.Close()
+            oXL.Quit()
         Else
             ' Excel stays open for the user; only this code's references to it are released below.
             oXL.Visible = True 'Displaying the report
