@@ -96,7 +96,7 @@ Public Module Language
 
                     ' reallign left aligned controls to the right aligned
                     If (oControl.Anchor And AnchorStyles.Left) = AnchorStyles.Left Then
-                        If Not oControl.Anchor = AnchorStyles.None Then
+                        If Not oControl.Anchor = AnchorStyles.None AndAlso (oControl.Anchor And AnchorStyles.Right) <> AnchorStyles.Right Then
                             oControl.Anchor = (oControl.Anchor Or AnchorStyles.Right) And (Not AnchorStyles.Left)
                         End If
                     Else
@@ -200,10 +200,10 @@ Public Module Language
 
                 'Get the strings from the xml file and add it to the hashtable.
                 langXML = Nothing
-                ' Every child of reports is cast to XmlElement, so a comment or other non-element
-                ' node there throws, and the catch below discards the whole file. A missing
-                ' reports element also throws here, because SelectSingleNode returns Nothing.
-                For Each langXML In langVar.DocumentElement.SelectSingleNode("reports").ChildNodes
+                ' Only element children of reports are read, so comments there are skipped. A
+                ' missing reports element throws here, because SelectSingleNode returns Nothing,
+                ' and the catch below discards the whole file.
+                For Each langXML In langVar.DocumentElement.SelectSingleNode("reports").SelectNodes("*")
                     ' Item assignment overwrites the English default or adds a new key. Keys
                     ' missing from the file keep their English text, and a key repeated in the
                     ' file keeps its last value.
@@ -213,9 +213,10 @@ Public Module Language
             Catch ex As Exception
                 'set the language back to english.
                 Console.WriteLine(ex.ToString)
-                ' SetEnglish wipes any strings already copied from the file. m_eLangSelection is
-                ' not reset, so it keeps the language chosen from the Type attribute.
+                ' SetEnglish wipes any strings already copied from the file, and the selection
+                ' returns to English with them.
                 SetEnglish()
+                frmMain.m_eLangSelection = frmMain.LangSelection.English
             End Try
 
         ElseIf IO.File.Exists(COMMONAPPDATA & "\Language.xml") Then
@@ -258,16 +259,16 @@ Public Module Language
 
                 'Get the strings from the xml file and add it to the hashtable.
                 langXML = Nothing
-                For Each langXML In langVar.DocumentElement.SelectSingleNode("reports").ChildNodes
+                For Each langXML In langVar.DocumentElement.SelectSingleNode("reports").SelectNodes("*")
                     DISPLAYTEXT.Item(CStr(langXML.GetAttribute("Key"))) = langXML.InnerText
                 Next
 
             Catch ex As Exception
                 'set the language back to english.
                 Console.WriteLine(ex.ToString)
-                ' As with the per-user file, the text returns to English while m_eLangSelection
-                ' keeps the value chosen from the Type attribute.
+                ' As with the per-user file, the text and the selection return to English.
                 SetEnglish()
+                frmMain.m_eLangSelection = frmMain.LangSelection.English
             End Try
         End If
     End Sub
@@ -712,9 +713,9 @@ Public Module Language
 
             Dim lv As ListView = CType(CTRL, ListView)
             For i As Integer = 0 To lv.Columns.Count - 1
-                ' Columns are keyed by Tag, not by Name. A column whose Tag is Nothing is skipped.
-                ' A Tag that is not in the table gets Nothing back from the Hashtable.
-                If CType(lv.Columns.Item(i), ColumnHeader).Tag <> "" OrElse CType(lv.Columns.Item(i), ColumnHeader).Tag IsNot Nothing Then
+                ' Columns are keyed by Tag, not by Name. A column whose Tag is Nothing or empty is
+                ' skipped. A Tag that is not in the table gets Nothing back from the Hashtable.
+                If CType(lv.Columns.Item(i), ColumnHeader).Tag IsNot Nothing AndAlso CType(lv.Columns.Item(i), ColumnHeader).Tag <> "" Then
                     CType(lv.Columns.Item(i), ColumnHeader).Text = DISPLAYTEXT.Item(CType(lv.Columns.Item(i), ColumnHeader).Tag)
                 End If
             Next
