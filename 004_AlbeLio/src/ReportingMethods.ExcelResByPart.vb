@@ -60,9 +60,12 @@ Partial Public Module ReportingMethods
 		System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
 		Try
+		Try
 			xmlDoc.Load(Path & "\TPSession.xml")
 		Catch ex As Exception
 			Language.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+			oExcel.Quit()
+			xmlDoc = Nothing
 		End Try
 		If Not xmlDoc Is Nothing Then
 			' The participant list is filled from the session file only when it has no
@@ -292,7 +295,7 @@ Partial Public Module ReportingMethods
 									bAddedDesc = False
 									i = i + 1
 									If oExcel.ActiveWorkbook.Sheets.Count < i Then
-										oExcel.ActiveWorkbook.Sheets.Add()
+										oExcel.ActiveWorkbook.Sheets.Add(After:=oExcel.ActiveWorkbook.Sheets(oExcel.ActiveWorkbook.Sheets.Count))
 									End If
 									' Autofit runs here because the final autofit only reaches the
 									' last sheet.
@@ -372,7 +375,8 @@ Partial Public Module ReportingMethods
 										.Font.Bold = True
 										.Interior.ColorIndex = 24
 									End With
-									r1 = currentSheet.Range("J" & row & ":I" & row)
+									If gbShowTimes Then
+									r1 = currentSheet.Range("J" & row & ":J" & row)
 									With r1
 										.HorizontalAlignment = Excel.Constants.xlCenter
 										.FormulaR1C1 = Language.DISPLAYTEXT("Times")
@@ -383,6 +387,7 @@ Partial Public Module ReportingMethods
 										.Font.Bold = True
 										.Interior.ColorIndex = 24
 									End With
+									End If
 									row = row + 1
 								End If
 								lElapsed = 0
@@ -536,6 +541,7 @@ Partial Public Module ReportingMethods
 												End If
 											End If
 										Next
+										ReDim Preserve iQuesRow(n - 1)
 									End If
 									' Here the block starts at row 7 itself, so offsets are added
 									' to 7 rather than to row.
@@ -622,6 +628,7 @@ Partial Public Module ReportingMethods
 						oExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CType(m_iReportBundNum, String) & ".xlsx",,,,,, Excel.XlSaveAsAccessMode.xlNoChange)
 					End If
 					oExcel.ActiveWorkbook.Close()
+					oExcel.Quit()
 				End If
 			Else
 				'no participants to report
@@ -659,10 +666,19 @@ Partial Public Module ReportingMethods
 						oExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CType(m_iReportBundNum, String) & ".xlsx",,,,,, Excel.XlSaveAsAccessMode.xlNoChange)
 					End If
 					oExcel.ActiveWorkbook.Close()
+					oExcel.Quit()
 				End If
 			End If
 		End If
 
+		Catch
+			If oExcel IsNot Nothing Then
+				oExcel.DisplayAlerts = False
+				oExcel.Quit()
+			End If
+			Throw
+		Finally
+		If oExcel IsNot Nothing Then
 		' COM references are released and a collection is forced so the Excel process is not held
 		' open by this method.
 		m_frmMain.PBar.Value = 0
@@ -680,6 +696,8 @@ Partial Public Module ReportingMethods
 		System.GC.Collect()
 		System.Windows.Forms.Cursor.Current = Cursors.Default
 		If changedDisplayCulture Then RestoreCulture()
+		End If
+		End Try
 
 	End Sub
 
