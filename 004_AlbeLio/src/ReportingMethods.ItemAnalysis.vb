@@ -89,7 +89,7 @@ Partial Public Module ReportingMethods
 
     ''' <summary>
     ''' Scores must be sorted ascending. Devs is changed in place and also returned. IDs in tied
-    ''' runs come back zero-trimmed and upper-cased.
+    ''' runs are ordered by their zero-trimmed, upper-cased form but keep their original text.
     ''' </summary>
     Private Function TieBreakDnDScores(ByVal Scores() As Double, ByVal Devs() As String) As String()
         Dim i As Integer = 1
@@ -99,17 +99,17 @@ Partial Public Module ReportingMethods
 
         If Scores.Length <= 1 Then Return Devs
         tempresp = Scores(0)
-        devstemp.Add(TPReportsOther.LTrimZeros(Devs(0)).ToUpper)
+        devstemp.Add(Devs(0))
 
 
         ' The loop runs one step past the end so that the last run gets flushed.
         While (i <= Scores.Length)
             If i <> Scores.Length AndAlso tempresp = Scores(i) Then
-                devstemp.Add(TPReportsOther.LTrimZeros(Devs(i)).ToUpper)
+                devstemp.Add(Devs(i))
             Else
 
                 If devstemp.Count > 1 Then
-                    devstemp.Sort()
+                    devstemp.Sort(Function(a, b) String.Compare(TPReportsOther.LTrimZeros(a).ToUpper, TPReportsOther.LTrimZeros(b).ToUpper))
                     ' Within a tie, the IDs are in descending order, so the lowest ID lands
                     ' nearest the top end.
                     devstemp.Reverse()
@@ -119,7 +119,7 @@ Partial Public Module ReportingMethods
                 If i < Scores.Length Then
                     devstemp.Clear()
                     tempresp = Scores(i)
-                    devstemp.Add(TPReportsOther.LTrimZeros(Devs(i)).ToUpper)
+                    devstemp.Add(Devs(i))
                 End If
 
             End If
