@@ -55,6 +55,13 @@ Partial Public Module ReportingMethods
             TPMessageBox(ex.ToString, "DraleZa", _
                                           MessageBoxButtons.OK, MessageBoxIcon.Information, _
                                           MessageBoxDefaultButton.Button1)
+            xlApp.Quit()
+            ReleaseCOMObjects(xlApp)
+            xlApp = Nothing
+            GC.Collect()
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            If bCultureChanged Then RestoreCulture()
+            Exit Sub
         End Try
         xmlQuestionTextElement = xmlSessionReport.DocumentElement.SelectSingleNode("questions")
         'Check there is at least a single M2M question
@@ -191,13 +198,13 @@ Partial Public Module ReportingMethods
                                         With xlTempSheet
                                             ' Each chart writes its trace to its own TempData
                                             ' column, B for the first chart, C for the second, and
-                                            ' so on. Substring(j, 1) needs j to be 25 or less.
-                                            .Range(strLetters.Substring((j), 1) & tokPtCount + 1 & ":" & strLetters.Substring((j), 1) & tokPtCount + 1).FormulaR1C1 = tokArray(tokPtCount)
+                                            ' so on.
+                                            .Cells(tokPtCount + 1, j + 1).FormulaR1C1 = tokArray(tokPtCount)
                                         End With
                                     Next
                                     ' The range covers rows 1 to the token count, which are the
                                     ' cells written just above.
-                                    xlM2MSeries.Values = xlTempSheet.Range(strLetters.Substring((j), 1) & "1:" & strLetters.Substring((j), 1) & UBound(tokArray) + 1)
+                                    xlM2MSeries.Values = xlTempSheet.Range(xlTempSheet.Cells(1, j + 1), xlTempSheet.Cells(UBound(tokArray) + 1, j + 1))
                                     With .Chart.SeriesCollection(1).Border
                                         .ColorIndex = 57
                                         .Weight = 4
@@ -233,6 +240,7 @@ Partial Public Module ReportingMethods
                                     ' 123.4 Mod 60 ≈ 3.4.
                                     Dim minutes As Integer = Int(Val(xmlResponseRecord.GetAttribute("counter")) / 10 / 60)
                                     Dim seconds As Double = (Val(xmlResponseRecord.GetAttribute("counter")) / 10) Mod 60
+                                    iAdivider = CInt(Int(seconds))
                                     If CStr(seconds).Contains(".") Then
                                         ' The whole seconds are cut from the text before the
                                         ' decimal separator. Both "." and "," are checked because
@@ -308,9 +316,10 @@ Partial Public Module ReportingMethods
             Else
                 xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
             End If
-            ' A bundled workbook is closed after saving. Otherwise Excel is left visible and open
-            ' for the user.
+            ' A bundled workbook is closed after saving and Excel is quit. Otherwise Excel is left
+            ' visible and open for the user.
             xlApp.ActiveWorkbook.Close()
+            xlApp.Quit()
         Else
             xlApp.Visible = True
         End If
