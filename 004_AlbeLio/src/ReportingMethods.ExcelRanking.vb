@@ -22,7 +22,6 @@ Partial Public Module ReportingMethods
 		Dim bIsHeaderRow As Boolean = False
 		Dim xmlDoc As New Xml.XmlDocument
 		Dim oRange As Excel.Range
-		Dim objChart As Excel.ChartObject
 		Dim oChart As Excel.ChartObject
 		Dim oSeries As Excel.Series
 		Dim ranks() As RankingInfo
@@ -131,7 +130,8 @@ Partial Public Module ReportingMethods
 						ReleaseCOMObjects(oRange)
 						ReleaseCOMObjects(oWSheet)
 						ReleaseCOMObjects(oExcel)
-						ReleaseCOMObjects(objChart)
+						ReleaseCOMObjects(oChart)
+						ReleaseCOMObjects(oSeries)
 						oExcel = Nothing
 						oWSheet = Nothing
 						oRange = Nothing
@@ -187,11 +187,11 @@ Partial Public Module ReportingMethods
 							.FormulaR1C1 = strCritHolder
 						End With
 
-						' The extra height always comes from the first title's length, on every
-						' criterion row. CType rounds to the nearest integer, e.g. 100 chars / 45
+						' The extra height comes from the length of the title on this criterion
+						' row. CType rounds to the nearest integer, e.g. 100 chars / 45
 						' = 2.22 gives 2, so B:F spans 3 rows and iStartRow moves 2 rows further.
-						If Len(ranks(i).AxisTitles(1)) > 45 Then
-							iMerge = CType((Len(ranks(i).AxisTitles(1)) / 45), Integer)
+						If Len(ranks(i).AxisTitles(j)) > 45 Then
+							iMerge = CType((Len(ranks(i).AxisTitles(j)) / 45), Integer)
 							oRange = oWSheet.Range("B" & iStartRow & ":" & "F" & iStartRow + iMerge)
 							iStartRow = iStartRow + iMerge
 						Else
@@ -358,6 +358,7 @@ Partial Public Module ReportingMethods
 					End If
 
 
+					Dim iChartRow As Integer = iStartRow
 					Try
 
 						'add new chart
@@ -552,8 +553,8 @@ Partial Public Module ReportingMethods
 							oChart.Chart.ApplyDataLabels(Excel.XlDataLabelsType.xlDataLabelsShowBubbleSizes, False, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value, Missing.Value)
 						End If
 
-						' If anything above throws, this advance is skipped, and the next ranking
-						' starts directly below the current table.
+						' If anything above throws, the catch below makes the same advance past
+						' the chart area.
 						iStartRow = iStartRow + 28
 
 						If m_frmMain.ChkPrintPageBreaks.Checked Then
@@ -561,6 +562,7 @@ Partial Public Module ReportingMethods
 						End If
 
 					Catch Except As Exception
+						iStartRow = iChartRow + 28
 					End Try
 				Next
 			Else
@@ -616,6 +618,7 @@ Partial Public Module ReportingMethods
 				oExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", AccessMode:=Excel.XlSaveAsAccessMode.xlNoChange)
 			End If
 			oExcel.ActiveWorkbook.Close()
+			oExcel.Quit()
 		Else
 			' The visible Excel instance stays running after the references below are released.
 			oExcel.Visible = True
@@ -627,7 +630,8 @@ Partial Public Module ReportingMethods
 		ReleaseCOMObjects(oRange)
 		ReleaseCOMObjects(oWSheet)
 		ReleaseCOMObjects(oExcel)
-		ReleaseCOMObjects(objChart)
+		ReleaseCOMObjects(oChart)
+		ReleaseCOMObjects(oSeries)
 		oExcel = Nothing
 		oWSheet = Nothing
 		oRange = Nothing
