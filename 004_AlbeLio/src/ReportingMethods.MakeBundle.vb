@@ -97,9 +97,9 @@ Partial Public Module ReportingMethods
                             If bFound = False Then
                                 ' Copies land before sFirst, so the merged sheets come ahead of
                                 ' the default sheet.
-                                xlApp.Workbooks(2).Sheets(1).Copy(before:=xlApp.Workbooks(1).Sheets(sFirst))
+                                xlApp.Workbooks(2).Sheets(J).Copy(before:=xlApp.Workbooks(1).Sheets(sFirst))
                             Else
-                                xlApp.Workbooks(2).Sheets(1).Copy(before:=xlApp.Workbooks(1).Sheets(sFirst))
+                                xlApp.Workbooks(2).Sheets(J).Copy(before:=xlApp.Workbooks(1).Sheets(sFirst))
                             End If
                         End If
                     Next J
@@ -131,6 +131,7 @@ Partial Public Module ReportingMethods
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
         System.Windows.Forms.Application.DoEvents()
+        MakeBundle = True
 
 PROC_EXIT:
         ReleaseCOMObjects(xlApp)
