@@ -52,6 +52,14 @@ Partial Public Module ReportingMethods
             docu.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            xlApp.Quit()
+            ReleaseCOMObjects(xlApp)
+            xlApp = Nothing
+            docu = Nothing
+            GC.Collect()
+            Cursor.Current = Cursors.Default
+            If bCultureChanged Then RestoreCulture()
+            Exit Sub
         End Try
 
         xlApp.Workbooks.Add()
@@ -828,7 +836,11 @@ skipIsCorrect:
                     .HorizontalAlignment = Excel.Constants.xlLeft
                     .Merge()
                     Try
-                        .FormulaR1C1 = al(counter) & " = " & Math.Round((correctCount / varTimes) * 100, 2) & "%"
+                        If varTimes = 0 Then
+                            .FormulaR1C1 = al(counter) & " = " & DISPLAYTEXT("0%")
+                        Else
+                            .FormulaR1C1 = al(counter) & " = " & Math.Round((correctCount / varTimes) * 100, 2) & "%"
+                        End If
                     Catch
                         .FormulaR1C1 = DISPLAYTEXT("0%")
                     End Try
@@ -876,6 +888,7 @@ skipIsCorrect:
                 xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, 1)
             End If
             xlApp.ActiveWorkbook.Close()
+            xlApp.Quit()
         Else
             xlApp.Visible = True
         End If
