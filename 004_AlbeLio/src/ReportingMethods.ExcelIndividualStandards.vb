@@ -80,12 +80,18 @@ Partial Public Module ReportingMethods
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        ' A load failure is reported to the user and not rethrown, so the method goes on with
-        ' whatever xmlDoc holds.
+        ' A load failure is reported to the user and not rethrown. Excel is then closed, the
+        ' culture restored, and the method returns.
         Try
             xmlDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            objXLApp.Quit()
+            TPReportsOther.ReleaseCOMObjects(objXLApp)
+            objXLApp = Nothing
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If wasCultureChanged Then TPReportsOther.RestoreCulture()
+            Exit Sub
         End Try
         objXLApp.Workbooks.Add()
 
@@ -710,6 +716,10 @@ Partial Public Module ReportingMethods
                                                     iScenario = iScenario + 1
                                                 Next
 
+                                                If IsNumeric(FR) AndAlso Not bIsOpenText AndAlso Part.Participant(ndxST).Attended Then
+                                                    CorrectTotal += 1
+                                                End If
+
                                             Case Else
                                                 ' Every other type draws one row per answer. Correct
                                                 ' answers (a positive value or "CORRECT") are shown
@@ -877,7 +887,11 @@ skip:
                                     ' this standard, rounded to two places. For example, 2 of 3
                                     ' gives 66.67%. Participants who did not attend get "N/A"
                                     ' instead.
-                                    .FormulaR1C1 = arrStds(iStds) & " = " & Math.Round(CorrectTotal / sMQCount * 100, 2) & "%"
+                                    If sMQCount = 0 Then
+                                        .FormulaR1C1 = arrStds(iStds) & " = " & Language.DisplayText("0%")
+                                    Else
+                                        .FormulaR1C1 = arrStds(iStds) & " = " & Math.Round(CorrectTotal / sMQCount * 100, 2) & "%"
+                                    End If
                                 Else
                                     .FormulaR1C1 = "N/A"
                                 End If
@@ -957,6 +971,7 @@ skip:
             ' In bundled mode the workbook is closed after saving. Otherwise Excel is left open
             ' and visible for the user.
             objXLApp.ActiveWorkbook.Close()
+            objXLApp.Quit()
 
         Else
             objXLApp.Visible = True
