@@ -94,6 +94,7 @@ Partial Public Module ReportingMethods
             For Each SkipEl In PartsEl
                 'Get response device id and adjust for possible leading zeros
                 CurDeviceID = LTrimZeros(SkipEl.GetAttribute("id"))
+                Index = -1
 
                 'Skip participant if already in list
                 If CurDeviceID <> "" Then
@@ -102,6 +103,9 @@ Partial Public Module ReportingMethods
                     If Not CurInfo.DeviceIDList.Contains(CurDeviceID) Then
                         CurInfo.DeviceIDList.Add(CurDeviceID)
                         Index = CurInfo.DeviceIDList.Count - 1
+                        If Index > UBound(CurInfo.PartResps) Then
+                            ReDim Preserve CurInfo.PartResps(0 To Index)
+                        End If
                         CurInfo.PartResps(Index).DeviceID = CurDeviceID
                     End If
 
@@ -118,14 +122,16 @@ Partial Public Module ReportingMethods
                     End If
 
                 End If
-                Try
-                    ' Starting points come from initialpoints, rounded to two places, so 7.456
-                    ' becomes 7.46. A missing node or non-numeric text leaves the total at 0.
-                    ' Response points are added on top of this later.
-                    CurInfo.PartResps(Index).PTotal = Math.Round(CDbl(SkipEl.SelectSingleNode("initialpoints").InnerText), 2)
-                Catch
-                    CurInfo.PartResps(Index).PTotal = 0
-                End Try
+                If Index >= 0 Then
+                    Try
+                        ' Starting points come from initialpoints, rounded to two places, so 7.456
+                        ' becomes 7.46. A missing node or non-numeric text leaves the total at 0.
+                        ' Response points are added on top of this later.
+                        CurInfo.PartResps(Index).PTotal = Math.Round(CDbl(SkipEl.SelectSingleNode("initialpoints").InnerText), 2)
+                    Catch
+                        CurInfo.PartResps(Index).PTotal = 0
+                    End Try
+                End If
             Next SkipEl
 
         Else 'If the response file does not have a participant list, then do it the original way
@@ -199,6 +205,7 @@ Partial Public Module ReportingMethods
                         [Like] = False
                         CorrectCount = 0
                         Speed = False
+                        KeywordValue = Nothing
 
                         ' Type M skips everything below, including QuesCount. PartsRespArray still
                         ' holds every device, so each participant gets "-" for the question. Its
@@ -478,7 +485,7 @@ Partial Public Module ReportingMethods
                                                                 ' Character n of the response is compared with
                                                                 ' keyword n, so the response is graded position by
                                                                 ' position, not as a set of choices.
-                                                                If CurChar = ConvStr(CharIndex - 1) Then
+                                                                If CharIndex - 1 <= UBound(ConvStr) AndAlso CurChar = ConvStr(CharIndex - 1) Then
                                                                     CurResp = CurResp & CurChar & " c"
                                                                 Else
                                                                     CurResp = CurResp & CurChar & " i"
@@ -519,9 +526,13 @@ Partial Public Module ReportingMethods
                                                     If AddTimesToResponses Then
                                                         CurInfo.PartResps(Index).ResponsesAndTimes &= CurResp & "^/*|_DELIM4_|"
                                                     End If
-                                                ElseIf Graded Then
-                                                    If CurInfo.PartResps(Index).Attended Then
+                                                Else
+                                                    If Graded AndAlso CurInfo.PartResps(Index).Attended Then
                                                         CurResp = CurResp & " i"
+                                                    End If
+                                                    CurInfo.PartResps(Index).Responses &= "-" & "^/*|_DELIM4_|"
+                                                    If AddTimesToResponses Then
+                                                        CurInfo.PartResps(Index).ResponsesAndTimes &= "-" & "^/*|_DELIM4_|"
                                                     End If
                                                 End If
 
@@ -978,7 +989,9 @@ Partial Public Module ReportingMethods
                                                         End If
                                                         ' This drops the trailing comma, so "1 c,3 c,"
                                                         ' becomes "1 c,3 c".
-                                                        CurResp = Left(CurResp, Len(CurResp) - 1)
+                                                        If Len(CurResp) > 0 Then
+                                                            CurResp = Left(CurResp, Len(CurResp) - 1)
+                                                        End If
                                                         If UseAlphaResponses Then
                                                             CurResp = ReturnAlphabeticResponses(CurResp, ZeroBased)
                                                         End If
@@ -1024,6 +1037,7 @@ Partial Public Module ReportingMethods
                                         End If
                                     Catch eEx As Exception
                                         'Seems like start time was not specified for this particular bit of data.
+                                        TotalRespTime = 0
                                         CurInfo.PartResps(Index).ResponsesAndTimes &= "-" & "^/*|_DELIM4_|"
                                     End Try
 
@@ -1091,7 +1105,9 @@ Partial Public Module ReportingMethods
             ' The overall average is all correct answers over attendance summed across graded
             ' questions. For example, 6 and 8 correct on two questions with 10 attending gives 14
             ' / 20 = 0.7.
-            m_dAvgPerCorrect = Math.Round(TotalCorrectResponses / TotalParticipants, 4)
+            If TotalParticipants > 0 Then
+                m_dAvgPerCorrect = Math.Round(TotalCorrectResponses / TotalParticipants, 4)
+            End If
         Catch ex As Exception
         End Try
         ' The function always returns True. Read the outcome from CurInfo, not the return value.
