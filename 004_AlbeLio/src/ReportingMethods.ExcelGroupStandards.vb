@@ -100,6 +100,16 @@ Partial Public Module ReportingMethods
             xDoc.Load(Path & "\" & "TPSession.xml")
         Catch excep As Exception
             TPMessageBox(excep.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            exAppExcel.Quit()
+            ReleaseCOMObjects(exAppExcel)
+            exAppExcel = Nothing
+            xDoc = Nothing
+            System.GC.Collect()
+            Cursor.Current = Cursors.Default
+            If bCultureChanged Then
+                RestoreCulture()
+            End If
+            Exit Sub
         End Try
 
         ' Add a new workbook
@@ -246,6 +256,7 @@ Partial Public Module ReportingMethods
                         End If
                     End If
                 Next
+                k += 1
             Next
 
             ' LOADED GROUP MAPPING DATA
@@ -487,9 +498,12 @@ Partial Public Module ReportingMethods
                                         catResponses = xCell.SelectSingleNode("answers")
                                         ' Answer slots run from index 0 to the "count" value, one
                                         ' more than the answers, so that a 1-based key numbering
-                                        ' still fits. Each slot is filled below with either its
-                                        ' own key number or -1.
+                                        ' still fits. Every slot starts at -1, and each answer's
+                                        ' slot is filled below with either its own key number or -1.
                                         ReDim oResponseNums(Val(catResponses.GetAttribute("count")))
+                                        For i = 0 To UBound(oResponseNums)
+                                            oResponseNums(i) = -1
+                                        Next
                                         If ZeroBased = True Then
                                             k = 0
                                         Else
@@ -684,6 +698,7 @@ Partial Public Module ReportingMethods
             ' A bundled report is closed after saving. An unbundled one stays open and visible for
             ' the user.
             exAppExcel.ActiveWorkbook.Close()
+            exAppExcel.Quit()
         End If
 
 
