@@ -30,10 +30,16 @@ Partial Public Module ReportingMethods
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
         Try
-            ' A load failure is reported to the user but does not stop the method.
+            ' A load failure is reported to the user, then Excel is quit and the method ends.
             m_xmlSession.Load(Path + "\TPSession.xml")
         Catch ex As Exception
             TPMessageBox(ex.ToString, "TurningPoint", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Asterisk, System.Windows.Forms.MessageBoxDefaultButton.Button1)
+            m_xlApp.Quit()
+            ReleaseCOMObjects(m_xlApp)
+            m_xlApp = Nothing
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If bCultureChanged Then RestoreCulture()
+            Exit Sub
         End Try
 
         m_xlApp.Workbooks.Add()
@@ -410,7 +416,7 @@ Partial Public Module ReportingMethods
                                                 ' tenth choice of a one-based list is stored as "0".
                                                 ' In a zero-based list the tenth choice already has
                                                 ' index 9, and CStr(i) would give the same "9".
-                                                If i + 1 = 10 Then
+                                                If i = 10 Then
                                                     If bZeroBased Then
                                                         corrvals(UBound(corrvals)) = i
                                                     Else
@@ -500,7 +506,7 @@ Partial Public Module ReportingMethods
                                                         ' "3;1;10" gives "3110" and then "310".
                                                         strCorr = xelemRoot.SelectSingleNode("keywords").InnerText.Replace(";", "").Replace("10", "0")
                                                         If Not Groups.Groups(x).Device Is Nothing AndAlso Array.IndexOf(Groups.Groups(x).Device, strQD) <> -1 Then
-                                                            If Groups.Attended(CTR) = "True" OrElse Groups.Attended(CTR) = False Then
+                                                            If Groups.Attended(CTR) = True Then
                                                                 intCDenom += 1
                                                             End If
                                                             If strCorrResps = strCorr Then
@@ -588,6 +594,7 @@ Partial Public Module ReportingMethods
                 m_xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
             End If
             m_xlApp.ActiveWorkbook.Close()
+            m_xlApp.Quit()
         Else
             ' When the report is not bundled, Excel is left open for the user, and only the
             ' references held here are released.
