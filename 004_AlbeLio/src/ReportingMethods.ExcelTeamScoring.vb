@@ -39,6 +39,7 @@ Partial Public Module ReportingMethods
         ' Excel is driven in its own UI language. Every exit path must call RestoreCulture when
         ' this returns True, including the cancel path.
         Dim bLanguageChanged As Boolean = SetCulture(obj_Excel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        Try
 
         Dim SessXMLDoc As New XmlDocument
         Dim question As XmlElement
@@ -86,6 +87,7 @@ Partial Public Module ReportingMethods
             SessXMLDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             'did not work
+            Throw
         End Try
 
 
@@ -231,8 +233,6 @@ Partial Public Module ReportingMethods
 
                                 'now check if the device is in the group
                                 strCorrectAns = qrespnode.InnerText
-                                'answer correct so need to revert back
-                                If bStartWithZero = False AndAlso strCorrectAns = "0" Then strCorrectAns = "10"
                                 ' After the ninth choice in a 1-based list, the tenth choice is
                                 ' keyed by the digit 0. Wrapping here keeps that digit matching
                                 ' the response text.
@@ -291,13 +291,17 @@ Partial Public Module ReportingMethods
                                     ' Stores the position of the team question in the first pass.
                                     ' The scoring pass compares it with its own position counter
                                     ' to decide which questions a group is counted for.
-                                    AllGroups.Groups(UBound(AllGroups.Groups)).iQuestionIndex = ii
+                                    AllGroups.Groups(Array.IndexOf(AllGroups.GroupIndex, anstext.SelectSingleNode("text").InnerText)).iQuestionIndex = ii
                                 End If
                             Next
                             itemp += 1
                         Next
                     End If
-                    ii += 1
+                    Try
+                        If Not CBool(qnode.GetAttribute("anonymous")) Then ii += 1
+                    Catch ex As Exception
+                        ii += 1
+                    End Try
                 Next
             End If
             'did not find a group so try the combined report
@@ -406,6 +410,11 @@ Partial Public Module ReportingMethods
                                 keywordopts = question.SelectSingleNode("keywords").InnerText
                                 keywords = Split(keywordopts, ";")
                             End If
+                            Try
+                                bNumericRes = CBool(question.Attributes("numericresponse").Value)
+                            Catch ex As Exception
+                                bNumericRes = False
+                            End Try
                             ' Any exception here is swallowed. For example, ProgressBar.Value
                             ' throws when ii goes past a Maximum taken from a count attribute that
                             ' is too small.
@@ -556,7 +565,7 @@ Partial Public Module ReportingMethods
                                                         tempResArray(0) = CInt(question.SelectSingleNode("keywords").Attributes("value").Value)
                                                         If tempResArray(0) > 0 Then bQuesHasCorrectAns = True
                                                         If bShowResp Then
-                                                            rngLoc = ws.Range("C" & CStr(arrAnswerNum) & ":" & "C" & CStr(arrAnswerNum + AllGroups.GroupIndex.Length - 1))
+                                                            rngLoc = ws.Range("C" & CStr(arrAnswerNum + iRepeatRows) & ":" & "C" & CStr(arrAnswerNum + iRepeatRows + AllGroups.GroupIndex.Length - 1))
                                                             With rngLoc
                                                                 ' White font on a green fill in the default palette
                                                                 ' marks the correct-answer column across all group
@@ -573,7 +582,7 @@ Partial Public Module ReportingMethods
                                                     ElseIf question.SelectSingleNode("keywords").Attributes("value").Value.ToString.ToUpper = "CORRECT" Then
                                                         bQuesHasCorrectAns = True
                                                         If bShowResp Then
-                                                            rngLoc = ws.Range("C" & CStr(arrAnswerNum) & ":" & "C" & CStr(arrAnswerNum + AllGroups.GroupIndex.Length - 1))
+                                                            rngLoc = ws.Range("C" & CStr(arrAnswerNum + iRepeatRows) & ":" & "C" & CStr(arrAnswerNum + iRepeatRows + AllGroups.GroupIndex.Length - 1))
                                                             With rngLoc
                                                                 .Font.ColorIndex = 2
                                                                 .Interior.ColorIndex = 50
@@ -605,7 +614,7 @@ Partial Public Module ReportingMethods
                                                             columnextra += Language.DISPLAYTEXT("ResQuesMatched") & " " & (tempResArray.Length - itemp) & "/" & tempResArray.Length & vbTab
                                                         End If
                                                         If bShowResp AndAlso Len(Language.DISPLAYTEXT("ResByQuesMatched") & " " & (tempResArray.Length - itemp) & "/" & tempResArray.Length) > 30 Then
-                                                            membersProcessed.Add(iIndex + 2)
+                                                            membersProcessed.Add(itemp + 3)
                                                             iMaxCharsPerLine = Len(anstext.SelectSingleNode("text").InnerText) / 30
                                                             If iMaxCharsPerLine > iRepeatRows Then iRepeatRows = iMaxCharsPerLine
                                                         End If
@@ -1053,6 +1062,7 @@ Partial Public Module ReportingMethods
                 obj_Excel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
             End If
             obj_Excel.ActiveWorkbook.Close()
+            obj_Excel.Quit()
         Else
             ' Not bundled: the workbook is left open in a visible Excel window instead of being
             ' saved.
@@ -1078,6 +1088,18 @@ Partial Public Module ReportingMethods
         System.GC.Collect()
         Cursor.Current = Cursors.Default
         If bLanguageChanged Then RestoreCulture()
+        Catch
+            Cursor.Current = Cursors.Default
+            If bLanguageChanged Then RestoreCulture()
+            If Not obj_Excel Is Nothing Then
+                If Not obj_Excel.Visible Then
+                    obj_Excel.DisplayAlerts = False
+                    obj_Excel.Quit()
+                End If
+                ReleaseCOMObjects(obj_Excel)
+            End If
+            Throw
+        End Try
     End Sub
 
 #End Region
