@@ -59,6 +59,8 @@ Partial Public Module ReportingMethods
         Dim intSpacesNeeded, intResponsesForCurrQuestion As Int32
         Dim blnLonger As Boolean = False
         Dim strCorrCells() As String
+        Dim strCorrTypes() As String
+        Dim intRangeCPart As Int32 = -1
         Dim intCorrCount As Int32
         Dim blnCultureChanged As Boolean
         Dim blnHasAnsLetters As Boolean
@@ -89,6 +91,8 @@ Partial Public Module ReportingMethods
             xmlDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            xmlDoc = Nothing
+            xl.Quit()
         End Try
         If xmlDoc Is Nothing = False Then
             'check the participant list
@@ -267,7 +271,7 @@ Partial Public Module ReportingMethods
                                 ' overflow sheets first. A sheet is added only when sheetcount
                                 ' passes the existing count.
                                 If xl.ActiveWorkbook.Sheets.Count < sheetcount Then
-                                    xl.ActiveWorkbook.Sheets.Add()
+                                    xl.ActiveWorkbook.Sheets.Add(After:=xl.ActiveWorkbook.Sheets(xl.ActiveWorkbook.Sheets.Count))
                                 End If
                                 xl.ActiveWindow.DisplayGridlines = False
                                 xlSheet = xl.ActiveWorkbook.Sheets(sheetcount)
@@ -484,6 +488,9 @@ Partial Public Module ReportingMethods
                                                         If Not answer Is Nothing AndAlso answer.InnerText <> "" Then
                                                             zstrAnswers(0) = ReturnFormattedNumericResponseString2(Split(answer.InnerText, ";"))
                                                             intCorrResp(0) = 0
+                                                        Else
+                                                            zstrAnswers(0) = IIf(card.GetAttribute("type") = "F", Language.DISPLAYTEXT("RespByPartNoKeys"), Language.DISPLAYTEXT("Essay"))
+                                                            intCorrResp(0) = -1
                                                         End If
                                                     Else
                                                         If Not answer Is Nothing AndAlso answer.InnerText <> "" Then
@@ -605,6 +612,8 @@ Partial Public Module ReportingMethods
                                                         ' otherwise, so this test holds only for correct
                                                         ' answers.
                                                         If zintRow = intCorrResp(zintRow) Then
+                                                            ReDim Preserve strCorrTypes(UBound(strCorrCells))
+                                                            strCorrTypes(UBound(strCorrCells)) = card.GetAttribute("type")
                                                             strCorrCells(UBound(strCorrCells)) = answerchar & start & ":" & answerchar & q + start
                                                             ReDim Preserve strCorrCells(UBound(strCorrCells) + 1)
                                                             intCorrCount += 1
@@ -615,6 +624,8 @@ Partial Public Module ReportingMethods
                                                         If zintRow = intCorrResp(zintRow) Then
                                                             ' q is 0 here, so the stored range is the single
                                                             ' answer cell.
+                                                            ReDim Preserve strCorrTypes(UBound(strCorrCells))
+                                                            strCorrTypes(UBound(strCorrCells)) = card.GetAttribute("type")
                                                             strCorrCells(UBound(strCorrCells)) = answerchar & start & ":" & answerchar & q + start
                                                             ReDim Preserve strCorrCells(UBound(strCorrCells) + 1)
                                                             intCorrCount += 1
@@ -685,6 +696,7 @@ Partial Public Module ReportingMethods
                                 ' copied block that follows.
                                 offset = start - 2
                                 xlRangeC = xlSheet.Range("A" & longestans - 1 & ":" & Mid(AlphaChar, zintMaxResps, 1) & offset)
+                                intRangeCPart = partno
 
                                 'add the answers header
                                 strAnsLetter = Mid(AlphaChar, zintMaxResps, 1)
@@ -731,7 +743,7 @@ Partial Public Module ReportingMethods
                                         .Borders(Microsoft.Office.Interop.Excel.XlBordersIndex.xlEdgeTop).LineStyle = Microsoft.Office.Interop.Excel.XlLineStyle.xlContinuous
                                         .Borders(Microsoft.Office.Interop.Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Microsoft.Office.Interop.Excel.XlLineStyle.xlContinuous
                                         'change the colours for everything except hotspot, which will have a graphic
-                                        If card.GetAttribute("type") <> "H" Then
+                                        If strCorrTypes(zintLoop) <> "H" Then
                                             .Font.ColorIndex = 2
                                             .Interior.ColorIndex = 50
                                         End If
@@ -747,7 +759,7 @@ Partial Public Module ReportingMethods
                         End If
                     End If
                 Next
-                If ReportInfo.HasResponses AndAlso Not Part_info.Participant(0).Attended Then
+                If ReportInfo.HasResponses AndAlso intRangeCPart >= 0 AndAlso Not Part_info.Participant(intRangeCPart).Attended Then
                     xlRangeC.Font.ColorIndex = 48
                 End If
                 If blnLonger Then
@@ -789,9 +801,10 @@ Partial Public Module ReportingMethods
                     Else
                         xl.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
                     End If
-                    ' A bundled report is closed after saving. Otherwise Excel is made visible and
-                    ' left open for the user.
+                    ' A bundled report is closed after saving and Excel is quit. Otherwise Excel is
+                    ' made visible and left open for the user.
                     xl.ActiveWorkbook.Close()
+                    xl.Quit()
                 Else
                     xl.Visible = True
                 End If
@@ -827,6 +840,7 @@ Partial Public Module ReportingMethods
                         xl.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
                     End If
                     xl.ActiveWorkbook.Close()
+                    xl.Quit()
                 Else
                     xl.Visible = True
                 End If
