@@ -55,7 +55,7 @@ Partial Public Module ReportingMethods
             End If
         ElseIf CorrectAnswer <> "" Then
             If IsNumeric(Resp) Then
-                If Resp = CorrectAnswer Then
+                If IsNumeric(CorrectAnswer) AndAlso CDbl(Resp) = CDbl(CorrectAnswer) Then
                     Return True
                 End If
             End If
