@@ -67,7 +67,10 @@ Partial Public Module ReportingMethods
             part_xdoc.Load(Path & "\TPSession.xml")
         Catch e As Exception
             Language.TPMessageBox(e.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            part_xdoc = Nothing
+            excelApp.Quit()
         End Try
+        Try
         If part_xdoc IsNot Nothing Then
             ' Participant info is filled from the session file only when none is loaded yet.
             If part.HasParticipants = False Then FillPartInfo(part, part_xdoc)
@@ -228,7 +231,7 @@ Partial Public Module ReportingMethods
                                 ' were hidden at the start and are made visible and reused before
                                 ' any new sheet is added.
                                 n += 1
-                                If excelApp.ActiveWorkbook.Sheets.Count < n Then excelApp.ActiveWorkbook.Sheets.Add()
+                                If excelApp.ActiveWorkbook.Sheets.Count < n Then excelApp.ActiveWorkbook.Sheets.Add(After:=excelApp.ActiveWorkbook.Sheets(excelApp.ActiveWorkbook.Sheets.Count))
                                 excelApp.ActiveWindow.DisplayGridlines = False
                                 part_sheet = CType(excelApp.ActiveWorkbook.Sheets(n), Excel.Worksheet)
                                 If frmMain.m_bRightToLeft = False Then
@@ -373,11 +376,11 @@ Partial Public Module ReportingMethods
                                                 sztext = Replace(sztext, vbTab, "  ")
                                                 aQuestInfo(m).QText = sztext
                                                 ' Wrapped rows are estimated at 65 characters per
-                                                ' row, and CInt rounds. For example, 100 characters
-                                                ' gives 1.54, so 2 rows; 97 gives 1.49, so 1 row; 65
+                                                ' row, rounded up. For example, 100 characters
+                                                ' gives 1.54, so 2 rows; 97 gives 1.49, so 2 rows; 65
                                                 ' or fewer is 1 row.
                                                 If Len(sztext) > 65 Then
-                                                    numRowsUsed(m).QRowsUsed = CInt(Len(sztext) / 65)
+                                                    numRowsUsed(m).QRowsUsed = CInt(Math.Ceiling(Len(sztext) / 65))
                                                 Else
                                                     numRowsUsed(m).QRowsUsed = 1
                                                 End If
@@ -400,13 +403,13 @@ Partial Public Module ReportingMethods
                                                             aQuestInfo(m).AnswerVals(0) = ""
                                                             aQuestInfo(m).AllCorrectAns += ""
                                                         End If
-                                                        ' Drops the last space, if there is one, and then
-                                                        ' closes the bracket. With no space, Remove(-1)
-                                                        ' throws and the Catch closes the bracket instead.
+                                                        ' Drops a trailing space, if there is one, and then
+                                                        ' closes the bracket. If that fails, the Catch
+                                                        ' closes the bracket instead.
                                                         Try
-                                                            aQuestInfo(m).AllCorrectAns =
+                                                            If aQuestInfo(m).AllCorrectAns.EndsWith(" ") Then aQuestInfo(m).AllCorrectAns =
                                                                     aQuestInfo(m).AllCorrectAns.Remove(
-                                                                        aQuestInfo(m).AllCorrectAns.LastIndexOf(" "),
+                                                                        aQuestInfo(m).AllCorrectAns.Length - 1,
                                                                         1)
                                                             aQuestInfo(m).AllCorrectAns += "]"
                                                         Catch
@@ -707,8 +710,8 @@ Partial Public Module ReportingMethods
                                 ' rounded to two places. For example, CTotal 7 with GradedQuesCnt
                                 ' 9 gives 77.78%. k is still this participant's index from the
                                 ' DeviceIDList lookup.
-                                .FormulaR1C1 = Math.Round(repInfo.PartResps(k).CTotal / repInfo.GradedQuesCnt * 100, 2) &
-                                                    "%"
+                                .FormulaR1C1 = If(repInfo.GradedQuesCnt = 0, "-", Math.Round(repInfo.PartResps(k).CTotal / repInfo.GradedQuesCnt * 100, 2) &
+                                                    "%")
                             End With
 
                             startingRow = startingRow + 1
@@ -1012,6 +1015,7 @@ Partial Public Module ReportingMethods
                                                                (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (Excel.XlSaveAsAccessMode.xlNoChange), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value))
                     End If
                     excelApp.ActiveWorkbook.Close()
+                    excelApp.Quit()
                 Else
                     excelApp.Visible = True
                 End If
@@ -1085,12 +1089,30 @@ Partial Public Module ReportingMethods
                                                                (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (Excel.XlSaveAsAccessMode.xlNoChange), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value), (System.Reflection.Missing.Value))
                     End If
                     excelApp.ActiveWorkbook.Close()
+                    excelApp.Quit()
                 Else
                     excelApp.Visible = True
 
                 End If
             End If
         End If
+        Catch
+            ' The hidden Excel instance is shut down and the cursor and culture are put back
+            ' before the error is passed on to the caller.
+            If Not excelApp.Visible Then
+                excelApp.DisplayAlerts = False
+                excelApp.Quit()
+            End If
+            m_frmMain.PBar.Value = 0
+            ReleaseCOMObjects(rng)
+            ReleaseCOMObjects(part_sheet)
+            ReleaseCOMObjects(excelApp)
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            If bCultureChanged Then
+                RestoreCulture()
+            End If
+            Throw
+        End Try
 
         ' Cleanup runs on every normal exit. The cancel path inside the loop repeats it, and both
         ' must stay in step.
