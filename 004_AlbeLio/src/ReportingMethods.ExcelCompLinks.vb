@@ -20,7 +20,7 @@ Partial Public Module ReportingMethods
     Public Sub ExcelCompLinks(ByVal Path As String, Optional ByVal Bundled As Boolean = False)
         Dim xlApp As New Excel.ApplicationClass
         ' SetCulture is given the Excel UI language and reports whether it changed the culture.
-        ' Both exit paths call RestoreCulture only when this is True, so any new early exit must
+        ' Every exit path calls RestoreCulture only when this is True, so any new early exit must
         ' do the same.
         Dim bCultureSwapped As Boolean = SetCulture(xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
         Dim row As Integer
@@ -61,14 +61,22 @@ Partial Public Module ReportingMethods
         ' linked slides uses F, G and H, and its response label spans F through H.
         colLetters = "FGHI"
         CompLinks = False
-        ' Both exit paths put the cursor back to Default.
+        ' Every exit path puts the cursor back to Default.
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
         Try
-            ' A load failure is only shown to the user and is not rethrown.
+        Try
+            ' A load failure is only shown to the user and is not rethrown; Excel is closed and
+            ' the report ends.
             doc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            xlApp.Quit()
+            ReleaseCOMObjects(xlApp)
+            xlApp = Nothing
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+            If bCultureSwapped Then RestoreCulture()
+            Exit Sub
         End Try
 
         'Set up the title formats and other general formats
@@ -162,14 +170,14 @@ Partial Public Module ReportingMethods
             If FillComparativeLinkInfo(LinkInfo, doc, parts) Then
                 'Check if the question has links.  If so, flip it.
                 If LinkInfo.HasLinks Then
+                    If LinkInfo.QuesLinkInfo.Count > m_frmMain.PBar.Maximum Then m_frmMain.PBar.Maximum = LinkInfo.QuesLinkInfo.Count
                     ' Every entry is visited, including those with no links, and each one advances
                     ' the progress counter i.
                     For counter = 0 To LinkInfo.QuesLinkInfo.Count - 1
                         dataRange = "F"
 
-                        ' Any exception in this block is swallowed and the loop goes on. That
-                        ' includes a progress value above Maximum when there are more entries than
-                        ' the count attribute says.
+                        ' Any exception in this block is swallowed and the loop goes on. Maximum
+                        ' was raised above to cover every entry.
                         Try
                             m_frmMain.PBar.Value = i
                             Application.DoEvents()
@@ -199,10 +207,12 @@ Partial Public Module ReportingMethods
 
                         Application.DoEvents()
                         question = LinkInfo.QuesLinkInfo.Item(counter)
+                        questionTitle = question.QuestionNumber & ".)  " & question.QuestionText
                         ' Entries with no LinkedTo get no rows or chart, but i still advances for
                         ' them.
                         If Not question.LinkedTo Is Nothing Then
                             prevRow = row - 1
+                            counts = 0
 
                             If VB.Len(questionTitle) > 35 Then
                                 startRow = VB.Len(questionTitle) / 35
@@ -317,9 +327,8 @@ Partial Public Module ReportingMethods
                                     If linkIndex = 0 Then
                                         'first set
                                         column = LinkInfo.GUIDList.IndexOf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo(linkIndex))
-                                        ' counts is never reset between questions. It keeps the
-                                        ' largest answer count seen so far in any question, and
-                                        ' row spacing below uses it.
+                                        ' counts is reset for each question and holds this
+                                        ' question's answer count, and row spacing below uses it.
                                         If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers > counts Then counts = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers
                                         ' When LinkedTo(0) is not in GUIDList, column F stays
                                         ' empty for this question.
@@ -396,6 +405,7 @@ Partial Public Module ReportingMethods
                                         'first look to find the index of the linked question.  Necessary to accomodate flipping.
                                         column = LinkInfo.GUIDList.IndexOf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo(linkIndex - 1))
                                         If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers > counts Then counts = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers
+                                        If column >= 0 Then
                                         For j = IIf(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).ZeroBased, 0, 1) To UBound(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).AnswersCount, 1)
                                             With xlWorkSheet.Range(letter & CType(maxLength, String) & ":" & letter & CType(maxLength, String))
                                                 .HorizontalAlignment = Excel.Constants.xlLeft
@@ -408,6 +418,7 @@ Partial Public Module ReportingMethods
                                             End With
                                             maxLength = maxLength + 1
                                         Next
+                                        End If
                                     End If
                                 Next
                             End If
@@ -454,7 +465,7 @@ Partial Public Module ReportingMethods
                                 Next
 
                                 'set the overall chart properties
-                                chart.SetSourceData(xlWorkSheet.Range("A" & CType(startRow, String) & ":" & "G" & CType(startRow + CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers, String)), 2)
+                                chart.SetSourceData(xlWorkSheet.Range("A" & CType(startRow, String) & ":" & letter & CType(startRow + CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers, String)), 2)
                                 chart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).TickLabelPosition = Excel.XlTickLabelPosition.xlTickLabelPositionNone
                                 chart.HasAxis(Excel.XlAxisType.xlCategory, Missing.Value) = True
                                 chart.HasAxis(Excel.XlAxisType.xlSeries, Missing.Value) = False
@@ -489,6 +500,7 @@ Partial Public Module ReportingMethods
                                 chart.PlotArea.Border.LineStyle = Excel.XlLineStyle.xlNone
                                 chart.PlotArea.Interior.ColorIndex = Excel.XlLineStyle.xlNone
                             Else
+                                xlChart.Delete()
                                 xlChart = xlWorkSheet.ChartObjects.Add(2, titleRowIndex, 425, 230)
 
                                 chart = xlChart.Chart 'work on the series
@@ -519,7 +531,7 @@ Partial Public Module ReportingMethods
                                     xlSeries.HasDataLabels = False
                                 Next
 
-                                chart.SeriesCollection(1).XValues = "='Comparative Links'!R8C1:R14C5"
+                                chart.SeriesCollection(1).XValues = xlWorkSheet.Range("A" & CType(maxLength, String) & ":" & "E" & CType(row - 1, String))
                                 chart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).TickLabelPosition = Excel.XlTickLabelPosition.xlTickLabelPositionNone
                                 chart.HasAxis(Excel.XlAxisType.xlCategory, Missing.Value) = False
                                 chart.HasAxis(Excel.XlAxisType.xlSeries, Missing.Value) = False
@@ -611,10 +623,29 @@ Partial Public Module ReportingMethods
 
             'Close the Excel File
             xlApp.ActiveWorkbook.Close()
+            xlApp.Quit()
         Else
             'Make it visible
             xlApp.Visible = True
         End If
+        Catch
+            ' The hidden Excel instance is shut down and the cursor and culture are put back
+            ' before the error is passed on.
+            Try
+                xlApp.DisplayAlerts = False
+                xlApp.Quit()
+            Catch
+            End Try
+            ReleaseCOMObjects(xlSeries)
+            ReleaseCOMObjects(xlChart)
+            ReleaseCOMObjects(myRange)
+            ReleaseCOMObjects(xlWorkSheet)
+            ReleaseCOMObjects(xlApp)
+            xlSeries = Nothing : xlChart = Nothing : myRange = Nothing : xlWorkSheet = Nothing : xlApp = Nothing
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+            If bCultureSwapped Then RestoreCulture()
+            Throw
+        End Try
 
         ' Child COM objects are released before xlApp, and GC.Collect finalizes any remaining
         ' wrappers so the Excel process can exit once it is closed or the user closes it.
