@@ -47,6 +47,7 @@ Partial Public Module ReportingMethods
         Dim ws2 As String
         Dim ws3 As String
 
+        Try
         xmlReport = New Xml.XmlDocument
         m_frmMain.PBar.Value = 0
         System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
@@ -54,8 +55,10 @@ Partial Public Module ReportingMethods
         Try
             xmlReport.Load(Path + "\TPSession.xml")
         Catch ex As Exception
-            ' A load failure is shown in a message box but does not end the method.
+            ' A load failure is shown in a message box and the report is skipped.
             Language.TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            xmlReport = Nothing
+            CType(ExlApp, Excel._Application).Quit()
         End Try
         If (Not xmlReport Is Nothing) Then
             'session node could have a participantlist node in the case of a slideserver session 
@@ -320,6 +323,7 @@ Partial Public Module ReportingMethods
                                 CType(ExlApp.ActiveWorkbook, Excel._Workbook).SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
                             End If
                             CType(ExlApp.ActiveWorkbook, Excel._Workbook).Close()
+                            CType(ExlApp, Excel._Application).Quit()
                         Else
                             ExlApp.Visible = True
                         End If
@@ -365,6 +369,7 @@ Partial Public Module ReportingMethods
                                 CType(ExlApp.ActiveWorkbook, Excel._Workbook).SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
                             End If
                             CType(ExlApp.ActiveWorkbook, Excel._Workbook).Close()
+                            CType(ExlApp, Excel._Application).Quit()
                         Else
                             ExlApp.Visible = True
                         End If
@@ -372,6 +377,22 @@ Partial Public Module ReportingMethods
                 End With
             End With
         End If
+        Catch
+            Try
+                ExlApp.DisplayAlerts = False
+                CType(ExlApp, Excel._Application).Quit()
+            Catch
+            End Try
+            m_frmMain.PBar.Value = 0
+            ReleaseCOMObjects(Range)
+            ReleaseCOMObjects(TheXWkSht)
+            ReleaseCOMObjects(ExlApp)
+            System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
+            If (IndexCultureWasChanged) Then
+                RestoreCulture()
+            End If
+            Throw
+        End Try
 
         ' COM references are released and a collection is forced so Excel is not held open by this
         ' process. This cleanup mirrors the cancel path above.
