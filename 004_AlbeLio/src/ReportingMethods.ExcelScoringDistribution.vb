@@ -31,12 +31,13 @@ Partial Public Module ReportingMethods
         bSetCulture = SetCulture(objApp.LanguageSettings.LanguageID(MsoAppLanguageID.msoLanguageIDUI))
         Doc = New XmlDocument
         Try
-            ' A load failure is reported and Doc is cleared, which skips all sheet building. The
-            ' Excel instance created above still goes through the common cleanup below.
+            ' A load failure is reported, Excel is quit and Doc is cleared, which skips all sheet
+            ' building. The references still go through the common cleanup below.
             Doc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
             Doc = Nothing
+            objApp.Quit()
         End Try
         If Not Doc Is Nothing Then
             ' If the session has no questions element, Quesions is Nothing and the sheet gets only
@@ -337,11 +338,11 @@ Partial Public Module ReportingMethods
                             bZeroBased = False
                         End If
                         ' A missing numericresponse attribute makes the Boolean conversion throw.
-                        ' The error is swallowed and bNumResp keeps the value it held before: the
-                        ' previous question's value, or False for the first question.
+                        ' The error is swallowed and bNumResp is set to False for that question.
                         Try
                             bNumResp = Question.GetAttribute("numericresponse")
                         Catch ex As Exception
+                            bNumResp = False
                         End Try
 
                         ' DoEvents lets the form handle the cancel button, which sets
@@ -408,7 +409,7 @@ Partial Public Module ReportingMethods
                                         ' 1, 3 and 10.
                                         If strChar = "0" AndAlso Not bZeroBased Then
                                             lnAnsPtr(10) += 1
-                                        ElseIf IsNumeric(CInt(strChar)) Then
+                                        ElseIf strChar Like "#" Then
                                             lnAnsPtr(strChar) += 1
                                         End If
                                     Next lnCount
@@ -947,6 +948,7 @@ Partial Public Module ReportingMethods
                 ' The bundled workbook is closed after saving, while the on-screen path leaves it
                 ' open for the user.
                 objApp.ActiveWorkbook.Close()
+                objApp.Quit()
             Else
                 objApp.Visible = True
             End If
