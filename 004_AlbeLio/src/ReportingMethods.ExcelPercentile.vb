@@ -1,6 +1,7 @@
 Imports System.Xml
 Imports System.IO
 Imports System.Drawing.Color
+Imports System.Linq
 
 Partial Public Module ReportingMethods
 
@@ -44,9 +45,11 @@ Partial Public Module ReportingMethods
         Dim iSheet As Integer
 
         Try
-            ' Load errors are swallowed, so the later steps run against the document as it stands.
+            ' If the file cannot be loaded, method is cleared, Excel is quit and no report is built.
             method.Load(Path & "\TPSession.xml")
         Catch ex As Exception
+            method = Nothing
+            objExcel.Quit()
         End Try
 
         If Not method Is Nothing Then
@@ -186,6 +189,7 @@ Partial Public Module ReportingMethods
                     ' Closing after the save leaves no workbook open in the hidden instance. The
                     ' file is named by m_iReportBundNum.
                     CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close()
+                    objExcel.Quit()
                 Else
                     objExcel.Visible = True
                 End If
@@ -215,15 +219,16 @@ Partial Public Module ReportingMethods
                         CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
                     End If
                     CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close()
-                    Exit Sub
+                    objExcel.Quit()
+                    GoTo ReleaseExcel
                 Else
                     objExcel.Visible = True
-                    Exit Sub
+                    GoTo ReleaseExcel
                 End If
             End If
 
             ' Inside this block GradedQuesCnt is always above zero, because the
-            ' no-graded-questions branch exits. This makes the percent-correct division safe.
+            ' no-graded-questions branch jumps past it. This makes the percent-correct division safe.
             If RI.HasResponses Then
 
                 If PartList.HasParticipants Then
@@ -276,7 +281,7 @@ Partial Public Module ReportingMethods
 
                     Try
                         'The part below is getting the total number of columns, they keep +1
-                        m_frmMain.PBar.Value = (Percentiles.Length * (PartList.DeviceIDList.Count))
+                        m_frmMain.PBar.Maximum = (Percentiles.Length * (PartList.DeviceIDList.Count))
                         System.Windows.Forms.Application.DoEvents()
                     Catch exIgnore As Exception
                     End Try
@@ -442,10 +447,10 @@ Partial Public Module ReportingMethods
                         .Merge()
                         .Font.Bold = True
 
-                        If lstScores(0) = lstScores(lstScores.Count - 1) Then
-                            .FormulaR1C1 = DISPLAYTEXT("PercentileNoResults")
-                        Else
+                        If lstScores.Count > 0 AndAlso lstScores.Min() = lstScores.Max() Then
                             .FormulaR1C1 = DISPLAYTEXT("PercentileSameScore")
+                        Else
+                            .FormulaR1C1 = DISPLAYTEXT("PercentileNoResults")
                         End If
 
                     End With
@@ -471,6 +476,7 @@ Partial Public Module ReportingMethods
                         CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
                     End If
                     CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close()
+                    objExcel.Quit()
                 Else
                     objExcel.Visible = True
                 End If
@@ -479,6 +485,7 @@ Partial Public Module ReportingMethods
 
         End If
 
+ReleaseExcel:
         'Release Excel objects
         m_frmMain.PBar.Value = 0
         ' Each interop reference is released and the collector run so the Excel process can exit
