@@ -17,7 +17,7 @@ Partial Public Module ReportingMethods
 
     ''' <summary>
     ''' Sorts the caller's list in place and uses rank P/100*(n+1). For P=50 and 4 scores the rank
-    ''' is 2.5, giving half the gap between the first and second sorted scores added to the smaller
+    ''' is 2.5, giving half the gap between the second and third sorted scores added to the smaller
     ''' of the two.
     ''' </summary>
     Public Function ReturnPercentileValue(ByVal P As Double, ByRef ScoresList As List(Of Double)) As Double
@@ -41,15 +41,17 @@ Partial Public Module ReportingMethods
 
         If dFraction > 0 Then
             dWhole = dRank - dFraction
-            If dWhole >= 2 Then
-                dResult = dFraction * Math.Abs(ScoresList(CInt(dWhole - 1)) - ScoresList(CInt(dWhole - 2))) + Math.Min(ScoresList(CInt(dWhole - 2)), ScoresList(CInt(dWhole - 1)))
+            If dWhole >= iCount AndAlso iCount > 0 Then
+                dResult = ScoresList(iCount - 1)
+            ElseIf dWhole >= 2 Then
+                dResult = dFraction * Math.Abs(ScoresList(CInt(dWhole)) - ScoresList(CInt(dWhole - 1))) + Math.Min(ScoresList(CInt(dWhole - 1)), ScoresList(CInt(dWhole)))
             ElseIf dWhole = 1 Then
-                dResult = dFraction * ScoresList(0)
+                dResult = dFraction * Math.Abs(ScoresList(1) - ScoresList(0)) + ScoresList(0)
             Else
                 dResult = 0
             End If
         ElseIf dRank >= 1 Then
-            dResult = ScoresList(CInt(dRank - 1))
+            dResult = ScoresList(CInt(Math.Min(dRank, iCount) - 1))
         Else
             dResult = 0
         End If
@@ -67,7 +69,7 @@ Partial Public Module ReportingMethods
 
     Private Sub SetExcelFontFormat(ByRef oSheet As Microsoft.Office.Interop.Excel.Worksheet)
         oSheet.Cells.Font.Size = 10
-        oSheet.Cells.Font.FontStyle = "Arial Unicode MS"
+        oSheet.Cells.Font.Name = "Arial Unicode MS"
         oSheet.Columns.RowHeight = 12.75
     End Sub
 
