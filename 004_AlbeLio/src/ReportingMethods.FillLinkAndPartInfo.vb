@@ -54,7 +54,7 @@ Partial Public Module ReportingMethods
             Return False
         End Try
 
-        If xmlelement.HasChildNodes Then
+        If xmlelement IsNot Nothing AndAlso xmlelement.HasChildNodes Then
             count = 1
             For Each element In xmlelement.ChildNodes
 
@@ -254,6 +254,7 @@ Partial Public Module ReportingMethods
                         PartList.HeaderIndex.Add(DISPLAYTEXT.Item(tempelement.InnerText))
                         PartList.HeaderTypes.Add(tempelement.GetAttribute("type"))
                         PartList.HeaderNameHash.Add(DISPLAYTEXT.Item(tempelement.InnerText), headercount)
+                        headercount += 1
                     Else
                         ' Skips a header already present exactly, in all lower case or in all
                         ' upper case.
@@ -261,9 +262,9 @@ Partial Public Module ReportingMethods
                             PartList.HeaderIndex.Add(tempelement.InnerText)
                             PartList.HeaderTypes.Add(tempelement.GetAttribute("type"))
                             PartList.HeaderNameHash.Add(tempelement.InnerText, headercount)
+                            headercount += 1
                         End If
                     End If
-                    headercount += 1
                 Next
                 partheaders = tempITEMS.SelectSingleNode("participants")
                 partcounter = 1
@@ -290,6 +291,8 @@ Partial Public Module ReportingMethods
                         ReDim Preserve PartList.Participant(UBound(PartList.Participant)).Pfields(PartList.HeaderNameHash.Count - 1)
                         partlistint = UBound(PartList.Participant)
                         PartList.Participant(UBound(PartList.Participant)).ID = partID
+                    Else
+                        partlistint = PartList.DeviceIDList.IndexOf(partID)
                     End If
                     If PartList.HeaderNameHash.Contains(DISPLAYTEXT.Item("Device ID")) Then
                         PartList.Participant(partlistint).Pfields(PartList.HeaderNameHash.Item(DISPLAYTEXT.Item("Device ID"))) = PartList.Participant(partlistint).ID
