@@ -39,6 +39,12 @@ Partial Public Module ReportingMethods
             xmldoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            app.Quit()
+            ReleaseCOMObjects(app)
+            app = Nothing
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If bCultureSet Then RestoreCulture()
+            Exit Sub
         End Try
 
         'Populate scoring information (for first name and last name)
@@ -209,8 +215,8 @@ Partial Public Module ReportingMethods
                         .HorizontalAlignment = OfficeConst.xlleft
                         .Merge()
                         ' Vertical tabs are dropped and tabs become two spaces before the text is
-                        ' written to the cell.
-                        .FormulaR1C1 = xfeed.InnerText.Replace(vbVerticalTab, "").Replace(vbTab, "  ")
+                        ' written to the cell as literal text.
+                        .FormulaR1C1 = "'" & xfeed.InnerText.Replace(vbVerticalTab, "").Replace(vbTab, "  ")
                         ' -4160 is xlTop, so wrapped text starts at the top of the merged block.
                         .VerticalAlignment = -4160
                         .WrapText = True
@@ -274,8 +280,9 @@ Partial Public Module ReportingMethods
             End If
 
 
-            ' A bundled workbook is closed after saving and never shown.
+            ' A bundled workbook is closed after saving and never shown, and Excel is quit.
             app.ActiveWorkbook.Close()
+            app.Quit()
         Else
             app.Visible = True
         End If
