@@ -46,11 +46,15 @@ Partial Public Module ReportingMethods
 
 
         Try
-            ' A load failure is only shown. The method carries on with the document as it stands
-            ' after the failed load.
+            ' A load failure is shown, Excel is quit and the method returns.
             xmlDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            ExcelApp.Quit()
+            ReleaseCOMObjects(ExcelApp)
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            If blnReCultured Then RestoreCulture()
+            Exit Sub
         End Try
 
         Dim currentWorksheet As Excel.Worksheet
@@ -60,6 +64,7 @@ Partial Public Module ReportingMethods
         Dim params As TPReportsOther.ParticipantList
         Dim tempReturn As String
 
+        Try
         ExcelApp.Workbooks.Add()
         'Set initial worksheet names to match the report
         Dim m_sTabName As String = CheckReportNameLength(Language.DISPLAYTEXT.Item("TabName"))
@@ -721,12 +726,29 @@ Partial Public Module ReportingMethods
                 ExcelApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
             End If
             ExcelApp.ActiveWorkbook.Close()
+            ExcelApp.Quit()
         Else
             ' In this case the workbook stays open and Excel is handed over to the user instead of
             ' being closed.
             ExcelApp.Visible = True
         End If
         '*** End
+        Catch
+            Try
+                ExcelApp.DisplayAlerts = False
+                ExcelApp.Quit()
+            Catch
+            End Try
+            m_frmMain.PBar.Value = 0
+            ReleaseCOMObjects(tempRange)
+            ReleaseCOMObjects(currentWorksheet)
+            ReleaseCOMObjects(ExcelApp)
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            If blnReCultured Then
+                RestoreCulture()
+            End If
+            Throw
+        End Try
 
         m_frmMain.PBar.Value = 0
 
