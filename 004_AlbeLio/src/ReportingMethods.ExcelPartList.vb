@@ -37,6 +37,8 @@ Partial Public Module ReportingMethods
             xmlDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            xmlDoc = Nothing
+            App.Quit()
         End Try
         If xmlDoc IsNot Nothing Then
             ' Participant info is filled from the session file only when it has not been loaded
@@ -212,7 +214,7 @@ Partial Public Module ReportingMethods
                     Clipboard.SetDataObject("")
                 Next
 
-                Wsheet.Range("A6:Z6").Font.Bold = True
+                Wsheet.Rows(6).Font.Bold = True
 
                 Wsheet.Cells(1, 1).Select()
                 App.ActiveWindow.DisplayGridlines = False
@@ -239,6 +241,7 @@ Partial Public Module ReportingMethods
                         App.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", AccessMode:=Excel.XlSaveAsAccessMode.xlNoChange)
                     End If
                     App.ActiveWorkbook.Close()
+                    App.Quit()
                 Else
                     App.Visible = True
                 End If
@@ -274,6 +277,7 @@ Partial Public Module ReportingMethods
                         App.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", AccessMode:=Excel.XlSaveAsAccessMode.xlNoChange)
                     End If
                     App.ActiveWorkbook.Close()
+                    App.Quit()
                 Else
                     App.Visible = True
                 End If
