@@ -32,9 +32,9 @@ Partial Public Module ReportingMethods
         ' the no-questions path, the cancel path and the normal end.
         bCultureChanged = SetCulture(oApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
 
-        ' aResponses gets one slot per participant looped over, since each pass adds one at the
-        ' end. The last slot always belongs to the current participant, so a non-attendee flag
-        ' lands at that participant's loop index.
+        ' aResponses gets one slot per participant row written, since each written row adds one at
+        ' the end. The last slot always belongs to the current row, so a non-attendee flag lands
+        ' at that row's index.
         ReDim aResponses(0)
 
         Dim oXML As New Xml.XmlDocument
@@ -57,6 +57,8 @@ Partial Public Module ReportingMethods
         Try
             oXML.Load(Path & "\TPSession.xml")
         Catch ex As Exception
+            oXML = Nothing
+            oApp.Quit()
         End Try
 
 
@@ -296,9 +298,12 @@ Partial Public Module ReportingMethods
                 Else
                     WriteString = WriteString & IIf(ShowTimesPResults = True, vbTab & DISPLAYTEXT("TotRespTime") & vbCrLf, vbCrLf)
                 End If
+                If ShowTimesPResults = True Then
+                    CurrChar += 2
+                End If
 
 
-                m_frmMain.PBar.Maximum = ReportInfo.PartResps.Length
+                m_frmMain.PBar.Maximum = UBound(ParticipantInfo.Participant, 1) + 1
 
                 Dim partlist As Integer = 0
                 For inte As Integer = 0 To UBound(ParticipantInfo.Participant, 1)
@@ -425,13 +430,12 @@ Partial Public Module ReportingMethods
 
                             If ShowTimesPResults = True Then
                                 WriteString = WriteString & vbTab & CStr(Math.Round(ReportInfo.PartResps(GetPartID).TotalRespTime, 2))
-                                CurrChar += 2
                             End If
 
                             WriteString = WriteString + vbCrLf
+                            ReDim Preserve aResponses(UBound(aResponses) + 1)
                         End If
                     End If
-                    ReDim Preserve aResponses(UBound(aResponses) + 1)
                 Next
 
                 'Vote Weight needs to be set to text so ID starting with 0's are not messed up.
@@ -619,6 +623,7 @@ Partial Public Module ReportingMethods
                     End If
 
                     oApp.ActiveWorkbook.Close()
+                    oApp.Quit()
                 Else
                     oApp.Visible = True
                 End If
@@ -676,6 +681,7 @@ Partial Public Module ReportingMethods
                     End If
 
                     oApp.ActiveWorkbook.Close()
+                    oApp.Quit()
                 Else
                     oApp.Visible = True
                 End If
