@@ -68,6 +68,14 @@ Partial Public Module ReportingMethods
             XMLd.Load(Path & "\TPSession.xml")
         Catch VarEx As Exception
             Language.TPMessageBox(VarEx.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            Excel.Quit()
+            TPReportsOther.ReleaseCOMObjects(Excel)
+            Excel = Nothing
+            XMLd = Nothing
+            GC.Collect()
+            Cursor.Current = Cursors.Default
+            If bCultureChanged Then TPReportsOther.RestoreCulture()
+            Exit Sub
         End Try
         With Excel
             .Workbooks.Add()
@@ -672,7 +680,7 @@ Partial Public Module ReportingMethods
                                                 chtObj.Chart.SetSourceData(Sheet.Range("A" & CStr(LastColumn) & ":" & Mid("ABCDEFGHIJKLMNOPQRSTUVWXYZ", AnswerLength, 1) & CStr(FoundLoc - 1)), 1)
 
                                                 ' Set the x-axis data series
-                                                For i = 1 To UBound(Struct.GroupIndex)
+                                                For i = 1 To UBound(Struct.GroupIndex) + 1
                                                     ' LastColumn - 1 is the answer header row, so the
                                                     ' category labels are the answer texts or match
                                                     ' counts.
@@ -779,6 +787,7 @@ Partial Public Module ReportingMethods
             End If
             'Closes the saved Excel workbook
             Excel.ActiveWorkbook.Close()
+            Excel.Quit()
         Else
             ' A shown workbook stays open for the user, so Excel is made visible and not quit.
             Excel.Visible = True
