@@ -55,6 +55,7 @@ Public Class TPOrangePanel
         ' The 18 pixel pen is centred on the client edge, so only about 9 pixels of it show inside
         ' the panel.
         gfx.DrawRectangle(newPen, panelRectangle)
+        newPen.Dispose()
 
         'Second line of the 3D rounded panel.
         Dim newPen2 As System.Drawing.Pen = New System.Drawing.Pen(Color.FromArgb(244, 149, 59))
@@ -63,6 +64,7 @@ Public Class TPOrangePanel
         ' The 6 inset and the 13 shrink keep the 5 pixel line inside that band. On a 200 wide
         ' panel its sides sit at 6 and 193.
         DrawRoundedRectangle(gfx, 6, 6, Me.ClientRectangle.Width - 13, Me.ClientRectangle.Height - 13, 25, newPen2)
+        newPen2.Dispose()
 
     End Sub
 
