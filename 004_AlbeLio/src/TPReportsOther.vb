@@ -421,9 +421,12 @@ Public Module TPReportsOther
 
             Dim zip As New Zip
             zip.UnlockComponent("YOUR_CHILKAT_UNLOCK_CODE") ' Unlock code for ChilkatZip routine
-            ' True means only that no exception was thrown while opening, extracting and closing.
-            zip.OpenZip(ZipPath)
-            zip.Extract(ExtractPath) ' Do it all
+            ' True means the archive was opened and extracted and no exception was thrown.
+            If Not zip.OpenZip(ZipPath) Then Return False
+            If Not zip.Extract(ExtractPath) Then ' Do it all
+                zip.CloseZip()
+                Return False
+            End If
             zip.CloseZip()
             zip = Nothing
             Return True
@@ -669,8 +672,10 @@ Public Module TPReportsOther
                             xChild.InnerText = CXMLStr(sResponses(i))
                             If Not bLocationsSet Then
                                 sLocations(i, 0) = sValues(0)
-                                sLocations(i, 1) = sValues(1)
-                                sLocations(i, 2) = sValues(2)
+                                If UBound(sValues) >= 2 Then
+                                    sLocations(i, 1) = sValues(1)
+                                    sLocations(i, 2) = sValues(2)
+                                End If
                             End If
                         Next
                         bLocationsSet = True
@@ -761,13 +766,12 @@ Public Module TPReportsOther
             End If
             conn.Close()
             connSub.Close()
-            ' The old database files are removed only after all tables were read and both
-            ' connections closed, so the files are no longer held open.
+            ' The old database files are removed only after the new session document is saved
+            ' and both connections closed, so the files are no longer held open.
             For i = 0 To UBound(sFiles)
                 If sFiles(i).Length > 2 Then
                     Select Case LCase(Right(sFiles(i), 3))
                         Case "bak", "dcx", "dbc", "dbt", "dbf", "fpt", "cdx", "dct", "tbk"
-                            File.Delete(sFiles(i))
                         Case "xls"
                             ' When several .xls files exist, the last one listed is used.
                             sXLSPath = sFiles(i)
@@ -782,7 +786,7 @@ Public Module TPReportsOther
                 xlSheet.Unprotect()
                 ' Copies rows 2 to the last used row in columns A to T, skipping the header row.
                 ' The clipboard text is tab-separated with CRLF line ends.
-                xlSheet.Columns.Range("A2:T" & CStr(xlSheet.UsedRange.Rows.Count)).Copy()
+                xlSheet.Columns.Range("A2:T" & CStr(Math.Max(2, xlSheet.UsedRange.Rows.Count))).Copy()
                 oData = CType(Clipboard.GetDataObject(), DataObject)
                 sClipText = CStr(oData.GetData("System.String", True))
                 ' A sheet holding nothing but line breaks and tabs counts as having no
@@ -839,7 +843,26 @@ Public Module TPReportsOther
             xWriter.WriteEndDocument()
             xWriter.Close()
             xWriter = Nothing
+            For i = 0 To UBound(sFiles)
+                If sFiles(i).Length > 2 Then
+                    Select Case LCase(Right(sFiles(i), 3))
+                        Case "bak", "dcx", "dbc", "dbt", "dbf", "fpt", "cdx", "dct", "tbk"
+                            File.Delete(sFiles(i))
+                    End Select
+                End If
+            Next
         Catch ex As Exception
+            conn.Close()
+            connSub.Close()
+            If Not xlApp Is Nothing Then
+                Try
+                    xlApp.DisplayAlerts = False
+                    xlApp.Quit()
+                Catch
+                End Try
+                ReleaseCOMObjects(xlSheet)
+                ReleaseCOMObjects(xlApp)
+            End If
             Language.TPMessageBox(ex.ToString(), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         End Try
         conn = Nothing
@@ -923,8 +946,8 @@ Public Module TPReportsOther
         xParentNode = CType(xDoc.SelectSingleNode("session").SelectSingleNode("participantlist"), Xml.XmlElement)
         xParentNode.SetAttribute("plistversion", "2008")
         Dim iAnswerCount As Integer
-        ' iAnswerCount keeps the participant count from before conversion, and the per-question
-        ' step that adds participants compares against it.
+        ' iAnswerCount starts at the participant count from before conversion and grows as
+        ' participants are added; the per-question step that adds participants compares against it.
         iAnswerCount = CInt(xParentNode.SelectSingleNode("participants").Attributes("count").Value)
 
         'remove location and asign begining from list
@@ -1247,7 +1270,7 @@ Public Module TPReportsOther
                 sTimeValues = Split(sTimes, ";")
                 'Add needed patipants
                 For i As Integer = 1 To sGroups.Length - 1 - iAnswerCount
-                    ' Runs once for each slot beyond the participant count read before conversion.
+                    ' Runs once for each slot beyond the current participant count.
                     ' Four elements from Split and two participants give one new participant with
                     ' the next "ID<n>".
                     xSubNode = CType(xDoc.SelectSingleNode("session").SelectSingleNode("participantlist").SelectSingleNode("participants"), XmlElement)
@@ -1258,6 +1281,7 @@ Public Module TPReportsOther
                     xSubNode.AppendChild(xPartNode)
                     PList.Add("ID" & iPartIndex)
                     iPartIndex += 1
+                    iAnswerCount += 1
                 Next
                 ' Slot i is paired with PList(i), so PList must list participants in the same
                 ' order as the response slots. An empty slot or "-" writes no response element.
@@ -1268,7 +1292,7 @@ Public Module TPReportsOther
                             ' LTrimZeros strips leading zeros and upper-cases the id, so "007" is
                             ' written as "7" and "id5" as "ID5".
                             xSubNode.SetAttribute("id", LTrimZeros(CStr(PList(i))))
-                            If Not sTimeValues Is Nothing Then
+                            If Not sTimeValues Is Nothing AndAlso i <= UBound(sTimeValues) Then
                                 xSubNode.SetAttribute("time", sTimeValues(i))
                             Else
                                 xSubNode.SetAttribute("time", "0")
