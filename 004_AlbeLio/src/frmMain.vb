@@ -153,8 +153,8 @@ Public Class frmMain
   ''' </summary>
   Private m_bChecked As Boolean = False
 
-  Declare Function OpenIcon Lib "user32" Alias "OpenIcon" (ByVal hwnd As Long) As Long
-  Declare Function SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hwnd As Long) As Long
+  Declare Function OpenIcon Lib "user32" Alias "OpenIcon" (ByVal hwnd As IntPtr) As Integer
+  Declare Function SetForegroundWindow Lib "user32" Alias "SetForegroundWindow" (ByVal hwnd As IntPtr) As Integer
   ''' <summary>
   ''' STAThread is required for Windows Forms and for the COM calls into Office and the file
   ''' dialogs.
@@ -674,6 +674,7 @@ Public Class frmMain
       xmlReport.Load(USERAPPDATA & "\Current Report\TPSession.xml")
     Catch ex As Exception
       xmlReport = Nothing
+      m_bOnHold = False
       Language.TPMessageBox(Language.DISPLAYTEXT("ChgStepNoData"), Language.DISPLAYTEXT("tabReports"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
       Return False
     End Try
@@ -823,10 +824,10 @@ Public Class frmMain
       Try
         Dim COMException As New System.Runtime.InteropServices.COMException
 
-        COMException = ex.GetBaseException
-        ' One specific COM error code gets the localized AddWorkbookError text. Any other COM
-        ' error shows the full exception text.
-        If COMException.ErrorCode = -2147319784 Then
+        COMException = TryCast(ex.GetBaseException, System.Runtime.InteropServices.COMException)
+        ' One specific COM error code gets the localized AddWorkbookError text. Any other error,
+        ' COM or not, shows the full exception text.
+        If COMException IsNot Nothing AndAlso COMException.ErrorCode = -2147319784 Then
           Language.TPMessageBox(Language.DISPLAYTEXT("AddWorkbookError"), Language.DISPLAYTEXT("tabReports"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
           Exit Try
         End If
@@ -841,6 +842,7 @@ Public Class frmMain
 
     ' This cleanup runs after normal completion and after a caught error, but not after the cancel
     ' exit above, which restores the controls itself.
+    mnuItemSelNewSess.Enabled = True
     aLeafNames = Nothing
     aBundleNames = Nothing
     m_bALeafChecked = False
@@ -1318,8 +1320,8 @@ Public Class frmMain
     ' With no matching window this returns and the caller keeps running. Otherwise End below
     ' terminates this instance.
     If lpClassName = 0 Then Exit Sub
-    iSts = OpenIcon(lpClassName)
-    iSts = SetForegroundWindow(lpClassName)
+    iSts = OpenIcon(New IntPtr(lpClassName))
+    iSts = SetForegroundWindow(New IntPtr(lpClassName))
 
     End 'This is the only exit!
 #End Region
@@ -2022,15 +2024,15 @@ Public Class frmMain
         If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPart").Checked = False Then
           If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPartADet").Checked = False Then
             If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPartRDet").Checked = False Then
-              If ReportTree.Nodes.Item("nStdReps").Nodes.Item("nIndStds").Checked = False Then
-                If ReportTree.Nodes.Item("nCompScoringReps").Nodes.Item("nIndScor").Checked = False Then
+              If ReportTree.Nodes.Item("nStdReps") Is Nothing OrElse ReportTree.Nodes.Item("nStdReps").Nodes.Item("nIndStds").Checked = False Then
+                If ReportTree.Nodes.Item("nCompScoringReps") Is Nothing OrElse ReportTree.Nodes.Item("nCompScoringReps").Nodes.Item("nIndScor").Checked = False Then
                   If ReportTree.Nodes.Item("nDemoReps").Nodes.Item("nGraphComp").IsSelected = False Then
                     If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPart").IsSelected = False Then
                       If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPartADet").IsSelected = False Then
                         If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPartRDet").IsSelected = False Then
-                          If ReportTree.Nodes.Item("nStdReps").Nodes.Item("nIndStds").IsSelected = False Then
+                          If ReportTree.Nodes.Item("nStdReps") Is Nothing OrElse ReportTree.Nodes.Item("nStdReps").Nodes.Item("nIndStds").IsSelected = False Then
                             If ReportTree.Nodes.Item("nResPartReps").Nodes.Item("nResPartRDet").IsSelected = False Then
-                              If ReportTree.Nodes.Item("nStdReps").Nodes.Item("nIndStds").IsSelected = False Then
+                              If ReportTree.Nodes.Item("nStdReps") Is Nothing OrElse ReportTree.Nodes.Item("nStdReps").Nodes.Item("nIndStds").IsSelected = False Then
                                 ChkPrintPageBreaks.Visible = False
                                 Exit Sub
                               End If
@@ -2071,7 +2073,7 @@ Public Class frmMain
       'Set the report Generation Method to FALSE and reset the cancel property
       'after the report has been generated. 
       BtnGenReport.Text = Language.DISPLAYTEXT("BtnGenReport")
-      BtnGenReport.Enabled = False
+      BtnGenReport.Enabled = AnyNodesChecked()
       PBar.Visible = False
 #End Region
     End If
@@ -2155,8 +2157,10 @@ Public Class frmMain
       If IO.File.Exists(sDir & "\TPSession.xml") Then
         IO.File.Delete(sDir & "\TPSession.xml")
       End If
-      If IO.File.Exists(USERAPPDATA & "\Current Session\TPSession.xml") Then
-        IO.File.Copy(USERAPPDATA & "\Current Session\TPSession.xml", sDir & "\TPSession.xml")
+      Dim sCurSessionPath As String = USERAPPDATA & "\Current Session\TPSession.xml"
+      If m_bCurSessionInTemp Then sCurSessionPath = System.IO.Path.GetTempPath & "Turning Technologies\TestingPoint\Current Session\TPSession.xml"
+      If IO.File.Exists(sCurSessionPath) Then
+        IO.File.Copy(sCurSessionPath, sDir & "\TPSession.xml")
       End If
     Else
       If optSessions.Checked = True Then
@@ -2256,11 +2260,11 @@ Public Class frmMain
         Case Keys.K
           If e.Control Then mnuItemChkAll_Click(sender, e)
         Case Keys.G
-          ' Ctrl+G only starts generation, never cancels. The check is against the English caption
-          ' "CANCEL".
+          ' Ctrl+G only starts generation, never cancels. The check is against the localized cancel
+          ' caption.
           If e.Control Then
             'This is to make senseof pressing G again when the Selected SessionsItem is the last Item in the lixt.
-            If BtnGenReport.Text.ToUpper <> "CANCEL" Then
+            If BtnGenReport.Text <> Language.DISPLAYTEXT("GenRepCanc") Then
               BtnGenReport_Click(sender, e)
             End If
           End If
