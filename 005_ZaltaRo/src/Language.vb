@@ -16,6 +16,8 @@ Module Language
     Private COMMONAPPDATA As String = _
     Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\AlvaTra\DraleZa"
 
+    Private Declare Function DestroyIcon Lib "user32.dll" (ByVal hIcon As IntPtr) As Boolean
+
 #Region "Public Shared Properties"
     ''' <summary>
     ''' Numbering starts at 1, so Dutch is 2 through Arabic 11. Inserting a member shifts every
@@ -76,7 +78,14 @@ Module Language
         oForm.RightToLeft = RightToLeft.Yes     'set flag for form's text to be reversed and right-to-left
         Try
             Dim bIcon As Bitmap = oForm.Icon.ToBitmap() 'reverse form icon
-            oForm.Icon = System.Drawing.Icon.FromHandle(bIcon.GetHicon())
+            Dim hIcon As IntPtr = bIcon.GetHicon()
+            oForm.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+            bIcon.Dispose()
+            ' Mono has no user32 DestroyIcon; the icon is set by then, so the call may fail alone.
+            Try
+                DestroyIcon(hIcon)
+            Catch excDestroy As Exception
+            End Try
         Catch excIcon As Exception
             ' An icon that can't be converted leaves the form's icon as it was and doesn't stop
             ' the controls being processed.
@@ -122,9 +131,9 @@ Module Language
         For Each oControl In oContainer.Controls
             oControl.RightToLeft = RightToLeft.Yes  'this piece checks out for all controls
             If (oControl.Anchor And AnchorStyles.Left) = AnchorStyles.Left Then 'Anchored Left? ReAnchor Anchor Right
-                If (Not oControl.Anchor And -1) <> 0 Then
+                If (oControl.Anchor And AnchorStyles.Right) <> AnchorStyles.Right Then
                     ' Swaps Left for Right and keeps the other sides, e.g. Top|Left becomes
-                    ' Top|Right. A control anchored Left|Right ends up anchored Right only.
+                    ' Top|Right. A control anchored Left|Right keeps both anchors.
                     oControl.Anchor = (oControl.Anchor Or AnchorStyles.Right) And Not AnchorStyles.Left
                 End If
             Else
@@ -210,9 +219,9 @@ Module Language
                             m_eLangSelection = LangSelection.Arabic
                     End Select
 
-                    ' A missing activate element, or a child that isn't an element, throws, and
-                    ' the catch restores English.
-                    For Each oNode In (oDOM.DocumentElement.SelectSingleNode("activate")).ChildNodes
+                    ' Only element children are read, so comments are skipped. A missing
+                    ' activate element throws, and the catch restores English.
+                    For Each oNode In (oDOM.DocumentElement.SelectSingleNode("activate")).SelectNodes("*")
                         ' Item assignment adds or overwrites, so file entries replace the English
                         ' defaults by key, keys absent from the file keep their English text, and
                         ' a duplicate key keeps the last value.
@@ -221,6 +230,7 @@ Module Language
                 End If
             Catch ex As Exception
                 Console.WriteLine(ex.ToString())
+                m_eLangSelection = LangSelection.English
                 SetEnglish()
             End Try
         ElseIf File.Exists(COMMONAPPDATA & "\Language.xml") Then
@@ -256,12 +266,13 @@ Module Language
                             m_eLangSelection = LangSelection.Arabic
                     End Select
 
-                    For Each oNode In (oDOM.DocumentElement.SelectSingleNode("activate")).ChildNodes
+                    For Each oNode In (oDOM.DocumentElement.SelectSingleNode("activate")).SelectNodes("*")
                         DISPLAYTEXT.Item(oNode.GetAttribute("Key")) = oNode.InnerText
                     Next
                 End If
             Catch ex As Exception
                 Console.WriteLine(ex.ToString())
+                m_eLangSelection = LangSelection.English
                 SetEnglish()
             End Try
         End If
@@ -469,11 +480,11 @@ Module Language
         Dim result As DialogResult
 
         If m_bRightToLeft Then
-            ' RtlReading lays the box text out right to left. The other branch passes
-            ' ServiceNotification instead, so the two differ by more than direction.
+            ' RtlReading lays the box text out right to left. The other branch passes no
+            ' options, so the two differ only by direction.
             result = MessageBox.Show(text, caption, buttons, icon, defaultButton, MessageBoxOptions.RtlReading, False)
         Else
-            result = MessageBox.Show(text, caption, buttons, icon, defaultButton, MessageBoxOptions.ServiceNotification, False)
+            result = MessageBox.Show(text, caption, buttons, icon, defaultButton)
         End If
 
         Return result

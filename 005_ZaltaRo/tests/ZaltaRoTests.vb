@@ -205,6 +205,23 @@ Public Class ZaltaRoTests
         f.Close()
     End Sub
 
+    ' A hand-edited language file with a comment among its strings is still read.
+    <Fact>
+    Public Sub LanguageFileWithACommentIsRead()
+        Dim fAppData As FieldInfo = GetType(Language).GetField("APPDATA", BindingFlags.NonPublic Or BindingFlags.Static)
+        Dim sAppData As String = CStr(fAppData.GetValue(Nothing))
+        fAppData.SetValue(Nothing, Dir)
+        File.WriteAllText(Path.Combine(Dir, "Language.xml"), "<Language Type=""French-EU""><activate><!-- edited --><String Key=""Next"">Suivant</String></activate></Language>")
+        Try
+            Language.InitLanguage()
+            Assert.Equal({"French", "Suivant"}, {Language.m_eLangSelection.ToString, CStr(Language.DISPLAYTEXT("Next"))})
+        Finally
+            fAppData.SetValue(Nothing, sAppData)
+            Language.m_eLangSelection = Language.LangSelection.English
+            Language.InitLanguage()
+        End Try
+    End Sub
+
     Private Shared Function FreePort() As Integer
         Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
         l.Start()
