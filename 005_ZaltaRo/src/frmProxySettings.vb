@@ -192,7 +192,8 @@ Public Class frmProxySettings
 
                 If chkAuth.Checked = True Then
                     oProxy.Credentials = New System.Net.NetworkCredential(txtuser.Text, txtpass.Text, txtdomain.Text)
-
+                Else
+                    oProxy.Credentials = Nothing
                 End If
 
             Catch ex As Exception
