@@ -179,7 +179,7 @@ Public Class QPAnswer
                For Each oImageNode In oNode.ChildNodes
                   ' Each file name is stored with the QPParser.m_oPath prefix and with forward
                   ' slashes turned into backslashes, so images/a.png becomes m_oPath\images\a.png.
-                  ' Save writes the stored name unchanged, prefix included.
+                  ' Save writes the stored name with that prefix taken off again.
                   AddImage(QPParser.m_oPath & "\" & oImageNode.Attributes("filename").Value.ToString.Replace("/", "\"))
                Next
          End Select
@@ -225,6 +225,7 @@ Public Class QPAnswer
       Dim oRoot As XmlElement
       Dim oElement As XmlElement
       Dim Image As String
+      Dim Prefix As String = QPParser.m_oPath & "\"
 
       oRoot = oDoc.CreateElement("images")
       ' The count attribute is not used on load, which walks the image child elements instead.
@@ -232,7 +233,11 @@ Public Class QPAnswer
 
       For Each Image In _Images
          oElement = oDoc.CreateElement("image")
-         oElement.SetAttribute("filename", Image)
+         If Image.StartsWith(Prefix) Then
+            oElement.SetAttribute("filename", Image.Substring(Prefix.Length))
+         Else
+            oElement.SetAttribute("filename", Image)
+         End If
          oRoot.AppendChild(oElement)
       Next
 
