@@ -402,7 +402,7 @@ Public Class QPQuestion
                     Text = oChild.InnerText
                 Case "questionhtml"
                     HTMLText = oChild.InnerText
-                    While HTMLText.Contains("img")
+                    While HTMLText.Contains("<img")
                         Dim iBeg As Integer
                         Dim iBegpath As Integer
                         Dim iEnd As Integer
@@ -420,19 +420,19 @@ Public Class QPQuestion
                             iBegpath = HTMLText.IndexOf("src", iBeg) 'get start of img path
                         End If
 
-                        iEnd = HTMLText.IndexOf("""", iBegpath + 5)  'get end of img path (usually last char " before >)
+                        If iBegpath > -1 Then iEnd = HTMLText.IndexOf("""", iBegpath + 5) 'get end of img path (usually last char " before >)
                         If iEnd > iBegpath Then
                             sPath = HTMLText.Substring(iBegpath + 5, iEnd - iBegpath - 5) 'get img path
-                            AddImage(QPParser.m_oPath + "\" + sPath.Replace("/", "\")) 'add img to image node
+                            _Images.Add(QPParser.m_oPath + "\" + sPath.Replace("/", "\")) 'add img to image node
                         End If
 
                         'at this point iEnd >= end of the img path, but does not have to be end of img tag
 
-                        iEnd = HTMLText.IndexOf(">", iBegpath) 'get end of img
+                        iEnd = HTMLText.IndexOf(">", If(iBegpath > -1, iBegpath, iBeg)) 'get end of img
 
                         sImg = HTMLText.Substring(iBeg, iEnd - iBeg + 1) 'get the substring of the img
 
-                        HTMLText = HTMLText.Replace(sImg, "[IMAGE]")    'remove the img from the html, but insert a marker
+                        HTMLText = HTMLText.Remove(iBeg, sImg.Length).Insert(iBeg, "[IMAGE]")    'remove the img from the html, but insert a marker
                     End While
 
                 Case "standards"
@@ -460,6 +460,7 @@ Public Class QPQuestion
         oQuestion.SetAttribute("incorrectvalue", IncorrectValue.ToString)
         oQuestion.SetAttribute("isimage", IsImage.ToString)
         oQuestion.SetAttribute("multiresponse", MultiResponse.ToString)
+        oQuestion.SetAttribute("complexanswers", _ComplexAnswers.ToString)
 
         'Now create a child element for the classifications
         Dim oSubElm As XmlElement = oDoc.CreateElement("classification")
