@@ -25,12 +25,12 @@ Module DataMethods
     Public DEL2 As String = "|cma|"
     Public DEL3 As String = "|slsh|"
     Public m_Clip As New ArrayList
-    Public Declare Function GetParent Lib "user32" (ByVal hwnd As Long) As Long
+    Public Declare Function GetParent Lib "user32" (ByVal hwnd As IntPtr) As IntPtr
     Public Const GW_HWNDNEXT As Byte = 2
-    Public Declare Function GetWindow Lib "user32" (ByVal hwnd As Long, ByVal wCmd As Long) As Long
-    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Long
-    Public Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As Long, ByVal lpString As String, ByVal cch As Long) As Long
-    Public Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hwnd As Long, ByVal lpdwprocessid As Long) As Long
+    Public Declare Function GetWindow Lib "user32" (ByVal hwnd As IntPtr, ByVal wCmd As Integer) As IntPtr
+    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Public Declare Function GetWindowText Lib "user32" Alias "GetWindowTextA" (ByVal hwnd As IntPtr, ByVal lpString As String, ByVal cch As Integer) As Integer
+    Public Declare Function GetWindowThreadProcessId Lib "user32" (ByVal hwnd As IntPtr, ByRef lpdwprocessid As Integer) As Integer
     Public m_PListFields As String
     Public m_PListGroups As String
     Public m_eLangSelection As LangSelection = LangSelection.English
@@ -297,8 +297,8 @@ Module DataMethods
         xmlPinfo = New XmlDocument
         Fragment = xmlPinfo.CreateDocumentFragment
         Dim colContainsData As Boolean
-        ' The result is always True; any exception below is swallowed, so callers cannot tell from
-        ' it whether outfile was written.
+        ' The result is True unless an exception below is caught, in which case it is False and
+        ' outfile may be missing or incomplete.
         ConvertToXml = True
         Try
             strCurText = ""
@@ -484,6 +484,7 @@ Module DataMethods
             XMtemp = Nothing
 
         Catch e As Exception
+            ConvertToXml = False
         End Try
         xmlPinfo = Nothing
         Fragment = Nothing
@@ -521,6 +522,7 @@ Module DataMethods
                 If ImpDlg.FileName.Substring(ImpDlg.FileName.Length - 4) = ".xls" Or ImpDlg.FileName.Substring(ImpDlg.FileName.Length - 4) = "xlsx" Then
                     truePath = ImpDlg.FileName
                     ExcelApp = New Microsoft.Office.Interop.Excel.ApplicationClass
+                    Try
                     ExcelApp.Workbooks.Open(ImpDlg.FileName)
                     If ExcelApp.ActiveWorkbook.Sheets.Count > 0 Then
                         ' Interop sheet collections are 1-based, so this is the first sheet of the
@@ -541,7 +543,9 @@ Module DataMethods
                         ' the import.
                         Clipboard.SetDataObject("")
                     End If
-                    ExcelApp.Quit()
+                    Finally
+                        ExcelApp.Quit()
+                    End Try
                 Else
                     truePath = ImpDlg.FileName
                     FileReader = New StreamReader(ImpDlg.OpenFile())
@@ -556,7 +560,7 @@ Module DataMethods
                 f = Nothing
             End If
         Catch ex As Exception
-
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             If FileReader IsNot Nothing Then
                 FileReader.Close()
@@ -605,10 +609,10 @@ Module DataMethods
         End If
     End Function
     Public Function ProcIDFromWnd(ByVal hwnd As Long) As Long
-        Dim idProc As Long
+        Dim idProc As Integer
 
         ' Get PID for this HWnd
-        GetWindowThreadProcessId(hwnd, idProc)
+        GetWindowThreadProcessId(New IntPtr(hwnd), idProc)
 
         ' Return PID
         ProcIDFromWnd = idProc
@@ -627,10 +631,10 @@ Module DataMethods
         tTitle = vbNullString
 
         ' Get handle to the first top-level window
-        hwndTmp = FindWindow(tClass, tTitle)
+        hwndTmp = FindWindow(tClass, tTitle).ToInt64()
         Do While hwndTmp <> 0
             ' Make sure we have the parent window
-            If GetParent(hwndTmp) = 0 Then
+            If GetParent(New IntPtr(hwndTmp)) = IntPtr.Zero Then
                 ' Found a possible Match, get the Process ID
                 If hInstance = ProcIDFromWnd(hwndTmp) Then
                     ' Return the Window Handle
@@ -639,7 +643,7 @@ Module DataMethods
                 End If
             End If
             ' Check the next window
-            hwndTmp = GetWindow(hwndTmp, GW_HWNDNEXT)
+            hwndTmp = GetWindow(New IntPtr(hwndTmp), GW_HWNDNEXT).ToInt64()
         Loop
     End Function
 
