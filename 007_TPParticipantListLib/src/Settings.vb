@@ -23,7 +23,7 @@ Class Settings
     Public Sub GetSettings()
         Dim oXmlDoc As New XmlDocument
         Dim xmlNode As XmlElement
-        Dim root As XmlElement
+        Dim root As XmlNode
         Dim attrib As XmlAttribute
         If File.Exists(APPDATA & "\settings.xml") Then
             Try
