@@ -19,12 +19,14 @@ Public Class TPOrangePanel
         ' about 9 px, shows.
         p.Width = 18
         g.DrawRectangle(p, rcFill)
+        p.Dispose()
 
         'this will draw the light orange border
         p = New Pen(System.Drawing.Color.FromArgb(244, 149, 59))
         p.Width = 5
         ' For a 522×154 panel the rounded frame runs from x 6 to 515 and y 6 to 147.
         DrawRoundedRectangle(g, 6, 6, Me.ClientRectangle.Width - 13, Me.ClientRectangle.Height - 13, 25, p)
+        p.Dispose()
 
     End Sub
 
