@@ -55,7 +55,7 @@ Partial Public Class TPPartInfoDialog
         ' Falls back to the user's Documents folder when the configured save location has no
         ' Participants folder.
         If Directory.Exists(m_sCustomSavePath & "\TurningPoint\Participants") = False Then
-            m_sCustomSavePath = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Participants"
+            m_sCustomSavePath = System.Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         End If
 
         ' The language table and ValidFields are filled only when empty, so each is loaded once
@@ -151,6 +151,7 @@ Partial Public Class TPPartInfoDialog
         tmrOpen.Start()
         ' This blocks until the dialog closes.
         Me.ShowDialog()
+        Return _Edited
     End Function
 
 
