@@ -110,9 +110,16 @@ Partial Public Class TPPartInfoDialog
                                                 End If
                                         End Select
                                     Next
-                                    PLGridView.Columns(iHeadIdx - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
-                                    PLGridView.Columns(iHeadIdx - 1).HeaderCell.ContextMenuStrip = ColumnMenu
-                                    iHeadIdx += 1
+                                    If PLGridView.Columns.Count = iHeadIdx Then
+                                        PLGridView.Columns(iHeadIdx - 1).AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells
+                                        PLGridView.Columns(iHeadIdx - 1).HeaderCell.ContextMenuStrip = ColumnMenu
+                                        iHeadIdx += 1
+                                    Else
+                                        oHeaders.Remove(oSubChild.InnerText)
+                                        If CStr(m_oHeadersHash(oSubChild.InnerText.ToUpper)) = oSubChild.InnerText Then
+                                            m_oHeadersHash.Remove(oSubChild.InnerText.ToUpper)
+                                        End If
+                                    End If
                             End Select
                         Next
                     Case "participants"
@@ -121,8 +128,9 @@ Partial Public Class TPPartInfoDialog
                                 Case "count"
                                     ' The count attribute's value is not used. The array is sized
                                     ' from the participant nodes actually present, which requires
-                                    ' the root element to be "participantlist". aRows is only
-                                    ' allocated when this attribute exists.
+                                    ' the root element to be "participantlist". Without this
+                                    ' attribute, aRows is sized after this loop from the element's
+                                    ' participant nodes.
                                     Dim iCount As Xml.XmlNodeList = oDoc.SelectNodes("/participantlist/participants/participant")
 
                                     If Not iCount Is Nothing Then
@@ -136,11 +144,14 @@ Partial Public Class TPPartInfoDialog
                                     Exit For
                             End Select
                         Next
-                        ' From here iHeadIdx counts rows, not headers. It advances once per child
-                        ' node.
+                        If aRows Is Nothing Then
+                            ReDim aRows(oChild.SelectNodes("participant").Count - 1)
+                        End If
+                        ' From here iHeadIdx counts rows, not headers. It advances once per
+                        ' participant node.
                         iHeadIdx = 0
 
-                        For Each oSubChild In oChild.ChildNodes
+                        For Each oSubChild In oChild.SelectNodes("participant")
                             aRows(iHeadIdx) = New DataGridViewRow
                             ' Cells follow the columns present now. The Device ID column that may
                             ' be added later is not among them.
@@ -259,14 +270,20 @@ Partial Public Class TPPartInfoDialog
                     .HeaderText = DISPLAYTEXT("Device ID")
                 End With
                 ' Inserting at index 0 shifts every existing column right by one. Header positions
-                ' in oHeaders no longer match grid column indexes after this.
+                ' in oHeaders no longer match grid column indexes after this, so each row built
+                ' above gets an empty first cell to stay aligned.
                 PLGridView.Columns.Insert(0, oDeviceCol)
+                If aRows IsNot Nothing Then
+                    For Each oRow As DataGridViewRow In aRows
+                        oRow.Cells.Insert(0, New DataGridViewTextBoxCell)
+                    Next
+                End If
                 oDeviceCol = Nothing
             End If
 
             ' With no participants, one blank row is added so the grid has a row to edit and
             ' Rows(0) exists below.
-            If aRows.Length > 0 Then
+            If aRows IsNot Nothing AndAlso aRows.Length > 0 Then
                 PLGridView.Rows.AddRange(aRows)
             Else
                 PLGridView.Rows.Add()
