@@ -155,9 +155,9 @@ Partial Public Class TPPartInfoDialog
                         ' existing text.
                         PLGridView.CurrentCell.Value = PLGridView.CurrentCell.Value & cEnglishKey
                     Else
-                        ' A value without the mark is replaced by the mark plus cEnglishKey; the
-                        ' old text is not kept.
-                        PLGridView.CurrentCell.Value = ChrW(8206) & cEnglishKey
+                        ' A value without the mark gets the mark in front and cEnglishKey appended;
+                        ' the old text is kept.
+                        PLGridView.CurrentCell.Value = ChrW(8206) & PLGridView.CurrentCell.Value.ToString & cEnglishKey
                     End If
                 End If
             End If
@@ -385,7 +385,7 @@ Partial Public Class TPPartInfoDialog
             If PLGridView.CurrentCell.Value IsNot Nothing Then
                 ' A cell left holding only the left-to-right mark is emptied, so CheckDupIDs
                 ' treats it as blank.
-                If PLGridView.CurrentCell.Value.Equals(ChrW(8206)) Then
+                If PLGridView.CurrentCell.Value.ToString = CStr(ChrW(8206)) Then
                     PLGridView.CurrentCell.Value = ""
                 End If
             End If
@@ -425,6 +425,11 @@ Partial Public Class TPPartInfoDialog
                 Case DialogResult.Yes
                     If PLGridView.IsCurrentCellInEditMode Then
                         PLGridView.EndEdit()
+                    End If
+
+                    If m_sListPath = "" Then
+                        e.Cancel = True
+                        Exit Sub
                     End If
 
                     If m_sListPath.Substring(m_sListPath.Length - 4, 4).ToLower = ".tpl" Then
