@@ -56,17 +56,17 @@ Partial Public Class TPPartInfoDialog
                         PLGridView.Rows(row).Cells.Item("fld-" & Language.DISPLAYTEXT("Initial Points")).Style = NormalStyle
                     Else
                         PLGridView.Rows(row).Cells.Item("fld-" & Language.DISPLAYTEXT("Initial Points")).Style = DuplicateStyle
-                        m_InvalidWeight = True
+                        m_InvalidPoints = True
                         msgShown = True
                     End If
                 Catch ex As Exception
                     PLGridView.Rows(row).Cells.Item("fld-" & Language.DISPLAYTEXT("Initial Points")).Style = DuplicateStyle
-                    m_InvalidWeight = True
+                    m_InvalidPoints = True
                     msgShown = True
                 End Try
             ElseIf (tmpTxt <> "") And Not tmpTxt Is Nothing Then
                 PLGridView.Rows(row).Cells.Item("fld-" & Language.DISPLAYTEXT("Initial Points")).Style = DuplicateStyle
-                m_InvalidWeight = True
+                m_InvalidPoints = True
                 msgShown = True
             Else
                 PLGridView.Rows(row).Cells.Item("fld-" & Language.DISPLAYTEXT("Initial Points")).Style = NormalStyle
@@ -178,8 +178,10 @@ Partial Public Class TPPartInfoDialog
 
     Private Sub DeselectAllCells()
 
+        Dim prevMode As DataGridViewSelectionMode = PLGridView.SelectionMode
         PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
-        PLGridView.SelectionMode = PLGridView.SelectionMode
+        PLGridView.ClearSelection()
+        PLGridView.SelectionMode = prevMode
 
     End Sub
     Private Sub Freeze_Column(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFreeze.Click, ColMnuFreeze.Click
