@@ -103,6 +103,9 @@ Partial Public Class TPPartInfoDialog
         If data.GetDataPresent(Type.GetType("System.String")) Then
             'set buffer to the text in our clipboard
             buffer = CType(data.GetData(Type.GetType("System.String")), String)
+        Else
+            'no text on the clipboard, so there is nothing to paste
+            Exit Sub
         End If
 
         'determine start index of paste 
