@@ -319,7 +319,7 @@ Partial Public Class TPPartInfoDialog
                 If rndx = iRow Then
                     Dim cndx As Integer
                     For cndx = (iCol + 1) To (PLGridView.ColumnCount - 1)
-                        If PLGridView.Item(cndx, rndx).Value <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
+                        If CStr(PLGridView.Item(cndx, rndx).Value) <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
                             PLGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
                             PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
                             PLGridView.Item(cndx, rndx).Selected = True
@@ -330,7 +330,7 @@ Partial Public Class TPPartInfoDialog
                 Else
                     Dim cndx As Integer
                     For cndx = 0 To (PLGridView.ColumnCount - 1)
-                        If PLGridView.Item(cndx, rndx).Value <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
+                        If CStr(PLGridView.Item(cndx, rndx).Value) <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
                             PLGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
                             PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
                             PLGridView.Item(cndx, rndx).Selected = True
@@ -347,7 +347,7 @@ Partial Public Class TPPartInfoDialog
                     If rndx = iRow Then
                         Dim cndx As Integer
                         For cndx = 0 To (iCol - 1)
-                            If PLGridView.Item(cndx, rndx).Value <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
+                            If CStr(PLGridView.Item(cndx, rndx).Value) <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
                                 PLGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
                                 PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
                                 PLGridView.Item(cndx, rndx).Selected = True
@@ -358,7 +358,7 @@ Partial Public Class TPPartInfoDialog
                     Else
                         Dim cndx As Integer
                         For cndx = 0 To (PLGridView.ColumnCount - 1)
-                            If PLGridView.Item(cndx, rndx).Value <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
+                            If CStr(PLGridView.Item(cndx, rndx).Value) <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
                                 PLGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
                                 PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
                                 PLGridView.Item(cndx, rndx).Selected = True
@@ -374,12 +374,14 @@ Partial Public Class TPPartInfoDialog
             ' cell is included.
             PLGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
             PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
-            PLGridView.Item(0, 0).Selected = True
+            If PLGridView.RowCount > 0 Then
+                PLGridView.Item(0, 0).Selected = True
+            End If
             Dim rndx As Integer
             For rndx = 0 To (PLGridView.RowCount - 1)
                 Dim cndx As Integer
                 For cndx = 0 To (PLGridView.ColumnCount - 1)
-                    If PLGridView.Item(cndx, rndx).Value <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
+                    If CStr(PLGridView.Item(cndx, rndx).Value) <> "" AndAlso PLGridView.Item(cndx, rndx).Value.ToString.ToUpper = sVal.ToString.ToUpper Then
                         PLGridView.SelectionMode = DataGridViewSelectionMode.FullRowSelect
                         PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
                         PLGridView.Item(cndx, rndx).Selected = True
@@ -395,7 +397,7 @@ Partial Public Class TPPartInfoDialog
     'Event handler for the Find tool strip toolbar item
     Private Sub mnuFind_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFind.Click
         ' A pending cell edit is committed so the find window sees the typed value.
-        If PLGridView.CurrentCell.IsInEditMode Then
+        If PLGridView.CurrentCell IsNot Nothing AndAlso PLGridView.CurrentCell.IsInEditMode Then
             PLGridView.EndEdit()
         End If
         ' Only one find window is open at a time. A new one replaces it and gets the same search
