@@ -507,10 +507,10 @@ Public Class frmPList
 
             m_sPListName = fileName
             If m_sPListName.Substring(m_sPListName.Length - 4, 4) = ".tpl" Then
-                Me.SaveParticipantList(m_sPListName)
+                If Not Me.SaveParticipantList(m_sPListName) Then Exit Sub
             Else
                 m_sPListName = m_sPListName & ".tpl"
-                Me.SaveParticipantList(m_sPListName)
+                If Not Me.SaveParticipantList(m_sPListName) Then Exit Sub
             End If
 
             ' A changed field or group set is offered as a new template only when no template path
@@ -666,7 +666,7 @@ Public Class frmPList
         ' four-character extension. The comparison is case-sensitive.
         Dim Files() As String = System.IO.Directory.GetFiles(DataMethods.m_oSettings.TEMPLATEPATH)
         For i = 0 To Files.Length - 1
-            If Files(i).Substring(Files(i).LastIndexOf(".")) = ".tpc" Then
+            If Path.GetExtension(Files(i)) = ".tpc" Then
                 Dim sName As String = Path.GetFileName(Files(i))
                 TempView.Items.Add(sName.Substring(0, sName.Length - 4), 11)
             End If
@@ -771,6 +771,7 @@ Public Class frmPList
             Case 2
                 Dim i As Integer
                 m_bAllowEdit = True
+                m_bModified = True
                 If DataMethods.blnIsTemplate = True Then
                     lstFields.Enabled = True
                     txtMyField.Enabled = True
@@ -805,6 +806,7 @@ Public Class frmPList
     End Sub
 
     Private Sub mnuDelAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDelAll.Click
+        m_bModified = True
         Select Case m_iCurStep
             Case 2
                 Dim i As Integer
@@ -1241,6 +1243,7 @@ Public Class frmPList
 
     Private Sub TempView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TempView.SelectedIndexChanged
         ChangeItems()
+        m_bRefill = True
     End Sub
 
     ''' <summary>
@@ -1287,6 +1290,8 @@ Public Class frmPList
                 Return "Student ID"
             Case DISPLAYTEXT("User ID").ToString
                 Return "User ID"
+            Case DISPLAYTEXT("Initial Points").ToString
+                Return "Initial Points"
             Case Else
                 Return Value
         End Select
@@ -1362,6 +1367,7 @@ Public Class frmPList
 
         Catch ex As Exception
             bIsSaved = False
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 
         End Try
         xmlParticipantDoc = Nothing
@@ -1468,8 +1474,8 @@ Public Class frmPList
             ' F5 on step 2 resets both lists to the chosen template and discards edits. KeyPreview
             ' lets the form see the key before the focused control.
             If e.KeyCode = Keys.F5 Then
-                Me.FillListFields()
                 ChangeItems()
+                Me.FillListFields()
             End If
         End If
     End Sub
