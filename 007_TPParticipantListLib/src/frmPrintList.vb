@@ -79,8 +79,12 @@ Public Class frmPrintList
 
     mGrid = grid
     ' Drops everything from the last dot, so "Members.xml" becomes "Members". A name with no dot
-    ' makes LastIndexOf return -1, and Remove then throws.
-    mListName = listname.Remove(listname.LastIndexOf("."))
+    ' is kept whole.
+    If listname.LastIndexOf(".") >= 0 Then
+      mListName = listname.Remove(listname.LastIndexOf("."))
+    Else
+      mListName = listname
+    End If
 
     FillList()
 
