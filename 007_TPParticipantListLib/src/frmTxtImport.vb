@@ -36,6 +36,9 @@ Friend Class frmTxtImport
         End If
 
         m_sInput = FileText
+        If Not m_sInput.Contains(vbCr) Then
+            m_sInput = m_sInput.Replace(vbLf, vbCrLf)
+        End If
 
         ' A line break is appended when missing so the split below always leaves one empty piece
         ' after the last line; the row count relies on that.
