@@ -89,15 +89,15 @@ Friend Module Language
 
                     oControl.RightToLeft = RightToLeft.Yes
 
-                    ' The And result is used as a Boolean: any nonzero value counts as set. A
-                    ' control with both Left and Right bits takes this first branch.
-                    If oControl.Anchor And AnchorStyles.Left Then 'for the left anchor
+                    ' Only the Left and Right bits are compared. A control with both Left and
+                    ' Right bits takes neither branch and keeps stretching with its container.
+                    If (oControl.Anchor And (AnchorStyles.Left Or AnchorStyles.Right)) = AnchorStyles.Left Then 'for the left anchor
                         If oControl.Anchor <> AnchorStyles.Bottom Then   'Ignore
                             ' Adds Right and drops Left, keeping any Top or Bottom bits. Example:
                             ' Top|Left becomes Top|Right.
                             oControl.Anchor = (oControl.Anchor Or AnchorStyles.Right) And Not AnchorStyles.Left 'changes to right anchor 
                         End If
-                    ElseIf oControl.Anchor And AnchorStyles.Right Then 'for the right anchor
+                    ElseIf (oControl.Anchor And (AnchorStyles.Left Or AnchorStyles.Right)) = AnchorStyles.Right Then 'for the right anchor
                         If oControl.Anchor <> AnchorStyles.Bottom Then   'Ignore
                             oControl.Anchor = (oControl.Anchor Or AnchorStyles.Left) And Not AnchorStyles.Right 'changes to left anchor 
                         End If
@@ -165,15 +165,16 @@ Friend Module Language
                 End Select
 
                 Dim child As Xml.XmlElement
-                ' A missing partlist node throws here and nothing is overlaid. Every child must be
-                ' an element: a comment or text node fails the cast and ends the overlay part-way.
-                For Each child In CustomDoc.DocumentElement.SelectSingleNode("partlist").ChildNodes
-                    DISPLAYTEXT(child.GetAttribute("Key")) = child.InnerText
+                ' A missing partlist node throws here and nothing is overlaid. Children that are
+                ' not elements, such as comments, are skipped.
+                For Each node As Xml.XmlNode In CustomDoc.DocumentElement.SelectSingleNode("partlist").ChildNodes
+                    child = TryCast(node, Xml.XmlElement)
+                    If child IsNot Nothing Then DISPLAYTEXT(child.GetAttribute("Key")) = child.InnerText
                 Next
-                ' Enumerating the node walks its children. Only the FieldUserData entry is taken
+                ' Only its element children are walked. Only the FieldUserData entry is taken
                 ' from this section. If the section is missing, the exception comes after partlist
                 ' was already applied.
-                For Each child In CustomDoc.DocumentElement.SelectSingleNode("turningpoint")
+                For Each child In CustomDoc.DocumentElement.SelectSingleNode("turningpoint").SelectNodes("*")
 
                     If child.GetAttribute("Key") = "FieldUserData" Then
                         DISPLAYTEXT(child.GetAttribute("Key")) = child.InnerText
@@ -217,10 +218,11 @@ Friend Module Language
                 End Select
 
                 Dim child As Xml.XmlElement
-                For Each child In CustomDoc.DocumentElement.SelectSingleNode("partlist").ChildNodes
-                    DISPLAYTEXT(child.GetAttribute("Key")) = child.InnerText
+                For Each node As Xml.XmlNode In CustomDoc.DocumentElement.SelectSingleNode("partlist").ChildNodes
+                    child = TryCast(node, Xml.XmlElement)
+                    If child IsNot Nothing Then DISPLAYTEXT(child.GetAttribute("Key")) = child.InnerText
                 Next
-                For Each child In CustomDoc.DocumentElement.SelectSingleNode("turningpoint")
+                For Each child In CustomDoc.DocumentElement.SelectSingleNode("turningpoint").SelectNodes("*")
 
                     If child.GetAttribute("Key") = "FieldUserData" Then
                         DISPLAYTEXT(child.GetAttribute("Key")) = child.InnerText
