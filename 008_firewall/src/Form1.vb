@@ -6,8 +6,8 @@ Public Class Form1
         Dim filesLocation, netshCommand, progname, extension As String
         Dim Args As String() = Environment.GetCommandLineArgs()
         Dim FirstCommandLineParam As String
-        ' Args(0) is the program path, so the option is Args(1) and one must always be passed.
-        FirstCommandLineParam = Args(1)
+        ' Args(0) is the program path, so the option is Args(1); with none, nothing is added.
+        If Args.Length > 1 Then FirstCommandLineParam = Args(1) Else FirstCommandLineParam = ""
         filesLocation = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
         ' Matching ignores case; an unknown option adds nothing and the form just closes.
         Select Case FirstCommandLineParam.ToUpper
