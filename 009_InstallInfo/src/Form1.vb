@@ -45,7 +45,7 @@ Public Class Form1
                     File.Delete(commonTPdir + "\info.xml")
                 End If
 
-                Dim textWriter As XmlTextWriter = New XmlTextWriter(commonTPdir + "\info.xml", Encoding.ASCII)
+                Dim textWriter As XmlTextWriter = New XmlTextWriter(commonTPdir + "\info.xml", New UTF8Encoding(False))
 
                 tmelXmlDoc.Save(textwriter)
                 textwriter.WriteEndDocument()
