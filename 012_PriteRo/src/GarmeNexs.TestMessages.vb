@@ -139,7 +139,7 @@ Partial Public Class GarmeNexs
         End If
         ' Up to 24 description bytes fit in bytes 11 to 34. A shorter description is zero-filled
         ' to 24.
-        For idx = 0 To Description.Length - 1
+        For idx = 0 To Math.Min(Description.Length, 24) - 1
             bMsg(11 + idx) = Description(idx)
         Next idx
         For idx = Description.Length To 23
