@@ -208,7 +208,8 @@ Public Class GarmeNexs
                         AddHandler oRec.MultiDigitResponse, NewMultiDigitDataHandler
                     End If
                 Next idx
-            Catch
+            Catch ex As Exception
+                Throw
             Finally
                 Me.oLock.Release()
             End Try
@@ -261,7 +262,7 @@ Public Class GarmeNexs
     ''' Polling is ended before the receivers are closed, and only then are devices scanned again.
     ''' </summary>
     Public Sub Refresh()
-        If _Receivers.Count > 0 Then
+        If _Receivers IsNot Nothing AndAlso _Receivers.Count > 0 Then
             If _PollOpen Then
                 EndPolling()
             End If
