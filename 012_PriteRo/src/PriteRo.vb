@@ -277,6 +277,7 @@ Public Class PriteRo
             oHID.SetZeroBased(s, bZeroBased)
             oHID.StartPolling(s)
         Next s
+        StartPolling = True
     End Function
     Public Function StartCorrectPoll(ByVal oValid() As Char) As Boolean
         If Not oRI Is Nothing Then
@@ -294,6 +295,7 @@ Public Class PriteRo
             oHID.SetZeroBased(s, bZeroBased)
             oHID.StartCorrectPolling(oValid, s)
         Next s
+        StartCorrectPoll = True
     End Function
     Public Sub EndPolling()
         If Not oRI Is Nothing Then
@@ -453,7 +455,7 @@ Public Class PriteRo
         ' MultiDigitData instead of AlphaData.
         If (iAdvancedReceiveMode And &H6D) = 109 Then
             RaiseEvent MultiDigitData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, e.Response))
-        ElseIf (iAdvancedReceiveMode And &H89) = 137 Then
+        ElseIf (iAdvancedReceiveMode And &H89) = 137 AndAlso iAdvancedReceiveMode <> AdvancedReceiverModes.SingleAlpha Then
             RaiseEvent MultiDigitData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, e.Response))
         Else
             RaiseEvent AlphaData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, e.Response))
@@ -511,10 +513,10 @@ Public Class PriteRo
 
     Private Sub oHID_UserData(ByVal sender As System.Object, ByVal e As TurningHID.HIDResponseEventArgs) Handles oHID.UserData
         oLock.WaitOne()
-        ' Response must hold at least two tabs. With fewer, s(1) or s(2) throws before
-        ' Release, and every later event then blocks on oLock. Parts after the third are
-        ' dropped.
+        ' Missing parts are padded as empty, so Response may hold fewer than two tabs. Parts
+        ' after the third are dropped.
         Dim s() As String = Split(e.Response, vbTab)
+        ReDim Preserve s(Math.Max(2, s.Length - 1))
         RaiseEvent UserData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, "", s(0) & vbTab & s(1) & vbTab & s(2), 0))
         oLock.Release()
     End Sub
@@ -546,7 +548,7 @@ Public Class PriteRo
     End Class
     ''' <summary>
     ''' oHID_AlphaData tests these values as bitmasks, so a value that contains all the bits of
-    ''' 109 or 137 is routed like those modes.
+    ''' 109 or 137 is routed like those modes, except SingleAlpha.
     ''' </summary>
     Public Enum AdvancedReceiverModes As Integer
         None = 0
