@@ -32,7 +32,7 @@ Public Class BlackboardHelper
         ' root now points at headeritems. The document element is still participantlist, which
         ' receives the whole fragment at the end.
         root = doc.CreateElement("headeritems")
-        root.SetAttribute("count", 5)
+        root.SetAttribute("count", 4)
         Dim node As XmlElement
         Dim child As XmlElement
         child = doc.CreateElement("item")
