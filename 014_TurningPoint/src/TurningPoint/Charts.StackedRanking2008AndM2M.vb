@@ -64,7 +64,7 @@ Partial Public Class Charts
         Dim i As Integer = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count
         i -= 1
 
-        For count = 0 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1
+        For count = 1 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count
             paraHeightTotal += CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(count, -1).BoundHeight
         Next count
 
@@ -252,6 +252,10 @@ Partial Public Class Charts
             oChart.Axes(1).AxisTitle.Text = Title
         Catch ex As Exception
             TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            If oChart Is Nothing Then
+                If IsCultureEnUs = True Then RestoreCulture()
+                Exit Sub
+            End If
         End Try
 
         ' This runs even when the paste failed, and leaves the clipboard holding an empty string.
@@ -299,7 +303,7 @@ Partial Public Class Charts
         Dim oWorkbook As Microsoft.Office.Interop.Excel.Workbook
         Dim oWorksheet As Microsoft.Office.Interop.Excel.Worksheet
 
-        ' Unlike PopulateM2MChart, any failure here is caught and dropped with no message shown.
+        ' Like PopulateM2MChart, any failure here is caught and shown in a message box.
         Try 'paste into chart
             ' Here the OLE object is a workbook; the chart is taken from its ActiveChart and the
             ' data from its first sheet.
@@ -313,13 +317,16 @@ Partial Public Class Charts
             oChart.Axes(1).AxisTitle.Text = Title
 
         Catch ex As Exception
+            TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
         End Try
 
         Clipboard.SetDataObject("")
         ReleaseCOMObjects(oWorkbook)
         ReleaseCOMObjects(oWorksheet)
-        oChart.Refresh()
-        ReleaseCOMObjects(oChart)
+        If oChart IsNot Nothing Then
+            oChart.Refresh()
+            ReleaseCOMObjects(oChart)
+        End If
 
     End Sub
 #End Region
