@@ -60,7 +60,7 @@ Partial Public Class Charts
             'get total height of answer text : 
             fTotalHeight = 0
             ' fTotalHeight is an Integer, so each added BoundHeight is rounded to whole points.
-            For j = 0 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs.Count - 1
+            For j = 1 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs.Count
                 fTotalHeight = fTotalHeight + CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(j, -1).BoundHeight
             Next j
             If (bmvst = True) Then
