@@ -88,7 +88,7 @@ Partial Public Class Charts2008
             End If
 
             For i = 1 To NumAnswers
-                If AnswerText(i - 1) Is Nothing Then
+                If String.IsNullOrEmpty(AnswerText(i - 1)) Then
                     ' Paragraphs is 1-based and the array is 0-based, hence i - 1.
                     AnswerText(i - 1) = HoldRange.Paragraphs(i).Text.Replace(vbCrLf, " ").Replace(vbTab, " ")
                 End If
@@ -272,9 +272,10 @@ Partial Public Class Charts2008
             .Legend.Font.Size = 12
         End With
 
-        ' Widens the plot by 20 points per pass until it reaches 230. DoEvents lets PowerPoint
-        ' process each resize before Width is read again.
+        ' Widens the plot by 20 points per pass until it reaches 230 or stops growing. DoEvents
+        ' lets PowerPoint process each resize before Width is read again.
         Do While CurChart.PlotArea.Width < 230
+            Dim PrevWidth As Double = CurChart.PlotArea.Width
             System.Windows.Forms.Application.DoEvents()
             With CurChart
                 ' Increase the size of the new chart
@@ -292,6 +293,8 @@ Partial Public Class Charts2008
                     CurChart.Legend.Height = 178
                 Loop
             End If
+
+            If CurChart.PlotArea.Width <= PrevWidth Then Exit Do
         Loop
 
         With CurChart
