@@ -352,6 +352,7 @@ Partial Module ControlModule
 
         End Try
 
+        oFont.Dispose()
 
         Return newText
 
@@ -502,8 +503,8 @@ Partial Module ControlModule
                                 If bAdd And IsPriorityRanking Then
                                     '1 1
                                     '2 1
-                                    Sliced(Val(Responses2(i).Substring(j, 1))) += Val(ResponseWeights(Responses2(i).Length - j)) - 1
-                                    TotalCount = TotalCount + Val(ResponseWeights(Responses2(i).Length - j)) - 1
+                                    Sliced(Val(Responses2(i).Substring(j, 1))) += Val(ResponseWeights(Responses2(i).Length - j - 1)) - 1
+                                    TotalCount = TotalCount + Val(ResponseWeights(Responses2(i).Length - j - 1)) - 1
 
                                 End If
                             Next
@@ -531,8 +532,8 @@ Partial Module ControlModule
                         If IsPriorityRanking Then
                             '1 1
                             '2 1
-                            Sliced(Val(Responses2(j).Substring(k, 1))) += Val(ResponseWeights(Responses2(j).Length - k)) - 1
-                            TotalCount = TotalCount + Val(ResponseWeights(Responses2(j).Length - k)) - 1
+                            Sliced(Val(Responses2(j).Substring(k, 1))) += Val(ResponseWeights(Responses2(j).Length - k - 1)) - 1
+                            TotalCount = TotalCount + Val(ResponseWeights(Responses2(j).Length - k - 1)) - 1
                         End If
                     Next
                 End If
