@@ -39,7 +39,7 @@ Public Class LMSException
         ''' </summary>
         LMSNotFound = 1
         LMSInstitutionNotFound = 2
-        LMSCoursesNotFound = 2
+        LMSCoursesNotFound = 8
         LMSLoginError = 3
         LMSIncorrectPasswordError = 31
         LMSGradebookError = 4
