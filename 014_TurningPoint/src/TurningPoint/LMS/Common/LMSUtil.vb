@@ -107,6 +107,9 @@ Namespace LMS
                     Else
                         b_IsAlive = False
                     End If
+                    If urlResponse IsNot Nothing Then
+                        urlResponse.Close()
+                    End If
                 Catch exc As Exception
                     b_IsAlive = False
                 End Try
