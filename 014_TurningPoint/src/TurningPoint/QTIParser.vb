@@ -473,7 +473,11 @@ Public Class QTIParser
                 Dim strCurVal As String
                 Dim strReturnVal As String = ""
 
+                Dim childList As New ArrayList
                 For Each tmpNode In node.ChildNodes
+                    childList.Add(tmpNode)
+                Next
+                For Each tmpNode In childList
                     strCurVal = extractBlockQuote(tmpNode)
                     strReturnVal = strReturnVal & strCurVal
                     If Not strCurVal = "" Then
@@ -565,6 +569,7 @@ Public Class QTIParser
         Dim tmpnode, tmpparentnode As XmlNode
         Dim tmpnode2 As XmlNode
         Dim removeNode As Boolean
+        Dim inlineNodes As New ArrayList
 
         tmpparentnode = Nothing
         removeNode = False
@@ -573,6 +578,7 @@ Public Class QTIParser
             If tmpnode.Name.ToLower = "inlinechoiceinteraction" Then
                 tmpparentnode = tmpnode
                 removeNode = True
+                inlineNodes.Add(tmpnode)
             ElseIf tmpnode.HasChildNodes Then
                 'if not found and has child nodes check children
                 RemoveInlineChoices(tmpnode)
@@ -582,10 +588,12 @@ Public Class QTIParser
             ' A document fragment takes no name, so the blank goes in as plain text. It is
             ' inserted before the interaction is removed because InsertAfter needs that node as
             ' its anchor.
-            tmpnode2 = node.OwnerDocument.CreateNode(XmlNodeType.DocumentFragment, "b", tmpparentnode.NamespaceURI)
-            tmpnode2.InnerText = "_______"
-            node.InsertAfter(tmpnode2, tmpparentnode)
-            node.RemoveChild(tmpparentnode)
+            For Each tmpparentnode In inlineNodes
+                tmpnode2 = node.OwnerDocument.CreateNode(XmlNodeType.DocumentFragment, "b", tmpparentnode.NamespaceURI)
+                tmpnode2.InnerText = "_______"
+                node.InsertAfter(tmpnode2, tmpparentnode)
+                node.RemoveChild(tmpparentnode)
+            Next
         End If
     End Sub
 
@@ -947,6 +955,11 @@ Public Class QTIParser
         QuesProgress = 1
         tmpStr = vbVerticalTab
 
+        If CurSlideInfo.SType = "" Then
+            Me.iSkipped += 1
+            Exit Sub
+        End If
+
         ' Vertical tab (Chr 11) becomes a paragraph break (Chr 13) in question and answer texts.
         CurSlideInfo.QuesText = CurSlideInfo.QuesText.Replace(tmpStr, Chr(13))
         ControlModule.m_bCreateTaskPane = False
@@ -1088,7 +1101,7 @@ Public Class QTIParser
         strQuestionText = CurSlideInfo.QuesText
         If DoQuesFormat Then
             'Check if the <question> tag was added and if not add it.
-            If Not strQuestionText.Substring(0, 1).Equals("<") Then
+            If Not strQuestionText.StartsWith("<", StringComparison.Ordinal) Then
                 strQuestionText = "<question>" & replaceChars(strQuestionText) & "</question>"
             End If
 
@@ -1155,7 +1168,12 @@ Public Class QTIParser
                         Dim iEnd As Integer = QuesShape.TextFrame.TextRange.Text.IndexOf("</graph>", iStart)
                         ' A graph element is removed with its content; 8 is the length of
                         ' "</graph>".
-                        Dim strattrib As String = QuesShape.TextFrame.TextRange.Text.Substring(iStart, iEnd - iStart + 8)
+                        Dim strattrib As String
+                        If iEnd >= 0 Then
+                            strattrib = QuesShape.TextFrame.TextRange.Text.Substring(iStart, iEnd - iStart + 8)
+                        Else
+                            strattrib = QuesShape.TextFrame.TextRange.Text.Substring(iStart, QuesShape.TextFrame.TextRange.Text.IndexOf(">", iStart) - iStart + 1)
+                        End If
                         strattrib.Replace("'", """")
 
                         TRange = QuesShape.TextFrame.TextRange.Find(strattrib)
@@ -1223,7 +1241,7 @@ Public Class QTIParser
                                 Case "br"
                                     'You want to replace line breaks with carriage returns.
                                     TRange = QuesShape.TextFrame.TextRange.Find("<br />", 0, MsoTriState.msoTrue)
-                                    TRange.Replace("<br \>", vbCr)
+                                    TRange.Replace("<br />", vbCr)
                                     TRange = Nothing
 
                                 Case "i"
@@ -1464,7 +1482,12 @@ Public Class QTIParser
             Dim subXML As XmlNode
 
             ' Repeats until the parsed text and markup agree, with &amp; treated as plain text.
+            Dim AnsLoopCounter As Integer = 0
             Do While Not node.InnerText.Equals(node.InnerXml.Replace("&amp;", "&"))
+                If AnsLoopCounter > 100 Then
+                    Exit Do
+                End If
+                AnsLoopCounter += 1
                 children = node.ChildNodes
 
                 For Each subXML In children
