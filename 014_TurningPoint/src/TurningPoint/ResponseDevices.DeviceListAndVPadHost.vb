@@ -167,7 +167,7 @@ Partial Public Class ResponseDevices
                 ' least four elements.
                 nLikeUserIndex = FindLikeUserDatas(Values(3))
                 If nLikeUserIndex <> -1 Then
-                    ' From here i is an index into ParticipantInfoList, not into DeviceInfoList.
+                    ' Until it is reset below, i is an index into ParticipantInfoList, not into DeviceInfoList.
                     i = nLikeUserIndex
                     Dim Info1 As Integer = -1
                     Dim Info2 As Integer = -1
@@ -192,6 +192,7 @@ Partial Public Class ResponseDevices
                     ' Binding the device ID gives the participant a non-empty ID, so
                     ' FindLikeUserDatas will not match this row again.
                     m_oData.m_oCurrentParticipantList.ParticipantInfoList(i).SetID(DeviceID)
+                    i = Me.DeviceIDs.IndexOf(DeviceID)
                 Else
                     Dim nUnknownParticipantInfoList As Integer '// holds unknown participant info structure index based on informed user ID
                     nUnknownParticipantInfoList = CheckUnknownParticipantUserData(Values(3))
@@ -677,10 +678,9 @@ Partial Public Class ResponseDevices
                 For i = 0 To ClientSockets.Count - 1
                     Dim oClientObject As ClientHandler = CType(ClientSockets.Item(i), ClientHandler)
                     If oClientObject.iConnID = connectionId Then
-                        Dim sTemp As String = oClientObject.ClientSocket.RemoteEndPoint.ToString
-                        ' This returns the part of the endpoint text before the first ':', or ""
+                        ' This returns the address of the remote endpoint, or ""
                         ' if the ID is unknown.
-                        Return sTemp.Substring(0, sTemp.IndexOf(":"))
+                        Return CType(oClientObject.ClientSocket.RemoteEndPoint, IPEndPoint).Address.ToString
                     End If
                 Next
                 Return ""
@@ -693,9 +693,7 @@ Partial Public Class ResponseDevices
                 For i = 0 To ClientSockets.Count - 1
                     Dim oClientObject As ClientHandler = CType(ClientSockets.Item(i), ClientHandler)
                     If oClientObject.iConnID = connectionId Then
-                        Dim sTemp As String = oClientObject.ClientSocket.RemoteEndPoint.ToString
-                        sTemp = sTemp.Substring(sTemp.IndexOf(":") + 1)
-                        Return Integer.Parse(sTemp)
+                        Return CType(oClientObject.ClientSocket.RemoteEndPoint, IPEndPoint).Port
                     End If
                 Next
                 ' An unknown connection ID throws here, because "" cannot be converted to an
