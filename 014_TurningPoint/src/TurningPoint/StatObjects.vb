@@ -281,6 +281,12 @@ Public Class StatObjects
                 CatShape = oSlide.Shapes(iCount)
                 Style = CType(oSlide.Shapes(iCount).Tags.Item("Style"), TPStatObjectType)
 
+                ' With no numeric responses there is no value to show, so only the label is kept.
+                If m_iData Is Nothing Then
+                    Clear(CatShape)
+                    Continue For
+                End If
+
                 For iCount2 = 1 To CatShape.GroupItems.Count
                     If CatShape.GroupItems(iCount2).Name = "STText" Then TextShape = CatShape.GroupItems(iCount2)
                 Next iCount2
