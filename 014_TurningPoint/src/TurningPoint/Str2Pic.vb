@@ -31,15 +31,21 @@ Public Class Str2Pic
     Dim objSize As SizeF = objGraphic.MeasureString(Str, objFont)
 
 
-    ' The width is the measured width rounded, minus one pixel. For example, 87.6 becomes 88, then
-    ' 87.
-    objBitmap = New Bitmap(Convert.ToInt32(objSize.Width) - 1, _
-        Convert.ToInt32(objSize.Height))
+    ' The width is the measured width rounded, minus one pixel, and at least one pixel. For
+    ' example, 87.6 becomes 88, then 87.
+    objGraphic.Dispose()
+    objBitmap.Dispose()
+    objBitmap = New Bitmap(Math.Max(1, Convert.ToInt32(objSize.Width) - 1), _
+        Math.Max(1, Convert.ToInt32(objSize.Height)))
 
     objGraphic = Graphics.FromImage(objBitmap)
     objGraphic.FillRectangle(objBrushBack, 0, 0, _
       Convert.ToInt32(objSize.Width) - 1, Convert.ToInt32(objSize.Height))
     objGraphic.DrawString(Str, objFont, objBrushFont, objPoint)
+    objGraphic.Dispose()
+    objFont.Dispose()
+    objBrushFont.Dispose()
+    objBrushBack.Dispose()
     convertStr = objBitmap
 
   End Function
@@ -70,6 +76,8 @@ Public Class Str2Pic
     sa = str.Split(CChar(m_oSettings.DEL1))
 
     ' The width is measured on the whole string, delimiter included, plus the image width.
+    objGraphic.Dispose()
+    objBitmap.Dispose()
     objBitmap = New Bitmap(Convert.ToInt32(objSize.Width) + im.Width - 1, _
         ImHei)
     objGraphic = Graphics.FromImage(objBitmap)
@@ -99,6 +107,10 @@ Public Class Str2Pic
 
     End If
 
+    objGraphic.Dispose()
+    objFont.Dispose()
+    objBrushFont.Dispose()
+    objBrushBack.Dispose()
     createMixedPic = objBitmap
 
   End Function
