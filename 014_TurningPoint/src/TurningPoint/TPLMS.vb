@@ -8,6 +8,7 @@ Public Module TPLMS
         Dim f As New frmLMS(ProductName)
         ' Parenting to the PowerPoint window keeps this modal dialog above it.
         f.ShowDialog(New IWin32WindowWrapper(PPApp.HWND))
+        f.Dispose()
         Return True
     End Function
 End Module
