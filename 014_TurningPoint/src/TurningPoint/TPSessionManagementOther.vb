@@ -232,7 +232,7 @@ Public Module TPSessionManagementOther
                         ' list and the last one becomes SearchFieldValue.
                         For n = 0 To nxtA.ChildNodes.Count - 1
                             If nxtA.ChildNodes(n).Name = "custom" Then
-                                If nxtA.ChildNodes(n).Attributes.Item("name").Value = sPartResp Then
+                                If nxtA.ChildNodes(n).Attributes("name").Value = sPartResp Then
                                     PartList.Participant(x).SearchFieldValue = nxtA.ChildNodes(n).InnerText
                                     PartList.SearchFieldList.Add(PartList.Participant(x).SearchFieldValue)
                                 End If
@@ -320,6 +320,7 @@ Public Module TPSessionManagementOther
 
                                 PartList.Participant(UBound(PartList.Participant)).ID = sPartResp
                                 PartList.Participant(UBound(PartList.Participant)).Attended = CStr(True)
+                                PartList.TotalParticipants += 1
 
                             End If
                         End If
@@ -372,6 +373,7 @@ Public Module TPSessionManagementOther
         Dim iIndex As Integer
         Dim QResValue As String
         Dim QResResp As TriState
+        Dim sDevID As String
         SessInfo.Init()
         'Save the participants that correspond to the resdef devices
         oPartResp = oDoc.SelectSingleNode("session").SelectSingleNode("participantlist").SelectSingleNode("participants")
@@ -393,7 +395,7 @@ Public Module TPSessionManagementOther
                 Value = ReturnMergeFieldCriteria()
                 For i As Integer = 0 To oQRes.ChildNodes.Count - 1
                     If oQRes.ChildNodes(i).Name = "custom" Then
-                        If oQRes.ChildNodes(i).Attributes.Item("name").Value = Value Then
+                        If oQRes.ChildNodes(i).Attributes("name").Value = Value Then
                             SessInfo.PartResps(iIndex).SearchValue = oQRes.ChildNodes(i).InnerText
                             SessInfo.SearchFieldList.Add(SessInfo.PartResps(iIndex).SearchValue)
                         End If
@@ -455,8 +457,8 @@ Public Module TPSessionManagementOther
                             ' Keywords are split on ";". The question is countable when the
                             ' keywords value attribute is Correct, Incorrect or numeric.
                             CorrAns = Split(oQRes.SelectSingleNode("keywords").InnerText, ";")
-                            If oQRes.SelectSingleNode("keywords").Attributes.Item("value") IsNot Nothing Then
-                                Value = oQRes.SelectSingleNode("keywords").Attributes.Item("value").Value
+                            If oQRes.SelectSingleNode("keywords").Attributes("value") IsNot Nothing Then
+                                Value = oQRes.SelectSingleNode("keywords").Attributes("value").Value
                             End If
                             If Not IsNumeric(Value) Then
                                 If Value.ToUpper = "CORRECT" OrElse Value.ToUpper = "INCORRECT" Then
@@ -476,11 +478,11 @@ Public Module TPSessionManagementOther
                             QResResp = TriState.UseDefault
 
                             QResValue = oAnsNode.InnerText
-                            Value = LTrimZeros(oAnsNode.GetAttribute("id"))
+                            sDevID = LTrimZeros(oAnsNode.GetAttribute("id"))
 
                             ' Responses whose id does not match a participant device are ignored
                             ' entirely.
-                            iKeyVal = SessInfo.Devices.IndexOf(Value)
+                            iKeyVal = SessInfo.Devices.IndexOf(sDevID)
 
                             If iKeyVal >= 0 Then
                                 'Keep track of the number of responses each person made.
@@ -621,6 +623,7 @@ Public Module TPSessionManagementOther
             If sItem = "Q" Then
 
                 'First lets set the array up so that it can be evaluated for the amount of points that can be scored for correct.
+                lBase = 0
                 ReDim dblVals(0)
 
                 For Each x As XmlElement In oNode.SelectSingleNode("answers")
@@ -654,12 +657,13 @@ Public Module TPSessionManagementOther
             ElseIf sItem = "N" OrElse sItem = "F" Then
                 'All this code needs to do is determine the correct points based off of the groups field
                 'the user should have already typed this in the first time it was received.
-                If IsNumeric(oNode.SelectSingleNode("keywords").Attributes.Item("value").Value) Then
-                    dblReturn += Val(oNode.SelectSingleNode("keywords").Attributes.Item("value").Value)
+                If oNode.SelectSingleNode("keywords").Attributes("value") Is Nothing Then
+                ElseIf IsNumeric(oNode.SelectSingleNode("keywords").Attributes("value").Value) Then
+                    dblReturn += Val(oNode.SelectSingleNode("keywords").Attributes("value").Value)
                 Else
                     'I am doing LCase because the default incorrect needs to be backwards compatible.  So we say that if these questions are correct
                     'we will look at both lower case and Upper case.  In the past correct and incorrect values were hard coded in, and only 
-                    If LCase(oNode.SelectSingleNode("keywords").Attributes.Item("value").Value) = "correct" Then
+                    If LCase(oNode.SelectSingleNode("keywords").Attributes("value").Value) = "correct" Then
                         dblReturn += dblCorrectAnswer
                     End If
                 End If
@@ -741,15 +745,15 @@ Public Module TPSessionManagementOther
         Dim Index As Integer
 
         ' Totals must have had Init called first, because the lists are used directly.
-        For i = 0 To Session.SearchFieldList.Count - 1
-            If Totals.SearchFieldList.Contains(Session.SearchFieldList(i)) Then
+        For i = 0 To UBound(Session.PartResps)
+            If Session.PartResps(i).SearchValue Is Nothing Then Continue For
+            If Totals.SearchFieldList.Contains(Session.PartResps(i).SearchValue) Then
                 ' Values are added only when absent, so each search value appears once and
                 ' LastIndexOf finds the same slot as IndexOf.
-                Index = Totals.SearchFieldList.LastIndexOf(Session.SearchFieldList(i))
+                Index = Totals.SearchFieldList.LastIndexOf(Session.PartResps(i).SearchValue)
 
-                ' Index i of Session.SearchFieldList is assumed to line up with PartResps(i). When
-                ' a participant has no matching search field, nothing is added for them and later
-                ' entries shift.
+                ' Each participant is matched by their own search value. A participant with no
+                ' matching search field is skipped.
                 Totals.TotalCorrect(Index) += Session.PartResps(i).CTotal
                 ' Questions are credited only to participants who gave at least one response in
                 ' this session.
@@ -759,7 +763,7 @@ Public Module TPSessionManagementOther
                 Totals.TotalPoints(Index) += Session.PartResps(i).Points
 
             Else
-                Totals.SearchFieldList.Add(Session.SearchFieldList(i))
+                Totals.SearchFieldList.Add(Session.PartResps(i).SearchValue)
                 Totals.TotalCorrect.Add(Session.PartResps(i).CTotal)
                 Totals.TotalQuestions.Add(IIf(Session.PartResps(i).Responses = "", 0, Session.QuesCount))
                 Totals.TotalPoints.Add(Session.PartResps(i).Points)
@@ -927,6 +931,7 @@ Public Module TPSessionManagementOther
             XMLDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            Return
         End Try
         ' The flag stays True for the whole fill and is reset only after both lists are populated.
         m_DontFillEditAnswers = True
