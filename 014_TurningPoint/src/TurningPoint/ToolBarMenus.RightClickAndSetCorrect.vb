@@ -22,7 +22,7 @@ Partial Public Class ToolBarMenus
             Else
                 PPApp.CommandBars("Slide Miniature").Reset()
             End If
-            PPApp.CommandBars("Slider Sorter").Reset()
+            PPApp.CommandBars("Slide Sorter").Reset()
             PPApp.CommandBars("Frames").Reset()
             PPApp.CommandBars("Shapes").Reset()
 
