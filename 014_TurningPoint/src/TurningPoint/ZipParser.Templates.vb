@@ -269,12 +269,11 @@ Partial Public Class ZipParser
             Case "standard"
                 Try
 
-                    If Not NewNode.Attributes.Item("id") Is Nothing Then
-                        sStandardID = NewNode.Attributes.Item("id").Value
-                        ' Substring(0, 8) throws for ids shorter than 8 characters, and the Catch
-                        ' below then drops this standard from StandardsString entirely. A
+                    If Not NewNode.Attributes("id") Is Nothing Then
+                        sStandardID = NewNode.Attributes("id").Value
+                        ' Ids shorter than 8 characters are kept as they are. A
                         ' case-insensitive prefix is stripped, so "standard12" becomes "12".
-                        If sStandardID.Substring(0, 8).ToUpper = "STANDARD" Then
+                        If sStandardID.Length >= 8 AndAlso sStandardID.Substring(0, 8).ToUpper = "STANDARD" Then
                             sStandardID = sStandardID.Substring(8)
                         End If
                     Else
