@@ -323,6 +323,7 @@ Partial Public Class ZipParser
 
                     'Save the image
                     bmpConvert.Save(strImagePath & "pic" & CStr(AnsCnt) & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+                    bmpConvert.Dispose()
                     ' Each answer writes its own pic<AnsCnt>.jpg, so files from earlier answers on
                     ' this slide are not overwritten.
                     AnsPicture = CurSlide.Shapes.AddPicture(strImagePath & "pic" & CStr(AnsCnt) & ".jpg", Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, -1000, 100, -1, -1)
@@ -338,9 +339,9 @@ Partial Public Class ZipParser
                     AnsPicture.ActionSettings(PowerPoint.PpMouseActivation.ppMouseClick).Action = PowerPoint.PpActionType.ppActionHyperlink
                     AnsPicture.ActionSettings(PowerPoint.PpMouseActivation.ppMouseClick).Hyperlink.Address = imageHyperLink
                 Catch exc
-                    ' On any failure in this branch AnsPicture becomes a placeholder, so layout
-                    ' still runs for the answer.
-                    AnsPicture = CurSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeNoSymbol, -1000, 100, sLeftMargin, sLeftMargin)
+                    ' On a failure before the picture is added AnsPicture becomes a placeholder, so
+                    ' layout still runs for the answer.
+                    If AnsPicture Is Nothing Then AnsPicture = CurSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeNoSymbol, -1000, 100, sLeftMargin, sLeftMargin)
                 End Try
 
             Else
@@ -406,8 +407,8 @@ Partial Public Class ZipParser
 
                 'Resize as necessary
                 ImageRatio = AnsPicture.Height / AnsPicture.Width
-                ' Height is capped first, and the width cap is checked only when the height
-                ' already fits. With 4 answers (caps 120 high, 155 wide), a picture 200 wide by
+                ' Height is capped first, then the width cap is applied to the result.
+                ' With 4 answers (caps 120 high, 155 wide), a picture 200 wide by
                 ' 300 high (ratio 1.5) becomes 80 by 120. One 600 wide by 100 high (ratio 1/6)
                 ' passes the height test and becomes 155 by 25.8.
                 If AnsPicture.Height > sTopMargin Then
@@ -415,7 +416,8 @@ Partial Public Class ZipParser
                     ' With LockAspectRatio on, setting Height already rescales Width; this line
                     ' sets the same width explicitly.
                     AnsPicture.Width = sTopMargin * (1 / ImageRatio)
-                ElseIf AnsPicture.Width > sLeftMargin Then
+                End If
+                If AnsPicture.Width > sLeftMargin Then
                     AnsPicture.Width = sLeftMargin
                     AnsPicture.Height = sLeftMargin * ImageRatio
                 End If
@@ -650,7 +652,7 @@ Partial Public Class ZipParser
                     AnsPicture.ActionSettings(PowerPoint.PpMouseActivation.ppMouseClick).Action = PowerPoint.PpActionType.ppActionHyperlink
                     AnsPicture.ActionSettings(PowerPoint.PpMouseActivation.ppMouseClick).Hyperlink.Address = imageHyperLink
                 Catch exc
-                    AnsPicture = CurSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeNoSymbol, -1000, 100, sLeftMargin, sLeftMargin)
+                    If AnsPicture Is Nothing Then AnsPicture = CurSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeNoSymbol, -1000, 100, sLeftMargin, sLeftMargin)
                 End Try
 
             Else
@@ -697,6 +699,7 @@ Partial Public Class ZipParser
 
                     'Save the image
                     bmpConvert.Save(strImagePath & "pic" & CStr(AnsCnt) & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+                    bmpConvert.Dispose()
                     AnsPicture = CurSlide.Shapes.AddPicture(strImagePath & "pic" & CStr(AnsCnt) & ".jpg", Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, -1000, 100, -1, -1)
                 Catch exc
                     AnsPicture = CurSlide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeNoSymbol, -1000, 100, sLeftMargin, sLeftMargin)
@@ -718,12 +721,13 @@ Partial Public Class ZipParser
 
                 'Resize as necessary
                 ImageRatio = AnsPicture.Height / AnsPicture.Width
-                ' Height is capped first; the width cap applies only when the height already fits,
+                ' Height is capped first, then the width cap is applied to the result,
                 ' as in MakePicSlide.
                 If AnsPicture.Height > sTopMargin Then
                     AnsPicture.Height = sTopMargin
                     AnsPicture.Width = sTopMargin * (1 / ImageRatio)
-                ElseIf AnsPicture.Width > sLeftMargin Then
+                End If
+                If AnsPicture.Width > sLeftMargin Then
                     AnsPicture.Width = sLeftMargin
                     AnsPicture.Height = sLeftMargin * ImageRatio
                 End If
