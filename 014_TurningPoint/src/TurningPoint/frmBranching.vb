@@ -136,7 +136,7 @@ Public Class frmBranching
             If Not m_oCurrentSlide Is Nothing Then
                 ' FindString matches the start of the item text, which begins with the slide
                 ' index.
-                where = Me.cboSlides.FindString(m_oCurrentSlide.SlideIndex)
+                where = Me.cboSlides.FindString(CStr(m_oCurrentSlide.SlideIndex) & "  ")
                 If where > -1 Then
                     ' Setting the index raises cboSlides_SelectedIndexChanged, which fills cboItem
                     ' for this slide. SaveBranches there sees m_iSelIndex = -1 and writes nothing.
@@ -380,20 +380,6 @@ Public Class frmBranching
             Exit Sub
         End If
 
-        '  check to see if that item has already in the list
-        For i = 0 To Me.BranchView.Items.Count - 1
-            ' Duplicates are detected by comparing the displayed text of all five columns.
-            If Me.BranchView.Items.Item(i).Text = strLogical And _
-                Me.BranchView.Items.Item(i).SubItems(1).Text = strItem And _
-                Me.BranchView.Items.Item(i).SubItems(2).Text = strComparison And _
-                Me.BranchView.Items.Item(i).SubItems(3).Text = strCondition And _
-                Me.BranchView.Items.Item(i).SubItems(4).Text = strAllSlides Then
-                ''  This code informs the user that the branch is already in the BranchView and can not be reentered.
-                TPMessageBox(DISPLAYTEXT("Branch-MsgHasBranch"), "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
-                Exit Sub
-            End If
-        Next
-
         ''  Add condition if present
         Value = 0
         ' txtValue is enabled only for Responses and Percentage. In that case the text must be
@@ -423,6 +409,20 @@ Public Class frmBranching
                 strCondition += " (" & Value & "%)"
             End If
         End If 'If condition text box enabled
+
+        '  check to see if that item has already in the list
+        For i = 0 To Me.BranchView.Items.Count - 1
+            ' Duplicates are detected by comparing the displayed text of all five columns.
+            If Me.BranchView.Items.Item(i).Text = strLogical And _
+                Me.BranchView.Items.Item(i).SubItems(1).Text = strItem And _
+                Me.BranchView.Items.Item(i).SubItems(2).Text = strComparison And _
+                Me.BranchView.Items.Item(i).SubItems(3).Text = strCondition And _
+                Me.BranchView.Items.Item(i).SubItems(4).Text = strAllSlides Then
+                ''  This code informs the user that the branch is already in the BranchView and can not be reentered.
+                TPMessageBox(DISPLAYTEXT("Branch-MsgHasBranch"), "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End If
+        Next
 
         ''  Add the new items to the listview
         itmNew = Me.BranchView.Items.Add(strLogical, 0)
@@ -517,7 +517,7 @@ Public Class frmBranching
 
             '   Now set any AND line that follows a branch to a slide as OR
             DON = False
-            ' A row whose tag does not end in "0" sets DON for the next row. An AND ("1") on that
+            ' A row whose last tag field is not "0" sets DON for the next row. An AND ("1") on that
             ' next row becomes OR ("2"). For example, "0,1,3,1,5,7" followed by "1,2,3,1,3,0"
             ' turns the second row into "2,2,3,1,3,0".
             For i = 0 To Me.BranchView.Items.Count - 1
@@ -526,7 +526,7 @@ Public Class frmBranching
                     Me.BranchView.Items(i).Text = Me.cboLogical.Items(2)
                     Me.BranchView.Items(i).Tag = "2" + strTag.Substring(1)
                 End If
-                If strTag.Substring(strTag.Length - 1) <> "0" Then
+                If strTag.Substring(strTag.LastIndexOf(",") + 1) <> "0" Then
                     DON = True
                 Else
                     DON = False
