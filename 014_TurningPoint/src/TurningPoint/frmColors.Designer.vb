@@ -369,7 +369,7 @@ Partial Class frmColors
         Me.lblPalette13.Name = "lblPalette13"
         Me.lblPalette13.Size = New System.Drawing.Size(16, 16)
         Me.lblPalette13.TabIndex = 192
-        Me.lblPalette13.Tag = "50"
+        Me.lblPalette13.Tag = "14"
         '
         'lblPalette14
         '
