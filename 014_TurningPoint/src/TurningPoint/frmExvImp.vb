@@ -403,7 +403,7 @@ Public Class frmExvImp
                 Dim n As Integer = Integer.Parse(Grid(2, i).Value)
                 Dim j As Integer = 0
                 For j = 0 To 11
-                    If Grid(0, i).Value = arrayTypes(j).name AndAlso n > arrayTypes(j).amount Then
+                    If Grid(0, i).Value = arrayTypes(j).name AndAlso (n < 0 OrElse n > arrayTypes(j).amount) Then
                         MsgBox(DISPLAYTEXT.Item("EVImp-MsgNumQues"), MsgBoxStyle.Exclamation, "DraleZa")
                         ' Setting the cell to "0" raises this event again, which recounts the
                         ' total with the reset value.
