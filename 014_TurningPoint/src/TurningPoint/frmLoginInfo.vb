@@ -139,7 +139,7 @@ Public Class frmLoginInfo
             m_oShowbar.mnuShowLoginInfo.Text = DISPLAYTEXT.Item("Showbar-ShowLoginInfo")
         End If
         Me.Visible = False
-        If m_oShowbar.m_ofrmAnonymous IsNot Nothing Then
+        If m_oShowbar IsNot Nothing AndAlso m_oShowbar.m_ofrmAnonymous IsNot Nothing Then
             m_oShowbar.m_ofrmAnonymous.Refresh()
         End If
     End Sub
@@ -272,6 +272,8 @@ Public Class frmLoginInfo
         If bMove = True Then
             SetPosition(eVert, eHorz)
         End If
+        oStringformat.Dispose()
+        oFont.Dispose()
     End Sub
 
     ''' <summary>
