@@ -70,6 +70,7 @@ Public Class frmMain
                 oFillBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(Me.Width, 0), Color.FromArgb(246, 172, 103), Color.FromArgb(240, 118, 0))
             End If
             e.Graphics.FillRectangle(oFillBrush, Me.ClientRectangle)
+            oFillBrush.Dispose()
 
         Catch ex As Exception
         End Try
