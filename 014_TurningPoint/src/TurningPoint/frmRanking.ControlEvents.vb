@@ -200,11 +200,8 @@ Partial Public Class frmRanking
             If s <> "" Then
                'change the text of each one after checking it is actually selected
                For i As Integer = 0 To ListView.SelectedIndices.Count - 1
-                  ' Only checked items among the selection are renamed.
-                  If ListView.Items(ListView.SelectedIndices(i)).Checked Then
-                     ' The prefix comes from the position, so index 0 becomes "1. text".
-                     ListView.Items(ListView.SelectedIndices(i)).Text = ((ListView.SelectedIndices(i) + 1).ToString & ". " & s)
-                  End If
+                  ' Every selected item is renamed to the entered text.
+                  ListView.Items(ListView.SelectedIndices(i)).Text = s
                Next
                ListView.Refresh()
             End If
@@ -265,6 +262,7 @@ Partial Public Class frmRanking
       ' through DoEvents. The Closing handler also blocks closing while it is set.
       If m_bOnHold Then Exit Sub
       m_bOnHold = True
+      Try
 
       ' The button text is compared with the localized Finish label. Every other page only slides
       ' the wizard.
@@ -295,7 +293,9 @@ Partial Public Class frmRanking
          BuildSlides()
       End If
 
+      Finally
       m_bOnHold = False
+      End Try
 
    End Sub
 
@@ -326,7 +326,7 @@ Partial Public Class frmRanking
 
       text &= "<settings>" & vbCrLf
       ' An unset filepath concatenates as empty and writes an empty dir element.
-      text &= "<dir>" & filepath & "</dir>" & vbCrLf
+      text &= "<dir>" & System.Security.SecurityElement.Escape(filepath) & "</dir>" & vbCrLf
       text &= "</settings>"
 
       sw.Write(text)
