@@ -45,6 +45,8 @@ Partial Public Class frmSessionMgmt
                 dbCVal = Val(x.GetAttribute("cvalue"))
                 dbIVal = Val(x.GetAttribute("ivalue"))
                 strQuesType = x.GetAttribute("type")
+                bIsSpeedRes = False : bZeroBased = False
+                strKeywords = Nothing : strKeyvalue = Nothing
                 If strQuesType = "Q" Then
                     Try
                         bIsSpeedRes = CBool(x.GetAttribute("speed"))
@@ -78,19 +80,20 @@ Partial Public Class frmSessionMgmt
                     Next
                 End If
                 y = x.SelectSingleNode("responses")
-                lStartTime = Val(y.GetAttribute("starttime"))
-                lEndTime = Val(y.GetAttribute("endtime"))
                 If Not y Is Nothing Then
+                    lStartTime = Val(y.GetAttribute("starttime"))
+                    lEndTime = Val(y.GetAttribute("endtime"))
                     For Each a As XmlElement In y.ChildNodes
                         ReCalcResponsePoints(a, strQuesType, bAnonymous, bZeroBased, strKeywords, strKeyvalue,
                                              dbCVal, dbIVal, strAnsVal, bIsSpeedRes, lStartTime, lEndTime, False)
                     Next a
                 End If
             Next
-        Catch
-            Exit Sub
+        Catch ex As Exception
+            TPMessageBox(ex.Message, DISPLAYTEXT("TP-Reps"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
         End Try
-        ' This is reached only after every selected question has been rescored. The selection
+        ' This is reached after the selected questions have been processed, or after an error
+        ' once some values may already have changed. The selection
         ' handler is then re-run so the labels and lists show the new values.
         m_bSessionEdited = True
         EditQuesView_SelectedIndexChanged(EditQuesView, e)
@@ -129,6 +132,8 @@ Partial Public Class frmSessionMgmt
                 dbCVal = Val(r.GetAttribute("cvalue"))
                 dbIVal = Val(r.GetAttribute("ivalue"))
                 strQuesType = r.GetAttribute("type")
+                bIsSpeedRes = False : bZeroBased = False
+                strKeywords = Nothing : strKeyvalue = Nothing
                 If strQuesType = "Q" Then
                     Try
                         bIsSpeedRes = CBool(r.GetAttribute("speed"))
@@ -160,17 +165,17 @@ Partial Public Class frmSessionMgmt
                     Next
                 End If
                 y = r.SelectSingleNode("responses")
-                lStartTime = Val(y.GetAttribute("starttime"))
-                lEndTime = Val(y.GetAttribute("endtime"))
                 If Not y Is Nothing Then
+                    lStartTime = Val(y.GetAttribute("starttime"))
+                    lEndTime = Val(y.GetAttribute("endtime"))
                     For Each a As XmlElement In y.ChildNodes
                         ReCalcResponsePoints(a, strQuesType, bAnonymous, bZeroBased, strKeywords, strKeyvalue,
                                              dbCVal, dbIVal, strAnsVal, bIsSpeedRes, lStartTime, lEndTime, False)
                     Next a
                 End If
             Next
-        Catch
-            Exit Sub
+        Catch ex As Exception
+            TPMessageBox(ex.Message, DISPLAYTEXT("TP-Reps"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
         End Try
         m_bSessionEdited = True
         EditQuesView_SelectedIndexChanged(EditQuesView, e)
