@@ -153,13 +153,13 @@ Partial Public Class frmSessionMgmt
                             m_bQSelected = True
                         End If
                     Next i
-                    m_bASelected = optAnsNone.Checked
                     m_bPSelected = False
                     m_bHSelected = optHorizontal.Checked
 
                     ChangeScoreValues()
                     'set everything to on by default
                     optAnsAll.Checked = True
+                    m_bASelected = optAnsNone.Checked
                     System.Windows.Forms.Cursor.Current = Cursors.Default
                 Else
                     Me.Close()
@@ -450,6 +450,18 @@ Partial Public Class frmSessionMgmt
                             b = DataView.Items.IndexOfKey(CStr(m_oHeaderDefs(m_sItemOrder(a - 1).Name)))
                         ElseIf m_sItemOrder(a - 1).Name = "B" Then
                             b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataBlank"))
+                        ElseIf m_sItemOrder(a - 1).Name = "Q" Then
+                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("Ques"))
+                        ElseIf m_sItemOrder(a - 1).Name = "A" Then
+                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataAns"))
+                        ElseIf m_sItemOrder(a - 1).Name = "R" Then
+                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("Resps"))
+                        ElseIf m_sItemOrder(a - 1).Name = "Sp" Then
+                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataScore%"))
+                        ElseIf m_sItemOrder(a - 1).Name = "Sl" Then
+                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataScoreLtr"))
+                        ElseIf m_sItemOrder(a - 1).Name = "Sv" Then
+                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataScorePtVal"))
                         Else
                             b = DataView.Items.IndexOfKey(m_sItemOrder(a - 1).Name)
                         End If
