@@ -58,7 +58,7 @@ Partial Public Class frmSettings
             Dim intinnerIndex As Integer = 0
             Dim strTemp As String
 
-            For intOuterIndex = 1 To m_oResponseDevices.m_oRDSettings.RecvSerial.Count
+            For intOuterIndex = m_oResponseDevices.m_oRDSettings.RecvSerial.Count To 1 Step -1
                 If m_oResponseDevices.m_oRDSettings.RecvSerial(intOuterIndex - 1) Is Nothing Then
                     strTemp = m_oResponseDevices.m_oRDSettings.RecvChannel(intOuterIndex - 1)
                     ' Moves an empty slot down one place at a time until it reaches the end.
