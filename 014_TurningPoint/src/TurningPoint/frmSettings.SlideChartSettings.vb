@@ -52,6 +52,7 @@ Partial Public Class frmSettings
                 ' end only in that case.
                 Dim bCultureSet As Boolean = SetCulture()
 
+                Try
                 ' Only these four formats are accepted. Any other value leaves the tag unchanged,
                 ' but the culture is still restored below.
                 If Value = "0" Or Value = "0%" Or Value = "0.0%" Or Value = "0.00%" Then
@@ -136,9 +137,11 @@ Partial Public Class frmSettings
                     End If
                 End If
 
-                If bCultureSet = True Then
-                    RestoreCulture()
-                End If
+                Finally
+                    If bCultureSet = True Then
+                        RestoreCulture()
+                    End If
+                End Try
             End Set
         End Property
 
@@ -278,8 +281,9 @@ Partial Public Class frmSettings
 
                     End Try
                 Else
+                    Dim oChart As Graph.Chart
                     Try
-                        Dim oChart As Graph.Chart = m_oSelectedSlide.Shapes.Item("TPChart").OLEFormat.Object
+                        oChart = m_oSelectedSlide.Shapes.Item("TPChart").OLEFormat.Object
                         m_oCharts.SetBullets(m_oSelectedSlide, oChart, m_oSelectedSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs.Count, False, False)
 
                         ' Legend entries are shortened only for Aliases labels on a chart that has
@@ -298,8 +302,14 @@ Partial Public Class frmSettings
                         oChart.Application.Quit()
 
                     Catch ex As Exception
-
+                        If oChart IsNot Nothing Then
+                            Try
+                                oChart.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
+                    ReleaseCOMObjects(oChart)
                 End If
 
                 If bCultureSet = True Then
@@ -473,10 +483,10 @@ Partial Public Class frmSettings
                 ' extension check ignores case. Any other extension shows a message and keeps the
                 ' previous tag.
                 If Value.Length > 3 Then
-                    If Value.Substring(Value.Length - 5).ToUpper = ".AIFF" Or _
+                    If Value.ToUpper.EndsWith(".AIFF") Or _
                         Value.Substring(Value.Length - 3).ToUpper = ".AU" Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".MID" Or _
-                        Value.Substring(Value.Length - 5).ToUpper = ".MIDI" Or _
+                        Value.ToUpper.EndsWith(".MIDI") Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".MP3" Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".WAV" Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".WMA" Then
