@@ -194,7 +194,6 @@ Partial Public Class ZipParser
                             ' if image and no text we'll need a dummy AnsText
                             If oSlide.AnsText(oSlide.AnsText.Count - 1) = "" Then
                                 oSlide.AnsText(oSlide.AnsText.Count - 1) = "[IMAGE]"
-                                oSlide.AnswerCount = oSlide.AnswerCount + 1
                             Else
                                 'if we already have text we just add [IMAGE] so we know we had an image 
                                 oSlide.AnsText(oSlide.AnsText.Count - 1) = oSlide.AnsText(oSlide.AnsText.Count - 1) & "[IMAGE]"
@@ -432,7 +431,7 @@ Partial Public Class ZipParser
                         Next
                     End If
                 Next
-                oSlides.Add(oSlide)
+                If Not bSkipped Then oSlides.Add(oSlide)
             End If 'item
         Next
     End Sub
