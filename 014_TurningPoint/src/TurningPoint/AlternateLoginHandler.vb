@@ -158,7 +158,7 @@ Public Class AlternateLoginHandler
             Exit Sub
         End If
         ' The username field must be read now, before the browser leaves the page that holds it.
-        If Not (oBrowser.Document.GetElementById("username") Is Nothing) Then
+        If Not (oBrowser.Document Is Nothing) AndAlso Not (oBrowser.Document.GetElementById("username") Is Nothing) Then
             scrapedUser = oBrowser.Document.GetElementById("username").GetAttribute("value")
 
             If eStrategy = SSOStrategy.Sakai Then
