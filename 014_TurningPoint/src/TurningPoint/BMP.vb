@@ -110,12 +110,13 @@ Public Class BMP
         ' then 8; width 3 at 24 bits gives 9, then 12.
         Dim pixelByteValue As Integer = ((Me.biWidth * System.Convert.ToInt16(Me.biBitCount)) + 7) \ 8
         pixelByteValue = (pixelByteValue + 3) And Not 3
-        Dim bfSizePix As Integer = pixelByteValue * Me.biHeight
+        Dim bfSizePix As Integer = pixelByteValue * Math.Abs(Me.biHeight)
         Dim totalByteSize As Integer = bfSizeOff + bfSizePix
         Dim objMs As MemoryStream = New MemoryStream()
         Dim bw As BinaryWriter = New BinaryWriter(objMs)
         Me.bfSize = System.Convert.ToUInt32(totalByteSize)
         Me.bfOffBits = System.Convert.ToUInt32(bfSizeOff)
+        Me.biClrUsed = System.Convert.ToUInt32(bgrqData \ RGBQUAD_SIZE)
         ' BinaryWriter writes each field at its declared width, little-endian, so field types set
         ' the header layout.
         bw.Write(Me.bfType)
