@@ -255,7 +255,7 @@ Public Class CAnsIndicator
                                 ' Without an existing file, no picture is added for this answer.
                                 If ((CustomFile <> "") AndAlso (System.IO.File.Exists(CustomFile))) Then
                                     oShp = CurSlide.Shapes.AddPicture(CustomFile, MsoTriState.msoFalse, MsoTriState.msoTrue,
-                                                    CSng(p.Left - xTop * 0.8),
+                                                    CSng(If(m_bRightToLeft, p.Left + CurSlide.Shapes("TPAnswers").Width, p.Left - xTop * 0.8)),
                                                     CSng(Tf.Paragraphs(i).BoundTop + xTop / 3),
                                                     xTop,
                                                     xTop)
@@ -267,7 +267,7 @@ Public Class CAnsIndicator
                                 End If
                             End If
                     End Select
-                    If Not MoveCustom Then
+                    If Not MoveCustom AndAlso Not (IndicatorType = CAIndicator.Custom AndAlso Not System.IO.File.Exists(CustomFile)) Then
                         ' Versions above 9 use the timeline's main sequence. Older versions use
                         ' the per-shape AnimationSettings.
                         If Val(PPApp.Version) > 9 Then
