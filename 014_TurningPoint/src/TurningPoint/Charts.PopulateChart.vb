@@ -69,6 +69,9 @@ Partial Public Class Charts
         Catch ex As Exception
             ' Any failure above, including the cast to Graph.Chart, leaves the chart data
             ' untouched.
+            If bNewCulture Then
+                RestoreCulture()
+            End If
             Exit Sub
         End Try
         Try
@@ -123,10 +126,6 @@ Partial Public Class Charts
         'Select all Cells
         oDataSheet.Range("A1", "G10").ClearContents()
 
-        ' Every old series is deleted before the paste so none survive next to the new data.
-        For Each oSeries In oChart.SeriesCollection()
-            oSeries.Delete()
-        Next
         ' This pastes the text placed on the clipboard above. It is tab separated, with lines
         ' split by CrLf.
         oDataSheet.Range("A1", "A1").Paste()
