@@ -113,7 +113,9 @@ Partial Public Class Charts
                                 CurChart.SeriesCollection(i).Points(j).Fill.visible = False
                                 CurChart.SeriesCollection(i).Points(j).Fill.ForeColor.SchemeColor = -4142
 
-                                CurChart.Legend.LegendEntries(j).Font.ColorIndex = sColorIndices(10)
+                                If CurChart.HasLegend Then
+                                    CurChart.Legend.LegendEntries(j).Font.ColorIndex = sColorIndices(10)
+                                End If
 
                                 With CurChart.SeriesCollection(i).Points(j)
                                     .Fill.ForeColor.SchemeColor = sColorIndices(10)
@@ -128,6 +130,20 @@ Partial Public Class Charts
                                             .Explosion = 30
                                         End If
 
+                                    End If
+                                End With
+                            Else
+                                If CurChart.HasLegend Then
+                                    CurChart.Legend.LegendEntries(j).Font.ColorIndex = sColorIndices(11)
+                                End If
+                                With CurChart.SeriesCollection(i).Points(j)
+                                    .Fill.visible = False
+                                    .Fill.ForeColor.SchemeColor = -4142
+                                    .Fill.BackColor.SchemeColor = -4105
+                                    If ChartType = TPChartType.DisPie Then
+                                        .Explosion = 25
+                                    Else
+                                        .Explosion = 0
                                     End If
                                 End With
                             End If
