@@ -85,7 +85,7 @@ Partial Public Class Charts
                 If UseNumbers Then
                     AnswerList = AnswerList & ChartBullet(i - 1)
                 Else
-                    AnswerList = AnswerList & " " & arrAnswers(i - 1).Replace(vbCrLf, " ")
+                    AnswerList = AnswerList & arrAnswers(i - 1).Replace(vbCrLf, " ")
                 End If
             Else
                 If AddValues Then
