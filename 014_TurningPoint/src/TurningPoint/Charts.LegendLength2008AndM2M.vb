@@ -285,6 +285,7 @@ Partial Public Class Charts
         End Try
 
         Dim CSVString As String
+        Dim ClipboardSet As Boolean = False
         Try
             'please excuse the ugly hardcoding, this two dimensional array contained
             'the data 0-5, each value repeated as many times as 
@@ -298,6 +299,7 @@ Partial Public Class Charts
             ' The values are joined with tabs, so the paste at A1 spreads the 12 values along a
             ' single row instead of down a column.
             Clipboard.SetDataObject(CSVString)
+            ClipboardSet = True
 
         Catch ex As Exception
             System.Console.WriteLine(ex.ToString)
@@ -305,7 +307,7 @@ Partial Public Class Charts
 
         ' Only one datasheet cell is named, so the pasted clipboard text decides how far the data
         ' runs.
-        objSheetOverall.Range("A1", "A1").Paste()
+        If ClipboardSet Then objSheetOverall.Range("A1", "A1").Paste()
 
         With CurChart
             'Chart type/feel/labels
