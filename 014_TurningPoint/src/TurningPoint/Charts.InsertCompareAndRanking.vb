@@ -71,6 +71,8 @@ Partial Public Class Charts
         CurDocument.Refresh()
         CurOLe.Left = 0
         CurSlide.Shapes("TPChart").Visible = MsoTriState.msoTrue
+        Call ReleaseCOMObjects(CurDocument)
+        Call ReleaseCOMObjects(CurWorkBook)
         CurOLe = Nothing
     End Sub
 
