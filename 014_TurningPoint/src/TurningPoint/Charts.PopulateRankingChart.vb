@@ -21,7 +21,7 @@ Partial Public Class Charts
     Function PopulateRankingChart(ByRef CurSlide As PowerPoint.Slide, ByVal Original As Boolean, Optional ByVal ToggleLabels As Boolean = False) As Integer
         Dim SlideHasScale As Boolean = False
 
-        Dim bCultureChanged As Boolean = ControlModule.SetCulture()
+        Dim bCultureChanged As Boolean
 
         Dim Series As Graph.Series
         Dim DataSheet As Graph.DataSheet
@@ -78,6 +78,8 @@ Partial Public Class Charts
         Catch ex As Exception
             Return -1
         End Try
+
+        bCultureChanged = ControlModule.SetCulture()
 
         sTitles = New String() {CurSlide.Tags("XTitle"), CurSlide.Tags("YTitle"), CurSlide.Tags("ZTitle")}
 
@@ -163,7 +165,7 @@ Partial Public Class Charts
 
 
                     If Original = False Then
-                        If lIndex = lGrouping Then
+                        If lIndex = lGrouping Or lIndex > UBound(m_oData.m_oRanking.Group(lGroupIndex).Item) Then
                             Exit For
                         ElseIf i = UBound(m_oData.m_oRanking.Group(lGroupIndex).Item) Then
                             ' Setting i to -1 lets Next restart at 0. With 5 items, start 3 and
