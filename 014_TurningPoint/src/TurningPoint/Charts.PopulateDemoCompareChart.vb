@@ -102,8 +102,12 @@ Partial Public Class Charts
             System.Windows.Forms.Clipboard.SetDataObject(sValues)
 
         Catch ex As Exception
-            ' The error is shown and execution carries on to the paste below.
+            ' The error is shown, the culture is restored and the sub stops before the paste below.
             ControlModule.TPMessageBox(ex.ToString, "TurningPoint", Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            If b_CultureSet = True Then
+                RestoreCulture()
+            End If
+            Exit Sub
         End Try
 
         ' paste results values into datasheet
@@ -249,17 +253,21 @@ Partial Public Class Charts
             sTitle = sTitle.Replace(Chr(10), " ")
             sTitle = sTitle.Replace(vbCrLf, " ")
             ' Set the chart title
-            If sTitle.Length <= 100 Then
-                oChart.ChartTitle.Caption = sTitle
-            Else
-                sTitle = sTitle.Substring(0, 97) + "..."
-                oChart.ChartTitle.Caption = sTitle
+            If oChart.HasTitle Then
+                If sTitle.Length <= 100 Then
+                    oChart.ChartTitle.Caption = sTitle
+                Else
+                    sTitle = sTitle.Substring(0, 97) + "..."
+                    oChart.ChartTitle.Caption = sTitle
+                End If
             End If
 
             oSheet = oWorkBook.Worksheets(1)
             oSheet.Cells.ClearContents()
 
         Catch ex As Exception
+            ControlModule.TPMessageBox(ex.ToString, "TurningPoint", Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            Exit Sub
         End Try
 
 
