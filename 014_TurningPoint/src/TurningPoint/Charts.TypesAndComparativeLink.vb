@@ -73,6 +73,7 @@ Partial Public Class Charts
                 End If
             Else
                 sTitle = DISPLAYTEXT("Compare-CompSlide")
+                If oChart.HasTitle = True Then oChart.ChartTitle.Caption = sTitle
             End If
             If oChart.HasAxis(Microsoft.Office.Interop.Graph.XlAxisType.xlValue) = False Then
                 oChart.HasAxis(Microsoft.Office.Interop.Graph.XlAxisType.xlValue) = True
@@ -113,6 +114,9 @@ Partial Public Class Charts
             Clipboard.SetDataObject(sValues)
 
         Catch ex As Exception
+            oShape.Visible = Office.MsoTriState.msoTrue
+            If bIntSeparator Then ControlModule.RestoreCulture()
+            Return
         End Try
 
         ' Pastes the text put on the clipboard above: tabs split columns and carriage returns
