@@ -67,8 +67,8 @@ Partial Public Class Charts
 
             ' iParaHeight totals the paragraph BoundHeight values; the top offset and chart height
             ' below scale from it.
-            For iCount = 0 To CurSlide.Shapes("TPAnswers").TextFrame. _
-                TextRange.Paragraphs().Count - 1
+            For iCount = 1 To CurSlide.Shapes("TPAnswers").TextFrame. _
+                TextRange.Paragraphs().Count
                 iParaHeight = CInt(iParaHeight + CurSlide.Shapes("TPAnswers"). _
                     TextFrame.TextRange.Paragraphs(iCount).BoundHeight)
             Next iCount
