@@ -77,7 +77,7 @@ Partial Public Class Charts
                 End If
 
                 For i = 1 To NumAnswers
-                    If arrAnswer(i - 1) Is Nothing Then
+                    If String.IsNullOrEmpty(arrAnswer(i - 1)) Then
                         ' Paragraphs are numbered from 1 while the array starts at 0, hence i
                         ' against i - 1. Line breaks and tabs become spaces so each answer stays
                         ' on one label line.
@@ -186,7 +186,7 @@ Partial Public Class Charts
             End If
 
             For i = 1 To NumAnswers
-                If arrAnswer(i - 1) Is Nothing Then
+                If String.IsNullOrEmpty(arrAnswer(i - 1)) Then
                     arrAnswer(i - 1) = oTextRange.Paragraphs(i).Text.Replace(ControlChars.CrLf, " ").Replace(vbTab, " ")
                 End If
                 If arrAnswer(i - 1).Contains("$") Then
