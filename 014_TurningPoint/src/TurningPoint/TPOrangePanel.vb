@@ -43,6 +43,7 @@ Public Class TPOrangePanel
         ' The pen is centred on the client edge, so about half of its 18 px, roughly 9 px, shows
         ' as a band inside.
         G.DrawRectangle(Pen, BackRect)
+        Pen.Dispose()
 
 
         Pen = New Pen(Color.FromArgb(244, 149, 59))
@@ -51,6 +52,7 @@ Public Class TPOrangePanel
         ' The frame sits 6 px in, within the band. On a 300 x 200 panel it spans (6,6) to
         ' (293,193).
         DrawRoundedRectangle(G, 6, 6, Me.ClientRectangle.Width - (3 * 4 + 1), Me.ClientRectangle.Height - (3 * 4 + 1), 25, Pen)
+        Pen.Dispose()
 
     End Sub
 
