@@ -895,7 +895,7 @@ Public Class PartTaskPane
             Return (MessageBox.Show(text, caption, buttons, icon, defaultButton, MessageBoxOptions.RtlReading, False))
         Else
             'The following line is the left-to-right version (for English and other languages)
-            Return (MessageBox.Show(text, caption, buttons, icon, defaultButton, MessageBoxOptions.ServiceNotification, False))
+            Return (MessageBox.Show(text, caption, buttons, icon, defaultButton))
         End If
     End Function
 End Class
