@@ -289,9 +289,10 @@ Partial Module Language
 
             Catch ex As Exception
                 ' Any load or parse failure is written to the console, and the English defaults
-                ' are applied again.
+                ' and selection are applied again.
                 Console.WriteLine(ex.ToString)
                 SetEnglish()
+                ControlModule.m_eLangSelection = ControlModule.LangSelection.English
             End Try
             'this happens when we open participant list on the server,
         ElseIf File.Exists(COMMONAPPDATA & "\Language.xml") Then
@@ -357,6 +358,7 @@ Partial Module Language
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
                 SetEnglish()
+                ControlModule.m_eLangSelection = ControlModule.LangSelection.English
             End Try
         End If
         xDoc = Nothing
