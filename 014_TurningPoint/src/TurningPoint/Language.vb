@@ -263,15 +263,15 @@ Partial Module Language
                 ControlModule.DISPLAYTEXT("CurLanguage") = xDoc.DocumentElement.GetAttribute("Type")
 
                 ' If the "turningpoint" node is missing, SelectSingleNode gives Nothing and the
-                ' loop throws. The catch below then reapplies English. Every child node must be an
-                ' element, because the loop variable is typed XmlElement.
-                For Each xElem In xDoc.DocumentElement.SelectSingleNode("turningpoint").ChildNodes
+                ' loop throws. The catch below then reapplies English. Only element children are
+                ' read, so comments between the entries are skipped.
+                For Each xElem In xDoc.DocumentElement.SelectSingleNode("turningpoint").SelectNodes("*")
                     ' File entries overwrite the English defaults key by key. Keys that are absent
                     ' from the file keep their English text.
                     ControlModule.DISPLAYTEXT(xElem.GetAttribute("Key")) = xElem.InnerText
                 Next
 
-                For Each xElem In xDoc.DocumentElement.SelectSingleNode("partlist").ChildNodes
+                For Each xElem In xDoc.DocumentElement.SelectSingleNode("partlist").SelectNodes("*")
                     Select Case xElem.GetAttribute("Key")
                         Case "Device ID", "Location", "First Name", "Last Name", "Device #", "Voting Weight", _
                         "Address 1", "Address 2", "City", "State/Province", "Zip/Postal Code", "Country", _
@@ -336,15 +336,15 @@ Partial Module Language
                 End Select
                 ControlModule.DISPLAYTEXT("CurLanguage") = xDoc.DocumentElement.GetAttribute("Type")
 
-                For Each xElem In xDoc.DocumentElement.SelectSingleNode("turningpoint").ChildNodes
+                For Each xElem In xDoc.DocumentElement.SelectSingleNode("turningpoint").SelectNodes("*")
                     ControlModule.DISPLAYTEXT(xElem.GetAttribute("Key")) = xElem.InnerText
                 Next
 
-                For Each xElem In xDoc.DocumentElement.SelectSingleNode("reports").ChildNodes
+                For Each xElem In xDoc.DocumentElement.SelectSingleNode("reports").SelectNodes("*")
                     ControlModule.DISPLAYTEXT(xElem.GetAttribute("Key")) = xElem.InnerText
                 Next
 
-                For Each xElem In xDoc.DocumentElement.SelectSingleNode("partlist").ChildNodes
+                For Each xElem In xDoc.DocumentElement.SelectSingleNode("partlist").SelectNodes("*")
                     Select Case xElem.GetAttribute("Key")
                         Case "Device ID", "Location", "First Name", "Last Name", "Device #", "Voting Weight", _
                         "Address 1", "Address 2", "City", "State/Province", "Zip/Postal Code", "Country", _
