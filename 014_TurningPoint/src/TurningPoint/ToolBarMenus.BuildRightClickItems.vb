@@ -26,7 +26,7 @@ Partial Public Class ToolBarMenus
             btnSetDefCorVal1 = PPApp.CommandBars("Slide Miniature").Controls.Add(1)
         End If
 
-        ' Each slide-level command is added three times, to the thumbnail, "Slider Sorter" and
+        ' Each slide-level command is added three times, to the thumbnail, "Slide Sorter" and
         ' "Frames" context menus, because each menu holds its own control. The three copies are
         ' kept alike in face, caption and grouping.
         btnSetDefCorVal1.FaceId = 1087
@@ -38,7 +38,7 @@ Partial Public Class ToolBarMenus
         btnSetDefCorVal1.Visible = False
 
         ' Type 1 is msoControlButton, a plain clickable menu entry.
-        btnSetDefCorVal2 = PPApp.CommandBars("Slider Sorter").Controls.Add(1)
+        btnSetDefCorVal2 = PPApp.CommandBars("Slide Sorter").Controls.Add(1)
         btnSetDefCorVal2.FaceId = 1087
         btnSetDefCorVal2.Caption = DISPLAYTEXT("TBar-SetDefaultCor")
         btnSetDefCorVal2.DescriptionText = "Set Default Correct Value"
@@ -64,7 +64,7 @@ Partial Public Class ToolBarMenus
         btnSetDefICorVal1.DescriptionText = "Set Default Incorrect Value"
         btnSetDefICorVal1.Visible = False
 
-        btnSetDefICorVal2 = PPApp.CommandBars("Slider Sorter").Controls.Add(1)
+        btnSetDefICorVal2 = PPApp.CommandBars("Slide Sorter").Controls.Add(1)
         btnSetDefICorVal2.FaceId = 1088
         btnSetDefICorVal2.Caption = DISPLAYTEXT("TBar-SetDefaultIncor")
         btnSetDefICorVal2.DescriptionText = "Set Default Incorrect Value"
@@ -143,7 +143,7 @@ Partial Public Class ToolBarMenus
             btnDemote1.BeginGroup = True
             btnDemote1.Visible = False
 
-            btnDemote2 = PPApp.CommandBars("Slider Sorter").Controls.Add(1)
+            btnDemote2 = PPApp.CommandBars("Slide Sorter").Controls.Add(1)
             Try
                 btnDemote2.FaceId = 7992
             Catch ex As Exception
@@ -192,7 +192,7 @@ Partial Public Class ToolBarMenus
             btnDemographic1.BeginGroup = True
             btnDemographic1.Visible = False
 
-            btnDemographic2 = PPApp.CommandBars("Slider Sorter").Controls.Add(1)
+            btnDemographic2 = PPApp.CommandBars("Slide Sorter").Controls.Add(1)
             btnDemographic2.FaceId = 0
             btnDemographic2.Caption = DISPLAYTEXT("TBar-SetDemo")
             btnDemographic2.DescriptionText = "Demographic Slide"
@@ -224,7 +224,7 @@ Partial Public Class ToolBarMenus
             btnPR1.BeginGroup = False
             btnPR1.Visible = False
 
-            btnPR2 = PPApp.CommandBars("Slider Sorter").Controls.Add(1)
+            btnPR2 = PPApp.CommandBars("Slide Sorter").Controls.Add(1)
             btnPR2.FaceId = 0
             btnPR2.Caption = DISPLAYTEXT("TBar-SetPR")
             btnPR2.DescriptionText = "Set Slide As Priority Ranking"
@@ -256,7 +256,7 @@ Partial Public Class ToolBarMenus
             btnMR1.BeginGroup = False
             btnMR1.Visible = False
 
-            btnMR2 = PPApp.CommandBars("Slider Sorter").Controls.Add(1)
+            btnMR2 = PPApp.CommandBars("Slide Sorter").Controls.Add(1)
             btnMR2.FaceId = 0
             btnMR2.Caption = DISPLAYTEXT("TBar-SetMR")
             btnMR2.DescriptionText = "Set Number of Responses"
