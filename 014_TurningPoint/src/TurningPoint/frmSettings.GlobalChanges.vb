@@ -195,10 +195,10 @@ Partial Public Class frmSettings
                 ' accepted. Any other ending leaves sounds empty.
                 If newvalue.Length > 3 AndAlso _
                    (newvalue.Substring(newvalue.Length - 4).ToUpper = ".WAV" Or _
-                    newvalue.Substring(newvalue.Length - 5).ToUpper = ".AIFF" Or _
+                    newvalue.ToUpper.EndsWith(".AIFF") Or _
                     newvalue.Substring(newvalue.Length - 3).ToUpper = ".AU" Or _
                     newvalue.Substring(newvalue.Length - 4).ToUpper = ".MID" Or _
-                    newvalue.Substring(newvalue.Length - 5).ToUpper = ".MIDI" Or _
+                    newvalue.ToUpper.EndsWith(".MIDI") Or _
                     newvalue.Substring(newvalue.Length - 4).ToUpper = ".MP3" Or _
                     newvalue.Substring(newvalue.Length - 4).ToUpper = ".WAV" Or _
                     newvalue.Substring(newvalue.Length - 4).ToUpper = ".WMA") Then
