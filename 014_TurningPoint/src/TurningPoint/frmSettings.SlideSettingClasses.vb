@@ -195,10 +195,10 @@ Partial Public Class frmSettings
                 If Value.Length > 3 Then
                     ' The extension test ignores case, so "Beep.Wav" passes. A rejected name shows
                     ' a message and leaves the current tag in place.
-                    If Value.Substring(Value.Length - 5).ToUpper = ".AIFF" Or _
+                    If Value.ToUpper.EndsWith(".AIFF") Or _
                         Value.Substring(Value.Length - 3).ToUpper = ".AU" Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".MID" Or _
-                        Value.Substring(Value.Length - 5).ToUpper = ".MIDI" Or _
+                        Value.ToUpper.EndsWith(".MIDI") Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".MP3" Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".WAV" Or _
                         Value.Substring(Value.Length - 4).ToUpper = ".WMA" Then
