@@ -48,7 +48,7 @@ Partial Module Language
             Dim oLV As System.Windows.Forms.ListView = CTRL
             ' Columns are keyed by their Tag, not their name.
             For n As Integer = 0 To oLV.Columns.Count - 1
-                If oLV.Columns(n).Tag <> "" OrElse oLV.Columns(n).Tag IsNot Nothing Then
+                If oLV.Columns(n).Tag IsNot Nothing AndAlso oLV.Columns(n).Tag <> "" Then
                     oLV.Columns(n).Text = DISPLAYTEXT(oLV.Columns(n).Tag)
                 End If
             Next
