@@ -57,8 +57,11 @@ Partial Module ControlModule
         Try
             objZip.UnlockComponent("ZIP_UNLOCK_CODE_PLACEHOLDER")
 
-            objZip.OpenZip(ZipPath)
-            objZip.Unzip(ExtractPath)
+            If Not objZip.OpenZip(ZipPath) Then Return False
+            If objZip.Unzip(ExtractPath) < 0 Then
+                objZip.CloseZip()
+                Return False
+            End If
             objZip.CloseZip()
 
             Return True
