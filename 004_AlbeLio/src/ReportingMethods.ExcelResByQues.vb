@@ -29,11 +29,16 @@ Partial Public Module ReportingMethods
         Dim lngIDs() As Long, strArray(0) As String
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Try
-            ' If the load fails, the exception text is shown in a message box and the method
-            ' carries on.
+            ' If the load fails, the exception text is shown in a message box, Excel is quit and
+            ' the method returns.
             xmlSession.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            xlApp.Quit()
+            ReleaseCOMObjects(xlApp)
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+            If bCultureChanged = True Then RestoreCulture()
+            Exit Sub
         End Try
 
         Dim shtname, shtnumname, shtmapname As String
@@ -951,6 +956,7 @@ Partial Public Module ReportingMethods
             End If
             ' The bundled copy is closed once it is saved under the bundle number.
             xlApp.ActiveWorkbook.Close()
+            xlApp.Quit()
         Else
             ' Excel stays open for the user. The references released below do not close it.
             xlApp.Visible = True
