@@ -66,6 +66,11 @@ Partial Public Module ReportingMethods
             objXML.Load(Path & "\TPSession.xml")
         Catch e As Exception
             Language.TPMessageBox(e.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            objExcel.Quit()
+            ReleaseCOMObjects(objExcel)
+            Cursor.Current = System.Windows.Forms.Cursors.Default
+            If bCultureChanged Then RestoreCulture()
+            Exit Sub
         End Try
         objExcel.Workbooks.Add()
 
@@ -1060,6 +1065,7 @@ Partial Public Module ReportingMethods
             End If
 
             objExcel.ActiveWorkbook.Close()
+            objExcel.Quit()
         Else
             ' In this case the workbook stays open for the user, and only this method's references
             ' are released below.
