@@ -39,6 +39,11 @@ Partial Public Module ReportingMethods
             xDoc.Load(Path & "\TPSession.xml")
         Catch ex
             Language.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            xApp.Quit()
+            ReleaseCOMObjects(xApp)
+            Cursor.Current = Cursors.Default
+            If bCultureChanged Then RestoreCulture()
+            Exit Sub
         End Try
 
         xApp.Workbooks.Add() 'no code lines work in XP without this
@@ -234,6 +239,7 @@ Partial Public Module ReportingMethods
                 xApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx", AccessMode:=XlSaveAsAccessMode.xlNoChange)
             End If
             xApp.ActiveWorkbook.Close()
+            xApp.Quit()
         Else 'show Excel and let user save the report
             xApp.Visible = True
         End If
