@@ -453,6 +453,7 @@ Partial Public Module ReportingMethods
                     xlApp.ActiveWorkbook.SaveAs(FileName:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
                 End If
                 xlApp.ActiveWorkbook.Close()
+                xlApp.Quit()
             Else
                 ' Excel is left open and visible for the user instead of being closed.
                 xlApp.Visible = True
