@@ -57,9 +57,13 @@ Partial Public Module ReportingMethods
             xmlDoc.Load(Path & "\TPSession.xml")
         Catch Xe As Exception
             TPMessageBox(Xe.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            xlApp.Quit()
+            ReleaseCOMObjects(xlApp)
+            Cursor.Current = Cursors.Default
+            If bCultureChanged Then RestoreCulture()
+            Exit Sub
         End Try
 
-        ' xmlDoc is created with New, so execution reaches here even when the load above failed.
         If Not xmlDoc Is Nothing Then
 
             Try
@@ -707,6 +711,7 @@ Partial Public Module ReportingMethods
                     ' Bundled output is closed after saving. Otherwise Excel is left visible for
                     ' the user.
                     xlApp.ActiveWorkbook.Close()
+                    xlApp.Quit()
                 Else
                     xlApp.Visible = True
                 End If
@@ -742,6 +747,7 @@ Partial Public Module ReportingMethods
                         xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
                     End If
                     xlApp.ActiveWorkbook.Close()
+                    xlApp.Quit()
                 Else
                     xlApp.Visible = True
                 End If
