@@ -270,7 +270,7 @@ Partial Public Class Charts
 
         nParaCount = nParaCount - 1
 
-        For nCtr = 0 To CurSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1
+        For nCtr = 1 To CurSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count
             nTotHeight = nTotHeight + CurSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(nCtr, -1).BoundHeight
         Next
 
