@@ -41,7 +41,7 @@ Namespace TurningPoint
             lMaxTop = CurSlide.Shapes("TPAnswers").Top
             Dim lMaxBottom As Integer = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
             lMaxBottom -= 1
-            For i = 0 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count - 1
+            For i = 1 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
                 ' Despite its name, lMaxLeft collects the total height of all answer paragraphs.
                 ' For example, four paragraphs of 30 points each give 120.
                 lMaxLeft = lMaxLeft + CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(i, -1).BoundHeight
