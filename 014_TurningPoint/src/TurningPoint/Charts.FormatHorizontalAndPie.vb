@@ -284,6 +284,7 @@ Partial Public Class Charts
 
 
         While CurChart.PlotArea.Width < 230
+            Dim PrevWidth As Double = CurChart.PlotArea.Width
             ' Pending Windows messages are pumped on each pass before the chart is read again.
             Application.DoEvents()
 
@@ -301,6 +302,8 @@ Partial Public Class Charts
                 Loop
             End If
 
+            ' A plot that stops growing (the chart area is too narrow) ends the loop.
+            If CurChart.PlotArea.Width <= PrevWidth Then Exit While
         End While
 
         CurChart.PlotArea.Border.LineStyle = -4142
@@ -359,6 +362,7 @@ Partial Public Class Charts
         End With
 
         While CurChart.PlotArea.Width < 230
+            Dim PrevWidth As Double = CurChart.PlotArea.Width
             Application.DoEvents()
 
             CurChart.PlotArea.Width = CurChart.PlotArea.Width + 20
@@ -372,6 +376,8 @@ Partial Public Class Charts
                     CurChart.Legend.Height = 178
                 Loop
             End If
+
+            If CurChart.PlotArea.Width <= PrevWidth Then Exit While
         End While
 
         With CurChart.PlotArea
