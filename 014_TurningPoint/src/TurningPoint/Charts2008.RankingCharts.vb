@@ -225,7 +225,7 @@ Partial Public Class Charts2008
 
                     lSpace += 1
                     If Not Original Then
-                        If lSpace = lGroupCount Then Exit For    ' If not all then get grouping chart
+                        If lSpace = lGroupCount Or lSpace > UBound(m_oData.m_oRanking.Group(lGroupId).Item) Then Exit For    ' If not all then get grouping chart
                         ' Setting -1 lets Next step to 0, so a grouped run wraps round to the
                         ' first item until lGroupCount items are written.
                         If lCount = UBound(m_oData.m_oRanking.Group(lGroupId).Item) Then lCount = -1
