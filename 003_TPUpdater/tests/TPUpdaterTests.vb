@@ -108,4 +108,26 @@ Public Class TPUpdaterTests
             If Not p.HasExited Then p.Kill()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub PowerPointClosingWhileCancelIsConfirmedWaitsForTheAnswer()
+        Dim ppt As Process = StartPowerPoint()
+        Dim p As Process = StartUpdater()
+        Try
+            Click("Cancel")
+            ppt.Kill()
+            ppt.WaitForExit()
+            ' The detect timer ticks every 100 ms; the confirmation stays open past many ticks.
+            Thread.Sleep(3000)
+            Assert.False(p.HasExited)
+            Assert.Empty(Calls())
+            Click("No")
+            Assert.True(p.WaitForExit(30000))
+            Thread.Sleep(500)
+            Assert.Equal({"installer /quiet REINSTALLMODE=vomus REINSTALL=ALL", "launcher"}, Calls())
+        Finally
+            If Not ppt.HasExited Then ppt.Kill()
+            If Not p.HasExited Then p.Kill()
+        End Try
+    End Sub
 End Class
