@@ -67,8 +67,10 @@ Public Class ReportTests
         Assert.Equal("50%", C(s(1), "B7"))
         Assert.Equal({"10A001", "100%", "+50%"}, {C(s(1), "A12"), C(s(1), "E12"), C(s(1), "F12")})
         Assert.Equal({"10A002", "33.33%"}, {C(s(1), "A13"), C(s(1), "E13")})
-        Assert.Equal({"99th Percentile", "10A001", "100%"}, {C(s(2), "A7"), C(s(2), "A8"), C(s(2), "D8")})
-        Assert.Equal({"Total Points", "30", "10"}, {C(s(3), "D6"), C(s(3), "D8"), C(s(3), "D18")})
+        ' Percentiles 25;50;75;99 at rank P/100*(n+1): the 99th lies at the top score, which no one exceeds;
+        ' the 25th of the points (10, 10, 10, 30) is 10, so only the 30 is listed under it.
+        Assert.Equal({"75th Percentile", "10A001", "100%"}, {C(s(2), "A7"), C(s(2), "A8"), C(s(2), "D8")})
+        Assert.Equal({"Total Points", "30", ""}, {C(s(3), "D6"), C(s(3), "D8"), C(s(3), "D18")})
     End Sub
 
     <Fact>
@@ -166,6 +168,252 @@ Public Class ReportTests
             Assert.Equal(2, visible.Count)
             Assert.Equal("10A004", wb.Worksheet(visible(0)).Cell("A10").GetFormattedString())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub BundlingKeepsEverySheetOfAReport()
+        ' A report that ran on over two sheets, then a one-sheet report.
+        Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+        Directory.CreateDirectory(bundle)
+        For Each old In Directory.GetFiles(bundle)
+            File.Delete(old)
+        Next
+        Using wb As New XLWorkbook()
+            wb.AddWorksheet("Part One").Cell("A1").SetValue("first")
+            wb.AddWorksheet("Part Two").Cell("A1").SetValue("second")
+            wb.SaveAs(Path.Combine(bundle, "0.xlsx"))
+        End Using
+        Using wb As New XLWorkbook()
+            wb.AddWorksheet("Other").Cell("A1").SetValue("third")
+            wb.SaveAs(Path.Combine(bundle, "1.xlsx"))
+        End Using
+        Dim made As Boolean
+        Ui.WithMainForm(Sub(f) made = ReportingMethods.MakeBundle())
+        Assert.True(made)
+        Dim book As String = Directory.GetFiles(Path.Combine(Ui.Root, "shown"), "*.xlsx").OrderBy(Function(p) File.GetLastWriteTimeUtc(p)).Last()
+        Using wb As New XLWorkbook(book)
+            Dim texts = wb.Worksheets.Where(Function(w) w.Visibility = XLWorksheetVisibility.Visible).Select(Function(w) w.Cell("A1").GetString()).OrderBy(Function(t) t).ToList()
+            Assert.Equal({"first", "second", "third"}, texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AFillInQuestionWithoutKeywordsAfterOneWithKeywordsIsListed()
+        ' A sixth question: fill-in, graded, with no keywords element, after the keyword question 4.
+        Dim extra As String = "<question slideid=""S6"" id=""6"" order=""6"" value=""1"" type=""F"" demo=""False"" anonymous=""False"" zerobased=""False"" numericresponse=""False"" cvalue=""10"" ivalue=""0"">" &
+            "<text>Favourite drink?</text><alias>Drink</alias><answers count=""0""></answers>" &
+            "<responses starttime=""0"" endtime=""100""><response id=""10A001"" time=""50"" points=""0"">tea</response></responses></question>"
+        Dim xml As String = TestSession.SessionXml.Replace("<questions count=""5"">", "<questions count=""6"">").Replace("  </questions>", extra & "  </questions>")
+        Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+        Directory.CreateDirectory(bundle)
+        For Each old In Directory.GetFiles(bundle)
+            File.Delete(old)
+        Next
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection("nResPart", dir, True)
+                        End Sub)
+        Using wb As New XLWorkbook(Directory.GetFiles(bundle).Single())
+            Dim ws = wb.Worksheet("Results by Participant")
+            ' Ann's answer is listed as typed.
+            Assert.Equal({"6) Favourite drink?", "tea"}, {C(ws, "A14"), C(ws, "H14")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResultsByParticipantKeepsTheFirstAnswerWhenTheLastQuestionHasNoResponses()
+        ' A sixth question that nobody answered ends the session.
+        Dim xml As String = TestSession.SessionXml.Replace("<questions count=""5"">", "<questions count=""6"">").Replace("  </questions>",
+            "    <question slideid=""S6"" id=""6"" order=""6"" value=""1"" type=""Q"" demo=""False"" anonymous=""False"" zerobased=""False"" cvalue=""10"" ivalue=""0"">" &
+            "<text>Any questions?</text><alias>More</alias><answers count=""2""><answer value=""""><text>Yes</text><alias></alias></answer><answer value=""""><text>No</text><alias></alias></answer></answers>" &
+            "<responses starttime=""0"" endtime=""100""></responses></question>" & vbLf & "  </questions>")
+        Dim ws As IXLWorksheet = Nothing
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
+                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+                            For Each old In Directory.GetFiles(bundle)
+                                File.Delete(old)
+                            Next
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection("nResPart", dir, True)
+                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheet("Results by Participant")
+                        End Sub)
+        Assert.Equal({"1) Gender?", "1", "2 c"}, {C(ws, "A7"), C(ws, "H7"), C(ws, "H8")})
+        Assert.Equal({"1) Gender?", "2"}, {C(ws, "A17"), C(ws, "H17")})
+    End Sub
+
+    <Fact>
+    Public Sub AnswerDetailShowsANumericQuestionWithoutKeywords()
+        ' Question 4 asks for a number and has no keywords.
+        Dim xml As String = TestSession.SessionXml.Replace("numericresponse=""False""", "numericresponse=""True""").Replace("<keywords value=""1"">blue</keywords>", "").Replace(">blue</response>", ">7</response>").Replace(">green</response>", ">8</response>")
+        Dim ws As IXLWorksheet = Nothing
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
+                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+                            For Each old In Directory.GetFiles(bundle)
+                                File.Delete(old)
+                            Next
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection("nResPartADet", dir, True)
+                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
+                        End Sub)
+        Assert.Equal({"4) Color of the sky?", "7", "No keywords were set."}, {C(ws, "A10"), C(ws, "H10"), C(ws, "J10")})
+    End Sub
+
+    <Fact>
+    Public Sub ResponseDetailShowsAKeywordOfTwoWords()
+        Dim xml As String = TestSession.SessionXml.Replace(">blue</keywords>", ">light blue</keywords>")
+        Dim ws As IXLWorksheet = Nothing
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
+                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+                            For Each old In Directory.GetFiles(bundle)
+                                File.Delete(old)
+                            Next
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection("nResPartRDet", dir, True)
+                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
+                        End Sub)
+        Assert.Equal({"4) Color of the sky?", "green ", "    [light blue]"}, {C(ws, "A25"), C(ws, "G25"), C(ws, "A26")})
+    End Sub
+
+    <Fact>
+    Public Sub ParticipantCommentStartingWithAnEqualsSignIsShownAsWritten()
+        Dim xml As String = TestSession.SessionXml.Replace(">Please repeat the question<", ">=) thanks<")
+        Dim ws As IXLWorksheet = Nothing
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
+                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+                            For Each old In Directory.GetFiles(bundle)
+                                File.Delete(old)
+                            Next
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection("nPartQC", dir, True)
+                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
+                        End Sub)
+        Assert.Equal({"Bob Brown Says  (35): ", "=) thanks"}, {C(ws, "A9"), C(ws, "E9")})
+    End Sub
+
+    ''' <summary>Runs one report leaf on a changed copy of the test session and opens the workbook it saved.</summary>
+    Private Shared Function BookOn(ByVal Leaf As String, ByVal Change As Action(Of Xml.XmlDocument)) As XLWorkbook
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml(TestSession.SessionXml)
+        Change(doc)
+        Dim questions = CType(doc.SelectSingleNode("session/questions"), Xml.XmlElement)
+        questions.SetAttribute("count", CStr(questions.ChildNodes.Count))
+        Dim result As XLWorkbook = Nothing
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            doc.Save(Path.Combine(dir, "TPSession.xml"))
+                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+                            Directory.CreateDirectory(bundle)
+                            For Each old As String In Directory.GetFiles(bundle)
+                                File.Delete(old)
+                            Next
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection(Leaf, dir, True)
+                            result = New XLWorkbook(Directory.GetFiles(bundle).Single())
+                        End Sub)
+        Return result
+    End Function
+
+    ''' <summary>Adds a question (its XML with single quotes) at the end of the session.</summary>
+    Private Shared Sub AddQuestion(ByVal doc As Xml.XmlDocument, ByVal QuestionXml As String)
+        Dim frag = doc.CreateDocumentFragment()
+        frag.InnerXml = QuestionXml
+        doc.SelectSingleNode("session/questions").AppendChild(frag)
+    End Sub
+
+    <Fact>
+    Public Sub MomentToMomentChartsMoreThanTwentyFiveTraces()
+        ' 27 moment-to-moment traces: the 26th and 27th go to TempData columns AA and AB.
+        Dim wb = BookOn("nM2MRes", Sub(doc)
+                                      Dim m2m = doc.SelectSingleNode("//question[@type='M']")
+                                      For n = 2 To 27
+                                          Dim copy = m2m.CloneNode(True)
+                                          copy.SelectSingleNode("responses/m2mdata").InnerText = vbTab & n
+                                          m2m.ParentNode.AppendChild(copy)
+                                      Next
+                                  End Sub)
+        Dim temp = wb.Worksheet("TempData")
+        Assert.Equal({1.5, 26.0, 27.0}, {temp.Cell("B1").GetDouble(), temp.Cell("AA1").GetDouble(), temp.Cell("AB1").GetDouble()})
+    End Sub
+
+    <Fact>
+    Public Sub TeamScoringPutsTheTenthChoiceInTheTenthTeamOnly()
+        ' A one-based team question with ten teams first: Ann picks the tenth (key 0), Bob the first.
+        Dim wb = BookOn("nTeamPts", Sub(doc)
+                                       Dim answers = String.Join("", Enumerable.Range(1, 10).Select(Function(n) "<answer value=''><text>T" & n & "</text><alias></alias></answer>"))
+                                       Dim frag = doc.CreateDocumentFragment()
+                                       frag.InnerXml = "<question slideid='S0' id='0' order='0' value='1' type='Q' team='True' demo='False' anonymous='False' zerobased='False' cvalue='0' ivalue='0'><text>Team?</text><alias>Team</alias><answers count='10'>" & answers & "</answers><responses starttime='0' endtime='100'><response id='10A001' time='5' points='0'>0</response><response id='10A002' time='6' points='0'>1</response></responses></question>"
+                                       Dim questions = doc.SelectSingleNode("session/questions")
+                                       questions.PrependChild(frag)
+                                   End Sub)
+        Dim ws = wb.Worksheet("Team Scoring")
+        ' Each team's points are its members' mean: T1 is Bob alone, T10 Ann alone.
+        Assert.Equal({"T1 = 10", "T10 = 30"}, {C(ws, "B9"), C(ws, "B10")})
+        Assert.Equal({"T1", "1", "0", "T10", "0", "1"}, {C(ws, "B16"), C(ws, "C16"), C(ws, "L16"), C(ws, "B17"), C(ws, "C17"), C(ws, "L17")})
+    End Sub
+
+    <Fact>
+    Public Sub ResultsByGroupScoresTheNinthChoice()
+        ' Nine one-based choices, the ninth correct: Ann and Cid (Red) pick it, Bob (Blue) picks 1, Dee 9.
+        Dim wb = BookOn("nResGrp", Sub(doc)
+                                      Dim answers = String.Join("", Enumerable.Range(1, 9).Select(Function(n) "<answer value='" & If(n = 9, "1", "0") & "'><text>" & n & "</text><alias></alias></answer>"))
+                                      AddQuestion(doc, "<question slideid='S6' id='6' order='6' value='1' type='Q' demo='False' anonymous='False' zerobased='False' cvalue='10' ivalue='0'><text>Nine?</text><alias>Nine</alias><answers count='9'>" & answers & "</answers><responses starttime='0' endtime='100'><response id='10A001' time='50' points='10'>9</response><response id='10A002' time='51' points='0'>1</response><response id='10A003' time='52' points='10'>9</response><response id='10A004' time='53' points='10'>9</response></responses></question>")
+                                  End Sub)
+        Dim ws = wb.Worksheet("Results by Group")
+        Assert.Equal({"6.)  Nine? (multiple choice)", "Red = 100%", "Blue = 50%"}, {C(ws, "A48"), C(ws, "B60"), C(ws, "B61")})
+    End Sub
+
+    <Fact>
+    Public Sub IndividualStandardsScoreMatchingAndEssayStandards()
+        ' A matching question under Logic (Ann matches both, Bob neither) and an essay under Writing.
+        Dim wb = BookOn("nIndStds", Sub(doc)
+                                       AddQuestion(doc, "<question slideid='S6' id='6' order='6' value='1' type='H' demo='False' anonymous='False' zerobased='False' cvalue='10' ivalue='0'><keywords value='1'>2;1</keywords><text>Match</text><alias>Match</alias><answers count='2'><answer value='0'><text>A</text><alias></alias></answer><answer value='0'><text>B</text><alias></alias></answer></answers><responses starttime='0' endtime='100'><response id='10A001' time='50' points='10'>21</response><response id='10A002' time='51' points='0'>12</response></responses><standards count='1'><standard>Logic</standard></standards></question>")
+                                       AddQuestion(doc, "<question slideid='S7' id='7' order='7' value='1' type='E' demo='False' anonymous='False' zerobased='False' cvalue='0' ivalue='0'><text>Write</text><alias>Write</alias><answers count='0'></answers><responses starttime='0' endtime='100'><response id='10A001' time='60' points='0'>text</response></responses><standards count='1'><standard>Writing</standard></standards></question>")
+                                       Dim stds = CType(doc.SelectSingleNode("session/standards"), Xml.XmlElement)
+                                       For Each s In {"Logic", "Writing"}
+                                           stds.AppendChild(doc.CreateElement("standard")).InnerText = s
+                                       Next
+                                       stds.SetAttribute("count", "4")
+                                   End Sub)
+        Dim ws = wb.Worksheet("Individual Standards")
+        Assert.Equal({" Ann Adams", "Logic = 100%", "Writing = 0%"}, {C(ws, "A6"), C(ws, "B19"), C(ws, "B24")})
+        Assert.Equal({" Bob Brown", "Logic = 0%", "Writing = 0%"}, {C(ws, "A27"), C(ws, "B40"), C(ws, "B45")})
+    End Sub
+
+    <Fact>
+    Public Sub GroupStandardsCountAZeroKeyAsWrong()
+        ' Dee answers 0 (no such choice) on the Math question instead of 3.
+        Dim wb = BookOn("nGrpStds", Sub(doc) doc.SelectSingleNode("//question[@id='2']/responses/response[@id='10A004']").InnerText = "0")
+        Dim ws = wb.Worksheet("Group Standards")
+        Assert.Equal({"Math", "Red = 50%", "Blue = 50%"}, {C(ws, "A6"), C(ws, "B8"), C(ws, "B9")})
+    End Sub
+
+    <Fact>
+    Public Sub PercentilesTellWhenAllScoresAreEqual()
+        ' Everyone answers the three graded questions wrong.
+        Dim wb = BookOn("nPercentilePerc", Sub(doc)
+                                              For Each q In {"2|1", "3|2", "4|green"}
+                                                  Dim responses = doc.SelectSingleNode("//question[@id='" & q.Split("|"c)(0) & "']/responses")
+                                                  responses.RemoveAll()
+                                                  For Each id In {"10A001", "10A002", "10A003", "10A004"}
+                                                      Dim r = CType(responses.AppendChild(doc.CreateElement("response")), Xml.XmlElement)
+                                                      r.SetAttribute("id", id)
+                                                      r.SetAttribute("time", "20")
+                                                      r.SetAttribute("points", "0")
+                                                      r.InnerText = q.Split("|"c)(1)
+                                                  Next
+                                              Next
+                                          End Sub)
+        Assert.StartsWith("All participants have achieved equal scoring results.", C(wb.Worksheet("Percentiles"), "A6"))
     End Sub
 
 End Class

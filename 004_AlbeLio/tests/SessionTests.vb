@@ -65,6 +65,20 @@ Public Class SessionTests
     End Sub
 
     <Fact>
+    Public Sub ASessionThatFailsToLoadCanStillBeDeleted()
+        File.WriteAllText(Path.Combine(Sessions, "Broken.tpz"), "this is not a zip")
+        Ui.WithMainForm(Sub(f)
+                            SelectSession(f, "Broken")
+                            Assert.False(f.CopyTPZtoCurrentReport())
+                            ' The Delete button of the Sessions tab.
+                            Dim bar = Ui.Find(Of ToolBar)(f, "ToolBar5")
+                            Dim click = GetType(frmMain).GetMethod("ToolBar5_ButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+                            click.Invoke(f, {bar, New ToolBarButtonClickEventArgs(bar.Buttons(1))})
+                        End Sub)
+        Assert.False(File.Exists(Path.Combine(Sessions, "Broken.tpz")))
+    End Sub
+
+    <Fact>
     Public Sub DeletingASessionSendsItToTheTrash()
         TestSession.WriteTpz(Path.Combine(Sessions, "Quiz.tpz"))
         Ui.WithMainForm(Sub(f)
