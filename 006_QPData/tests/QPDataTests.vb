@@ -155,6 +155,33 @@ Public Class QPDataTests
     End Sub
 
     <Fact>
+    Public Sub QuestionHtmlGivesOneMarkerAndImagePerImageTag()
+        ' The letters img in the text, and the same picture twice.
+        QPParser.m_oPath = Dir
+        Dim doc As New XmlDocument
+        doc.LoadXml("<question type=""MultiChoice"" bullettype=""A"" correctvalue=""1"" incorrectvalue=""0"" isimage=""False"" multiresponse=""1"" complexanswers=""True"">" &
+                    "<questiontext>Which img is round?</questiontext>" &
+                    "<questionhtml>&lt;p&gt;Which img is round? &lt;img src=""images/c.png""&gt; or &lt;img src=""images/c.png""&gt;&lt;/p&gt;</questionhtml></question>")
+        Dim p As New QPParser
+        Dim q As QPQuestion = p.GetQuestionAttributes(doc.DocumentElement)
+        q.LoadChildNodes(doc.DocumentElement)
+        Assert.Equal("<p>Which img is round? [IMAGE] or [IMAGE]</p>", q.HTMLText)
+        Assert.Equal(2, q.ImageCount)
+        Assert.Equal(Dir & "\images\c.png", q.Image(1))
+        Assert.Equal("True", q.Save(doc).GetAttribute("complexanswers"))
+    End Sub
+
+    <Fact>
+    Public Sub AnswerImagesKeepTheirNamesThroughSaveAndLoad()
+        QPParser.m_oPath = Dir
+        Dim doc As New XmlDocument
+        doc.LoadXml("<answer index=""0"" iscorrect=""True""><answertext>Circle</answertext><images count=""1""><image filename=""images/c.png"" /></images></answer>")
+        Dim saved As XmlElement = New QPAnswer(doc.DocumentElement).Save(doc)
+        Assert.Equal("images\c.png", saved.SelectSingleNode("images/image/@filename").Value)
+        Assert.Equal(Dir & "\images\c.png", New QPAnswer(saved).Image(0))
+    End Sub
+
+    <Fact>
     Public Sub BadBundlesGiveTheirErrors()
         Dim cases As New List(Of Tuple(Of QPParser.QPError, String()))
         cases.Add(Tuple.Create(QPParser.QPError.flnf, New String() {"questions.xml", Questions}))
