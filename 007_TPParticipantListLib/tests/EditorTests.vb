@@ -150,12 +150,41 @@ Public Class EditorTests
         Assert.Equal("1,2", String.Join(",", doc.SelectNodes("//participant").Cast(Of XmlElement).Select(Function(x) x.GetAttribute("id"))))
     End Sub
 
-    ''' <summary>The same three participants as a comma-separated text file or an Excel workbook.</summary>
+    <Fact>
+    Public Sub EditorAddsDeviceIdColumnBeforeTheListsValues()
+        ' A list whose header items have no Device ID: the editor puts the column first, and each
+        ' value stays under its own header, on screen and in the saved file.
+        Directory.CreateDirectory(Dir)
+        Dim sPath As String = Path.Combine(Dir, "NoIds " & Guid.NewGuid.ToString("N").Substring(0, 6) & ".tpl")
+        File.WriteAllText(sPath, "<participantlist plistversion=""2008""><headeritems count=""2""><item type=""field"">Last Name</item><item type=""field"">First Name</item></headeritems>" &
+                          "<participants count=""2""><participant><lastname>Ames</lastname><firstname>Al</firstname></participant>" &
+                          "<participant><lastname>Burr</lastname><firstname>Bea</firstname></participant></participants></participantlist>")
+        Ui.Run(Sub()
+                   Dim dlg As TPParticipantListLib.TPPartInfoDialog = OpenEditor(sPath)
+                   Dim grid As DataGridView = Ui.Ctl(Of DataGridView)(dlg, "PLGridView")
+                   Assert.Equal(0, grid.Columns("fld-Device ID").Index)
+                   Assert.True(String.IsNullOrEmpty(CStr(grid("fld-Device ID", 1).Value)))
+                   Assert.Equal("Burr", grid("fld-Last Name", 1).Value)
+                   Assert.Equal("Bea", grid("fld-First Name", 1).Value)
+                   SetCell(grid, "fld-Device ID", 0, "5E")
+                   SetCell(grid, "fld-Device ID", 1, "6F")
+                   Ui.Click(dlg, "mnuSave_Click")
+               End Sub)
+        Dim doc As New XmlDocument
+        doc.Load(sPath)
+        Dim rows As String = String.Join("|", doc.SelectNodes("/participantlist/participants/participant").Cast(Of XmlElement).Select(Function(x) x.GetAttribute("id") & ":" & String.Join(",", x.ChildNodes.Cast(Of XmlElement).Select(Function(c) c.Name & "=" & c.InnerText))))
+        Assert.Equal("5E:lastname=Ames,firstname=Al|6F:lastname=Burr,firstname=Bea", rows)
+    End Sub
+
+    ''' <summary>The same three participants as a comma-separated text file (.csv with CRLF line
+    ''' ends, .txt with LF alone) or an Excel workbook.</summary>
     Private Shared Function WriteImportFile(ByVal ext As String) As String
         Dim rows()() As String = {New String() {"7G", "Gray", "Gil", "2", "TRUE"}, New String() {"8H", "Hill", "Hal", "1", "FALSE"}, New String() {"9J", "Ives", "Ian", "3", "TRUE"}}
         Dim sFile As String = Path.Combine(Dir, "import." & ext)
         If ext = "csv" Then
             File.WriteAllText(sFile, String.Join("", rows.Select(Function(r) String.Join(",", r) & vbCrLf)))
+        ElseIf ext = "txt" Then
+            File.WriteAllText(sFile, String.Join("", rows.Select(Function(r) String.Join(",", r) & vbLf)))
         Else
             Using wb As New ClosedXML.Excel.XLWorkbook
                 Dim ws = wb.AddWorksheet("Sheet1")
@@ -172,6 +201,7 @@ Public Class EditorTests
 
     <Theory>
     <InlineData("csv")>
+    <InlineData("txt")>
     <InlineData("xlsx")>
     Public Sub ImportReplacesRows(ByVal ext As String)
         Dim sPath As String = WriteList("Import " & Guid.NewGuid.ToString("N").Substring(0, 6) & ".tpl", 2)
