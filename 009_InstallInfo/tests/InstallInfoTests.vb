@@ -23,6 +23,15 @@ Public Class InstallInfoTests
     End Sub
 
     <Fact>
+    Public Sub AccentedInstallPathIsKept()
+        If File.Exists(InfoFile) Then File.Delete(InfoFile)
+        RunProgram("""/opt/Café Ünterricht/App""")
+        Dim doc As New XmlDocument()
+        doc.Load(InfoFile)
+        Assert.Equal("/opt/Café Ünterricht/App", doc.SelectSingleNode("/information/installpath").InnerText)
+    End Sub
+
+    <Fact>
     Public Sub OtherArgumentCountWritesNothing()
         If File.Exists(InfoFile) Then File.Delete(InfoFile)
         RunProgram("one two")
