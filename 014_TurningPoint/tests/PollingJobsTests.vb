@@ -255,6 +255,33 @@ Public Class PollingJobsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A ranking sliced by another question's answer (BuildSlicingChartStrings, as the comparison
+    ''' slides call it): the keypad that chose the sliced answer ranked 1 first (kept newest key
+    ''' first, "321"), so answer 1 gets the first priority weight, as the ranking's own chart counts.
+    ''' </summary>
+    <Fact>
+    Public Sub SlicedRankingCountsEachRankWithItsWeight()
+        Const flags As Reflection.BindingFlags = Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Dim field As Reflection.FieldInfo = CM.GetField("m_oDataSlicing", flags)
+        Dim t As Type = field.FieldType
+        Dim old As Object = field.GetValue(Nothing)
+        Dim slicing As ValueType = CType(Activator.CreateInstance(t), ValueType) ' Not Object: Visual Basic copies a boxed structure held as Object.
+        t.GetMethod("Clear").Invoke(slicing, Nothing)
+        ' The sliced question: the first keypad chose answer 1, the second answer 2.
+        t.GetMethod("Add").Invoke(slicing, {"guid", "Question", New String() {"Yes", "No"}, "1;2", False, False})
+        t.GetField("SelectedQuestion").SetValue(slicing, 0)
+        t.GetField("SelectedAnswer").SetValue(slicing, 0)
+        Try
+            field.SetValue(Nothing, slicing)
+            Dim ps As Object = Module_("m_oSettings").PresentationSettings
+            Dim strings As String() = CM.GetMethod("BuildSlicingChartStrings", flags).Invoke(Nothing, {Nothing, 3, "321;123", False, True})
+            Assert.Equal(String.Join(vbTab, ps.PRResponse1, ps.PRResponse2, ps.PRResponse3), strings(0))
+        Finally
+            field.SetValue(Nothing, old)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub QuestionAfterAHorseRaceGetsKeypadAnswers()
         Dim sim As SimulatedReceiver = PollingTests.StartReceiver()

@@ -339,4 +339,37 @@ Public Class SessionMgmtTests
               OnForm("frmDelete", Click("btnClose")))
         Assert.False(IO.File.Exists(imported))
     End Sub
+
+    ''' <summary>
+    ''' The scores Participant Merge reads from each session (FillSessionInfo, GetColumnTotals): a
+    ''' right fill-in-the-blank answer gets the question's points, and the totals go to each
+    ''' participant's own merge value (the first participant has none).
+    ''' </summary>
+    <Fact>
+    Public Sub SessionScoresGoToEachParticipantsMergeValue()
+        Dim doc As New Xml.XmlDocument()
+        doc.LoadXml("<session><participantlist><participants count=""2"">" &
+                    "<participant id=""A1B2C3""><lastname>Lee</lastname></participant>" &
+                    "<participant id=""A1B2C4""><lastname>Ortiz</lastname><custom name=""Badge"">S2</custom></participant>" &
+                    "</participants></participantlist><questions count=""1"">" &
+                    "<question type=""F"" cvalue=""10"" ivalue=""0""><keywords value=""Correct"">apple;pear</keywords>" &
+                    "<responses><response id=""A1B2C3"">plum</response><response id=""A1B2C4"">apple</response></responses>" &
+                    "</question></questions></session>")
+        Dim oldField As String = TPSessionManagementOther.m_SearchField
+        Dim oldData As Boolean = TPSessionManagementOther.m_bContainsQuestionData
+        Try
+            TPSessionManagementOther.m_SearchField = "Badge"
+            Dim info As New TPSessionManagementOther.ReportInfo
+            Dim totals As New TPSessionManagementOther.SessionTotals
+            totals.Init()
+            TPSessionManagementOther.FillSessionInfo(doc, info, totals)
+            Assert.Equal({0.0, 10.0}, info.PartResps.Select(Function(p) p.Points))
+            TPSessionManagementOther.GetColumnTotals(totals, info)
+            Assert.Equal({"S2"}, totals.SearchFieldList.Cast(Of String))
+            Assert.Equal({10}, totals.TotalPoints)
+        Finally
+            TPSessionManagementOther.m_SearchField = oldField
+            TPSessionManagementOther.m_bContainsQuestionData = oldData
+        End Try
+    End Sub
 End Class
