@@ -416,4 +416,23 @@ Public Class ReportTests
         Assert.StartsWith("All participants have achieved equal scoring results.", C(wb.Worksheet("Percentiles"), "A6"))
     End Sub
 
+    <Fact>
+    Public Sub AReportOnASessionFileThatFailsToLoadShowsOneMessageAndSavesNothing()
+        ' TPSession.xml is cut off in the middle.
+        Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+        Ui.WithMainForm(Sub(f)
+                            Dim dir As String = Ui.CurrentReport()
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), TestSession.SessionXml.Substring(0, 200))
+                            Directory.CreateDirectory(bundle)
+                            For Each old In Directory.GetFiles(bundle)
+                                File.Delete(old)
+                            Next
+                            Ui.Messages.Clear()
+                            TPReportsOther.m_iReportBundNum = 0
+                            f.ReportSelection("nResQues", dir, True)
+                        End Sub)
+        Assert.StartsWith("DraleZa", Assert.Single(Ui.Messages))
+        Assert.Empty(Directory.GetFiles(bundle))
+    End Sub
+
 End Class
