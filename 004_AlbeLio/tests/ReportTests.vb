@@ -204,18 +204,7 @@ Public Class ReportTests
             "<text>Favourite drink?</text><alias>Drink</alias><answers count=""0""></answers>" &
             "<responses starttime=""0"" endtime=""100""><response id=""10A001"" time=""50"" points=""0"">tea</response></responses></question>"
         Dim xml As String = TestSession.SessionXml.Replace("<questions count=""5"">", "<questions count=""6"">").Replace("  </questions>", extra & "  </questions>")
-        Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
-        Directory.CreateDirectory(bundle)
-        For Each old In Directory.GetFiles(bundle)
-            File.Delete(old)
-        Next
-        Ui.WithMainForm(Sub(f)
-                            Dim dir As String = Ui.CurrentReport()
-                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
-                            TPReportsOther.m_iReportBundNum = 0
-                            f.ReportSelection("nResPart", dir, True)
-                        End Sub)
-        Using wb As New XLWorkbook(Directory.GetFiles(bundle).Single())
+        Using wb As New XLWorkbook(Bundled("nResPart", xml).Single())
             Dim ws = wb.Worksheet("Results by Participant")
             ' Ann's answer is listed as typed.
             Assert.Equal({"6) Favourite drink?", "tea"}, {C(ws, "A14"), C(ws, "H14")})
@@ -229,18 +218,7 @@ Public Class ReportTests
             "    <question slideid=""S6"" id=""6"" order=""6"" value=""1"" type=""Q"" demo=""False"" anonymous=""False"" zerobased=""False"" cvalue=""10"" ivalue=""0"">" &
             "<text>Any questions?</text><alias>More</alias><answers count=""2""><answer value=""""><text>Yes</text><alias></alias></answer><answer value=""""><text>No</text><alias></alias></answer></answers>" &
             "<responses starttime=""0"" endtime=""100""></responses></question>" & vbLf & "  </questions>")
-        Dim ws As IXLWorksheet = Nothing
-        Ui.WithMainForm(Sub(f)
-                            Dim dir As String = Ui.CurrentReport()
-                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
-                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
-                            For Each old In Directory.GetFiles(bundle)
-                                File.Delete(old)
-                            Next
-                            TPReportsOther.m_iReportBundNum = 0
-                            f.ReportSelection("nResPart", dir, True)
-                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheet("Results by Participant")
-                        End Sub)
+        Dim ws = New XLWorkbook(Bundled("nResPart", xml).Single()).Worksheet("Results by Participant")
         Assert.Equal({"1) Gender?", "1", "2 c"}, {C(ws, "A7"), C(ws, "H7"), C(ws, "H8")})
         Assert.Equal({"1) Gender?", "2"}, {C(ws, "A17"), C(ws, "H17")})
     End Sub
@@ -249,54 +227,21 @@ Public Class ReportTests
     Public Sub AnswerDetailShowsANumericQuestionWithoutKeywords()
         ' Question 4 asks for a number and has no keywords.
         Dim xml As String = TestSession.SessionXml.Replace("numericresponse=""False""", "numericresponse=""True""").Replace("<keywords value=""1"">blue</keywords>", "").Replace(">blue</response>", ">7</response>").Replace(">green</response>", ">8</response>")
-        Dim ws As IXLWorksheet = Nothing
-        Ui.WithMainForm(Sub(f)
-                            Dim dir As String = Ui.CurrentReport()
-                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
-                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
-                            For Each old In Directory.GetFiles(bundle)
-                                File.Delete(old)
-                            Next
-                            TPReportsOther.m_iReportBundNum = 0
-                            f.ReportSelection("nResPartADet", dir, True)
-                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
-                        End Sub)
+        Dim ws = New XLWorkbook(Bundled("nResPartADet", xml).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
         Assert.Equal({"4) Color of the sky?", "7", "No keywords were set."}, {C(ws, "A10"), C(ws, "H10"), C(ws, "J10")})
     End Sub
 
     <Fact>
     Public Sub ResponseDetailShowsAKeywordOfTwoWords()
         Dim xml As String = TestSession.SessionXml.Replace(">blue</keywords>", ">light blue</keywords>")
-        Dim ws As IXLWorksheet = Nothing
-        Ui.WithMainForm(Sub(f)
-                            Dim dir As String = Ui.CurrentReport()
-                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
-                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
-                            For Each old In Directory.GetFiles(bundle)
-                                File.Delete(old)
-                            Next
-                            TPReportsOther.m_iReportBundNum = 0
-                            f.ReportSelection("nResPartRDet", dir, True)
-                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
-                        End Sub)
+        Dim ws = New XLWorkbook(Bundled("nResPartRDet", xml).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
         Assert.Equal({"4) Color of the sky?", "green ", "    [light blue]"}, {C(ws, "A25"), C(ws, "G25"), C(ws, "A26")})
     End Sub
 
     <Fact>
     Public Sub ParticipantCommentStartingWithAnEqualsSignIsShownAsWritten()
         Dim xml As String = TestSession.SessionXml.Replace(">Please repeat the question<", ">=) thanks<")
-        Dim ws As IXLWorksheet = Nothing
-        Ui.WithMainForm(Sub(f)
-                            Dim dir As String = Ui.CurrentReport()
-                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), xml)
-                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
-                            For Each old In Directory.GetFiles(bundle)
-                                File.Delete(old)
-                            Next
-                            TPReportsOther.m_iReportBundNum = 0
-                            f.ReportSelection("nPartQC", dir, True)
-                            ws = New XLWorkbook(Directory.GetFiles(bundle).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
-                        End Sub)
+        Dim ws = New XLWorkbook(Bundled("nPartQC", xml).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
         Assert.Equal({"Bob Brown Says  (35): ", "=) thanks"}, {C(ws, "A9"), C(ws, "E9")})
     End Sub
 
@@ -307,20 +252,24 @@ Public Class ReportTests
         Change(doc)
         Dim questions = CType(doc.SelectSingleNode("session/questions"), Xml.XmlElement)
         questions.SetAttribute("count", CStr(questions.ChildNodes.Count))
-        Dim result As XLWorkbook = Nothing
+        Return New XLWorkbook(Bundled(Leaf, doc.OuterXml).Single())
+    End Function
+
+    ''' <summary>Runs one report leaf, bundled, on the given session file text; returns the files saved in the bundle folder.</summary>
+    Private Shared Function Bundled(ByVal Leaf As String, ByVal SessionXml As String) As String()
+        Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
         Ui.WithMainForm(Sub(f)
                             Dim dir As String = Ui.CurrentReport()
-                            doc.Save(Path.Combine(dir, "TPSession.xml"))
-                            Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
+                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), SessionXml)
                             Directory.CreateDirectory(bundle)
                             For Each old As String In Directory.GetFiles(bundle)
                                 File.Delete(old)
                             Next
+                            Ui.Messages.Clear()
                             TPReportsOther.m_iReportBundNum = 0
                             f.ReportSelection(Leaf, dir, True)
-                            result = New XLWorkbook(Directory.GetFiles(bundle).Single())
                         End Sub)
-        Return result
+        Return Directory.GetFiles(bundle)
     End Function
 
     ''' <summary>Adds a question (its XML with single quotes) at the end of the session.</summary>
@@ -419,20 +368,9 @@ Public Class ReportTests
     <Fact>
     Public Sub AReportOnASessionFileThatFailsToLoadShowsOneMessageAndSavesNothing()
         ' TPSession.xml is cut off in the middle.
-        Dim bundle As String = Path.Combine(Ui.AppData, "Bundle")
-        Ui.WithMainForm(Sub(f)
-                            Dim dir As String = Ui.CurrentReport()
-                            File.WriteAllText(Path.Combine(dir, "TPSession.xml"), TestSession.SessionXml.Substring(0, 200))
-                            Directory.CreateDirectory(bundle)
-                            For Each old In Directory.GetFiles(bundle)
-                                File.Delete(old)
-                            Next
-                            Ui.Messages.Clear()
-                            TPReportsOther.m_iReportBundNum = 0
-                            f.ReportSelection("nResQues", dir, True)
-                        End Sub)
+        Dim saved As String() = Bundled("nResQues", TestSession.SessionXml.Substring(0, 200))
         Assert.StartsWith("DraleZa", Assert.Single(Ui.Messages))
-        Assert.Empty(Directory.GetFiles(bundle))
+        Assert.Empty(saved)
     End Sub
 
 End Class
