@@ -383,27 +383,7 @@ Partial Public Class frmSessionMgmt
             'sort items in dataview based on m_sItemOrder
             For a = 0 To UBound(m_sItemOrder)
                 curItem = m_sItemOrder(a).Name
-                If curItem = "Q" Then
-                    curText = DISPLAYTEXT("Ques")
-                ElseIf curItem = "A" Then
-                    curText = DISPLAYTEXT("ColDataAns")
-                ElseIf curItem = "R" Then
-                    curText = DISPLAYTEXT("Resps")
-                ElseIf curItem = "B" Then
-                    curText = DISPLAYTEXT("ColDataBlank")
-                ElseIf curItem = "J" Then
-                    curText = DISPLAYTEXT("ColDataJoin")
-                ElseIf curItem = "Sp" Then
-                    curText = DISPLAYTEXT("ColDataScore%")
-                ElseIf curItem = "Sl" Then
-                    curText = DISPLAYTEXT("ColDataScoreLtr")
-                ElseIf curItem = "Sv" Then
-                    curText = DISPLAYTEXT("ColDataScorePtVal")
-                ElseIf m_oHeaderDefs.Contains(m_sItemOrder(a).Name) Then
-                    curText = CStr(m_oHeaderDefs(m_sItemOrder(a).Name))
-                Else
-                    curText = m_sItemOrder(a).Name
-                End If
+                curText = ItemOrderText(curItem)
                 vIndex = m_sItemOrder(a).Index
                 ' A saved position past the end is clamped to the last row.
                 If vIndex > DataView.Items.Count - 1 Then vIndex = DataView.Items.Count - 1
@@ -446,25 +426,7 @@ Partial Public Class frmSessionMgmt
                 For a = 0 To UBound(m_sItemOrder)
                     curItem = m_sItemOrder(a).Name
                     If curItem = "J" OrElse curItem = "B" Then
-                        If m_oHeaderDefs.Contains(m_sItemOrder(a - 1).Name) Then
-                            b = DataView.Items.IndexOfKey(CStr(m_oHeaderDefs(m_sItemOrder(a - 1).Name)))
-                        ElseIf m_sItemOrder(a - 1).Name = "B" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataBlank"))
-                        ElseIf m_sItemOrder(a - 1).Name = "Q" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("Ques"))
-                        ElseIf m_sItemOrder(a - 1).Name = "A" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataAns"))
-                        ElseIf m_sItemOrder(a - 1).Name = "R" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("Resps"))
-                        ElseIf m_sItemOrder(a - 1).Name = "Sp" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataScore%"))
-                        ElseIf m_sItemOrder(a - 1).Name = "Sl" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataScoreLtr"))
-                        ElseIf m_sItemOrder(a - 1).Name = "Sv" Then
-                            b = DataView.Items.IndexOfKey(DISPLAYTEXT("ColDataScorePtVal"))
-                        Else
-                            b = DataView.Items.IndexOfKey(m_sItemOrder(a - 1).Name)
-                        End If
+                        b = DataView.Items.IndexOfKey(ItemOrderText(m_sItemOrder(a - 1).Name))
                         If b >= 0 Then
                             If m_sItemOrder(a).Name = "J" Then
                                 ' Join rows are inserted without a key, so a later entry that
@@ -488,6 +450,32 @@ Partial Public Class frmSessionMgmt
 
         DataView.Refresh()
     End Sub
+
+    ''' <summary>The list text, which is also the key, of an export item: its column heading for the
+    ''' letter codes, else its header definition, else its name.</summary>
+    Private Function ItemOrderText(ByVal sName As String) As String
+        If sName = "Q" Then
+            Return DISPLAYTEXT("Ques")
+        ElseIf sName = "A" Then
+            Return DISPLAYTEXT("ColDataAns")
+        ElseIf sName = "R" Then
+            Return DISPLAYTEXT("Resps")
+        ElseIf sName = "B" Then
+            Return DISPLAYTEXT("ColDataBlank")
+        ElseIf sName = "J" Then
+            Return DISPLAYTEXT("ColDataJoin")
+        ElseIf sName = "Sp" Then
+            Return DISPLAYTEXT("ColDataScore%")
+        ElseIf sName = "Sl" Then
+            Return DISPLAYTEXT("ColDataScoreLtr")
+        ElseIf sName = "Sv" Then
+            Return DISPLAYTEXT("ColDataScorePtVal")
+        ElseIf m_oHeaderDefs.Contains(sName) Then
+            Return CStr(m_oHeaderDefs(sName))
+        Else
+            Return sName
+        End If
+    End Function
 #End Region
 End Class
 End Namespace
