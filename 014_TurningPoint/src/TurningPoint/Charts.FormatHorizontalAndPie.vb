@@ -174,8 +174,8 @@ Partial Public Class Charts
             ' 4 is xlLabelPositionInsideBase, which puts each value at the start of its bar.
             scrColor.DataLabels.Position = 4
             scrColor.Border.LineStyle = -4142
+            ReleaseCOMObjects(scrColor)
         Next
-        ReleaseCOMObjects(scrColor)
     End Sub
 
 #End Region
@@ -369,9 +369,10 @@ Partial Public Class Charts
             CurChart.PlotArea.Left = CurChart.PlotArea.Left - 10
             CurChart.PlotArea.Top = 20
 
-            ' Same legend adjustment as the older engine, but the chart height is left unchanged.
+            ' Same legend adjustment as the older engine, growing the chart 10 points on each try.
             If NumAnswers = 10 And CurChart.Legend.Height = 152 Then
                 Do While CurChart.Legend.Height <> 178
+                    CurChart.ChartArea.Height = CurChart.ChartArea.Height + 10
                     CurChart.Legend.Position = Excel.XlLegendPosition.xlLegendPositionBottom
                     CurChart.Legend.Height = 178
                 Loop
