@@ -220,7 +220,7 @@ Partial Public Class Charts
                 .Legend.AutoScaleFont = False
                 .Legend.Font.Size = 12
 
-                .SeriesCollection(1).HasDataLabels = True
+                .SeriesCollection(lrow).HasDataLabels = True
             End With
 
             ' Set Data Labels Font Size
@@ -244,8 +244,9 @@ Partial Public Class Charts
 
         ' The plot area grows 20 wide while moving 10 left, so its centre stays put. For example,
         ' a width of 190 takes three passes to reach 250. DoEvents lets the host handle pending
-        ' messages before the width is read again.
+        ' messages before the width is read again. A plot that stops growing ends the loop.
         While CurChart.PlotArea.Width < 230
+            Dim PrevWidth As Double = CurChart.PlotArea.Width
             System.Windows.Forms.Application.DoEvents()
             With CurChart.PlotArea
                 .Width += 20
@@ -258,6 +259,7 @@ Partial Public Class Charts
                 CurChart.Height += 10
                 CurChart.Legend.Position = MSGraph.XlLegendPosition.xlLegendPositionBottom
             End While
+            If CurChart.PlotArea.Width <= PrevWidth Then Exit While
         End While
 
 
@@ -326,7 +328,9 @@ Partial Public Class Charts
             End Select
         End With
 
+        ' As above; a legend that no longer moves, or a plot that stops growing, ends its loop.
         While CurChart.PlotArea.Width < 230
+            Dim PrevWidth As Double = CurChart.PlotArea.Width
             System.Windows.Forms.Application.DoEvents()
             With CurChart.PlotArea
                 .Width += 20
@@ -334,8 +338,12 @@ Partial Public Class Charts
             End With
             CurChart.PlotArea.Top = 20
             While CurChart.Legend.Top < (CurChart.PlotArea.InsideHeight + 30)
+                Dim PrevTop As Double = CurChart.Legend.Top
+                CurChart.ChartArea.Height += 10
                 CurChart.Legend.Position = Microsoft.Office.Interop.Excel.XlLegendPosition.xlLegendPositionBottom
+                If CurChart.Legend.Top = PrevTop Then Exit While
             End While
+            If CurChart.PlotArea.Width <= PrevWidth Then Exit While
         End While
 
 
