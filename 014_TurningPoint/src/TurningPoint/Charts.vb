@@ -52,14 +52,17 @@ Partial Public Class Charts
 
 
                 If m_bUpdate = True Then
-                    If PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Tags("Mac") = "True" Then
-                        PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleHeight(1, -1)
-                        PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleWidth(1, -1)
-                        PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Left = 10
-                        ' Removing the tag makes this reset happen once; later updates leave size
-                        ' and position alone.
-                        PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Tags.Delete("Mac")
-                    End If
+                    Try
+                        If PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Tags("Mac") = "True" Then
+                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleHeight(1, -1)
+                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleWidth(1, -1)
+                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Left = 10
+                            ' Removing the tag makes this reset happen once; later updates leave size
+                            ' and position alone.
+                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Tags.Delete("Mac")
+                        End If
+                    Catch ex As Exception
+                    End Try
                     Try
                         PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Visible = True
                     Catch ex As Exception
