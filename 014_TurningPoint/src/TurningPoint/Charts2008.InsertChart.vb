@@ -104,6 +104,7 @@ Partial Public Class Charts2008
             'Clear out empty paragraphs if this is the FIRST_TIME only.
             If firstTime Then
                 ClearEmptyParagraphs(CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1))
+                Ans = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
                 If ChartType = TPChartType.Horizontal Then
                     CurSlide.Shapes("TPAnswers").Left() = 110
                 End If
@@ -262,7 +263,7 @@ Partial Public Class Charts2008
             If Val(PPApp.Version) > 9 Then
                 EffectIndex = m_oResponseReminders.GetEffectIndex(CurSlide.TimeLine, "TPChart")
             Else
-                EffectIndex = CurSlide.Shapes(n).AnimationSettings.AnimationOrder
+                EffectIndex = oChartShape.AnimationSettings.AnimationOrder
             End If
 
             'this is enough for 2007
@@ -672,7 +673,7 @@ Partial Public Class Charts2008
                     Dim TempFontSize As Integer = GetClosestFont(CInt(oChart.PlotArea.Width / (2 * Ans) / 2))
                     'Format the labels to an object
                     If Ans > oldAnswers Then
-                        For I = oldAnswers To Ans
+                        For I = Math.Max(oldAnswers, 1) To Ans
                             oChart.SeriesCollection(1).Points(I).HasDataLabel = True
                         Next I
                     End If
@@ -705,7 +706,7 @@ Partial Public Class Charts2008
                 Case TPChartType.Pie, TPChartType.DisPie
                     'If we add an answer, then add the value for the new answer
                     If Ans > oldAnswers Then
-                        For I = oldAnswers To Ans
+                        For I = Math.Max(oldAnswers, 1) To Ans
                             oChart.SeriesCollection(1).Points(I).HasDataLabel = True
                         Next I
                     End If
