@@ -84,6 +84,8 @@ Partial Public Class Charts2008
 
     Private Sub FormatDoughnut(ByRef CurSlide As PowerPoint.Slide, ByRef CurChart As xlApp.Chart, ByVal NumAnswers As Integer, ByVal ChartType As Charts2008.TPChartType, ByVal AnswersChanged As Boolean, Optional ByVal bMvSt As Boolean = True)
         Dim TP As PowerPoint.ParagraphFormat
+        Dim PrevWidth As Double
+        Dim PrevTop As Double
 
         Dim SeriesCount As Integer
         SeriesCount = CurChart.SeriesCollection.Count
@@ -126,19 +128,23 @@ Partial Public Class Charts2008
 
         End With
         ' Each pass widens the plot by 20 and moves it 10 left, so it grows evenly about its
-        ' centre until it is at least 230 wide.
+        ' centre until it is at least 230 wide or stops growing.
         Do While CurChart.PlotArea.Width < 230
+            PrevWidth = CurChart.PlotArea.Width
             System.Windows.Forms.Application.DoEvents()
             With CurChart.PlotArea
                 .Width = .Width + 20
                 .Left = .Left - 10
                 CurChart.PlotArea.Top = 20
                 ' The legend is set to the bottom again until its top sits more than 30 below the
-                ' plot's inside height.
+                ' plot's inside height or it no longer moves.
                 Do While CurChart.Legend.Top < CurChart.PlotArea.InsideHeight + 30
+                    PrevTop = CurChart.Legend.Top
                     CurChart.Legend.Position = xlApp.XlLegendPosition.xlLegendPositionBottom
+                    If CurChart.Legend.Top = PrevTop Then Exit Do
                 Loop
             End With
+            If CurChart.PlotArea.Width <= PrevWidth Then Exit Do
         Loop
 
 
