@@ -221,7 +221,7 @@ Namespace TurningPoint
             ReleaseCOMObjects(oChartWorkbook)
             ReleaseCOMObjects(oChartSheet)
             ' The chart is redrawn with the pasted data before its reference is released.
-            oChart.Refresh()
+            If oChart IsNot Nothing Then oChart.Refresh()
             ReleaseCOMObjects(oChart)
 
         End Sub
