@@ -61,8 +61,9 @@ Partial Public Class Charts2008
 			Clipboard.SetDataObject(sValue)
 
 		Catch ex As Exception
-			' The error is only reported here, and the method carries on after the message.
+			' The error is reported here, and the method stops after the message.
 			TPMessageBox(ex.ToString(), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+			Exit Sub
 		End Try
 
 		' Get the number of paragraphs in the answers list.
@@ -349,7 +350,7 @@ Partial Public Class Charts2008
 		End If
 
 
-		' When ChartScale is off, the category axis is fixed to start at 0. With CurrentFormat "0"
+		' When ChartScale is off, the value axis is fixed to start at 0. With CurrentFormat "0"
 		' it ends at ResponseCount, so 25 responses give 0 to 25. With any other format it ends at
 		' 1. When ChartScale is on, both ends go back to automatic.
 		If oChart.ChartType = 92 Or oChart.ChartType = 57 Or oChart.ChartType = 95 Then
@@ -357,21 +358,21 @@ Partial Public Class Charts2008
 			If Not m_oSettings.PresentationSettings.ChartScale Then
 
 				If m_oCurShowSlideInfo.CurrentFormat = "0" Then
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).maximumscaleisauto = False
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).maximumscale = ResponseCount
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).minimumscaleisauto = False
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).minimumscale = 0
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).maximumscaleisauto = False
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).maximumscale = ResponseCount
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).minimumscaleisauto = False
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).minimumscale = 0
 				Else
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).maximumscaleisauto = False
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).maximumscale = 1
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).minimumscaleisauto = False
-					oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).minimumscale = 0
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).maximumscaleisauto = False
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).maximumscale = 1
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).minimumscaleisauto = False
+					oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).minimumscale = 0
 				End If
 
 			Else
 
-				oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).maximumscaleisauto = True
-				oChart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).minimumscaleisauto = True
+				oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).maximumscaleisauto = True
+				oChart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).minimumscaleisauto = True
 			End If
 		End If
 
