@@ -114,6 +114,7 @@ Partial Public Class Charts2008
         Dim bUseBullets As Boolean
         Dim oSheet As Microsoft.Office.Interop.Excel.Worksheet
         Dim iChartValue As Integer
+        Dim bPasted As Boolean
 
         oAnswersA = CurSlide.Shapes("TPAnswers").TextFrame.TextRange
         oWorkbook = CurSlide.Shapes("TPChart").OLEFormat.Object
@@ -186,6 +187,7 @@ Partial Public Class Charts2008
                 System.Windows.Forms.Clipboard.SetDataObject(sValues)
                 oSheet.Paste(oSheet.Range("B2"))
             End If
+            bPasted = True
             If bIsDBCS = True Then
                 oGraph.Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory).TickLabels.Orientation = 0
             ElseIf bIsDBCS = False Then
@@ -194,6 +196,9 @@ Partial Public Class Charts2008
             ' Bullet labels stay horizontal whatever the "$" check chose.
             If bUseBullets = True Then oGraph.Axes(Microsoft.Office.Interop.Excel.XlAxisType.xlCategory).TickLabels.Orientation = 0
         Catch ex As Exception
+            ' A failed paste is reported; a chart without a category axis (pie, doughnut) fails on
+            ' the orientation, which is left as it is.
+            If Not bPasted Then TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
 
         End Try
 
