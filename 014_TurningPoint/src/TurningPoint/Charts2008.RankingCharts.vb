@@ -142,7 +142,7 @@ Partial Public Class Charts2008
         Try
             ' The slide must contain a shape named TPChart that holds a chart, otherwise the
             ' function returns -1.
-            CurChart = CType(CurSlide.Shapes("TPChart").OLEFormat.Object, Excel.Chart)
+            CurChart = CType(CurSlide.Shapes("TPChart").OLEFormat.Object, Excel.Workbook).ActiveChart
         Catch ex As Exception
             Return -1
         End Try
@@ -261,9 +261,9 @@ Partial Public Class Charts2008
             CurSlide.Tags.Add("BubbleIndex", (lCount + 1).ToString)
 
             If CurSlide.Tags("BubbleValueFormat") <> "" Then
-                oWorksheet.Range("A0", "ZZ999").NumberFormat = CurSlide.Tags("BubbleValueFormat")
+                oWorksheet.Range("A1", "ZZ999").NumberFormat = CurSlide.Tags("BubbleValueFormat")
             Else
-                oWorksheet.Range("A0", "ZZ999").NumberFormat = m_oSettings.PresentationSettings.BubbleValueFormat
+                oWorksheet.Range("A1", "ZZ999").NumberFormat = m_oSettings.PresentationSettings.BubbleValueFormat
             End If
 
             If bLineText And Not bXAxisOnly Then
