@@ -59,6 +59,8 @@ Partial Public Class Charts2008
             oWS = CType(oWB.Worksheets.Item(1), Excel.Worksheet)
             oWS.Cells.ClearContents()
         Catch ex As Exception
+            TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            Exit Sub
         End Try
 
         ' The paste lands at the selected cell, so A1 must be selected before pasting.
