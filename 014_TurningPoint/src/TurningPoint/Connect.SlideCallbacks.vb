@@ -763,8 +763,9 @@ Namespace TurningPoint
             ' The window and its selection are only read when a presentation is open. With none
             ' open, the handler does nothing.
             If PPApp.Presentations.Count > 0 Then
+                Dim oProg As frmProgress = Nothing
                 Try
-                    Dim oProg As New frmProgress
+                    oProg = New frmProgress
                     Dim counter As Integer = 1
                     Dim i As Integer
                     oProg.lblCaption.Text = DISPLAYTEXT("TBar-ProgressAnsNow")
@@ -808,6 +809,9 @@ Namespace TurningPoint
                     oProg.Close()
                     oProg = Nothing
                 Catch oErr As Exception
+                    System.Windows.Forms.MessageBox.Show(oErr.Message)
+                Finally
+                    If oProg IsNot Nothing Then oProg.Dispose()
                 End Try
             End If
         End Sub
@@ -826,8 +830,9 @@ Namespace TurningPoint
         ''' </summary>
         Sub ControlCountdown(ByVal control As Microsoft.Office.Core.IRibbonControl)
             If PPApp.Presentations.Count > 0 Then
+                Dim oProg As frmProgress = Nothing
                 Try
-                    Dim oProg As New frmProgress
+                    oProg = New frmProgress
                     Dim counter As Integer = 1
                     Dim i As Integer
                     oProg.lblCaption.Text = DISPLAYTEXT("TBar-ProgressCDown")
@@ -855,9 +860,12 @@ Namespace TurningPoint
                     oProg = Nothing
                 Catch oErr As Exception
                     ' An exception ends the loop, so slides after the failing one get no
-                    ' countdown. The error text goes only to the console, and the user sees
-                    ' nothing.
+                    ' countdown. The error text goes to the console and is also shown to the
+                    ' user.
                     Console.WriteLine(oErr.ToString)
+                    System.Windows.Forms.MessageBox.Show(oErr.Message)
+                Finally
+                    If oProg IsNot Nothing Then oProg.Dispose()
                 End Try
             End If
         End Sub
