@@ -81,8 +81,8 @@ Partial Public Class Connect
         End Select
         ' With no presentation open the button does nothing, and no progress window appears.
         If PPApp.Presentations.Count > 0 Then
+            Dim frm As New frmProgress
             Try
-                Dim frm As New frmProgress
                 Dim counter As Integer = 1
                 frm.lblCaption.Text = DISPLAYTEXT("TBar-ProgressCDown")
                 frm.PBar.Value = 0
@@ -107,10 +107,11 @@ Partial Public Class Connect
                     End If
                     counter = counter + 1
                 Next
+            Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(ex.Message)
+            Finally
                 frm.Close()
                 frm = Nothing
-            Catch ex As Exception
-                Console.WriteLine(ex.ToString)
             End Try
         End If
     End Sub
@@ -161,8 +162,8 @@ Partial Public Class Connect
             ' counter maximum.
             Dim iRange As Integer = ControlModule.GetRange(False)
             m_oResponseReminders.ResponseCounterMax = iRange
+            Dim frm As New frmProgress
             Try
-                Dim frm As New frmProgress
                 Dim counter As Integer = 1
                 frm.lblCaption.Text = DISPLAYTEXT("TBar-ProgressRespCount")
                 frm.PBar.Value = 0
@@ -181,10 +182,11 @@ Partial Public Class Connect
                     End If
                     counter = counter + 1
                 Next
+            Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(ex.Message)
+            Finally
                 frm.Close()
                 frm = Nothing
-            Catch ex As Exception
-
             End Try
         End If
     End Sub
@@ -202,8 +204,8 @@ Partial Public Class Connect
     Public Sub AddResponseGrid()
         'This macro will add the response grid/tile objects
         If PPApp.Presentations.Count > 0 Then
+            Dim frm As New frmProgress
             Try
-                Dim frm As New frmProgress
                 Dim counter As Integer = 1
                 frm.lblCaption.Text = DISPLAYTEXT("TBar-ProgessAddRGrid")
                 frm.PBar.Value = 0
@@ -220,10 +222,11 @@ Partial Public Class Connect
                     End Select
                     counter = counter + 1
                 Next
+            Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(ex.Message)
+            Finally
                 frm.Close()
                 frm = Nothing
-            Catch ex As Exception
-
             End Try
         End If
     End Sub
@@ -231,8 +234,8 @@ Partial Public Class Connect
         'This procedure will add transparent tiles/objects capable of calling content slides
         'that were built dynamically - Not the response grid!!!
         If PPApp.Presentations.Count > 0 Then
+            Dim frm As New frmProgress
             Try
-                Dim frm As New frmProgress
                 Dim counter As Integer = 1
                 frm.lblCaption.Text = DISPLAYTEXT("TBar-ProgessAddRGrid")
                 frm.PBar.Value = 0
@@ -249,10 +252,11 @@ Partial Public Class Connect
                     End Select
                     counter = counter + 1
                 Next
+            Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(ex.Message)
+            Finally
                 frm.Close()
                 frm = Nothing
-            Catch ex As Exception
-
             End Try
         End If
     End Sub
@@ -262,8 +266,8 @@ Partial Public Class Connect
             ' Any text other than "TBar-Rotating", including "TBar-Fixed", gives a range-list
             ' table.
             If sDescriptionText = "TBar-Rotating" Then bRangeList = False
+            Dim frm As New frmProgress
             Try
-                Dim frm As New frmProgress
                 Dim counter As Integer = 1
                 frm.lblCaption.Text = DISPLAYTEXT("TBar-ProgessAddRGrid")
                 frm.PBar.Value = 0
@@ -278,10 +282,11 @@ Partial Public Class Connect
                     End Select
                     counter = counter + 1
                 Next
+            Catch ex As Exception
+                System.Windows.Forms.MessageBox.Show(ex.Message)
+            Finally
                 frm.Close()
                 frm = Nothing
-            Catch ex As Exception
-
             End Try
         End If
     End Sub
@@ -338,7 +343,7 @@ Partial Public Class Connect
                         popen.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)
                         popen.Filter = DISPLAYTEXT("TBar-ImageFiles") & "(*.bmp;*.jpg;*.gif;*.png;*.jpeg)|*.bmp;*.jpg;*.gif;*.png;*.jpeg"
                         popen.FilterIndex = 1
-                        popen.ShowDialog()
+                        If popen.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
                         Try
                         Catch ex As Exception
 
@@ -368,7 +373,7 @@ Partial Public Class Connect
                     counter = counter + 1
                 Next
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             Finally
                 ' Finally closes the progress window even when a slide throws, so it is never left
                 ' open.
@@ -427,7 +432,7 @@ Partial Public Class Connect
                     counter = counter + 1
                 Next
             Catch ex As Exception
-
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             Finally
                 frm.Close()
                 frm = Nothing
@@ -451,7 +456,7 @@ Partial Public Class Connect
             If CTP.Visible = False Then
                 CTP.Visible = True
             End If
-        ElseIf pptVersion = 14 Then
+        ElseIf pptVersion >= 14 Then
             ' Panes are kept per presentation under its "taskpanekey" tag. The Contains check
             ' means a presentation with no registered pane shows nothing, and no lookup is tried.
             If oCTPPanes IsNot Nothing AndAlso oCTPPanes.Contains(PPApp.ActivePresentation.Tags("taskpanekey")) Then
