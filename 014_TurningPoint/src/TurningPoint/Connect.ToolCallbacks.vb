@@ -122,12 +122,14 @@ Partial Public Class Connect
                 Dim l_oFrmFeedback As frmUserFeedback
                 l_oFrmFeedback = New frmUserFeedback(True)
                 l_oFrmFeedback.ShowDialog()
+                l_oFrmFeedback.Dispose()
                 l_oFrmFeedback = Nothing
             Case "Edit Session"
                 l_oFrm = New frmSessionMgmt(7, "", False)
                 l_oFrm.ShowDialog()
         End Select
 
+        If l_oFrm IsNot Nothing Then l_oFrm.Dispose()
         l_oFrm = Nothing
 
         'Now begin watching the progress file
