@@ -274,12 +274,19 @@ Partial Module ControlModule
                 Dim strChartArray As String()
 
                 If Not NewData Then
-                    m_oDataSlicing.SelectedAnswer = DemoIndex
-                    strChartArray = BuildSlicingChartStrings(Nothing, _
-                        UBound(Demos) + 1, _
-                        m_oDataSlicing.Questions(iMainQuestionIndex).Responses, _
-                        m_oDataSlicing.Questions(iMainQuestionIndex).ZeroBased, _
-                        False)
+                    ' Each column is a demographic answer: the row takes this main-question
+                    ' answer's value from the slicing by each demographic answer in turn.
+                    strChartArray = New String() {"", "", "", ""}
+                    For DemoIndex = 0 To UBound(strAnswerString)
+                        m_oDataSlicing.SelectedAnswer = DemoIndex
+                        Dim strSliced As String() = BuildSlicingChartStrings(Nothing, _
+                            UBound(Demos) + 1, _
+                            m_oDataSlicing.Questions(iMainQuestionIndex).Responses, _
+                            m_oDataSlicing.Questions(iMainQuestionIndex).ZeroBased, _
+                            False)
+                        strChartArray(1) &= IIf(DemoIndex > 0, vbTab, "") & Split(strSliced(0), vbTab)(iIndex)
+                        strChartArray(3) &= IIf(DemoIndex > 0, vbTab, "") & Split(strSliced(2), vbTab)(iIndex)
+                    Next
                 Else
                     ' Fake data is sized by column count, the number of demographic-slide answers,
                     ' because each row has one value per column.
