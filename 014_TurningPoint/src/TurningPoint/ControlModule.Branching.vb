@@ -47,11 +47,12 @@ Partial Module ControlModule
                 iAnswerCount = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs().Count
                 aChartItems = Split(CurSlide.Tags("ChartStringStd"), vbTab)
 
-                ' aItems and aChartItems exist only for question slides. Elsewhere iAnswerCount is
+                ' aItems and aChartItems hold entries only for question slides. Elsewhere iAnswerCount is
                 ' 0, so only entries whose field 1 is 0 or less are kept.
                 ReDim aItems(UBound(aChartItems))
             Else
                 iAnswerCount = 0
+                aChartItems = New String() {}
             End If
 
             iRowCount = -1
