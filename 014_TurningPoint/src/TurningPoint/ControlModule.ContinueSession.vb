@@ -52,10 +52,15 @@ Partial Module ControlModule
             Else
                 bInvalidSession = True
             End If
+            OFD.Dispose()
             OFD = Nothing
 
             ' This leaves before any presentation is closed or any session data is cleared.
-            If bInvalidSession Then Exit Sub 'they chose a weird session or hit cancel
+            If bInvalidSession Then
+                m_bContinuingSession = False
+                If Not m_oSessionWatcher Is Nothing Then m_oSessionWatcher.EnableRaisingEvents = True
+                Exit Sub 'they chose a weird session or hit cancel
+            End If
             m_oContinuedSession = True
             ' This runs before the session data is cleared below, so the current session is still
             ' in place when it runs.
@@ -63,6 +68,7 @@ Partial Module ControlModule
 
         End If
 
+        If Not OFD Is Nothing Then OFD.Dispose()
         m_oData.m_oSessionData.Clear()
 
         m_oResponseDevices.DeviceData.Initialize()
@@ -352,6 +358,7 @@ Partial Module ControlModule
                                     End If
 
                                     Dim bTextQuestion As Boolean = False
+                                    sQuestionType = ""
 
                                     'do this stuff down here because there may be points but nothing else
                                     Try
@@ -599,7 +606,7 @@ Partial Module ControlModule
                                                                                 bCorrect = IsNumeric(aSortedAnswers(iResponseOrder)) AndAlso Val(aSortedAnswers(iResponseOrder)) > 0 OrElse aSortedAnswers(iResponseOrder) = "correct"
                                                                             Else
                                                                                 If iResponseOrder = 0 Then
-                                                                                    bCorrect = IsNumeric(aSortedAnswers(9)) AndAlso Val(aSortedAnswers(9)) > 0 OrElse aSortedAnswers(9) = "correct"
+                                                                                    bCorrect = IsNumeric(aSortedAnswers(0)) AndAlso Val(aSortedAnswers(0)) > 0 OrElse aSortedAnswers(0) = "correct"
                                                                                 Else
                                                                                     bCorrect = IsNumeric(aSortedAnswers(iResponseOrder)) AndAlso Val(aSortedAnswers(iResponseOrder)) > 0 OrElse aSortedAnswers(iResponseOrder) = "correct"
                                                                                 End If
@@ -613,7 +620,7 @@ Partial Module ControlModule
                                                                             bCorrect = IsNumeric(aSortedAnswers(iResponseOrder)) AndAlso Val(aSortedAnswers(iResponseOrder)) > 0 OrElse aSortedAnswers(iResponseOrder) = "correct"
                                                                         Else
                                                                             If iResponseOrder = 0 Then
-                                                                                bCorrect = IsNumeric(aSortedAnswers(9)) AndAlso Val(aSortedAnswers(9)) > 0 OrElse aSortedAnswers(9) = "correct"
+                                                                                bCorrect = IsNumeric(aSortedAnswers(0)) AndAlso Val(aSortedAnswers(0)) > 0 OrElse aSortedAnswers(0) = "correct"
                                                                             Else
                                                                                 bCorrect = IsNumeric(aSortedAnswers(iResponseOrder)) AndAlso Val(aSortedAnswers(iResponseOrder)) > 0 OrElse aSortedAnswers(iResponseOrder) = "correct"
                                                                             End If
@@ -897,7 +904,7 @@ Partial Module ControlModule
                                 oSlide.Tags.Add("Keywords", oKeywords.Item(oSlide.Tags("slideguid").ToString))
                             End If
                         Catch ex As Exception
-                            oSlide.Tags.Add("Keywords", oKeywords.Item(oSlide.Tags("slideguid").ToString))
+                            If oKeywords.ContainsKey(oSlide.Tags("slideguid")) Then oSlide.Tags.Add("Keywords", oKeywords.Item(oSlide.Tags("slideguid").ToString))
                         End Try
 
 
