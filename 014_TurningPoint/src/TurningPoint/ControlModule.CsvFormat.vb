@@ -178,13 +178,10 @@ Partial Module ControlModule
                     Next
                     'Add participants not in responses array
                     For Each oParticipant In oSession.ParticipantList.Participants
-                        ' Only participants with no responses at all are added here. Someone who
-                        ' answered only anonymous questions appears in neither pass and is left
-                        ' out.
-                        If oParticipant.ResponseCount = 0 Then
-                            If Not alParticipants.Contains(oParticipant) Then
-                                alParticipants.Add(oParticipant)
-                            End If
+                        ' Participants not yet listed are added here, including those with no
+                        ' responses and those who answered only anonymous questions.
+                        If Not alParticipants.Contains(oParticipant) Then
+                            alParticipants.Add(oParticipant)
                         End If
                     Next
 
@@ -254,6 +251,7 @@ Partial Module ControlModule
                         ' For Custom the result is a file path, not CSV text.
                         Return strLocAndName
                     Else
+                        oShowSessionManagement.Close()
                         Return ""
                     End If
                 Case Else
@@ -286,12 +284,12 @@ Partial Module ControlModule
     Public Function CreateSessionName() As String
         Try
             ' Path separators in the date and colons in the time are replaced with dots.
-            Return PPApp.ActivePresentation.Name & " " & Now.ToShortDateString().Replace("\", ".") & " " & Now.ToShortTimeString().Replace(":", ".")
+            Return PPApp.ActivePresentation.Name & " " & Now.ToShortDateString().Replace("\", ".").Replace("/", ".") & " " & Now.ToShortTimeString().Replace(":", ".")
         Catch ex As Exception
             Console.WriteLine(ex.ToString)
             ' If reading the active presentation throws, the name is built from the date and time
             ' only.
-            Return Now.ToShortDateString().Replace("\", ".") & " " & Now.ToShortTimeString().Replace(":", ".")
+            Return Now.ToShortDateString().Replace("\", ".").Replace("/", ".") & " " & Now.ToShortTimeString().Replace(":", ".")
         End Try
     End Function
 
