@@ -285,8 +285,8 @@ Partial Friend Module ControlModule
                         ' (396) and the top of the track. For example, score 50 of 100 with a
                         ' track top of 98.25 gives 396 - 0.5 * 297.75 = 247.125. TeamScores must
                         ' be passed on this path, and the leftmost balloon takes row
-                        ' TeamsDisplayed - 1.
-                        Dim TopPOS As Double = StandingsPosition - (TeamScores(TeamsDisplayed + 1 - TeamIndex, 0) / m_oSettings.PresentationSettings.RaceEndPoints _
+                        ' UBound(TeamScores), the leading team.
+                        Dim TopPOS As Double = StandingsPosition - (TeamScores(UBound(TeamScores) + 2 - TeamIndex, 0) / m_oSettings.PresentationSettings.RaceEndPoints _
                                       * (StandingsPosition - TopPosition))
                         CurrentSlide.Shapes.AddPicture(ImagePath, office.MsoTriState.msoFalse, office.MsoTriState.msoTrue,
                                                        LeftPosition, TopPOS, 72, 72)
@@ -460,7 +460,7 @@ Partial Friend Module ControlModule
                             ' the team above it reuses the current TriggerDelay, so tied racers
                             ' move together. Exit Select skips the shared setup below because it
                             ' was already applied here.
-                            If Multiplier = BatchPosition Then
+                            If Multiplier = BatchPosition AndAlso GroupIndex <> 3 Then
                                 If m_bRaceStarted Then
                                     .AddEffect(Wn.View.Slide.Shapes(Lane), PowerPoint.MsoAnimEffect.msoAnimEffectAppear, PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, PowerPoint.MsoAnimTriggerType.msoAnimTriggerWithPrevious) 'Animation
                                 End If
@@ -530,8 +530,8 @@ Partial Friend Module ControlModule
 
                             If Multiplier = BatchPosition Then
                                 ' Only true when GroupIndex is 3, so the first balloon waits for a
-                                ' click and the others follow it. Balloon shapes sit after the two
-                                ' leading shapes and the TeamsDisplayed score labels, so shape
+                                ' click and the others follow it. Balloon shapes sit after the race
+                                ' title and the TeamsDisplayed score labels, so shape
                                 ' GroupIndex + TeamsDisplayed - 1 is the balloon for this lane.
                                 If GroupIndex + TeamsDisplayed - 1 = TeamsDisplayed + 2 Then
                                     .AddEffect(Wn.View.Slide.Shapes(GroupIndex + TeamsDisplayed - 1), PowerPoint.MsoAnimEffect.msoAnimEffectPathUp, PowerPoint.MsoAnimateByLevel.msoAnimateLevelNone, PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick) 'Animation
