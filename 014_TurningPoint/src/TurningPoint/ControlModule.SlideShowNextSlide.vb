@@ -296,8 +296,10 @@ Partial Module ControlModule
                                 Dim strSetRFChan As String = DISPLAYTEXT.Item("Slides-SetRFChan")
                                 Dim i9 As Integer = strSetRFChan.LastIndexOf("ResponseCard RF")
                                 Dim i10 As Integer = strSetRFChan.Length
-                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(i9, 16).Font.Bold = True
-                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(i9, 16).Font.Italic = True
+                                If i9 >= 0 Then
+                                    Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(i9 + 1, 16).Font.Bold = True
+                                    Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(i9 + 1, 16).Font.Italic = True
+                                End If
                                 Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(1, i10).Font.Underline = True
                             Else
                                 ' With no channels reported, the text is only rewritten when a
@@ -318,8 +320,10 @@ Partial Module ControlModule
                             Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Italic = 0
                             Dim strRFChanTitle As String = DISPLAYTEXT.Item("Slides-SetRFChan")
                             Dim iRFPos As Integer = strRFChanTitle.LastIndexOf("ResponseCard RF")
-                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(iRFPos, 16).Font.Bold = True
-                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(iRFPos, 16).Font.Italic = True
+                            If iRFPos >= 0 Then
+                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(iRFPos + 1, 16).Font.Bold = True
+                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(iRFPos + 1, 16).Font.Italic = True
+                            End If
                             Dim iRFLength As Integer = DISPLAYTEXT.Item("Slides-SetRFChan").ToString().Length
                             Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(1, iRFLength).Font.Underline = True
                             Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Size = 24
@@ -635,7 +639,7 @@ Partial Module ControlModule
 
             ' The finish-line slide is also inserted on reaching the end, if a started race was
             ' won and none was inserted yet.
-            If Wn.View.Slide.SlideNumber = PPApp.ActivePresentation.Slides.Count Then
+            If Wn.View.Slide.SlideIndex = PPApp.ActivePresentation.Slides.Count Then
                 If m_bRaceStarted Then
                     If m_bRacingGameWon Then
                         If Not m_bFinishLineSlideInserted Then
