@@ -44,6 +44,7 @@ Partial Module ControlModule
     Public Sub AddChart(ByVal sDescriptionText As String)
 
         Dim fImpliedResponseOnly As Boolean
+        Dim fUserAccepted As Boolean
         Dim fFirstPass As Boolean = True
         Dim fNoWarning As Boolean = False
         Dim fShowFlash As Boolean = False
@@ -187,13 +188,14 @@ Partial Module ControlModule
                                     Dim oFrm As frmInsertChartWarning = New frmInsertChartWarning()
                                     oFrm.ShowDialog()
                                     If oFrm.DialogResult = Windows.Forms.DialogResult.OK Then
-                                        fImpliedResponseOnly = True
+                                        fUserAccepted = True
                                     Else
-                                        fImpliedResponseOnly = False
+                                        fUserAccepted = False
                                     End If
                                     oFrm = Nothing
                                     fFirstPass = False
                                 End If
+                                fImpliedResponseOnly = fUserAccepted
                             Else
                                 fImpliedResponseOnly = True
                             End If
