@@ -17,6 +17,7 @@ Partial Module ControlModule
         bMakeActive = False
 
         Dim bIsCultureCurrant As Boolean = SetCulture()
+        Try
 
         If oSlide.Tags("NumericResponse") = "True" Then
             m_oCurShowSlideInfo.NumericResponse = True
@@ -307,8 +308,10 @@ Partial Module ControlModule
         End If
 
 
+        Finally
         ' Culture is restored only when SetCulture reported it changed.
         If bIsCultureCurrant Then RestoreCulture()
+        End Try
 
     End Sub
 
