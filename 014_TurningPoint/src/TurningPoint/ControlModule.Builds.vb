@@ -134,6 +134,10 @@ Partial Module ControlModule
                                             iPasses += pShape.TextFrame.TextRange.Paragraphs(, ).Count
                                         End If
                                 End Select
+                                For lCount = 1 To iPasses
+                                    m_aBuilds.Add(pShape.Name)
+                                    iAnimCount += 1
+                                Next
                             ElseIf pShape.Type = MsoShapeType.msoEmbeddedOLEObject Then
                                 If pShape.Type = MsoShapeType.msoChart Or InStr(pShape.OLEFormat.ProgID, "MSGraph", CompareMethod.Binary) <> 0 Then
 
