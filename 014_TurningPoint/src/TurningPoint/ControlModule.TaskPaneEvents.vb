@@ -79,8 +79,14 @@ Partial Module ControlModule
                         ' Update pushes the changed points back into the embedded Graph object
                         ' before Quit closes the Graph server.
                         oChart.Application.Update()
-                        oChart.Application.Quit()
                     Catch ex As Exception
+                    Finally
+                        If oChart IsNot Nothing Then
+                            Try
+                                oChart.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ' Runs whether or not the chart update failed; oChart is Nothing if the shape
                     ' lookup threw.
@@ -104,6 +110,7 @@ Partial Module ControlModule
                     End Try
 
                     ReleaseCOMObjects(oxlchart)
+                    ReleaseCOMObjects(oWorkbook)
 
                 End If
             End If
@@ -118,7 +125,7 @@ Partial Module ControlModule
                 Next
             End If
         Catch ex As Exception
-
+            TPMessageBox(ex.ToString)
         End Try
 
         ' Restores the culture only if SetCulture changed it; this sits outside the Try so it also
