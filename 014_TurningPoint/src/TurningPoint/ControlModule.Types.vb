@@ -58,7 +58,7 @@ Partial Module ControlModule
 
         ''' <summary>
         ''' Sorts ascending by Points, so the highest score ends up last. On equal Points the larger
-        ''' Time comes first, and equal Time returns 1 rather than 0. If either Points is NaN, no
+        ''' Time comes first, and equal Time returns 0. If either Points is NaN, no
         ''' branch matches and the function returns the default 0.
         ''' </summary>
         Public Function Compare(ByVal x As ScoreBoard, ByVal y As ScoreBoard) As Integer Implements IComparer(Of ScoreBoard).Compare
@@ -67,8 +67,10 @@ Partial Module ControlModule
             ElseIf x.Points = y.Points Then
                 If x.Time > y.Time Then
                     Return -1
-                Else
+                ElseIf x.Time < y.Time Then
                     Return 1
+                Else
+                    Return 0
                 End If
             ElseIf x.Points < y.Points Then
                 Return -1
@@ -213,8 +215,9 @@ Partial Module ControlModule
                         n += 1
                     End If
                 Next
+            Else
+                Questions(Count).Answers = Answers
             End If
-            Questions(Count).Answers = Answers
             Questions(Count).Responses = Responses
             Questions(Count).ZeroBased = ZeroBased
             Questions(Count).Priority = Priority
