@@ -138,6 +138,7 @@ Partial Module ControlModule
                                 ' The pane receives the number of non-empty answers, not the
                                 ' paragraph count.
                                 m_oAnsTaskPane.setNumberOfAnswers(numAnswers)
+                                m_oAnsTaskPane.SetAllAnswerValues(Sel.SlideRange(1).Tags.Item("Values"))
 
                                 Dim demog As Boolean
                                 ' An empty tag means False. Any other value goes through CBool,
@@ -227,8 +228,7 @@ ExitLines:
             If lSelShapeIndex > 0 Then    ' Selected one slide
 
                 ' Second branch: a slide is already tracked. The pane setup repeats the first
-                ' branch, but it also loads the stored answer values and does not touch the pane
-                ' width.
+                ' branch, but it does not touch the pane width.
                 If Sel.SlideRange(1).Tags.Item("SlideGUID") <> "" Then
 
                     If Val(PPApp.Version) >= 12.0 Then
