@@ -142,12 +142,8 @@ Partial Module ControlModule
         If Not Pres.Tags.Item("TPFullVersion") = "" Then
             Dim ver As String() = Split(Pres.Tags.Item("TPFullVersion"), ".")
             If ver.Length = 4 Then
-                If Val(ver(0)) >= "4" Then
-                    If Val(ver(1)) >= "2" Then
-                        If Val(ver(2)) >= "3" Then
-                            bConvert = False
-                        End If
-                    End If
+                If Val(ver(0)) > 4 OrElse (Val(ver(0)) = 4 AndAlso (Val(ver(1)) > 2 OrElse (Val(ver(1)) = 2 AndAlso Val(ver(2)) >= 3))) Then
+                    bConvert = False
                 End If
             End If
         Else
@@ -259,14 +255,14 @@ Partial Module ControlModule
                                 ' or a native chart named TPChart is renamed ConvertedChart. A
                                 ' missing TPChart throws and is ignored.
                                 If Val(PPApp.Version) > 11 Then
-                                    If curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Or _
-                                    curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart Then
+                                    If curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart OrElse _
+                                    curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Then
 
                                         curSlide.Shapes("TPChart").Name = "ConvertedChart"
                                     End If
                                 Else
-                                    If curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Or _
-                                    curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart Then
+                                    If curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart OrElse _
+                                    curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Then
 
                                         curSlide.Shapes("TPChart").Name = "ConvertedChart"
                                     End If
@@ -311,14 +307,14 @@ Partial Module ControlModule
                     Try
                         Try
                             If Val(PPApp.Version) > 11 Then
-                                If curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Or _
-                                curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart Then
+                                If curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart OrElse _
+                                curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Then
 
                                     curSlide.Shapes("TPChart").Name = "ConvertedChart"
                                 End If
                             Else
-                                If curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Or _
-                                curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart Then
+                                If curSlide.Shapes("TPChart").Type = Office.MsoShapeType.msoChart OrElse _
+                                curSlide.Shapes("TPChart").OLEFormat.ProgID = "Excel.Chart.8" Then
 
                                     curSlide.Shapes("TPChart").Name = "ConvertedChart"
                                 End If
@@ -435,7 +431,7 @@ Partial Module ControlModule
             If Val(PPApp.Version) > 11 Then
                 Dim index As Integer = 1
                 Dim sFolder As String = ""
-                If Pres.Name.Length > 3 Then
+                If Pres.Name.Length > 4 Then
                     ' The double negative means the name ends in ".pptx", ignoring case. That
                     ' extension is removed, e.g. "Quiz.PPTX" gives "Quiz".
                     If Not Pres.Name.Substring(Pres.Name.Length - 5).ToLower <> ".pptx" Then
