@@ -163,6 +163,8 @@ Partial Module ControlModule
             Dim j As Integer
             Dim i As Integer
             Dim lstItems As New List(Of Integer)
+            ' Entries already in m_oEffects are the effects the builds removed during the show.
+            Dim iBuildEffects As Integer = m_oEffects.Count
             Try
                 ' The bound is read once, before any effect is deleted.
                 For i = 1 To m_oCurrentShowSlide.TimeLine.MainSequence.Count
@@ -232,13 +234,19 @@ Partial Module ControlModule
                         Exit Do
                     End Try
                 Loop
+                ' Effects that would not delete are the last ones captured. They are still in
+                ' the sequence, so their entries are dropped rather than added a second time.
+                m_oEffects.RemoveRange(m_oEffects.Count - m_oCurrentShowSlide.TimeLine.MainSequence.Count, m_oCurrentShowSlide.TimeLine.MainSequence.Count)
 
             Catch ex As Exception
-
+                ' A capture failed before this pass deleted anything, so only the effects the
+                ' builds removed are added back.
+                m_oEffects.RemoveRange(iBuildEffects, m_oEffects.Count - iBuildEffects)
             End Try
+            ' Effects left in the sequence count as already placed; the ones added back go in
+            ' front of them, at their original positions.
+            j = m_oCurrentShowSlide.TimeLine.MainSequence.Count
 
-            ' Runs even when capture or deletion failed part way, restoring whatever was captured
-            ' before the failure.
             For i = 0 To m_oEffects.Count - 1
                 blnAddEffect = True
                 Dim oEffect As EffectItem = m_oEffects.Item(i)
