@@ -33,19 +33,21 @@ Partial Module ControlModule
         Dim bGetAnimations As Boolean
         Dim fChartLeft As Single
         Dim fChartTop As Single
+        Dim bRebuildChart As Boolean = False
 
         uSlideInfo.ClearInfo()
 
         bHasCountDown = False
         bHasGrid = False
         ' RestoreCulture is called at the end only when this returns True. The FL and TR branches
-        ' return before reaching that call.
+        ' make the same call before they return.
         Dim currentThread As Boolean = SetCulture()
 
         'Delete fl slides
         If CurSlide.Tags("SlideType") = "FL" Then
             ' The slide object is gone after Delete, so nothing below may touch CurSlide.
             CurSlide.Delete()
+            If currentThread = True Then RestoreCulture()
             Return
         End If
 
@@ -69,11 +71,12 @@ Partial Module ControlModule
             iCount = CurSlide.Shapes.Count
             'delete all racing shapes
             While (iCount >= 2)
-                If CurSlide.Shapes.Item(CurSlide.Shapes.Count).Tags("raceshape").ToLower = "true" Then
-                    CurSlide.Shapes.Item(CurSlide.Shapes.Count).Delete()
+                If CurSlide.Shapes.Item(iCount).Tags("raceshape").ToLower = "true" Then
+                    CurSlide.Shapes.Item(iCount).Delete()
                 End If
                 iCount -= 1
             End While
+            If currentThread = True Then RestoreCulture()
             Return
         End If
 
@@ -210,6 +213,9 @@ Partial Module ControlModule
                                             oChartShape = CurSlide.Shapes.AddPicture(m_oSettings.GetPath(Settings.TurningPointPaths.FusionCharts) &
                                                                                        "\2DBar.bmp", MsoTriState.msoFalse, MsoTriState.msoTrue, fChartLeft, fChartTop, fChartWidth, fChartHeight)
                                     End Select
+                                    Do While oChartShape.ZOrderPosition > iCounter
+                                        oChartShape.ZOrder(Microsoft.Office.Core.MsoZOrderCmd.msoSendBackward)
+                                    Loop
                                     ' The new picture is given the name TPChart and the ChartType
                                     ' tag again, so that lookups by name and later resets find it.
                                     oChartShape.Name = "TPChart"
@@ -237,15 +243,8 @@ Partial Module ControlModule
                         Case "F"
                         Case "E"
                         Case "M"
-                            'delete the chart
-                            CurSlide.Shapes.Item(iCounter).Delete()
-
-                            'need to recreate the chart from scratch
-                            If Not m_oCharts.UseExcelCharts Then
-                                m_oCharts.InsertM2M(CurSlide, Charts.TPChartType.MMLine)
-                            Else
-                                m_oCharts.InsertM2M2008(CurSlide, Charts.TPChartType.MMLine)
-                            End If
+                            'the chart is deleted and recreated after the loop
+                            bRebuildChart = True
 
                         Case "CL"
                             ' The slide's own ValueFormat takes precedence, and the presentation
@@ -329,11 +328,23 @@ Partial Module ControlModule
             End Select
         Next
 
+        If bRebuildChart Then
+            'delete the chart
+            CurSlide.Shapes.Item("TPChart").Delete()
+
+            'need to recreate the chart from scratch
+            If Not m_oCharts.UseExcelCharts Then
+                m_oCharts.InsertM2M(CurSlide, Charts.TPChartType.MMLine)
+            Else
+                m_oCharts.InsertM2M2008(CurSlide, Charts.TPChartType.MMLine)
+            End If
+        End If
+
         If bHasGrid Then
             ' Names are compared in upper case, so the grid shapes match regardless of letter
             ' case. They are brought to the front so they sit above the chart shapes added during
             ' the loop.
-            For iCounter = 1 To CurSlide.Shapes.Count
+            For iCounter = CurSlide.Shapes.Count To 1 Step -1
                 If CurSlide.Shapes.Item(iCounter).Name.ToUpper = "RESPONSEGRID" OrElse CurSlide.Shapes.Item(iCounter).Name.ToUpper = "NONRESPONSEGRID" Then
                     CurSlide.Shapes.Item(iCounter).Visible = Microsoft.Office.Core.MsoTriState.msoTrue
                     CurSlide.Shapes.Item(iCounter).ZOrder(Microsoft.Office.Core.MsoZOrderCmd.msoBringToFront)
