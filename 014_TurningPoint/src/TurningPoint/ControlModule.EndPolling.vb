@@ -69,9 +69,9 @@ Partial Module ControlModule
         ' Or evaluates both sides, so both objects must be set. Both sources are closed even if
         ' only one was open.
         If m_oResponseDevices.PollingOpen Or m_oKeySim.PollingOpen Then
-            ' TotalResponses (stored further down) gets this count, read before the devices close
-            ' polling. lNumResponses is read after EndPolling and alone decides whether the
-            ' responses are processed.
+            ' lPrevResponses is read before the devices close polling. lNumResponses is read after
+            ' EndPolling, decides whether the responses are processed and is stored as
+            ' TotalResponses further down.
             lPrevResponses = m_oResponseDevices.ResponseCount
             m_oResponseDevices.EndPolling()
             m_oKeySim.EndPolling()
@@ -110,7 +110,7 @@ Partial Module ControlModule
                     m_oStatObjects.UpdateStatObjects(m_oCurrentShowSlide, sResponses)
                 End If
 
-                m_oCurrentShowSlide.Tags.Add("TotalResponses", lPrevResponses)
+                m_oCurrentShowSlide.Tags.Add("TotalResponses", lNumResponses)
 
                 ' Only Q, F and E slides are processed. M and W do nothing here.
                 Select Case m_oCurrentShowSlide.Tags.Item("SlideType")
@@ -257,8 +257,7 @@ Partial Module ControlModule
                                         sFusionChartChoices = Split(m_oCurrentShowSlide.Tags.Item("ChartStringStd"), vbTab)
                                         ReDim dFusionDataValues(sFusionChartChoices.Length - 1)
                                         ' lPrevResponses is reused here as the loop index. Its
-                                        ' value was already written to the TotalResponses tag
-                                        ' above, so that tag is unaffected.
+                                        ' earlier value is not needed any more.
                                         For lPrevResponses = 0 To sFusionChartChoices.Length - 1
                                             dFusionDataValues(lPrevResponses) = CDbl(sFusionChartChoices(lPrevResponses))
                                         Next
@@ -299,6 +298,7 @@ Partial Module ControlModule
                                                 Dim bNavigateForward As Boolean = frmFusionCharts.m_bNavigateForward
 
                                                 frmFusionCharts.Close()
+                                                frmFusionCharts.Dispose()
                                                 frmFusionCharts = Nothing
                                                 m_bFusionChartsDisplayed = False
 
