@@ -1311,16 +1311,16 @@ Public Class Data
                     bAnonSession = m_oCurrentShowSlide.Tags("Anonymous") = "True" OrElse m_oCurrentShowSlide.Tags("AnonymousTemp") = "True"
                     bShowName = CBool(IIf(bAnonSession, True, False))
                     bShowParticipants = CBool(IIf(ControlModule.m_oToolBarMenus.ParticipantsIndex = 1, True, False))
-                    ' For anonymous slides the non-empty responses are pooled here and handed out
+                    ' For anonymous slides the responses of all written devices are pooled here and handed out
                     ' at random below, so the written order no longer links a response to its
                     ' device.
                     Dim sAnonymousAnswers As New List(Of String)
                     If bShowName Then
                         For lCount = 0 To ControlModule.m_oResponseDevices.DeviceData.DeviceIDs.Count - 1
-                            If Not ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).LastResponse Is Nothing Then
-                                If ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).LastResponse <> "" Then
-                                    sAnonymousAnswers.Add(ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).LastResponse)
-                                End If
+                            If Not ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).LastResponse Is Nothing AndAlso ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).LastResponse <> "" Then
+                                sAnonymousAnswers.Add(ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).LastResponse)
+                            ElseIf ControlModule.m_oResponseDevices.DeviceData.DeviceInfoList(lCount).Time <> 0 Then
+                                sAnonymousAnswers.Add("")
                             End If
                         Next
                     End If
@@ -1684,7 +1684,7 @@ Public Class Data
                 End If
                 'Same file copy naming as prior versions
                 If System.IO.File.Exists([Name] & "_2006") Then
-                    While (System.IO.File.Exists([Name] & "_2006(" & iCount & ")"))
+                    While (System.IO.File.Exists([Name] & "_2006(" & iCount & ")_2006"))
                         iCount = iCount + 1
                     End While
                     ftarget = [Name] & "_2006(" & iCount & ")"
@@ -2653,11 +2653,11 @@ Public Class Data
             ValueTemp = IIf(sValue.Length > 0, Val(sValue(0)), 0)
             ValueTemp2 = IIf(sValue.Length > 1, Val(sValue(1)), 0)
 
-            ' With NoPreference and more than two values, half of the second value is added to
-            ' both: tab-separated 5, 4, 1 gives 7 and 6.
+            ' With NoPreference and more than two values, half of the third value is added to
+            ' both: tab-separated 5, 4, 1 gives 5.5 and 4.5.
             If NoPreference And sValue.Length > 2 Then
-                ValueTemp += Val(sValue(1)) / 2
-                ValueTemp2 += Val(sValue(1)) / 2
+                ValueTemp += Val(sValue(2)) / 2
+                ValueTemp2 += Val(sValue(2)) / 2
             End If
 
         End If
@@ -2846,17 +2846,17 @@ Public Class Data
                         oPListNode.SetAttribute("plistversion", "2008")
                         oPList.AppendChild(oPListNode)
                         oHeaderNode = oPList.CreateElement("headeritems")
-                        oHeaderNode.SetAttribute("count", 5)
+                        oHeaderNode.SetAttribute("count", 3)
+                        oHeaderLabel = oPList.CreateElement("item")
+                        oHeaderLabel.InnerText = "Device ID"
+                        oHeaderLabel.SetAttribute("type", "field")
+                        oHeaderNode.AppendChild(oHeaderLabel)
                         oHeaderLabel = oPList.CreateElement("item")
                         oHeaderLabel.InnerText = "Last Name"
                         oHeaderLabel.SetAttribute("type", "field")
                         oHeaderNode.AppendChild(oHeaderLabel)
                         oHeaderLabel = oPList.CreateElement("item")
                         oHeaderLabel.InnerText = "First Name"
-                        oHeaderLabel.SetAttribute("type", "field")
-                        oHeaderNode.AppendChild(oHeaderLabel)
-                        oHeaderLabel = oPList.CreateElement("item")
-                        oHeaderLabel.InnerText = "Device ID"
                         oHeaderLabel.SetAttribute("type", "field")
                         oHeaderNode.AppendChild(oHeaderLabel)
                         oPListFrag.AppendChild(oHeaderNode)
@@ -2907,6 +2907,10 @@ Public Class Data
                         xmltw = Nothing
 
                     Catch ex
+                        If xmltw IsNot Nothing Then
+                            xmltw.Close()
+                            xmltw = Nothing
+                        End If
 
                         'If an exception is generated while writing to file, show a message box to user here
                         'The outer try catch is meant for non-file writing related exceptions
