@@ -69,7 +69,10 @@ Public Class GridButton
             ' shows.
             Dim oRect As New Rectangle(Width * 0.5 - 2, Height * 0.375, Width * 0.25 + 2, Height * 0.25)
             oPath.AddRectangle(oRect)
-            oGraphics.FillPath(New SolidBrush(Me.ForeColor), oPath)
+            Using oBrush As New SolidBrush(Me.ForeColor)
+                oGraphics.FillPath(oBrush, oPath)
+            End Using
+            oPath.Dispose()
 
             oPath = New GraphicsPath
             Dim P1 As New PointF(Width * 0.125, Height * 0.5)
@@ -77,13 +80,18 @@ Public Class GridButton
             Dim P3 As New PointF(Width * 0.5, Height * 0.75)
             Dim oPoints() As PointF = {P1, P2, P3}
             oPath.AddPolygon(oPoints)
-            oGraphics.FillPath(New SolidBrush(Me.ForeColor), oPath)
+            Using oBrush As New SolidBrush(Me.ForeColor)
+                oGraphics.FillPath(oBrush, oPath)
+            End Using
 
         ElseIf eType = ImageType.RightArrow Then
             ' Shaft ends 2 pixels past the head's base at 0.45 of the width, overlapping it.
             Dim oRect As New Rectangle(Width * 0.2, Height * 0.375, Width * 0.25 + 2, Height * 0.25)
             oPath.AddRectangle(oRect)
-            oGraphics.FillPath(New SolidBrush(Me.ForeColor), oPath)
+            Using oBrush As New SolidBrush(Me.ForeColor)
+                oGraphics.FillPath(oBrush, oPath)
+            End Using
+            oPath.Dispose()
 
             oPath = New GraphicsPath
             Dim P1 As New PointF(Width * 0.85, Height * 0.5)
@@ -91,9 +99,12 @@ Public Class GridButton
             Dim P3 As New PointF(Width * 0.45, Height * 0.75)
             Dim oPoints() As PointF = {P1, P2, P3}
             oPath.AddPolygon(oPoints)
-            oGraphics.FillPath(New SolidBrush(Me.ForeColor), oPath)
+            Using oBrush As New SolidBrush(Me.ForeColor)
+                oGraphics.FillPath(oBrush, oPath)
+            End Using
 
         End If
+        oPath.Dispose()
 
     End Sub
 
