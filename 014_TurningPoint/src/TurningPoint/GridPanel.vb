@@ -61,6 +61,7 @@ Public Class GridPanel
         oPath.CloseFigure()
 
         oGraphics.FillPath(oBrush, oPath)
+        oPath.Dispose()
 
     End Sub
 
@@ -84,6 +85,7 @@ Public Class GridPanel
         oBrush = New LinearGradientBrush(Me.ClientRectangle, oTransparentColor, TransparentChange, LinearGradientMode.Vertical)
 
         Me.DrawRoundRect(pevent.Graphics, oBrush)
+        oBrush.Dispose()
     End Sub
 
     Public Sub New()
