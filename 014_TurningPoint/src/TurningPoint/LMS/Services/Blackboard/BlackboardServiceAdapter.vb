@@ -107,9 +107,9 @@ Namespace TurningPoint.LMS.Services.Blackboard
             Dim columnName As String = gradebookInfo.EntryName
             'call service to add grades
 
-            Dim grLine As String = "<TurningPoint_BB>" + vbCrLf + "<BB_Server>" + host + "</BB_Server>" + vbCrLf + _
-            "<BB_Institution>" + lmsInstitution.Name + "</BB_Institution>" + vbCrLf + _
-            "<BB_Course batch_uid=""" + lmsCourse.Id + """>" + lmsCourse.Name + "</BB_Course>" + vbCrLf + _
+            Dim grLine As String = "<TurningPoint_BB>" + vbCrLf + "<BB_Server>" + escapeXml(host) + "</BB_Server>" + vbCrLf + _
+            "<BB_Institution>" + escapeXml(lmsInstitution.Name) + "</BB_Institution>" + vbCrLf + _
+            "<BB_Course batch_uid=""" + escapeXml(lmsCourse.Id) + """>" + escapeXml(lmsCourse.Name) + "</BB_Course>" + vbCrLf + _
             "<BB_Users>" + vbCrLf
             Dim studentList As List(Of Api.ILMSStudent) = convertToStudentList(session.ParticipantList, ignoreNonResponders)
 
@@ -131,7 +131,7 @@ Namespace TurningPoint.LMS.Services.Blackboard
 
                 If ignoreNonResponders = False OrElse participant.ResponseCount <> 0 Then
                     grLine = grLine + "<BB_User>" + vbCrLf + _
-                "<BB_User_Id>" + student.Id + "</BB_User_Id>" + vbCrLf
+                "<BB_User_Id>" + escapeXml(student.Id) + "</BB_User_Id>" + vbCrLf
 
                     If student.Score = "-" Then
                         grLine = grLine + "<Score></Score>" + vbCrLf
@@ -139,8 +139,8 @@ Namespace TurningPoint.LMS.Services.Blackboard
                         grLine = grLine + "<Score>" + student.Score + "</Score>" + vbCrLf
                     End If
 
-                    grLine = grLine + "<Gradebook_Header>" + columnName + "</Gradebook_Header>" + vbCrLf
-                    grLine = grLine + "<Max_Value>" + entryPoints + "</Max_Value>" + vbCrLf
+                    grLine = grLine + "<Gradebook_Header>" + escapeXml(columnName) + "</Gradebook_Header>" + vbCrLf
+                    grLine = grLine + "<Max_Value>" + escapeXml(entryPoints) + "</Max_Value>" + vbCrLf
 
                     grLine = grLine + "<Email>" + vbCrLf + _
                             "<Subject></Subject>" + vbCrLf + _
@@ -184,9 +184,9 @@ Namespace TurningPoint.LMS.Services.Blackboard
             Dim quizContent As String = "test"
             Dim emailHeader As String = reportInfo.EmailHeader
             Dim emailFooter As String = reportInfo.EmailFooter
-            Dim grLine As String = "<TurningPoint_BB>" + vbCrLf + "<BB_Server>" + host + "</BB_Server>" + vbCrLf + _
-            "<BB_Institution>" + lmsInstitution.Name + "</BB_Institution>" + vbCrLf + _
-            "<BB_Course batch_uid=""" + lmsCourse.Id + """>" + lmsCourse.Name + "</BB_Course>" + vbCrLf + _
+            Dim grLine As String = "<TurningPoint_BB>" + vbCrLf + "<BB_Server>" + escapeXml(host) + "</BB_Server>" + vbCrLf + _
+            "<BB_Institution>" + escapeXml(lmsInstitution.Name) + "</BB_Institution>" + vbCrLf + _
+            "<BB_Course batch_uid=""" + escapeXml(lmsCourse.Id) + """>" + escapeXml(lmsCourse.Name) + "</BB_Course>" + vbCrLf + _
             "<BB_Users>" + vbCrLf
             Dim studentList As List(Of Api.ILMSStudent) = convertToStudentList(session.ParticipantList, ignoreNonResponders)
 
@@ -205,12 +205,12 @@ Namespace TurningPoint.LMS.Services.Blackboard
                     quizContent = reportHelper.createGradeReport(part, session)
 
                     grLine = grLine + "<BB_User>" + vbCrLf + _
-                    "<BB_User_Id>" + bbStudent.Id + "</BB_User_Id>" + vbCrLf
+                    "<BB_User_Id>" + escapeXml(bbStudent.Id) + "</BB_User_Id>" + vbCrLf
 
                     grLine = grLine + "<Email>" + vbCrLf + _
-                            "<Subject>" + result + " Report for " + bbStudent.FirstName + " " + bbStudent.LastName + " in " + lmsCourse.Name + " for " + dateN.ToShortDateString + "</Subject>" + vbCrLf + _
-                            "<From>" + emailfrom + "</From>" + vbCrLf + _
-                            "<Content>" + emailHeader + vbCrLf + vbCrLf + quizContent + vbCrLf + emailFooter + "</Content>" + vbCrLf + _
+                            "<Subject>" + result + " Report for " + escapeXml(bbStudent.FirstName) + " " + escapeXml(bbStudent.LastName) + " in " + escapeXml(lmsCourse.Name) + " for " + escapeXml(dateN.ToShortDateString) + "</Subject>" + vbCrLf + _
+                            "<From>" + escapeXml(emailfrom) + "</From>" + vbCrLf + _
+                            "<Content>" + escapeXml(emailHeader) + vbCrLf + vbCrLf + escapeXml(quizContent) + vbCrLf + escapeXml(emailFooter) + "</Content>" + vbCrLf + _
                             "</Email>" + vbCrLf
                     grLine = grLine + "</BB_User>" + vbCrLf
                 End If
@@ -417,7 +417,16 @@ Namespace TurningPoint.LMS.Services.Blackboard
 
         'called by SSL validator to allow self-signed SSL certificates
         Private Function ValidateAll(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
-            Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None OrElse allowInvalidSSL
+            If sslPolicyErrors = System.Net.Security.SslPolicyErrors.None Then
+                Return True
+            End If
+            Dim request As HttpWebRequest = TryCast(sender, HttpWebRequest)
+            Dim serverUri As System.Uri = Nothing
+            Return allowInvalidSSL AndAlso request IsNot Nothing AndAlso System.Uri.TryCreate(host, UriKind.Absolute, serverUri) AndAlso String.Equals(request.RequestUri.Host, serverUri.Host, StringComparison.OrdinalIgnoreCase) AndAlso request.RequestUri.Port = serverUri.Port
+        End Function
+
+        Private Function escapeXml(ByVal value As String) As String
+            Return System.Security.SecurityElement.Escape(value)
         End Function
 
         Private Function getBlackboardService() As BlackboardWebService
