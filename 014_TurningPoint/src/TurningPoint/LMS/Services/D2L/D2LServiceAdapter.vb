@@ -233,8 +233,8 @@ Public Class D2LServiceAdapter
         Dim response As GetActiveCourseOfferingsResponse = getUserService1_2().GetActiveCourseOfferings(request)
         Dim responseEX As GetActiveCourseOfferingsExResponse = getUserService1_3().GetActiveCourseOfferingsEx(requestEX)
 
-        ' Returns an empty list only when both calls return no offerings.
-        If response.CourseOfferings Is Nothing AndAlso responseEX.CourseOfferings Is Nothing Then
+        ' Returns an empty list when the Ex call returns no offerings.
+        If responseEX.CourseOfferings Is Nothing Then
             Return courses
         End If
 
@@ -245,12 +245,14 @@ Public Class D2LServiceAdapter
         For Each item In responseEX.CourseOfferings
             'exclude the A open course from this list
             append = True
-            For Each item2 In response.CourseOfferings
-                If item.OrgUnitId.Id = item2.OrgUnitId.Id Then
-                    append = False
-                    Exit For
-                End If
-            Next
+            If response.CourseOfferings IsNot Nothing Then
+                For Each item2 In response.CourseOfferings
+                    If item.OrgUnitId.Id = item2.OrgUnitId.Id Then
+                        append = False
+                        Exit For
+                    End If
+                Next
+            End If
             If append Then
                 courses.Add(New D2LLMSCourse(item.OrgUnitId.Id, item.Name))
             End If
@@ -546,9 +548,10 @@ Public Class D2LServiceAdapter
                     Try
                         response = getGradeService().SetNumericGradeValue(request)
                     Catch ex As Exception
+                        failedNames &= part.FirstName & " " & part.LastName & vbCrLf
                     End Try
 
-                    ' Only participants whose result carries BusinessErrors are named.
+                    ' Only participants whose call fails or whose result carries BusinessErrors are named.
                     ' Participants without a Student ID are skipped without being reported.
                     If response.BusinessErrors Is Nothing = False Then
                         failedNames &= part.FirstName & " " & part.LastName & vbCrLf
