@@ -30,7 +30,12 @@ Namespace TurningPoint.LMS.Services.Moodle
         End Sub
 
         Private Function ValidateAll(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
-            Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None OrElse allowInvalidSSL
+            If sslPolicyErrors = System.Net.Security.SslPolicyErrors.None Then
+                Return True
+            End If
+            Dim request As HttpWebRequest = TryCast(sender, HttpWebRequest)
+            Dim serverUri As System.Uri = Nothing
+            Return allowInvalidSSL AndAlso request IsNot Nothing AndAlso System.Uri.TryCreate(host, UriKind.Absolute, serverUri) AndAlso String.Equals(request.RequestUri.Host, serverUri.Host, StringComparison.OrdinalIgnoreCase) AndAlso request.RequestUri.Port = serverUri.Port
         End Function
 
         ''' <summary>
