@@ -27,7 +27,14 @@ Namespace TurningPoint.LMS.Services.PerformanceMatters
 
         Private allowInvalidSSL As Boolean
         Private Function ValidateAll(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
-            Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None OrElse allowInvalidSSL
+            Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None OrElse (allowInvalidSSL AndAlso IsServiceRequest(sender))
+        End Function
+
+        Private Function IsServiceRequest(ByVal sender As Object) As Boolean
+            Dim request As System.Net.HttpWebRequest = TryCast(sender, System.Net.HttpWebRequest)
+            Dim serviceUri As Uri = Nothing
+            If request Is Nothing OrElse Me.host Is Nothing OrElse Not Uri.TryCreate(Me.host.Trim, UriKind.Absolute, serviceUri) Then Return False
+            Return String.Equals(request.RequestUri.Host, serviceUri.Host, StringComparison.OrdinalIgnoreCase)
         End Function
 
         Public Function getLoginURL(ByVal lmsType As ILMSDescriptor) As String Implements ILMSServiceAdapter.getLoginURL
@@ -279,6 +286,8 @@ Namespace TurningPoint.LMS.Services.PerformanceMatters
 
                 If Not (studentInfo.SelectSingleNode("device_id") Is Nothing) Then
                     deviceId = studentInfo.SelectSingleNode("device_id").InnerText
+                Else
+                    deviceId = ""
                 End If
 
                 If Not (deviceId Is Nothing) AndAlso deviceId.Trim.Length > 0 Then
