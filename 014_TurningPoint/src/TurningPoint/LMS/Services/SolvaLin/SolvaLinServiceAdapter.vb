@@ -127,7 +127,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
                 Return response
             End If
             listOfCourses = Split(courseList, vbLf, 2)
-            If listOfCourses(0) = SUCCESS Then
+            If (listOfCourses(0) = SUCCESS AndAlso listOfCourses.Length > 1) Then
                 listOfCourses = Split(listOfCourses(1), vbLf)
                 Dim course As SolvaLinCourse
                 For Each courseLine As String In listOfCourses
@@ -199,6 +199,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
                 Return Nothing
             End If
             Dim data() As String = Split(studentData, SEPARATOR)
+            If data.Length < 4 Then Return Nothing
             Dim newStudent As New SolvaLinStudent(data(3), data(0), data(1), data(2))
             Return newStudent
         End Function
@@ -207,6 +208,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
                 Return Nothing
             End If
             Dim data() As String = Split(courseData, SEPARATOR)
+            If data.Length < 2 Then Return Nothing
             Dim newCourse As New SolvaLinCourse(data(0), data(1))
             Return newCourse
         End Function
