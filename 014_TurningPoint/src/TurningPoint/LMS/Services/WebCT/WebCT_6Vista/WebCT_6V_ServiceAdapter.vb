@@ -25,10 +25,15 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
         Private dE As New KPAE(bKey, bIV)
 
         ''' <summary>Accepts certificates that validate.  When the LMS descriptor allows invalid SSL, "untrusted" certificates
-        ''' are accepted too, for use in dev/test environments.</summary>
+        ''' of the LMS server are accepted too, for use in dev/test environments.</summary>
         Private allowInvalidSSL As Boolean
         Private Function ValidateAll(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
-            Return allowInvalidSSL OrElse sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
+            If sslPolicyErrors = System.Net.Security.SslPolicyErrors.None Then
+                Return True
+            End If
+            Dim request As HttpWebRequest = TryCast(sender, HttpWebRequest)
+            Dim serverUri As System.Uri = Nothing
+            Return allowInvalidSSL AndAlso request IsNot Nothing AndAlso System.Uri.TryCreate(host, UriKind.Absolute, serverUri) AndAlso String.Equals(request.RequestUri.Host, serverUri.Host, StringComparison.OrdinalIgnoreCase) AndAlso request.RequestUri.Port = serverUri.Port
         End Function
 
         Public Function getLoginURL(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor) As String Implements ILMSServiceAdapter.getLoginURL
@@ -88,10 +93,12 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                         elist = getCalendarService.getEntriesForUser(getSession, student.personID)
                     Catch ex As Exception
                         elist = Nothing
+                        students.Add(lmsStudent)
                         Continue For
                     End Try
 
                     If elist Is Nothing Then
+                        students.Add(lmsStudent)
                         Continue For
                     End If
                     For Each e In elist
@@ -287,6 +294,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                 Try
                     getMailService.deliverMail(getSession, CLng(lmsCourse.Id), receipt.receipt.receiptId)
                 Catch ex As Exception
+                    Throw New LMSException(Messages.getMessage("LMSServices-UnableEmailGrades", Nothing, Nothing, Nothing), ex, LMSException.Type.LMSEmailError)
                 End Try
             Next
 
@@ -323,6 +331,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                     Try
                         rlist = getContextService().getRoleIDs(getSession, ctxtIds(Idx))
                     Catch ex As Exception
+                        rlist = Nothing
                     End Try
 
 
@@ -369,7 +378,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                 gradebookService = Nothing
             End If
 
-            If gradebookService IsNot Nothing Then
+            If mailService IsNot Nothing Then
                 mailService.Dispose()
                 mailService = Nothing
             End If
