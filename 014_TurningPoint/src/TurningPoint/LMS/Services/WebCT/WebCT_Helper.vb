@@ -217,6 +217,13 @@ Namespace TurningPoint.LMS.Services.WebCT
                     tpSettings.Clear()
                 End If
                 Throw New LMSException(Messages.getMessage("LMSGUI-ErrorWebCTRegistraionServer", Nothing, Nothing, Nothing), LMSException.Type.LMSGeneral)
+            Finally
+                If sWriter IsNot Nothing Then
+                    sWriter.Close()
+                End If
+                If iRes IsNot Nothing Then
+                    iRes.Close()
+                End If
             End Try
 
             Return tpSettings
