@@ -297,8 +297,9 @@ Namespace TurningPoint.LMS
                 ' The resource is read from the assembly that calls this constructor. It must be
                 ' embedded there under exactly this name, or loading fails.
                 Dim callingAssembly As Assembly = Assembly.GetCallingAssembly
-                Dim myStream As Stream = callingAssembly.GetManifestResourceStream("TurningPoint.lms_properties.xml")
-                mConfig.Load(myStream)
+                Using myStream As Stream = callingAssembly.GetManifestResourceStream("TurningPoint.lms_properties.xml")
+                    mConfig.Load(myStream)
+                End Using
             End If
         End Sub
 
