@@ -187,11 +187,12 @@ Partial Module Language
                 ' case-insensitively. All other slide shapes keep their position.
                 If oShape.Name.ToLower = "tpquestion" OrElse oShape.Name.ToLower = "tpanswers" OrElse oShape.Name.ToLower = "tppercentages" Then
                     oShape.Tags.Add("RTLAligned", "true")
-                    oShape.Left = (CType(oSlide, _Slide)).Master.Width - oShape.Left - oShape.Width
-                    ' After the group shape itself is moved, each item inside it is also mirrored
+                    ' A group shape is not moved itself; each item inside it is mirrored
                     ' on its own and tagged once.
                     If oShape.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
                         RTLAlignShape(oSlide, oShape)
+                    Else
+                        oShape.Left = (CType(oSlide, _Slide)).Master.Width - oShape.Left - oShape.Width
                     End If
                 End If
             End If
@@ -268,6 +269,10 @@ Partial Module Language
                 For Each xElem In xDoc.DocumentElement.SelectSingleNode("turningpoint").SelectNodes("*")
                     ' File entries overwrite the English defaults key by key. Keys that are absent
                     ' from the file keep their English text.
+                    ControlModule.DISPLAYTEXT(xElem.GetAttribute("Key")) = xElem.InnerText
+                Next
+
+                For Each xElem In xDoc.DocumentElement.SelectSingleNode("reports").SelectNodes("*")
                     ControlModule.DISPLAYTEXT(xElem.GetAttribute("Key")) = xElem.InnerText
                 Next
 
