@@ -77,9 +77,15 @@ Namespace TurningPoint
             Set(ByVal value As String)
                 ' The new value must not already be in the list, because SortedList.Add rejects a
                 ' duplicate key.
-                oData.Remove(oData2(index))
+                Dim oldValue As String = oData2(index)
+                oData.Remove(oldValue)
+                Try
+                    oData.Add(value, index)
+                Catch
+                    oData.Add(oldValue, index)
+                    Throw
+                End Try
                 oData2(index) = value
-                oData.Add(value, index)
             End Set
         End Property
 
