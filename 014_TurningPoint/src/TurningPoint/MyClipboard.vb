@@ -36,7 +36,7 @@ Namespace TurningPoint
 		'Get data from clipboard and it to current object
 		Public Sub GetFrom()
 			Dim ClipData As DataObject = Clipboard.GetDataObject
-			oCurObj = ClipData.GetData(Type.Missing)
+			oCurObj = ClipData.GetData(DataFormats.Text)
 		End Sub
 
 		Public Sub CopyTo()
