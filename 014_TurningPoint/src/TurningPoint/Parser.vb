@@ -269,7 +269,7 @@ Public Class Parser
                 Try
                     If Not NewNode.Attributes("id") Is Nothing Then
                         strTemp = NewNode.Attributes("id").Value
-                        If strTemp.Substring(0, 8).ToUpper = "STANDARD" Then 'strip off the standard text
+                        If strTemp.ToUpper.StartsWith("STANDARD") Then 'strip off the standard text
                             strTemp = strTemp.Substring(8)
                         End If
                     Else
@@ -277,7 +277,7 @@ Public Class Parser
                     End If
 
                     If CurSlideInfo.StandardsString <> "" Then
-                        CurSlideInfo.StandardsString = CurSlideInfo.StandardsString & m_oSettings.DEL1 & NewNode.InnerText & strTemp
+                        CurSlideInfo.StandardsString = CurSlideInfo.StandardsString & m_oSettings.DEL1 & NewNode.InnerText & m_oSettings.DEL3 & strTemp
                     Else
                         CurSlideInfo.StandardsString = NewNode.InnerText & m_oSettings.DEL3 & strTemp
                     End If
@@ -629,6 +629,8 @@ Public Class Parser
                 ' it.
                 Dim newImage As System.Drawing.Bitmap = New System.Drawing.Bitmap(memstm)
                 newImage.Save(sDirectory & "pic" & i & ".jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+                newImage.Dispose()
+                memstm.Dispose()
                 shapPic = CurSlide.Shapes.AddPicture(sDirectory & "pic" & i & ".jpg", MsoTriState.msoFalse, MsoTriState.msoTrue, -1000, 100, -1, -1)
             Else
                 shapPic = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeNoSymbol, -1000, 100, fWidth, fWidth)
@@ -1291,6 +1293,7 @@ Public Class Parser
                                     Else
                                         sCurVal = CurSheet.Range(CurChar & CType(iLoc, String)).Value 'grab the contents of the answer cell
                                         If sCurVal Is Nothing Then 'Test for void
+                                            CurChar = "L"
                                             Exit Do
                                         Else
                                             CurSlideInfo.AnsText.Add(sCurVal.ToString)
@@ -1324,6 +1327,7 @@ Public Class Parser
 
         Catch ex As Exception
             m_bDone = True
+            TPMessageBox(DISPLAYTEXT("Parser-MsgErrorOccured"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
         Finally
             ' Excel is closed and quit here even after a failure. Errors are ignored so the COM
             ' release below still runs.
@@ -1653,7 +1657,7 @@ Public Class Parser
         ' alias is preferred when one is set. A label of 26 or more characters keeps its first 23
         ' and gets "...", for 26 in all.
         For i = 0 To CurSlideInfo.AnswerCount - 1 'output or write answers
-            If CurSlideInfo.AnsAlias.Count > 0 AndAlso Not CurSlideInfo.AnsAlias.Item(i).ToString = "" Then
+            If CurSlideInfo.AnsAlias.Count > i AndAlso Not CurSlideInfo.AnsAlias.Item(i).ToString = "" Then
                 If Not i = 0 Then
                     sTemp = sTemp & "<br />"
                 End If
@@ -1676,7 +1680,7 @@ Public Class Parser
 
             ' CIndex records "Correct" for each correct answer and "Incorrect" for every other
             ' one, in answer order.
-            If CurSlideInfo.AnsValue.Count > 0 Then
+            If CurSlideInfo.AnsValue.Count > i Then
                 sValues = sValues & CurSlideInfo.AnsValue.Item(i).ToString & m_oSettings.DEL1
 
                 If CurSlideInfo.AnsValue.Item(i).ToString.ToLower = "correct" Then
@@ -1687,6 +1691,7 @@ Public Class Parser
                 End If
             Else
                 sValues = sValues & "No Value" & m_oSettings.DEL1
+                CIndex &= "Incorrect" & m_oSettings.DEL1
             End If
         Next i
 
@@ -1879,7 +1884,7 @@ Public Class Parser
             Dim iCurLoop As Integer
             Dim sLabelAlias As String = ""
             For iCurLoop = 0 To CurSlideInfo.AnswerCount - 1 'Get answer aliases
-                If CurSlideInfo.AnsAlias.Count > 0 AndAlso Not CurSlideInfo.AnsAlias.Item(iCurLoop) = "" Then
+                If CurSlideInfo.AnsAlias.Count > iCurLoop AndAlso Not CurSlideInfo.AnsAlias.Item(iCurLoop) = "" Then
                     sLabelAlias = sLabelAlias & CurSlideInfo.AnsAlias.Item(iCurLoop) & vbNewLine
                 Else
                     sLabelAlias = sLabelAlias & CurSlideInfo.AnsText.Item(iCurLoop) & vbNewLine
@@ -2020,15 +2025,15 @@ Public Class Parser
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&para;") > -1
-            oShape.TextFrame.TextRange.Replace("&para;", Chr(182))
+            oShape.TextFrame.TextRange.Replace("&para;", ChrW(182))
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&deg;") > -1
-            oShape.TextFrame.TextRange.Replace("&deg;", Chr(176))
+            oShape.TextFrame.TextRange.Replace("&deg;", ChrW(176))
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&divide;") > -1
-            oShape.TextFrame.TextRange.Replace("&divide;", Chr(247))
+            oShape.TextFrame.TextRange.Replace("&divide;", ChrW(247))
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&pi;") > -1
@@ -2056,7 +2061,7 @@ Public Class Parser
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&cent;") > -1
-            oShape.TextFrame.TextRange.Replace("&cent;", Chr(162))
+            oShape.TextFrame.TextRange.Replace("&cent;", ChrW(162))
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&bull;") > -1
@@ -2064,7 +2069,7 @@ Public Class Parser
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&#8804;") > -1
-            oShape.TextFrame.TextRange.Replace("&#8804;", "≈")
+            oShape.TextFrame.TextRange.Replace("&#8804;", "≤")
         Loop
 
         Do While oShape.TextFrame.TextRange.Text.IndexOf("&asymp;") > -1
@@ -2173,10 +2178,16 @@ Public Class Parser
         ' The numeric entities that have their own mapping above must stay ahead of this loop.
         ' Otherwise this loop turns them into ChrW of their decimal number instead. Example:
         ' &#233; becomes ChrW(233), an e with an acute accent.
-        Do While oShape.TextFrame.TextRange.Text.IndexOf("&#") > -1
-            Dim iLen As Integer = oShape.TextFrame.TextRange.Text.IndexOf(";", oShape.TextFrame.TextRange.Text.IndexOf("&#")) - oShape.TextFrame.TextRange.Text.IndexOf("&#")
-            Dim sTemp As String = oShape.TextFrame.TextRange.Text.Substring(oShape.TextFrame.TextRange.Text.IndexOf("&#") + 2, iLen - 2)
-            oShape.TextFrame.TextRange.Replace(oShape.TextFrame.TextRange.Text.Substring(oShape.TextFrame.TextRange.Text.IndexOf("&#"), iLen + 1), ChrW(CInt(sTemp)))
+        Dim iStart As Integer = oShape.TextFrame.TextRange.Text.IndexOf("&#")
+        Do While iStart > -1
+            Dim iLen As Integer = oShape.TextFrame.TextRange.Text.IndexOf(";", iStart) - iStart
+            Dim sTemp As String = If(iLen > 0, oShape.TextFrame.TextRange.Text.Substring(iStart + 2, iLen - 2), "")
+            If IsNumeric(sTemp) Then
+                oShape.TextFrame.TextRange.Replace(oShape.TextFrame.TextRange.Text.Substring(iStart, iLen + 1), ChrW(CInt(sTemp)))
+                iStart = oShape.TextFrame.TextRange.Text.IndexOf("&#")
+            Else
+                iStart = oShape.TextFrame.TextRange.Text.IndexOf("&#", iStart + 1)
+            End If
         Loop
     End Sub
 
@@ -2206,17 +2217,15 @@ Public Class Parser
         'Also replace all brs with CrLf
         NodeList = NodeHTML.ChildNodes
         ' Only element markup keeps the loop going. It stops once InnerXml, with its br tags
-        ' removed, equals InnerText with & re-escaped. Title text stops after 100 passes, but
-        ' answer text has no pass limit.
+        ' removed, equals InnerText with & re-escaped. Title and answer text both stop after 100
+        ' passes.
         iIndex = 0
         While Not NodeHTML.InnerXml.Replace("<br />", "").Equals(NodeHTML.InnerText.Replace("&", "&amp;"))
-            If bTitle = True Then
-                If iIndex > 100 Then
-                    Exit While
-                End If
-
-                iIndex += 1
+            If iIndex > 100 Then
+                Exit While
             End If
+
+            iIndex += 1
 
             NodeList = NodeHTML.ChildNodes
 
