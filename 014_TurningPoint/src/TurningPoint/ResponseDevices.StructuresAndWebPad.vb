@@ -388,7 +388,11 @@ Partial Public Class ResponseDevices
                         ElseIf Incorrect Then
                             If _TotalPoints > 0 Then
                                 _Points = (-(_TotalPoints * Val(_Wager))) + Points
+                            Else
+                                _Points = Points
                             End If
+                        Else
+                            _Points = Points
                         End If
                     Else
                         _Points = Points
@@ -771,8 +775,9 @@ Partial Public Class ResponseDevices
     End Sub
 
     Private Sub m_oWebPadHost_RemoveDevice(ByVal DeviceID As String) Handles m_oWebPadHost.RemoveDevice
-        If Me.m_oWebvPadList.Contains(UCase(DeviceID)) Then
-            Me.m_oWebvPadList.Remove(UCase(DeviceID))
+        Dim strDeviceID As String = LTrimZeros(DeviceID).ToUpper()
+        If Me.m_oWebvPadList.Contains(strDeviceID) Then
+            Me.m_oWebvPadList.Remove(strDeviceID)
         End If
     End Sub
 
