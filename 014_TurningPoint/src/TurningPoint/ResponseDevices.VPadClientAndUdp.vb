@@ -88,6 +88,7 @@ Partial Public Class ResponseDevices
                 ControlModule.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
                 ThreadReader.Abort()
                 ThreadReader = Nothing
+                bConn = False
                 Dim ev As New ErrorEventArgs
                 ev.description = ex.ToString
                 ev.errorCode = 1
@@ -153,8 +154,8 @@ Partial Public Class ResponseDevices
                                         Dim dv As New DataInEventArgs
 
                                         dv.text = trcv
-                                        ' textB is the whole receive buffer. Only its first
-                                        ' bytesRead bytes belong to this read.
+                                        ' textB holds only the bytesRead bytes of this read.
+                                        ReDim Preserve tbrcv(bytesRead - 1)
                                         dv.textB = tbrcv
                                         RaiseEvent OnDataIn(dv)
                                     End If
@@ -176,8 +177,12 @@ Partial Public Class ResponseDevices
                     Else
 
                         Try
-                            ' With no data waiting, a zero-byte write probes the link. If it
-                            ' throws, the link counts as dropped and OnDisconnected fires.
+                            ' With no data waiting, a poll and a zero-byte write probe the link. A
+                            ' socket that reads as ready with nothing to read was closed by the peer.
+                            ' If the probe throws, the link counts as dropped and OnDisconnected fires.
+                            If m_sHost.Poll(0, SelectMode.SelectRead) AndAlso m_sHost.Available = 0 Then
+                                Throw New IOException("Connection closed")
+                            End If
                             NS.Write(System.Text.Encoding.UTF8.GetBytes(""), 0, System.Text.Encoding.UTF8.GetBytes("").Length)
                         Catch ex As Exception
                             Dim ev As New DisconnectedEventArgs
@@ -404,11 +409,17 @@ Partial Public Class ResponseDevices
                 ' The socket is bound to IPv4 on LocalPort.
                 oUdpClient = New System.Net.Sockets.UdpClient(iLocalPort, AddressFamily.InterNetwork)
             Catch ex As Exception
+                bActive = False
+                Dim ev As New ErrorEventArgs
+                ev.errorCode = 1
+                ev.description = ex.ToString
+                RaiseEvent OnError(ev)
+                Exit Sub
             End Try
             Do Until bActive = False
                 Try
                     Dim rcv As Byte()
-                    Dim SourceIP As New IPEndPoint(System.Net.IPAddress.Any, iRemotePort)
+                    Dim SourceIP As New IPEndPoint(System.Net.IPAddress.Any, Math.Max(iRemotePort, IPEndPoint.MinPort))
                     ' With an empty host or the broadcast address, the endpoint stays
                     ' IPAddress.Any.
                     If sRemoteHost <> "" And sRemoteHost <> "255.255.255.255" Then
@@ -421,16 +432,15 @@ Partial Public Class ResponseDevices
                             rIP = Dns.GetHostEntry(sRemoteHost).AddressList(0)
                         End Try
 
-                        SourceIP = New IPEndPoint(rIP, iRemotePort)
+                        SourceIP = New IPEndPoint(rIP, Math.Max(iRemotePort, IPEndPoint.MinPort))
                     End If
                     ' Receive overwrites SourceIP with the sender's endpoint.
                     rcv = oUdpClient.Receive(SourceIP)
 
                     Dim dv As New DataInEventArgs
-                    ' SourcePort and SourceAddress report the configured remote values, not the
-                    ' endpoint Receive filled in.
-                    dv.SourcePort = iRemotePort
-                    dv.SourceAddress = sRemoteHost
+                    ' SourcePort and SourceAddress report the endpoint Receive filled in.
+                    dv.SourcePort = SourceIP.Port
+                    dv.SourceAddress = SourceIP.Address.ToString
                     dv.DatagramB = rcv
                     dv.Datagram = System.Text.Encoding.ASCII.GetString(rcv)
                     RaiseEvent OnDataIn(dv)
