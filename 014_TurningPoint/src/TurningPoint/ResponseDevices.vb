@@ -200,19 +200,18 @@ Partial Public Class ResponseDevices
 								m_oRDSettings.EventUser = SettingsLoad.InnerText
 							Case "locations"
 								' The counter advances for every child, so the nth location child
-								' lands at index n whether or not it matches. Slot 0 is never
-								' filled here. Example: if the 2nd and 3rd of three children are
-								' receivers, the array gets bounds 0 to 3 and RecvChannel(2) and
-								' RecvChannel(3) are set.
+								' lands at index n-1 whether or not it matches. Example: if the
+								' 2nd and 3rd of three children are receivers, the array gets
+								' bounds 0 to 2 and RecvChannel(1) and RecvChannel(2) are set.
 								SettingsimportCnt = 0
 								For Each ReceiverLoad In SettingsLoad
-									SettingsimportCnt += 1
 									' Only locations whose description matches this text exactly
 									' are counted as receivers.
 									If ReceiverLoad.GetAttribute("description").ToString = "ResponseCard(R) RF Receiver" Then
 										ReDim Preserve aryChannelNumbers(SettingsimportCnt)
 										aryChannelNumbers(SettingsimportCnt) = ReceiverLoad.GetAttribute("channel").ToString
 									End If
+									SettingsimportCnt += 1
 								Next
 
 								' Gaps left by non-matching children hold Nothing, which equals ""
@@ -220,7 +219,7 @@ Partial Public Class ResponseDevices
 								' read in file order, this section and the recvNchannel elements
 								' overwrite each other, and whichever comes later wins.
 								If aryChannelNumbers IsNot Nothing Then
-									For SettingsimportCnt = 1 To UBound(aryChannelNumbers)
+									For SettingsimportCnt = 0 To UBound(aryChannelNumbers)
 										If aryChannelNumbers(SettingsimportCnt) <> "" Then m_oRDSettings.RecvChannel(SettingsimportCnt) = aryChannelNumbers(SettingsimportCnt)
 									Next
 								End If
@@ -313,6 +312,7 @@ Partial Public Class ResponseDevices
 		' The dialog is modal. Clearing the reference afterwards means each call builds a fresh
 		' form.
 		m_ofrmAuthenticate.ShowDialog()
+		m_ofrmAuthenticate.Dispose()
 		m_ofrmAuthenticate = Nothing
 
 	End Sub
@@ -769,7 +769,7 @@ Partial Public Class ResponseDevices
 		Dim iMax As Integer = 0
 
 		' Counts only the entries whose Type is "RF".
-		For iCnt = 0 To m_oGarmeNex.Count
+		For iCnt = 0 To m_oGarmeNex.Count - 1
 			If m_oGarmeNex.Type(iCnt) = "RF" Then
 				iMax += 1
 			End If
