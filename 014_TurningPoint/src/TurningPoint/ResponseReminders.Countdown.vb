@@ -108,7 +108,9 @@ Partial Public Class ResponseReminders
                 lWidth = oSlide.Shapes.Item(i).Width
                 ' Holds the old style, so the new group reuses the old box only when the style is
                 ' unchanged.
-                lStyle = CInt(oSlide.Shapes.Item(i).Tags("Style"))
+                If oSlide.Shapes.Item(i).Tags("Style") <> "" Then
+                    lStyle = CInt(oSlide.Shapes.Item(i).Tags("Style"))
+                End If
 
                 ' Deleting a shape shifts the later shapes down, and the loop bound was fixed when
                 ' the loop started, so the loop must stop after the first match.
