@@ -103,7 +103,7 @@ Partial Public Class ResponseReminders
             End Select
             ' Transparency runs from 0 to 1 with the count. For example, with a maximum of 4, one
             ' response gives 0.25, and at the maximum the outer shape is fully transparent.
-            RCObj.GroupItems(iCountIndex).Fill.Transparency = CurVal * (1 / m_iRCMaxValue)
+            RCObj.GroupItems(iCountIndex).Fill.Transparency = Math.Min(1.0, CurVal * (1 / m_iRCMaxValue))
         ElseIf sRCType = "Style_Gauge" Then
             For i = 1 To RCObj.GroupItems.Count
                 Select Case RCObj.GroupItems(i).Name
