@@ -88,8 +88,9 @@ Partial Public Class ResponseReminders
         ' finishes; it is turned back on at the end only while the countdown is still running and
         ' not paused.
         m_oTimer.Enabled = False
-        Dim oShape As PowerPoint.Shape = m_oCurrentShowSlide.Shapes("Countdown")
+        Dim oShape As PowerPoint.Shape = Nothing
         Try
+            oShape = m_oCurrentShowSlide.Shapes("Countdown")
             ' The displayed value is m_iSecondsRemaining - 1 because the decrement happens only
             ' after the shapes are updated. With 10 remaining, the shapes show 9.
             If m_iSecondsRemaining > 0 Then
@@ -274,11 +275,14 @@ Partial Public Class ResponseReminders
                 ' Stops at zero. The decrement below still runs, leaving the counter at -1.
                 StopCountdown(False)
             End If
-            ReleaseCOMObjects(oShape)
 
         Catch exSource As Exception
             ' Any failure while updating the shapes ends the countdown, not just this tick.
             StopCountdown(False)
+        Finally
+            If Not oShape Is Nothing Then
+                ReleaseCOMObjects(oShape)
+            End If
         End Try
 
         ' Interlocked.Decrement performs the decrement as a single atomic operation.
