@@ -975,9 +975,9 @@ Public Class ResponseTable
 
 
             iCurrentStart = Val(m_oCurrentTable.Tags.Item("CurrentStart"))
-            ' If a full 40 keypads fit from the page now in the tag, this moves past that page;
+            ' If keypads remain after the 40-keypad page now in the tag, this moves past that page;
             ' otherwise it goes back to m_iStart. The first tick draws from the new value.
-            If iCurrentStart + 39 <= m_iEnd Then
+            If iCurrentStart + 39 < m_iEnd Then
                 m_oCurrentTable.Tags.Add("CurrentStart", iCurrentStart + 40)
             Else
                 m_oCurrentTable.Tags.Add("CurrentStart", m_iStart)
