@@ -159,6 +159,7 @@ Module SessionConversions
         Dim SubElm As Xml.XmlElement
         Dim i, ii As Integer
         Dim SOldStyle As String
+        Dim xlWorkBooks As excel.Application = Nothing
 
         strConn = "Provider=vfpoledb.1;Data Source=" & Path & "\TP.dbc;Password=MyPassWord;Collating Sequence=machine"
         mDBConn = New OleDb.OleDbConnection(strConn)
@@ -353,7 +354,7 @@ Module SessionConversions
                             oResponse.InnerText = CXMLStr(SOldStyle)
 
                             'remember the location/start/end values of the first slide
-                            If Not FirstRun Then
+                            If Not FirstRun AndAlso UBound(Temp) >= 2 Then
                                 LocationData(P, 0) = Temp(0)
                                 LocationData(P, 1) = Temp(1)
                                 LocationData(P, 2) = Temp(2)
@@ -468,13 +469,12 @@ Module SessionConversions
             mDBConn.Close()
             mDBConn2.Close()
 
-            'delete all files (beside the xls and tpg files)
+            'find the xls file (the old files are deleted once the new session file is written)
             For P = 0 To UBound(Files)
                 If Files(P).Length > 2 Then
                     Select Case LCase(Right(Files(P), 3))
                         Case "bak", "dcx", "dbc", "dbt", "dbf", "fpt", "cdx", "dct", "tbk"
-                            'throw away the file
-                            System.IO.File.Delete(Files(P))
+                            'thrown away once the new session file is written
                         Case "xls"
                             XLSText = Files(P)
                         Case "tpg"
@@ -483,7 +483,6 @@ Module SessionConversions
             Next
 
             'Create the Partlist
-            Dim xlWorkBooks As excel.Application
             If Not XLSText = "" Then
                 xlWorkBooks = New excel.Application
                 xlWorkBooks.Workbooks._Open(XLSText)
@@ -504,6 +503,7 @@ Module SessionConversions
                     xlWorkBooks.Quit()
                     ReleaseCOMObjects(xlWorkSheet)
                     ReleaseCOMObjects(xlWorkBooks)
+                    xlWorkBooks = Nothing
                     If LocationData Is Nothing Then
                         ReDim Preserve LocationData(0, 2)
                         LocationData(0, 0) = "Auto"
@@ -521,6 +521,7 @@ Module SessionConversions
                     CreateConvertPartList(Nothing, XMLDoc, True, XLSString)
                     ReleaseCOMObjects(xlWorkSheet)
                     ReleaseCOMObjects(xlWorkBooks)
+                    xlWorkBooks = Nothing
                 End If
             Else
                 If LocationData Is Nothing Then
@@ -532,10 +533,6 @@ Module SessionConversions
                 CreateConvertPartList(LocationData, XMLDoc)
             End If
 
-            If Not XLSText = "" Then
-                IO.File.Delete(XLSText)
-            End If
-
             Dim XMLWrite As New Xml.XmlTextWriter(Path & "\TPSession.xml", Nothing)
             XMLWrite.Formatting = Xml.Formatting.None
             XMLDoc.Save(XMLWrite)
@@ -543,9 +540,34 @@ Module SessionConversions
             XMLWrite.Close()
             XMLWrite = Nothing
 
+            If Not XLSText = "" Then
+                IO.File.Delete(XLSText)
+            End If
+
+            'delete the old database files now that the new session file is written
+            For P = 0 To UBound(Files)
+                If Files(P).Length > 2 Then
+                    Select Case LCase(Right(Files(P), 3))
+                        Case "bak", "dcx", "dbc", "dbt", "dbf", "fpt", "cdx", "dct", "tbk"
+                            System.IO.File.Delete(Files(P))
+                    End Select
+                End If
+            Next
+
         Catch ex As Exception
+            tpzConvert = False
             ControlModule.TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
         Finally
+            mDBConn.Close()
+            mDBConn2.Close()
+            If Not xlWorkBooks Is Nothing Then
+                Try
+                    xlWorkBooks.DisplayAlerts = False
+                    xlWorkBooks.Quit()
+                Catch
+                End Try
+                ReleaseCOMObjects(xlWorkBooks)
+            End If
             If Progress.Visible Then
                 Progress.Close()
             End If
@@ -969,7 +991,7 @@ Module SessionConversions
                         partID = partID & PID(0)
                     End If
                 End If
-                If oChildElm2.Name = "times" Then
+                If oChildElm2.Name = "times" AndAlso PID.Length > 3 Then
                     partTIME = partTIME & PID(3)
                 End If
                 ResponseElm.RemoveChild(oChildElm2)
@@ -990,6 +1012,7 @@ Module SessionConversions
                 oChildElm.AppendChild(oElm)
                 UniqueIDList.Add("ID" & UniqueCounter)
                 UniqueCounter = UniqueCounter + 1
+                ParticipantCount = ParticipantCount + 1
             Next
 
             'store the responses for only the time during the poll, after the poll has ended is shady.
@@ -1106,8 +1129,6 @@ Module SessionConversions
             Return False
         End Try
 
-        IO.File.Delete(sOriginal)
-
         'zip up the session directory as the new session file
         Try
             Dim zip As New Chilkat.Zip()
@@ -1116,7 +1137,9 @@ Module SessionConversions
             zip.AppendFiles("*", False)
             zip.FileName = sOriginal.Insert(sOriginal.LastIndexOf("."), " 2008")
 
-            zip.WriteZipAndClose()
+            If zip.WriteZipAndClose() Then
+                IO.File.Delete(sOriginal)
+            End If
             zip = Nothing
         Catch
             'most likely because the user doesn't have a zip file
