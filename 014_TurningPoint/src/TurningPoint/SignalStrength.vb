@@ -12,10 +12,11 @@ Public Class SignalStrength
 
     Private Sub DrawSignal(ByRef e As System.Windows.Forms.PaintEventArgs)
         ' "/" divides as floating point and the Integer assignment rounds to nearest: a width of
-        ' 50 gives 47/5 = 9.4, so 9. Widths under 6 give 0, and the gradient brush below then
-        ' throws on a zero-width rectangle.
+        ' 50 gives 47/5 = 9.4, so 9. Widths under 6 give 0, and nothing is drawn then, since the
+        ' gradient brush below cannot take a zero-width rectangle.
         Dim BarWidth As Integer = (Me.Width - 3) / 5
         Dim BarHeight As Integer = (Me.Height - 3) / 5
+        If BarWidth <= 0 OrElse BarHeight <= 0 Then Exit Sub
         For iNum As Integer = 1 To 5
             Dim BarColor1 As Color
             Dim BarColor2 As Color
