@@ -766,8 +766,10 @@ Public Class Slides
                 Dim iAsLen As Integer
 
                 iAsPos = s.LastIndexOf("ResponseCard RF")
-                oQuestion.TextFrame.TextRange.Characters(iAsPos, 16).Font.Bold = Office.MsoTriState.msoTrue
-                oQuestion.TextFrame.TextRange.Characters(iAsPos, 16).Font.Italic = Office.MsoTriState.msoTrue
+                If iAsPos >= 0 Then
+                    oQuestion.TextFrame.TextRange.Characters(iAsPos + 1, 16).Font.Bold = Office.MsoTriState.msoTrue
+                    oQuestion.TextFrame.TextRange.Characters(iAsPos + 1, 16).Font.Italic = Office.MsoTriState.msoTrue
+                End If
                 iAsLen = s.Length
                 ' The underline covers exactly as many characters as the Slides-SetRFChan text,
                 ' which opens the question text.
@@ -794,8 +796,10 @@ Public Class Slides
 
                 iAsPos = s.LastIndexOf("ResponseCard RF")
                 iAsLen = s.Length
-                oQuestion.TextFrame.TextRange.Characters(iAsPos, 16).Font.Bold = Office.MsoTriState.msoTrue
-                oQuestion.TextFrame.TextRange.Characters(iAsPos, 16).Font.Italic = Office.MsoTriState.msoTrue
+                If iAsPos >= 0 Then
+                    oQuestion.TextFrame.TextRange.Characters(iAsPos + 1, 16).Font.Bold = Office.MsoTriState.msoTrue
+                    oQuestion.TextFrame.TextRange.Characters(iAsPos + 1, 16).Font.Italic = Office.MsoTriState.msoTrue
+                End If
                 oQuestion.TextFrame.TextRange.Characters(1, iAsLen).Font.Underline = Office.MsoTriState.msoTrue
                 oQuestion.TextFrame.TextRange.Font.Size = 24
 
@@ -931,7 +935,7 @@ Public Class Slides
                                     .MotionEffect.Path = "M 0 0  L 1.35 0  E"
                                     .Timing.SmoothStart = Office.MsoTriState.msoFalse
                                     .Timing.Speed = SetShapeAnimationSpeed(False)
-                                    If hCntr = 0 Then
+                                    If hCntr = 3 Then
                                         .Timing.Speed += 0.01
                                     End If
                                 End With
@@ -1223,9 +1227,13 @@ Public Class Slides
                                 ' If the count prompt is cancelled, or tagging fails, the new
                                 ' slide is removed.
                                 NewSlide.Delete()
+                                _AddingSlide = False
+                                Return 0
                             End If
                         Catch ex As Exception
                             NewSlide.Delete()
+                            _AddingSlide = False
+                            Return 0
                         End Try
                         sTestText = ""
 
