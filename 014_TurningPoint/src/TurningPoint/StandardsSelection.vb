@@ -352,9 +352,9 @@ Public Class StandardsSelection
         Dim iBytesread, iTotalBytesread As Integer
         Dim bpFileContents() As Byte
         Dim oHttpWebReq As System.Net.HttpWebRequest
-        Dim oHttpWebRes As System.Net.HttpWebResponse
-        Dim oResponse As System.IO.Stream
-        Dim fsOutputfile As System.IO.FileStream
+        Dim oHttpWebRes As System.Net.HttpWebResponse = Nothing
+        Dim oResponse As System.IO.Stream = Nothing
+        Dim fsOutputfile As System.IO.FileStream = Nothing
         Dim sTmpStandardsFolder As String
         Try
             sStandardsFile = oWS.DownloadPath(sAbbrev)
@@ -372,6 +372,10 @@ Public Class StandardsSelection
                 If (nBytesRead = 0) Then Exit Do
                 iTotalBytesread += nBytesRead
                 iBytesread -= nBytesRead
+                If iBytesread = 0 Then
+                    ReDim Preserve bpFileContents(bpFileContents.Length * 2 - 1)
+                    iBytesread = bpFileContents.Length - iTotalBytesread
+                End If
             Loop
 
             sTmpStandardsFolder = m_oSettings.GetPath(Settings.TurningPointPaths.Standards)
@@ -381,16 +385,22 @@ Public Class StandardsSelection
             fsOutputfile.Write(bpFileContents, 0, iTotalBytesread)
 
             oResponse.Close()
+            oHttpWebRes.Close()
             fsOutputfile.Close()
             oHttpWebReq = Nothing
             oResponse = Nothing
             fsOutputfile = Nothing
 
-            ExtractStandards(sTmpStandardsFolder & "\" & sAbbrev, sTmpStandardsFolder)
-
-            IO.File.Delete(sTmpStandardsFolder & "\" & sAbbrev)
+            Try
+                ExtractStandards(sTmpStandardsFolder & "\" & sAbbrev, sTmpStandardsFolder)
+            Finally
+                IO.File.Delete(sTmpStandardsFolder & "\" & sAbbrev)
+            End Try
 
         Catch ex As Exception
+            If oResponse IsNot Nothing Then oResponse.Close()
+            If oHttpWebRes IsNot Nothing Then oHttpWebRes.Close()
+            If fsOutputfile IsNot Nothing Then fsOutputfile.Close()
             Return False
         End Try
 
@@ -400,12 +410,14 @@ Public Class StandardsSelection
         Dim oChilkatZip As New Chilkat.Zip()
         Try
             oChilkatZip.UnlockComponent("ZIP_UNLOCK_CODE_PLACEHOLDER")
-            oChilkatZip.OpenZip(sFileToUnzip)
+            If Not oChilkatZip.OpenZip(sFileToUnzip) Then Throw New IO.IOException(sFileToUnzip)
 
 
-            oChilkatZip.Unzip(sDestination)
+            If oChilkatZip.Unzip(sDestination) < 0 Then Throw New IO.IOException(sFileToUnzip)
 
         Catch ex As Exception
+            oChilkatZip.CloseZip()
+            Throw
         End Try
         oChilkatZip.CloseZip()
         oChilkatZip = Nothing
