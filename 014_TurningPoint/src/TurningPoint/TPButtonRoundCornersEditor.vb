@@ -25,11 +25,11 @@ Public Class TPButtonRoundCornersEditor
         Dim editor = New CheckedListBox
         editor.BorderStyle = BorderStyle.None
         editor.CheckOnClick = True
-        ' Each box starts ticked when that corner bit is already set on the button being edited.
-        editor.Items.Add("TopLeft", (DirectCast(context.Instance, TPButton).RoundCorners And Corners.TopLeft) = Corners.TopLeft)
-        editor.Items.Add("TopRight", (DirectCast(context.Instance, TPButton).RoundCorners And Corners.TopRight) = Corners.TopRight)
-        editor.Items.Add("BottomLeft", (DirectCast(context.Instance, TPButton).RoundCorners And Corners.BottomLeft) = Corners.BottomLeft)
-        editor.Items.Add("BottomRight", (DirectCast(context.Instance, TPButton).RoundCorners And Corners.BottomRight) = Corners.BottomRight)
+        ' Each box starts ticked when that corner bit is already set in the value being edited.
+        editor.Items.Add("TopLeft", (DirectCast(value, Corners) And Corners.TopLeft) = Corners.TopLeft)
+        editor.Items.Add("TopRight", (DirectCast(value, Corners) And Corners.TopRight) = Corners.TopRight)
+        editor.Items.Add("BottomLeft", (DirectCast(value, Corners) And Corners.BottomLeft) = Corners.BottomLeft)
+        editor.Items.Add("BottomRight", (DirectCast(value, Corners) And Corners.BottomRight) = Corners.BottomRight)
         ' DropDownControl blocks until the drop-down closes, so the loop below reads the final
         ' ticks.
         editorService.DropDownControl(editor)
