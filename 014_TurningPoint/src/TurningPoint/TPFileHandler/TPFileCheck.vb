@@ -355,16 +355,16 @@ Public Class TPPListFile : Inherits TPSingleFile
     Public Function SilentSave(ByVal oPartList As TPSessionLibrary.TPParticipantList, ByVal SavePath As String) As Boolean
         Dim xDoc As New Xml.XmlDocument
 
-        If IO.File.Exists(SavePath) Then
-            IO.File.Delete(SavePath)
-        End If
-
         xDoc = oPartList.Save() 'write new values
 
         If Not xDoc Is Nothing Then
             'save file
             If IO.Directory.Exists(SavePath.Remove(SavePath.LastIndexOf("\"))) = False Then Return False
-            xDoc.Save(SavePath)
+            xDoc.Save(SavePath & ".tmp")
+            If IO.File.Exists(SavePath) Then
+                IO.File.Delete(SavePath)
+            End If
+            IO.File.Move(SavePath & ".tmp", SavePath)
             _ParticipantListSavePath = SavePath
             Return True
         Else
