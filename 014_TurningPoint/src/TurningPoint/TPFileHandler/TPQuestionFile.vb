@@ -42,9 +42,10 @@ Public Class TPQuestionFile
         ' Only a cancelled dialog sets bCancel, so callers can tell a cancel from a failed load
         ' even though both return Nothing.
         If Dialog.ShowDialog() <> DialogResult.Cancel Then
-            ' The extension test is case-sensitive, so any name not ending in lower-case ".tpz" is
+            bCancel = False
+            ' The extension test ignores case, so any name not ending in ".tpz" is
             ' parsed as plain XML.
-            If Dialog.FileName.EndsWith(".tpz") Then
+            If Dialog.FileName.EndsWith(".tpz", System.StringComparison.OrdinalIgnoreCase) Then
                 Dim SessionFileOpen As New TPSessionFile
                 If SessionFileOpen IsNot Nothing Then
                     ' False unpacks into the TPTemp folder, which leaves the current session
