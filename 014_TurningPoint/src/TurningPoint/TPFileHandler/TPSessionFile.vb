@@ -295,6 +295,10 @@ Public Class TPSessionFile
             TpzFile.CloseZip()
         Catch ex As Exception
             TpzFile.CloseZip()
+            Try
+                System.IO.File.Delete(TpzFileName)
+            Catch
+            End Try
             ErrorMessage = DISPLAYTEXT("WriteSessionError")
             Return False
         End Try
@@ -349,8 +353,13 @@ Public Class TPSessionFile
         Dim SessionFolder As String
         SessionFolder = SetFolderPath(IsCurrentSession)
         ' Names are upper-cased and their dashes dropped, so "ab-12" is saved as "AB12.jpg".
-        ' Bitmap.Save replaces any file already at that path.
+        ' Bitmap.Save replaces any file already at that path, so an existing name is refused
+        ' when OverwriteFile is false.
         FileName = FileName.ToUpper.Replace("-", "") & ".jpg"
+
+        If Not OverwriteFile AndAlso IO.File.Exists(SessionFolder & "\Screenshots\" & FileName) Then
+            Return False
+        End If
 
 
         If Not IO.Directory.Exists(SessionFolder & "\Screenshots") Then
