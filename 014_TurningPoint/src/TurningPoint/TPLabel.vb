@@ -29,5 +29,12 @@ Public Class TPLabel
         End If
     End Sub
 
+    ''' <summary>
+    ''' Releases the shared style's event handlers so the label can be freed.
+    ''' </summary>
+    Private Sub handleDisposed(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Disposed
+        currentStyle = Nothing
+    End Sub
+
 End Class
 End Namespace
