@@ -37,7 +37,7 @@ Public Class TPOrangeForm
     Private m_CornerRadius As Integer = 8
     Private m_RoundCorners As PillBoxFormCorners
     Private m_DrawPill As Boolean = True
-    Private m_TextAlign As ContentAlignment = ContentAlignment.MiddleRight
+    Private m_TextAlign As ContentAlignment = ContentAlignment.MiddleCenter
 #End Region
 
 #Region "Properties"
@@ -177,6 +177,8 @@ Public Class TPOrangeForm
         pevent.Graphics.FillPath(controlsBackBrush, controlsPath)
         pevent.Graphics.DrawPath(borderPen, controlsPath)
         borderPen.Dispose()
+        backgroundBrush.Dispose()
+        controlsBackBrush.Dispose()
 
         Dim hitRegion As Boolean = False
 
@@ -193,6 +195,9 @@ Public Class TPOrangeForm
         End While
 
         contentRect = cr
+
+        controlsPath.Dispose()
+        borderpath.Dispose()
 
     End Sub
 
@@ -226,7 +231,6 @@ Public Class TPOrangeForm
 
     Private Sub DrawText(ByVal g As Graphics)
         Dim foreBrush As New SolidBrush(GetTextColor(BackColor))
-        Dim layoutRect As RectangleF = contentRect
         If Not Enabled Then
             foreBrush.Color = SystemColors.GrayText
         End If
@@ -298,8 +302,11 @@ Public Class TPOrangeForm
         If Enabled Then
             g.DrawString(m_DisplayText, Font, foreBrush, cr, format)
         Else
-            ControlPaint.DrawStringDisabled(g, Text, Font, BackColor, layoutRect, format)
+            ControlPaint.DrawStringDisabled(g, m_DisplayText, Font, BackColor, cr, format)
         End If
+
+        foreBrush.Dispose()
+        format.Dispose()
     End Sub
 
     Private Sub DrawFocus(ByVal g As Graphics)
