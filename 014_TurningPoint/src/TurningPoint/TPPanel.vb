@@ -52,7 +52,7 @@ Public Class TPPanel
 
 #Region " Properties "
 
-    <Category("Appearance"), DefaultValue(50), Description("Defines thw height of the PillBox.")> _
+    <Category("Appearance"), DefaultValue(8), Description("Defines thw height of the PillBox.")> _
     Public Property PillHeight() As Integer
         Get
             Return m_PillHeight
@@ -165,7 +165,7 @@ Public Class TPPanel
         End Set
     End Property
 
-    <Category("Appearance"), DefaultValue(GetType(ContentAlignment), "MiddleCenter"), Description("The alignment of the text that will be displayed in the face of the control.")> _
+    <Category("Appearance"), DefaultValue(GetType(ContentAlignment), "MiddleRight"), Description("The alignment of the text that will be displayed in the face of the control.")> _
     Public Property TextAlign() As ContentAlignment
         Get
             Return m_TextAlign
@@ -283,6 +283,7 @@ Public Class TPPanel
             pevent.Graphics.DrawPath(pillPen, pillPath)
             pillPen.Dispose()
         End If
+        pillBrush0.Dispose()
 
         Do Until clearBox OrElse contentRectEx.Width < 1 OrElse contentRectEx.Height < 1
             If Not path.IsVisible(contentRectEx.Left, contentRectEx.Top) OrElse Not path.IsVisible(contentRectEx.Right, contentRectEx.Top) OrElse Not path.IsVisible(contentRectEx.Left, contentRectEx.Bottom) OrElse Not path.IsVisible(contentRectEx.Right, contentRectEx.Bottom) Then
@@ -293,6 +294,9 @@ Public Class TPPanel
 
             contentRectEx.Inflate(-1, -1)
         Loop
+        path.Dispose()
+        pathPill.Dispose()
+        pillPath.Dispose()
 
         ' Holds the pill bounds from the most recent paint. It is not set until a paint has run.
         contentRect = pillRect
