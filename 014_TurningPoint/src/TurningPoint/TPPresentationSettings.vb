@@ -603,7 +603,7 @@ Friend Class TPPresentationSettings
     End Property
 
     <Description("TPSavePathDes")> _
-    <Editor(GetType(WindowsFormsComponentEditor), GetType(UITypeEditor))> _
+    <Editor(GetType(FolderNameEditor), GetType(UITypeEditor))> _
     Public Property TPSavePath() As String
         Get
             ' An empty path reads as My Documents. The getter stores that in the field but does
@@ -803,23 +803,30 @@ Friend Class TPPresentationSettings
             If Not m_oSettings Is Nothing Then
                 If _RealTimeBackup Then
                     ' The None display text marks "no folder chosen". Enabling without a folder
-                    ' asks for one, and cancelling the dialog turns the option back off in memory.
+                    ' asks for one, and cancelling the dialog turns the option back off.
                     If _RealTimeBackupPath = DISPLAYTEXT("None") Then
 
                         Dim oFBD As New FolderBrowserDialog
                         oFBD.RootFolder = Environment.SpecialFolder.DesktopDirectory
                         If oFBD.ShowDialog = Windows.Forms.DialogResult.OK Then
                             _RealTimeBackupPath = oFBD.SelectedPath
+                            UpdatePresSettingXML("realtimebackuppath", _RealTimeBackupPath)
                         Else
                             _RealTimeBackupPath = DISPLAYTEXT("None")
                             _RealTimeBackup = False
+                            UpdatePresSettingXML("realtimebackup", False)
                         End If
                     End If
-                    ' Failures starting the watcher are ignored, and the option stays on.
+                    ' Failures starting the watcher turn the option back off.
+                    Dim bStarted As Boolean = False
                     Try
-                        StartFileWatcher()
+                        bStarted = StartFileWatcher()
                     Catch ex As Exception
                     End Try
+                    If Not bStarted Then
+                        _RealTimeBackup = False
+                        UpdatePresSettingXML("realtimebackup", False)
+                    End If
                 ElseIf Not m_oSessionWatcher Is Nothing Then
                     ' Disabling stops events on the existing watcher without disposing or
                     ' replacing it.
@@ -831,7 +838,7 @@ Friend Class TPPresentationSettings
 
     <Category("backupsettings")> _
     <Description("RealTimeBackupPathDes")> _
-    <Editor(GetType(WindowsFormsComponentEditor), GetType(UITypeEditor))> _
+    <Editor(GetType(FolderNameEditor), GetType(UITypeEditor))> _
     Public Property RealTimeBackupPath() As String
         Get
             ' The file stores "" for no folder, and the getter shows it as the None display text,
@@ -1620,6 +1627,10 @@ Friend Class TPPresentationSettings
         Set(ByVal Value As String)
             _PresentervPadPassword = Value
             UpdatePresSettingXML("presentervpadpassword", Value)
+            Try
+                PPApp.ActivePresentation.Tags.Delete("presentervpadpassword")
+            Catch ex As Exception
+            End Try
         End Set
     End Property
     <Category("answersettings")> _
