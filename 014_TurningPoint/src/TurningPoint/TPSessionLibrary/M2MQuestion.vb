@@ -146,7 +146,7 @@ Namespace TurningPoint.TPSessionLibrary
                 I = Results.Count
 
                 For Each Response As TPResponse In oResponses.Values
-                    If Response.Response.Length > Results.Count Then
+                    If Response.Response.Length > Results.Count AndAlso Response.Response(I) <> " "c Then
                         If oLastResponses.ContainsKey(Response.Participant.DeviceID) Then
                             oLastResponses(Response.Participant.DeviceID) = Val(Response.Response(I))
                         Else
