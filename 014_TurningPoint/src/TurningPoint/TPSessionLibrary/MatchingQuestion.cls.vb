@@ -230,7 +230,9 @@ Namespace TurningPoint.TPSessionLibrary
         Public Sub ClearMatches()
             Dim oAnswer As TPAnswer
 
-            oMatches.Clear()
+            For Index As Integer = 0 To oMatches.Count - 1
+                oMatches(Index) = ""
+            Next
 
             For Each oAnswer In oAnswers
                 oAnswer.MatchIndex = -1
@@ -246,6 +248,7 @@ Namespace TurningPoint.TPSessionLibrary
         Public Overrides Sub ClearAnswers()
 
             oAnswers.Clear()
+            oMatches.Clear()
         End Sub
         Public Overrides Function AnswerLookup(ByVal Response As Integer) As TPAnswer
 
@@ -263,25 +266,31 @@ Namespace TurningPoint.TPSessionLibrary
 
         Public Overrides Sub MoveAnswer(ByVal OldIndex As Integer, ByVal NewIndex As Integer)
             Dim oAnswer As TPAnswer = Me.Answers(OldIndex)
+            Dim sMatch As String = Matches(OldIndex + 1)
 
             If oAnswer Is Nothing Then Exit Sub
 
             oAnswers.RemoveAt(OldIndex)
+            oMatches.RemoveAt(OldIndex)
 
             If NewIndex >= 0 AndAlso NewIndex < oAnswers.Count Then
                 oAnswers.Insert(NewIndex, oAnswer)
+                oMatches.Insert(NewIndex, sMatch)
             Else
                 oAnswers.Add(oAnswer)
+                oMatches.Add(sMatch)
             End If
         End Sub
         Public Overrides Sub SetAnswers(ByVal saAnswers() As String)
             Dim sAnswer As String
 
             oAnswers.Clear()
+            oMatches.Clear()
 
             If saAnswers IsNot Nothing Then
                 For Each sAnswer In saAnswers
                     oAnswers.Add(New TPAnswer(Me, sAnswer))
+                    oMatches.Add("")
                 Next
             End If
         End Sub
@@ -298,6 +307,8 @@ Namespace TurningPoint.TPSessionLibrary
                 ' Set after AddAnswer, which does not copy MatchIndex.
                 oAnswers(oAnswers.Count - 1).MatchIndex = oAnswer.MatchIndex
             Next
+            ' Replaces the empty matches that AddAnswer added with the source matches.
+            oMatches.RemoveRange(oMatches.Count - oMQuestion.AnswerCount, oMQuestion.AnswerCount)
             For Each sMatch In oMQuestion.Matches
                 oMatches.Add(sMatch)
             Next
@@ -437,7 +448,7 @@ Namespace TurningPoint.TPSessionLibrary
                     End If
                 End If
 
-                If oAnswers(Index).MatchIndex = Resp Then
+                If oAnswers(Index).MatchIndex = Resp + 1 Then
                     iMatched += 1
                     ' The score comes from the answer that was picked (Resp), not from the answer
                     ' at this position.
@@ -454,7 +465,7 @@ Namespace TurningPoint.TPSessionLibrary
                         Case eValueType.Value
                             Total += oAnswers(Resp).Points
 
-                            If Response.Points > 0 Then
+                            If oAnswers(Resp).Points > 0 Then
                                 If Valued = eValueType.NoValue Then
                                     Valued = eValueType.Correct
                                 End If
