@@ -636,7 +636,7 @@ Public Class MultiChoiceQuestion
 
                 End If
             End If
-            oResults.oResults.Add(oResult.Name, oResult)
+            oResults.oResults.Add(oResult.Name & CStr(Me.Valid(i)), oResult)
             oResults.oUnSortedResults.Add(oResult)
 
         Next
@@ -703,7 +703,7 @@ Public Class MultiChoiceQuestion
 
                 End If
             End If
-            oResults.oResults.Add(oResult.Name, oResult)
+            oResults.oResults.Add(oResult.Name & CStr(Me.Valid(i)), oResult)
             oResults.oUnSortedResults.Add(oResult)
         Next
         If Me.ByResponses Then
