@@ -83,7 +83,7 @@ Public Class NumericResponseQuestion
                             End If
                     End Select
 
-                    If xml.InnerText IsNot Nothing Then
+                    If xml.InnerText IsNot Nothing AndAlso xml.InnerText <> "" Then
                         ' The number of ";" parts sets the mode in SetAnswers. For example,
                         ' "12;22;33" gives correct 12, range 22 to 33.
                         saAnswers = Split(xml.InnerText, ";")
@@ -242,11 +242,11 @@ Public Class NumericResponseQuestion
         Dim response As TPResponse
         Dim e_results As New TPResults
 
-        ' Only numeric responses get a bar. Responses are grouped by their exact text, so "5" and
-        ' "5.0" are counted separately.
+        ' Only numeric responses get a bar. Responses are grouped by their text in upper case, so
+        ' "1e3" and "1E3" share a bar while "5" and "5.0" are counted separately.
         For Each response In Me.oResponses.Values
             If IsNumeric(response.Response) Then
-                If Not e_results.oResults.ContainsKey(response.Response) Then
+                If Not e_results.oResults.ContainsKey(UCase(response.Response)) Then
                     e_results.oResults.Add(UCase(response.Response), New TPResult(response.Response))
                 End If
                 Dim tp_res As TPResult = e_results.Results(UCase(response.Response))
