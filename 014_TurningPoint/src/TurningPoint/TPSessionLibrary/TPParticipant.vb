@@ -131,7 +131,7 @@ Namespace TurningPoint.TPSessionLibrary
         end Property
 
         Public Sub ClearOverridePoints()
-            bOverridePoints = true
+            bOverridePoints = false
             dOverridePoints = 0
         end Sub
 
