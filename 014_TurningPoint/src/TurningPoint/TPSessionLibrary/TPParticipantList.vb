@@ -307,6 +307,7 @@ Namespace TurningPoint.TPSessionLibrary
                 If oPart.oResponses.Count = 0 Then
                     oParticipants.RemoveAt(i)
                     oParticipantLookup.Remove(oPart.DeviceID)
+                    oExistingDeviceIDCounts.Remove(oPart.DeviceID)
                 Else
                     i += 1
                 End If
@@ -383,6 +384,9 @@ Namespace TurningPoint.TPSessionLibrary
                 End If
                 Dim sOldID As String = oPart.sDeviceID
                 oPart.sDeviceID = sNewID
+                oParticipantLookup.Remove(sOldID)
+                oExistingDeviceIDCounts.Remove(sOldID)
+                oParticipantLookup.Add(sNewID, oPart)
                 ' Dictionary.Add throws if two participants end with the same new ID.
                 oExistingDeviceIDCounts.Add(sNewID, 1)
                 For Each oResponse As TPResponse In oPart.Responses
@@ -410,6 +414,7 @@ Namespace TurningPoint.TPSessionLibrary
                         Next
                 End Select
             Next
+            Return True
         End Function
         Public Function Load(ByVal oDoc As XmlDocument) As Boolean
             bAutoList = False
@@ -443,6 +448,7 @@ Namespace TurningPoint.TPSessionLibrary
                         Next
                 End Select
             Next
+            Return True
         End Function
         Public Function Save() As XmlDocument
             Dim oDoc As New XmlDocument
