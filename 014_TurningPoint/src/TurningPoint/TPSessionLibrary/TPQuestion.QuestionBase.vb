@@ -168,6 +168,7 @@ Namespace TurningPoint.TPSessionLibrary
             Next
             Do While oList.Count > 0
                 oList(0).Remove()
+                oList.RemoveAt(0)
             Loop
         End Sub
 
@@ -308,7 +309,7 @@ Namespace TurningPoint.TPSessionLibrary
             oNode.SetAttribute("speed", CStr(Me.ScoringInfo.SpeedScoring))
             oNode.SetAttribute("demo", CStr(Me.Demo))
             oNode.SetAttribute("team", CStr(Me.Team))
-            oNode.SetAttribute("team", CStr(Me.Anonymous))
+            oNode.SetAttribute("anonymous", CStr(Me.Anonymous))
             oNode.SetAttribute("picture", CStr(Me.Picture))
             oNode.SetAttribute("priorityranking", CStr(Me.PriorityRanking))
             oNode.SetAttribute("zerobased", CStr(False))
@@ -434,7 +435,7 @@ Namespace TurningPoint.TPSessionLibrary
                 ' Slot counter. It starts at the head's "start" attribute and advances for every
                 ' slot, "-" slots included.
                 Dim dTime As Integer = CInt(oHead.Attributes("start").Value)
-                For j As Integer = 0 To sHead.Length - 1
+                For j As Integer = 0 To sDevices.Length - 1
                     If sDevices(j) <> "-" Then
                         ' The device id passed is the location, "::" and the slot counter. The
                         ' text from the device list is passed as the response.
