@@ -275,7 +275,7 @@ Public Class WagerQuestion
                 ' With zero-based bullets the key is shifted up by one: key 1 stakes 0.25, key 2
                 ' stakes 0.5, key 3 stakes 0.75 and key 4 stakes the full 1. Key 0 and any other
                 ' value stake nothing.
-                If BulletStyle = eBulletStyle.Zero Then nValue = CInt(oResponse.Response) + 1
+                nValue = CInt(oResponse.Response) + If(BulletStyle = eBulletStyle.Zero, 1, 0)
                 Select Case nValue
                     Case 2
                         oParticipant.Wager = 0.25
