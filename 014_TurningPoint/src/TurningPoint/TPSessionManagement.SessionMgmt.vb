@@ -57,8 +57,8 @@ Partial Public Class frmSessionMgmt
                         Dim Responses() As String
                         For i = 0 To UBound(m_tCurPartList.Participant)
                             ' A participant with no stored responses, or with fewer responses than
-                            ' Index + 1, adds no field, so later participants move one column
-                            ' left.
+                            ' Index + 1, gets an empty field, so later participants keep their
+                            ' columns.
                             If Not m_tResponses.PartResps Is Nothing AndAlso Not m_tResponses.PartResps(i).Responses = "" Then
                                 ' Splitting on ";" must come before the decoding below, or decoded
                                 ' semicolons inside an answer would be split into extra fields.
@@ -84,14 +84,18 @@ Partial Public Class frmSessionMgmt
                                         CurString &= m_tExport.Qualifier & Responses(Index) & m_tExport.Qualifier & m_tExport.Delimiter
                                     Catch
                                     End Try
+                                Else
+                                    CurString &= m_tExport.Qualifier & m_tExport.Qualifier & m_tExport.Delimiter
                                 End If
+                            Else
+                                CurString &= m_tExport.Qualifier & m_tExport.Qualifier & m_tExport.Delimiter
                             End If
                         Next
                     End If
                 Else   'Vertical Orientation
                     ' In vertical mode Index is a participant, not a question, and each checked
                     ' question adds one field.
-                    Dim Responses() As String = Split(m_tResponses.PartResps(Index).Responses, ";")
+                    Dim Responses() As String = If(m_tResponses.PartResps Is Nothing, New String() {}, Split(m_tResponses.PartResps(Index).Responses, ";"))
                     ' QuestionView item j matches m_tQnA(j + 1), because m_tQnA is used from 1, so
                     ' j runs 0 to UBound(m_tQnA) - 1.
                     For j = 0 To UBound(m_tQnA) - 1
