@@ -103,14 +103,16 @@ Public Class TPStyle
     ''' </summary>
     Public Shared Function LightenImage(ByVal oldImage As Image) As Image
         If oldImage Is Nothing Then Return oldImage
-        Dim newImage As New Bitmap(oldImage)
-        Return BitmapToHue2(newImage, Color.White)
+        Using newImage As New Bitmap(oldImage)
+            Return BitmapToHue2(newImage, Color.White)
+        End Using
     End Function
 
     Public Shared Function DarkenImage(ByVal oldImage As Image) As Image
         If oldImage Is Nothing Then Return oldImage
-        Dim newImage As New Bitmap(oldImage)
-        Return BitmapToHue2(newImage, Color.Black)
+        Using newImage As New Bitmap(oldImage)
+            Return BitmapToHue2(newImage, Color.Black)
+        End Using
     End Function
 
     Public Shared Function IsDarkBackground(ByVal NewColor As Color) As Boolean
