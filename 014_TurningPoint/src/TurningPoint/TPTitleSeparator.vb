@@ -116,6 +116,7 @@ Public Class TPTitleSeparator
             mPen.Width = CSng(_LineThickness)
             e.Graphics.DrawLine(mPen, numStartP, numEndP)
             mPen.Dispose()
+            gb.Dispose()
         End If
     End Sub
 
