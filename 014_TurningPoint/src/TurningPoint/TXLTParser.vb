@@ -224,6 +224,7 @@ Public Class TXLTParser
         System.Windows.Forms.Application.DoEvents()
 
 
+        Try
         ' The xmlsupport attribute must be present; its text is converted to Boolean.
         If XMLNode.Attributes.GetNamedItem("xmlsupport").Value Then
 
@@ -360,14 +361,15 @@ Public Class TXLTParser
                                                                                         If Cell.HasAttribute("xlquestion") AndAlso Cell.Attributes.GetNamedItem("xlquestion").Value Then
                                                                                             If PPTPShape2.TextFrame.TextRange.Text = "" Then
                                                                                                 ' CurPos is the current text length with paragraph
-                                                                                                ' marks (Chr 13) removed, and the new run is
+                                                                                                ' marks (Chr 13) counted, since they are characters,
+                                                                                                ' and the new run is
                                                                                                 ' selected from CurPos + 1 for CurSize characters.
                                                                                                 ' For example, "Ab", a paragraph mark, then "c"
-                                                                                                ' gives CurPos 3, so the next inserted run starts at
-                                                                                                ' character 4.
+                                                                                                ' gives CurPos 4, so the next inserted run starts at
+                                                                                                ' character 5.
                                                                                                 CurPos = 0
                                                                                             Else
-                                                                                                CurPos = Replace(PPTPShape2.TextFrame.TextRange.Text, Chr(13), "").Length
+                                                                                                CurPos = PPTPShape2.TextFrame.TextRange.Text.Length
                                                                                             End If
                                                                                             PPTPShape2.TextFrame.TextRange.InsertAfter(CFeature.InnerText)
                                                                                             CurSize = CFeature.InnerText.Length
@@ -383,7 +385,7 @@ Public Class TXLTParser
                                                                                             If PPTPShape.TextFrame.TextRange.Text = "" Then
                                                                                                 CurPos = 0
                                                                                             Else
-                                                                                                CurPos = Replace(PPTPShape.TextFrame.TextRange.Text, Chr(13), "").Length
+                                                                                                CurPos = PPTPShape.TextFrame.TextRange.Text.Length
                                                                                             End If
                                                                                             PPTPShape.TextFrame.TextRange.InsertAfter(CFeature.InnerText)
                                                                                             CurSize = CFeature.InnerText.Length
@@ -491,8 +493,8 @@ Public Class TXLTParser
                                                                                     Else
                                                                                         ' Other elements are searched one level deeper for
                                                                                         ' w:t and w:rPr, so text wrapped in another element
-                                                                                        ' still reaches the slide. The whole InnerText of
-                                                                                        ' CFeature is inserted for each w:t found.
+                                                                                        ' still reaches the slide. The text of each w:t
+                                                                                        ' found is inserted on its own.
                                                                                         For Each Feature In CFeature.ChildNodes
                                                                                             For Each TextEle In Feature.ChildNodes
                                                                                                 If TextEle.Name = "w:t" Then
@@ -500,10 +502,10 @@ Public Class TXLTParser
                                                                                                         If PPTPShape2.TextFrame.TextRange.Text = "" Then
                                                                                                             CurPos = 0
                                                                                                         Else
-                                                                                                            CurPos = Replace(PPTPShape2.TextFrame.TextRange.Text, Chr(13), "").Length
+                                                                                                            CurPos = PPTPShape2.TextFrame.TextRange.Text.Length
                                                                                                         End If
-                                                                                                        PPTPShape2.TextFrame.TextRange.InsertAfter(CFeature.InnerText)
-                                                                                                        CurSize = CFeature.InnerText.Length
+                                                                                                        PPTPShape2.TextFrame.TextRange.InsertAfter(TextEle.InnerText)
+                                                                                                        CurSize = TextEle.InnerText.Length
                                                                                                         PPTPSlide.Select()
                                                                                                         PPTPShape2.Select(MsoTriState.msoTrue)
                                                                                                         PPApp.ActiveWindow.Selection.ShapeRange.TextFrame.TextRange.Select()
@@ -512,10 +514,10 @@ Public Class TXLTParser
                                                                                                         If PPTPShape.TextFrame.TextRange.Text = "" Then
                                                                                                             CurPos = 0
                                                                                                         Else
-                                                                                                            CurPos = Replace(PPTPShape.TextFrame.TextRange.Text, Chr(13), "").Length
+                                                                                                            CurPos = PPTPShape.TextFrame.TextRange.Text.Length
                                                                                                         End If
-                                                                                                        PPTPShape.TextFrame.TextRange.InsertAfter(CFeature.InnerText)
-                                                                                                        CurSize = CFeature.InnerText.Length
+                                                                                                        PPTPShape.TextFrame.TextRange.InsertAfter(TextEle.InnerText)
+                                                                                                        CurSize = TextEle.InnerText.Length
                                                                                                         PPTPSlide.Select()
                                                                                                         PPTPShape.Select(MsoTriState.msoTrue)
                                                                                                         PPApp.ActiveWindow.Selection.ShapeRange.TextFrame.TextRange.Select()
@@ -713,6 +715,7 @@ Public Class TXLTParser
         'set bWSCExit = false
         ControlModule.m_bWSCExit = False
 
+        Finally
         ' The Word instance MakePicSlide opens is shared across all picture slides and is closed
         ' only here, without saving.
         If bImageDocOpen = True Then
@@ -721,7 +724,9 @@ Public Class TXLTParser
 
             oDoc = Nothing
             WordApp = Nothing
+            bImageDocOpen = False
         End If
+        End Try
 
         xmlDoc = Nothing
         XMLNode = Nothing
@@ -1848,6 +1853,7 @@ Public Class TXLTParser
                 bImageDocOpen = True
             End If
 
+            CurCellIndex = 0
             With oDoc.Tables.Item(1)
                 For Each CurCell In .Columns(2).Cells
                     ' A Word cell's Range.Text ends with a paragraph mark and the end-of-cell
@@ -1868,7 +1874,7 @@ Public Class TXLTParser
                 CurSlide.Shapes.Paste()
                 NewImage = CurSlide.Shapes.Item(CurSlide.Shapes.Count)
             Catch ex As Exception
-
+                Continue For
             End Try
 
 
