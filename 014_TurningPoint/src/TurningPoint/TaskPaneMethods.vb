@@ -14,7 +14,7 @@ Module TaskPaneMethods
         End If
         'Display and update the answer task pane if visible and the slide is a question slide
         If oSlide IsNot Nothing Then
-            If oSlide.Tags("TPAnswers") Is Nothing Then
+            If GetShape(oSlide, "TPAnswers") Is Nothing Then
                 Select Case oSlide.Tags("SlideType")
                     Case "F"
                         ' The tag text is converted to Boolean, so it must read as a Boolean
