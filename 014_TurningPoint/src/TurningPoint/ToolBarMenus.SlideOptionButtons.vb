@@ -154,7 +154,7 @@ Partial Public Class ToolBarMenus
                             tpVal = "No Value"
                             ' Clear All starts from a blank array sized to the answers, so every
                             ' entry is written as "No Value". Shapes tagged CorShape are removed.
-                            ReDim sValues(tpSelect.ShapeRange("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1)
+                            ReDim sValues(slide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1)
                             tpSelect.SlideRange(1).Tags.Add("Values", "")
                             ' Deleting from the last shape down keeps the indices of shapes not
                             ' yet visited unchanged.
@@ -206,8 +206,14 @@ Partial Public Class ToolBarMenus
                             ' Update pushes the changes into the embedded chart before Quit closes
                             ' the Graph server.
                             ch.Application.Update()
-                            ch.Application.Quit()
                         Catch ex As Exception
+                        Finally
+                            If ch IsNot Nothing Then
+                                Try
+                                    ch.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                         ' Runs after the inner Try, so the chart reference is released even when
                         ' recolouring fails.
@@ -273,7 +279,7 @@ Partial Public Class ToolBarMenus
                 End Select
 
                 paraIdx = GetParagraphIndexFromBHTop(tpSelect.ShapeRange("TPAnswers").TextFrame.TextRange, _
-                    tpSelect.TextRange.Paragraphs(i, -1).BoundTop)
+                    tpSelect.TextRange.Paragraphs(1, -1).BoundTop)
                 For i = 1 To tpSelect.TextRange.Paragraphs(-1, -1).Count
                     ' Each selected paragraph is matched to its answer by vertical position in
                     ' TPAnswers. That index is 1-based, hence the -1.
@@ -341,8 +347,14 @@ Partial Public Class ToolBarMenus
                             System.Windows.Forms.Application.DoEvents()
                         End If
                         ch.Application.Update()
-                        ch.Application.Quit()
                     Catch ex As Exception
+                    Finally
+                        If ch IsNot Nothing Then
+                            Try
+                                ch.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ReleaseCOMObjects(ch)
                 End If
@@ -396,6 +408,8 @@ Partial Public Class ToolBarMenus
             ' instead of raising.
             TPMessageBox(DISPLAYTEXT("TBar-ReportsNotFnd"), "TurningPoint", MessageBoxButtons.OK, _
                 MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+        Finally
+            p.Dispose()
         End Try
 
     End Sub
