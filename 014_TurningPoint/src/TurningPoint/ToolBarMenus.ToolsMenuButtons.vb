@@ -9,7 +9,7 @@ Partial Public Class ToolBarMenus
 
         m_oFWatcher.Dispose()
 
-        ' Exit Try and the empty Catch both lead to the participant list refresh below, so it runs
+        ' Exit Try and the Catch both lead to the participant list refresh below, so it runs
         ' even if a dialog throws.
         Try
 
@@ -26,6 +26,7 @@ Partial Public Class ToolBarMenus
                 Case "Export Session"
                     frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExportSession, "", False)
                     frmSessionMgmt.ShowDialog()
+                    frmSessionMgmt.Dispose()
                     frmSessionMgmt = Nothing
 
                     Exit Try
@@ -33,6 +34,7 @@ Partial Public Class ToolBarMenus
                 Case "Merge Sessions"
                     frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.MergeSession, m_oSettings.GetPath(Settings.TurningPointPaths.ApplicationPath) & "\Reports", False) 'Default to the Reports folder for merge files
                     frmSessionMgmt.ShowDialog()
+                    frmSessionMgmt.Dispose()
                     frmSessionMgmt = Nothing
 
                     Exit Try
@@ -40,6 +42,7 @@ Partial Public Class ToolBarMenus
                 Case "Extract PList"
                     frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExtractPList, "", False)
                     frmSessionMgmt.ShowDialog()
+                    frmSessionMgmt.Dispose()
                     frmSessionMgmt = Nothing
 
                     Exit Try
@@ -47,6 +50,7 @@ Partial Public Class ToolBarMenus
                 Case "Extract PPT"
                     frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExtractPPT, "", False)
                     frmSessionMgmt.ShowDialog()
+                    frmSessionMgmt.Dispose()
                     frmSessionMgmt = Nothing
 
 
@@ -56,6 +60,7 @@ Partial Public Class ToolBarMenus
                 Case "Extract XML"
                     frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.ExtractXML, "", False)
                     frmSessionMgmt.ShowDialog()
+                    frmSessionMgmt.Dispose()
                     frmSessionMgmt = Nothing
 
 
@@ -66,16 +71,19 @@ Partial Public Class ToolBarMenus
 
                     frmFeedback = New frmUserFeedback(True)
                     frmFeedback.ShowDialog()
+                    frmFeedback.Dispose()
                     frmFeedback = Nothing
                     Exit Try
 
                 Case "Edit Session"
                     frmSessionMgmt = New frmSessionMgmt(SessMgmtBtnVals.EditSession, "", False)
                     frmSessionMgmt.ShowDialog()
+                    frmSessionMgmt.Dispose()
                     frmSessionMgmt = Nothing
 
             End Select
-        Catch
+        Catch ex As Exception
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
 
         Dim sListName As String
@@ -517,7 +525,11 @@ Partial Public Class ToolBarMenus
 
             ReleaseCOMObjects(oSlide)
         Catch ex As Exception
-
+            If Not oprogress Is Nothing Then
+                oprogress.Close()
+                oprogress = Nothing
+            End If
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
 
     End Sub
