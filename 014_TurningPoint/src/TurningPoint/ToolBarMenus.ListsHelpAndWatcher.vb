@@ -51,7 +51,11 @@ Partial Public Class ToolBarMenus
                 ' "<Participants>\class.tpl".
                 sNewList = m_oSettings.GetPath(Settings.TurningPointPaths.Participants) & "\" & Path.GetFileName(sFile)
                 If Not File.Exists(sNewList) Then
-                    File.Copy(sFile, sNewList)
+                    Try
+                        File.Copy(sFile, sNewList)
+                    Catch ex As Exception
+                        TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                    End Try
                 Else
                     ' Overwriting is confirmed for each file separately. A failed copy is reported
                     ' and the loop moves on to the next file.
@@ -183,7 +187,7 @@ Partial Public Class ToolBarMenus
                         oDlg.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
                         oDlg.Filter = DISPLAYTEXT("TBar-ImageFiles") & "(*.bmp;*.jpg;*.gif;*.png;*.jpeg)|*.bmp;*.jpg;*.gif;*.png;*.jpeg"
                         oDlg.FilterIndex = 1
-                        oDlg.ShowDialog()
+                        If oDlg.ShowDialog() <> DialogResult.OK Then Exit Sub
                         Try
 
                         Catch ex As Exception
@@ -218,7 +222,7 @@ Partial Public Class ToolBarMenus
                     i = i + 1
                 Next
             Catch ex As Exception
-
+                TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
             Finally
                 oFProgress.Close()
                 oFProgress = Nothing
