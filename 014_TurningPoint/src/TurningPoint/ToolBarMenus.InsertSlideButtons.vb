@@ -222,8 +222,9 @@ Partial Public Class ToolBarMenus
     Private Sub btnCountdown_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
         If PPApp.Presentations.Count > 0 Then
 
+            Dim oFrm As frmProgress = Nothing
             Try
-                Dim oFrm As New frmProgress
+                oFrm = New frmProgress
                 Dim i As Integer = 1
 
                 oFrm.lblCaption.Text = DISPLAYTEXT("TBar-ProgressCDown")
@@ -251,6 +252,8 @@ Partial Public Class ToolBarMenus
                 oFrm = Nothing
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
+                If (oFrm IsNot Nothing) Then oFrm.Close()
+                MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -259,8 +262,9 @@ Partial Public Class ToolBarMenus
 
         If PPApp.Presentations.Count > 0 Then
 
+            Dim oFrm As frmProgress = Nothing
             Try
-                Dim oFrm As New frmProgress
+                oFrm = New frmProgress
                 Dim i As Integer = 1
 
                 oFrm.lblCaption.Text = DISPLAYTEXT("TBar-ProgessAddRGrid")
@@ -279,6 +283,8 @@ Partial Public Class ToolBarMenus
                 oFrm.Close()
                 oFrm = Nothing
             Catch ex As Exception
+                If (oFrm IsNot Nothing) Then oFrm.Close()
+                MessageBox.Show(ex.Message)
 
             End Try
         End If
@@ -287,8 +293,9 @@ Partial Public Class ToolBarMenus
 
         If PPApp.Presentations.Count > 0 Then
 
+            Dim oFrm As frmProgress = Nothing
             Try
-                Dim oFrm As New frmProgress
+                oFrm = New frmProgress
                 Dim i As Integer = 1
 
                 oFrm.lblCaption.Text = DISPLAYTEXT("TBar-ProgessAddRGrid")
@@ -307,6 +314,8 @@ Partial Public Class ToolBarMenus
                 oFrm.Close()
                 oFrm = Nothing
             Catch ex As Exception
+                If (oFrm IsNot Nothing) Then oFrm.Close()
+                MessageBox.Show(ex.Message)
 
             End Try
         End If
