@@ -29,11 +29,16 @@ Partial Public Class ToolBarMenus
                     Dim c As Double = CDbl("100")
                     Dim d As Double = CDbl("0")
                     If Not ControlModule.m_oCurrentSlide Is Nothing Then
-                        ' If either tag does not parse as a number, CDbl throws and the empty
-                        ' Catch skips all six caption updates. The buttons then keep their
-                        ' previous captions rather than showing these defaults.
-                        c = CDbl(ControlModule.m_oCurrentSlide.Tags("CorrectPointValue"))
-                        d = CDbl(ControlModule.m_oCurrentSlide.Tags("IncorrectPointValue"))
+                        ' If a tag does not parse as a number, its default above is kept and
+                        ' the captions are still updated.
+                        Try
+                            c = CDbl(ControlModule.m_oCurrentSlide.Tags("CorrectPointValue"))
+                        Catch exC As Exception
+                        End Try
+                        Try
+                            d = CDbl(ControlModule.m_oCurrentSlide.Tags("IncorrectPointValue"))
+                        Catch exD As Exception
+                        End Try
                     End If
                     ' The point value is appended in parentheses, so a tag of "10" gives the
                     ' display text followed by " (10)". The Double is converted with the current
