@@ -201,7 +201,7 @@ Partial Public Class ToolBarMenus
 
             btnDemographic3 = PPApp.CommandBars("Frames").Controls.Add(1)
             btnDemographic3.FaceId = 0
-            btnDemographic3.Caption = DISPLAYTEXT("TBar-Demographic")
+            btnDemographic3.Caption = DISPLAYTEXT("TBar-SetDemo")
             btnDemographic3.DescriptionText = "Demographic Slide"
             btnDemographic3.BeginGroup = True
             btnDemographic3.Visible = False
