@@ -91,8 +91,14 @@ Partial Public Class ToolBarMenus
                             ' Update pushes the changed points back into the embedded object
                             ' before Quit closes the Graph server.
                             oChart1.Application.Update()
-                            oChart1.Application.Quit()
                         Catch ex As Exception
+                        Finally
+                            If oChart1 IsNot Nothing Then
+                                Try
+                                    oChart1.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                         ' Runs after the Try, so it is reached even when opening or updating the
                         ' chart failed.
@@ -156,8 +162,14 @@ Partial Public Class ToolBarMenus
                             System.Windows.Forms.Application.DoEvents()
                         End If
                         oChart1.Application.Update()
-                        oChart1.Application.Quit()
                     Catch ex As Exception
+                    Finally
+                        If oChart1 IsNot Nothing Then
+                            Try
+                                oChart1.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ReleaseCOMObjects(oChart1)
                 End If
@@ -225,8 +237,14 @@ Partial Public Class ToolBarMenus
                                 System.Windows.Forms.Application.DoEvents()
                             End If
                             oChart1.Application.Update()
-                            oChart1.Application.Quit()
                         Catch ex As Exception
+                        Finally
+                            If oChart1 IsNot Nothing Then
+                                Try
+                                    oChart1.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                         ReleaseCOMObjects(oChart1)
                     End If
@@ -279,8 +297,14 @@ Partial Public Class ToolBarMenus
                             System.Windows.Forms.Application.DoEvents()
                         End If
                         oChart1.Application.Update()
-                        oChart1.Application.Quit()
                     Catch ex As Exception
+                    Finally
+                        If oChart1 IsNot Nothing Then
+                            Try
+                                oChart1.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ReleaseCOMObjects(oChart1)
                 End If
