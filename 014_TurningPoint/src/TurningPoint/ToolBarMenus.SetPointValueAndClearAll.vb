@@ -81,7 +81,7 @@ Partial Public Class ToolBarMenus
                         sSel = Nothing
                         Exit Sub
                     End Try
-                    tValues(iAnswerNum - 1) = sPtVal
+                    tValues(iPicAnswerNum) = sPtVal
                     sValue = ""
                     For i = 0 To UBound(tValues)
                         ' Each entry gets a leading delimiter, and blanks become "No Value".
@@ -123,9 +123,15 @@ Partial Public Class ToolBarMenus
                                 System.Windows.Forms.Application.DoEvents()
                             End If
                             oChart.Application.Update()
-                            oChart.Application.Quit()
                         Catch ex As Exception
 
+                        Finally
+                            If oChart IsNot Nothing Then
+                                Try
+                                    oChart.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                         ' Runs after the Try block, so it is reached even when getting or updating
                         ' the chart failed.
@@ -217,9 +223,15 @@ Partial Public Class ToolBarMenus
                             System.Windows.Forms.Application.DoEvents()
                         End If
                         oChart.Application.Update()
-                        oChart.Application.Quit()
                     Catch ex As Exception
 
+                    Finally
+                        If oChart IsNot Nothing Then
+                            Try
+                                oChart.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ControlModule.ReleaseCOMObjects(oChart)
                 End If
@@ -267,7 +279,7 @@ Partial Public Class ToolBarMenus
                     sClearVal = "No Value"
 
                     'redim array as blank
-                    ReDim tValues(sSel.ShapeRange("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1)
+                    ReDim tValues(oSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1)
 
                     'clear tag
                     sSel.SlideRange(1).Tags.Add("Values", "")
@@ -316,9 +328,15 @@ Partial Public Class ToolBarMenus
                                 System.Windows.Forms.Application.DoEvents()
                             End If
                             oChart.Application.Update()
-                            oChart.Application.Quit()
                         Catch ex As Exception
 
+                        Finally
+                            If oChart IsNot Nothing Then
+                                Try
+                                    oChart.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                         ControlModule.ReleaseCOMObjects(oChart)
                     End If
@@ -395,9 +413,15 @@ Partial Public Class ToolBarMenus
                             System.Windows.Forms.Application.DoEvents()
                         End If
                         oChart.Application.Update()
-                        oChart.Application.Quit()
                     Catch ex As Exception
 
+                    Finally
+                        If oChart IsNot Nothing Then
+                            Try
+                                oChart.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ControlModule.ReleaseCOMObjects(oChart)
                 End If
@@ -433,6 +457,7 @@ Partial Public Class ToolBarMenus
     Public Sub MakeTransparent(ByVal NewPic As Image)
         Dim BM As Bitmap
         If Clipboard.GetDataObject.GetDataPresent(DataFormats.Palette) Then
+            BM = New Bitmap(NewPic)
             BM.Palette = Clipboard.GetDataObject.GetData(DataFormats.Palette)
         End If
         If Clipboard.GetDataObject.GetDataPresent(DataFormats.Dib) Then
