@@ -1048,6 +1048,7 @@ Partial Public Class ToolBarMenus
         ' to draw before control returns to the caller.
         System.Windows.Forms.Application.DoEvents()
         ' The icon form is not kept once every button has its image.
+        oIcons.Dispose()
         oIcons = Nothing
     End Sub
 
