@@ -109,8 +109,8 @@ Partial Public Class ToolBarMenus
 
         If PPApp.Presentations.Count > 0 Then
             Dim oSlide As PowerPoint.Slide
+            Dim frmProgress As New frmProgress
             Try
-                Dim frmProgress As New frmProgress
                 Dim intProgress As Integer = 1
                 frmProgress.lblCaption.Text = CStr(DISPLAYTEXT("TBar-ProgressAnsNow"))
                 frmProgress.PBar.Value = 0
@@ -142,7 +142,8 @@ Partial Public Class ToolBarMenus
                 ReleaseCOMObjects(oSlide)
 
             Catch ex As Exception
-
+                If frmProgress IsNot Nothing Then frmProgress.Close()
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -177,8 +178,8 @@ Partial Public Class ToolBarMenus
 
         If PPApp.Presentations.Count > 0 Then
             Dim oSlide As PowerPoint.Slide
+            Dim frmProgress As New frmProgress
             Try
-                Dim frmProgress As New frmProgress
                 Dim intProgress As Integer = 1
                 frmProgress.lblCaption.Text = CStr(DISPLAYTEXT("TBar-ProgressCDown"))
                 frmProgress.PBar.Value = 0
@@ -203,6 +204,8 @@ Partial Public Class ToolBarMenus
 
             Catch ex As Exception
                 Console.WriteLine(ex.ToString)
+                If frmProgress IsNot Nothing Then frmProgress.Close()
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             End Try
         End If
 
@@ -231,8 +234,8 @@ Partial Public Class ToolBarMenus
             Dim oSlide As PowerPoint.Slide
             ' Set once before the loop, so every counter added in this run uses the same maximum.
             m_oResponseReminders.ResponseCounterMax = intRange
+            Dim frmProgress As New frmProgress
             Try
-                Dim frmProgress As New frmProgress
                 Dim intProgress As Integer = 1
                 frmProgress.lblCaption.Text = CStr(DISPLAYTEXT("TBar-ProgressRespCount"))
                 frmProgress.PBar.Value = 0
@@ -256,7 +259,8 @@ Partial Public Class ToolBarMenus
                 frmProgress = Nothing
                 ReleaseCOMObjects(oSlide)
             Catch ex As Exception
-
+                If frmProgress IsNot Nothing Then frmProgress.Close()
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             End Try
         End If
     End Sub
@@ -322,7 +326,8 @@ Partial Public Class ToolBarMenus
                 ' passed as one line.
                 m_oCharts.PopulateDemoCompareChart(PPApp.ActivePresentation.Slides(intSlideNumber).Shapes("TPChart"), PPApp.ActivePresentation.Slides(intSlideNumber).Tags("DCTitle").Replace(Chr(11), ""), strCountorPercent, strType, True)
             Catch ex As Exception
-
+                If intSlideNumber > 0 Then PPApp.ActivePresentation.Slides(intSlideNumber).Delete()
+                System.Windows.Forms.MessageBox.Show(ex.Message)
             End Try
         End If
         ofrmDemoCompare = Nothing
