@@ -90,7 +90,7 @@ Public MustInherit Class Worker
 
         ' The flag is cleared only after handlers run, so they still see IsBusy as True.
         OnRunWorkerCompleted(e)
-        busy = False
+        busy = worker.IsBusy
 
     End Sub
 
