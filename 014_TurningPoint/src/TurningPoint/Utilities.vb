@@ -321,7 +321,7 @@ Module Utilities
                             ' 1.
                             arrValues = Split(NewPres.Slides(iSlideCnt - 1).Tags("Values"), m_oSettings.DEL1)
                             intArrCount = arrValues.Length
-                            objRankChart = PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count).Shapes("TPChart").OLEFormat.Object
+                            objRankChart = CurSlide.Shapes("TPChart").OLEFormat.Object
                             With objRankChart.Axes(CInt(MSGRAPH.XlAxisType.xlCategory))
                                 .HasTitle = True
                                 .TickLabels.Font.Size = 12
@@ -357,7 +357,7 @@ Module Utilities
                             CurSlide.Shapes("TPChart").Delete()
                             m_oCharts.InsertRankingChart(CurSlide, Charts.TPChartType.RnkXOnly)
                             CurSlide.Shapes("TPChart").Tags.Add("ChartType", "21")
-                            objRankChart = PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count).Shapes("TPChart").OLEFormat.Object
+                            objRankChart = CurSlide.Shapes("TPChart").OLEFormat.Object
                             objRankChart.HasTitle = True
                             objRankChart.ChartTitle.Text = CurSlide.Tags("XTitle")
                             objRankChart.ChartTitle.Font.Size = 18
@@ -478,14 +478,15 @@ Module Utilities
         For Each CurSlide In oPres.Slides()
             If CurSlide.Tags("SlideGUID") <> "" Then
 
-                If Not (CurSlide.Shapes("TPAnswers") Is Nothing) Then
+                bFirstLine = False
+                If Not (GetShape(CurSlide, "TPAnswers") Is Nothing) Then
                     If CurSlide.Shapes("TPAnswers").Tags("AnswerText") <> CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Text Then
                         UpdateAliases(CurSlide)
                         CheckForChartUpdate(CurSlide, True)
                         bFirstLine = True
                     End If
                 End If
-                If CurSlide.Shapes("TPQuestion") Is Nothing = False And Not bFirstLine Then
+                If GetShape(CurSlide, "TPQuestion") Is Nothing = False And Not bFirstLine Then
                     If CurSlide.Tags("QuestionAlias") <> CurSlide.Shapes("TPQuestion").TextFrame.TextRange.Text Then
                         UpdateAliases(CurSlide)
                     End If
