@@ -29,16 +29,16 @@ Partial Public Class ZipParser
             oShape.TextFrame.TextRange.Replace("&gt;", ">")
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&para;") > -1
-            ' Chr maps values above 127 through the system ANSI code page, so the Chr(182),
-            ' Chr(176), Chr(247) and Chr(162) results depend on that page. The literal characters
-            ' used in other steps do not.
-            oShape.TextFrame.TextRange.Replace("&para;", Chr(182))
+            ' ChrW takes the values as Unicode code points, so the ChrW(182), ChrW(176),
+            ' ChrW(247) and ChrW(162) results do not depend on the system ANSI code page, just as
+            ' the literal characters used in other steps do not.
+            oShape.TextFrame.TextRange.Replace("&para;", ChrW(182))
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&deg;") > -1
-            oShape.TextFrame.TextRange.Replace("&deg;", Chr(176))
+            oShape.TextFrame.TextRange.Replace("&deg;", ChrW(176))
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&divide;") > -1
-            oShape.TextFrame.TextRange.Replace("&divide;", Chr(247))
+            oShape.TextFrame.TextRange.Replace("&divide;", ChrW(247))
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&pi;") > -1
             oShape.TextFrame.TextRange.Replace("&pi;", "π")
@@ -59,13 +59,13 @@ Partial Public Class ZipParser
             oShape.TextFrame.TextRange.Replace("&ne;", "≠")
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&cent;") > -1
-            oShape.TextFrame.TextRange.Replace("&cent;", Chr(162))
+            oShape.TextFrame.TextRange.Replace("&cent;", ChrW(162))
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&bull;") > -1
             oShape.TextFrame.TextRange.Replace("&bull;", "•")
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&#8804;") > -1
-            oShape.TextFrame.TextRange.Replace("&#8804;", "≈")
+            oShape.TextFrame.TextRange.Replace("&#8804;", "≤")
         End While
         While oShape.TextFrame.TextRange.Text.IndexOf("&asymp;") > -1
             oShape.TextFrame.TextRange.Replace("&asymp;", "≈")
@@ -143,12 +143,18 @@ Partial Public Class ZipParser
         ' Any numeric code still left after the named table is read as a decimal UTF-16 code unit.
         ' Example: in "a&#233;b", "&#" is at 1 and ";" is at 6, so oCodeLength is 5, oCode is
         ' "233", and the 6-character "&#233;" becomes ChrW(233). A "&#" with no later ";" or with
-        ' non-decimal digits makes Substring or CInt throw, and a code above 65535 makes ChrW
+        ' a code that is not a number is left as it is, and a code above 65535 makes ChrW
         ' throw. The decoded text is scanned again, so "&#38;#65;" ends as "A".
-        While oShape.TextFrame.TextRange.Text.IndexOf("&#") > -1
-            Dim oCodeLength As Integer = oShape.TextFrame.TextRange.Text.IndexOf(";", oShape.TextFrame.TextRange.Text.IndexOf("&#")) - oShape.TextFrame.TextRange.Text.IndexOf("&#")
-            Dim oCode As String = oShape.TextFrame.TextRange.Text.Substring(oShape.TextFrame.TextRange.Text.IndexOf("&#") + 2, oCodeLength - 2)
-            oShape.TextFrame.TextRange.Replace(oShape.TextFrame.TextRange.Text.Substring(oShape.TextFrame.TextRange.Text.IndexOf("&#"), oCodeLength + 1), ChrW(CInt(oCode)))
+        Dim oStart As Integer = oShape.TextFrame.TextRange.Text.IndexOf("&#")
+        While oStart > -1
+            Dim oCodeLength As Integer = oShape.TextFrame.TextRange.Text.IndexOf(";", oStart) - oStart
+            Dim oCode As String = If(oCodeLength > 0, oShape.TextFrame.TextRange.Text.Substring(oStart + 2, oCodeLength - 2), "")
+            If IsNumeric(oCode) Then
+                oShape.TextFrame.TextRange.Replace(oShape.TextFrame.TextRange.Text.Substring(oStart, oCodeLength + 1), ChrW(CInt(oCode)))
+                oStart = oShape.TextFrame.TextRange.Text.IndexOf("&#")
+            Else
+                oStart = oShape.TextFrame.TextRange.Text.IndexOf("&#", oStart + 1)
+            End If
         End While
     End Sub
 
@@ -178,13 +184,13 @@ Partial Public Class ZipParser
             oText = oText.Replace("&gt;", ">")
         End While
         While oText.IndexOf("&para;") > -1
-            oText = oText.Replace("&para;", Chr(182))
+            oText = oText.Replace("&para;", ChrW(182))
         End While
         While oText.IndexOf("&deg;") > -1
-            oText = oText.Replace("&deg;", Chr(176))
+            oText = oText.Replace("&deg;", ChrW(176))
         End While
         While oText.IndexOf("&divide;") > -1
-            oText = oText.Replace("&divide;", Chr(247))
+            oText = oText.Replace("&divide;", ChrW(247))
         End While
         While oText.IndexOf("&pi;") > -1
             oText = oText.Replace("&pi;", "π")
@@ -205,13 +211,13 @@ Partial Public Class ZipParser
             oText = oText.Replace("&ne;", "≠")
         End While
         While oText.IndexOf("&cent;") > -1
-            oText = oText.Replace("&cent;", Chr(162))
+            oText = oText.Replace("&cent;", ChrW(162))
         End While
         While oText.IndexOf("&bull;") > -1
             oText = oText.Replace("&bull;", "•")
         End While
         While oText.IndexOf("&#8804;") > -1
-            oText = oText.Replace("&#8804;", "≈")
+            oText = oText.Replace("&#8804;", "≤")
         End While
         While oText.IndexOf("&asymp;") > -1
             oText = oText.Replace("&asymp;", "≈")
@@ -279,10 +285,16 @@ Partial Public Class ZipParser
         ' This is the same numeric pass as the shape overload, with the same limits. "&#" must be
         ' followed by decimal digits and a ";". Replace then swaps every copy of that exact code
         ' at once, for example each "&#233;" in the text.
-        While oText.IndexOf("&#") > -1
-            Dim oCodeLength As Integer = oText.IndexOf(";", oText.IndexOf("&#")) - oText.IndexOf("&#")
-            Dim oCode As String = oText.Substring(oText.IndexOf("&#") + 2, oCodeLength - 2)
-            oText = oText.Replace(oText.Substring(oText.IndexOf("&#"), oCodeLength + 1), ChrW(CInt(oCode)))
+        Dim oStart As Integer = oText.IndexOf("&#")
+        While oStart > -1
+            Dim oCodeLength As Integer = oText.IndexOf(";", oStart) - oStart
+            Dim oCode As String = If(oCodeLength > 0, oText.Substring(oStart + 2, oCodeLength - 2), "")
+            If IsNumeric(oCode) Then
+                oText = oText.Replace(oText.Substring(oStart, oCodeLength + 1), ChrW(CInt(oCode)))
+                oStart = oText.IndexOf("&#")
+            Else
+                oStart = oText.IndexOf("&#", oStart + 1)
+            End If
         End While
         Return oText
     End Function
