@@ -495,6 +495,7 @@ Partial Public Class ZipParser
                             tmpRange.Replace("</th>", "")
                             tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, endIndex + 1 - startIndex)
                             If Not tmpRange Is Nothing Then
+                                m_iCol += 1                                     'increment to get the current column
                                 If Not bRespondus Then
                                     ' This follows the same column-growth rule as for td cells.
                                     If m_iCol > m_oCurrentTable.Columns.Count Then      'more rows than columns add a column
