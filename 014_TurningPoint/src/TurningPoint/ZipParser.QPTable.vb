@@ -51,6 +51,7 @@ Partial Public Class ZipParser
         Else
             sTableString = oTextRange.Text.Substring(0, iStart + 8)
         End If
+        oTextRange = oTextRange.Characters(1, sTableString.Length)
 
         sTag = ""
         bInTag = False
@@ -166,8 +167,8 @@ Partial Public Class ZipParser
                 m_oCurrentTable.Rows(2).Delete()
             End While
         End If
-        ' The whole range from iBeginRange to the end is replaced by the single placeholder
-        ' "[Table]".
+        ' The table markup from iBeginRange through its closing tag is replaced by the single
+        ' placeholder "[Table]".
         oTextRange.Text = oTextRange.Text.Replace(oTextRange.Text, "[Table]")
         oTextRange = Nothing
     End Sub
