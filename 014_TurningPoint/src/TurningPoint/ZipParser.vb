@@ -68,6 +68,7 @@ Partial Public Class ZipParser
         Dim frmProg As New frmProgress
 
         Try
+            m_bDone = True
             oZip.UnlockComponent("CHILKAT-UNLOCK-CODE")
             oZip.OpenZip(ZipFilePath)
             ' Delete any earlier extraction first. Otherwise leftover files could pass the folder
@@ -78,8 +79,6 @@ Partial Public Class ZipParser
             oZip.Unzip(ExtractPath)
 
             oZip.CloseZip()
-
-            m_bDone = True
 
             Dim i As Integer
             Dim iCount As Integer = 0
@@ -279,6 +278,14 @@ Partial Public Class ZipParser
                     iFillInBlank = 0
                     iEssay = 0
                     iQuestionCount = 0
+                    iSkipped = 0
+                    sMatching = ""
+                    sAlgorithmic = ""
+                    sMultipleChoice = ""
+                    sMultipleResponse = ""
+                    sTrueFalse = ""
+                    sFillInBlank = ""
+                    sEssay = ""
                     ParseRecursiveQTI(ZipDoc.DocumentElement)
                     ' When every counted question was skipped, nothing is built and no
                     ' presentation is opened or created.
@@ -355,7 +362,7 @@ Partial Public Class ZipParser
                                 Dim istr As Integer = iend - istart + 1
                                 tslide.QuesText = tslide.QuesText.Remove(istart, istr)
                                 istart = tslide.QuesText.IndexOf("</span>")
-                                tslide.QuesText = tslide.QuesText.Remove(istart, 7)
+                                If istart >= 0 Then tslide.QuesText = tslide.QuesText.Remove(istart, 7)
                             End If
                             If Not tslide.AnsText Is Nothing Then
                                 For i = 0 To tslide.AnsText.Count - 1
@@ -365,7 +372,7 @@ Partial Public Class ZipParser
                                         Dim istr As Integer = iend - istart + 1
                                         tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, istr)
                                         istart = tslide.AnsText.Item(i).IndexOf("</span>")
-                                        tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, 7)
+                                        If istart >= 0 Then tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, 7)
                                     ElseIf tslide.AnsText.Item(i).contains("</span>") Then
                                         Dim istart As Integer = tslide.AnsText.Item(i).IndexOf("</span>")
                                         tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, 7)
@@ -449,7 +456,7 @@ Partial Public Class ZipParser
         Finally
             frmProg.PBar.Value = frmProg.PBar.Maximum
             frmProg.lblCaption.Text = DISPLAYTEXT("Parser-ProgessDblChk")
-            ' Pump messages until m_bDone is True again. It is set True right after the unzip and
+            ' Pump messages until m_bDone is True again. It is set True at the start of the Try and
             ' cleared only just before the format timer starts, so a path that returns earlier
             ' falls straight through this loop.
             While m_bDone = False
