@@ -195,6 +195,8 @@ Public Class frmAnonymous
             e.Graphics.FillRectangle(Brushes.DarkGray, CInt((Me.Width / 2) - 5), Me.Height - 12, 10, 10)
         End If
         e.Graphics.DrawString(Me.Message, drawFont, Brushes.Black, CInt((Me.Width / 2) - 5), 10, drawFormat)
+        drawFont.Dispose()
+        drawFormat.Dispose()
         If bResize Then
             SetPosition(eVert, eHorz)
         End If
