@@ -42,10 +42,10 @@ Public Class frmBrowserLogin
     End Property
 
     Private Sub btnLogin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLogin.Click
-        Me.Enabled = False
         Try
             If Me.Strategy = SSOStrategy.Blackboard Then
                 'this is @Blackboard - the URL is handled differently here
+                Me.Enabled = False
                 wbLogin.Navigate(Me.sAuthPage)
             End If
         Catch ex As Exception
@@ -106,7 +106,7 @@ Public Class frmBrowserLogin
     Private Sub wbLogin_Navigating(ByVal sender As System.Object, ByVal e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles wbLogin.Navigating
         ' Navigating fires before the next page loads, so this reads the username field of the
         ' page being left.
-        If wbLogin.Document.GetElementById("username") IsNot Nothing Then
+        If wbLogin.Document IsNot Nothing AndAlso wbLogin.Document.GetElementById("username") IsNot Nothing Then
             scrapedUser = wbLogin.Document.GetElementById("username").GetAttribute("value")
 
             If Me.Strategy = SSOStrategy.Sakai Then
@@ -136,6 +136,7 @@ Public Class frmBrowserLogin
         'toggles that user configuration is completed, so the navigating watch state
         'can toggle back on later if something goes wrong at the SSO login site.
         bWatch = False
+        Me.Enabled = True
 
         'hides the form when finishes.
         Me.Visible = False
