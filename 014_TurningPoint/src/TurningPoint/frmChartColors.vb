@@ -72,6 +72,7 @@ Public Class frmChartColors
             ' colour.
             sender.tag = c.ColorIndex
         End If
+        c.Dispose()
         c = Nothing
     End Sub
 
@@ -284,8 +285,8 @@ Public Class frmChartColors
 
     Private Sub btnUndo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUndo.Click
 
-        ' Restores the string given to the constructor and discards every pick made since.
-        FillLabels(m_sCurInd)
+        ' Restores the colours the dialog opened with and discards every pick made since.
+        If m_sCurInd <> "" Then FillLabels(m_sCurInd) Else FillLabels(m_sDefaults)
 
     End Sub
 
