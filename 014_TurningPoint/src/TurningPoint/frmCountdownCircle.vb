@@ -257,7 +257,9 @@ Public Class frmCountdownCircle
             m_oAnimationTimer.Start()
         Else
             ToggleMenu(False)
-            ControlModule.PPApp.ActivePresentation.SlideShowWindow.Activate()
+            If ControlModule.PPApp.SlideShowWindows.Count > 0 Then
+                ControlModule.PPApp.ActivePresentation.SlideShowWindow.Activate()
+            End If
         End If
     End Sub
 
@@ -359,9 +361,9 @@ Public Class frmCountdownCircle
 
         End Try
 
-        ' Only an exact zero ends the poll; a stop with time left, as when closing, leaves polling
-        ' open. This check sits outside the Try, so a sound error never keeps it from running.
-        If m_oTimer.TimeLeft = 0 Then
+        ' Only a time of zero or less ends the poll; a stop with time left, as when closing, leaves
+        ' polling open. This check sits outside the Try, so a sound error never keeps it from running.
+        If m_oTimer.TimeLeft <= 0 Then
             EndPolling(True)
             Me.Close()
         End If
