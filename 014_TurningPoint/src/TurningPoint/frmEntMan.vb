@@ -221,10 +221,13 @@ Namespace TurningPoint
                         System.Windows.Forms.Application.DoEvents()
 
                     Catch ex As Exception
+                        sOutPrep = Nothing
                         Try
                             ActiveForm.Cursor = Cursors.Default
                         Catch exx As Exception
                         End Try
+                        TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+                        Exit Sub
                     End Try
                 End If
                 ' The server address is saved whether or not a roster was imported.
@@ -284,6 +287,8 @@ Namespace TurningPoint
     ''' </summary>
     Public Function ShowWizard(Optional ByRef owner As System.Windows.Forms.IWin32Window = Nothing, Optional ByVal sServe As String = "", Optional ByVal sUN As String = "", Optional ByVal sPass As String = "") As String(,)
         sServer = sServe
+        sUname = sUN
+        sPW = sPass
         m_bEMConnected = False
 
         'LOAD SAVED SERVER IP
