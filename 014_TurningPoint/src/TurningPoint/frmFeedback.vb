@@ -86,6 +86,8 @@ Public Class frmFeedback
                     txtMain.Text = txtMain.Text & vbCrLf & vbCrLf
                 End If
                 messagewithtime = m_oResponseDevices.FeedbackList.Item(i)
+                ' Counted as shown once read, so a later update neither repeats nor retries it.
+                messCount = i + 1
                 ' Header fields lie between index 1 and "_]", split on spaces. For "[A B C D_] hi"
                 ' IndexOf gives 8, the header is "A B C D" and the message is "hi". A missing "_]"
                 ' or fewer than two fields throws, and the catch drops the rest of this update.
@@ -112,8 +114,6 @@ Public Class frmFeedback
                 End If
             Next
 
-            'reset back to total count
-            messCount = m_oResponseDevices.FeedbackList.Count
         Catch ex As Exception
             'do nothing
         End Try
