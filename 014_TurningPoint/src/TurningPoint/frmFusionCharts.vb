@@ -274,14 +274,15 @@ Public Class frmFusionCharts
                     bInsertFirst = False
                 End Try
 
-                ' The position, size, Id, ChartType tag and animation settings are all read above,
-                ' because the shape is gone after Delete.
-                ControlModule.m_oCurrentShowSlide.Shapes("TPChart").Delete()
-
                 'Take screenshot and convert to bitmap for clipboard
                 Dim screenShotBitmap As System.Drawing.Bitmap = GetScreenShot()
                 System.Windows.Forms.Clipboard.SetDataObject(screenShotBitmap)
                 sShapes = ControlModule.m_oCurrentShowSlide.Shapes.Paste
+                screenShotBitmap.Dispose()
+
+                ' The position, size, Id, ChartType tag and animation settings are all read above,
+                ' because the shape is gone after Delete.
+                ControlModule.m_oCurrentShowSlide.Shapes("TPChart").Delete()
 
                 sShapes.Visible = False
                 ' Aspect ratio is unlocked so that setting Width does not rescale Height. The
