@@ -133,7 +133,7 @@ Public Class frmGrid
         ' At 1 the arrow text is black and the labels are white.
         btnBack.ForeColor = System.Drawing.Color.FromArgb(255, 128 - dOp, 128 - dOp, 128 - dOp)
         btnForward.ForeColor = btnBack.ForeColor
-        btnSmaller.ForeColor = System.Drawing.Color.FromArgb(128 - dOp, 128 - dOp, 128 - dOp, 128 - dOp)
+        btnSmaller.ForeColor = System.Drawing.Color.FromArgb(255, 128 - dOp, 128 - dOp, 128 - dOp)
         btnLarger.ForeColor = btnSmaller.ForeColor
         lblFontSize.ForeColor = System.Drawing.Color.FromArgb(127 + dOp, 127 + dOp, 127 + dOp, 127 + dOp)
         lblRotate.ForeColor = lblFontSize.ForeColor
@@ -159,12 +159,16 @@ Public Class frmGrid
                     Dim g As Graphics = Me.CreateGraphics()
                     Dim oFont As New Font("Tahoma", m_sFont, FontStyle.Bold)
                     Dim oSizef As SizeF = g.MeasureString(StrDup(iDeviceIDLength, "G"), oFont, New PointF(0, 0), Nothing)
+                    oFont.Dispose()
+                    g.Dispose()
                     DEFAULTWIDTH = CInt(oSizef.Width + 1)
                     DEFAULTHEIGHT = CInt(oSizef.Height + 1)
                 ElseIf iLastParticipantChecked = 0 Then
                     Dim g As Graphics = Me.CreateGraphics()
                     Dim oFont As New Font("Tahoma", m_sFont, FontStyle.Bold)
                     Dim oSizef As SizeF = g.MeasureString("GG", oFont, New PointF(0, 0), Nothing)
+                    oFont.Dispose()
+                    g.Dispose()
                     DEFAULTWIDTH = CInt(oSizef.Width + 1)
                     DEFAULTHEIGHT = CInt(oSizef.Height + 1)
                 End If
@@ -173,6 +177,8 @@ Public Class frmGrid
                 Dim oFont As New Font("Tahoma", m_sFont, FontStyle.Bold)
                 ' In name mode, the cell is sized to a fixed sample of two lines.
                 Dim oSizef As SizeF = g.MeasureString("Johnny Longname" + vbCrLf + "XXXXXX", oFont, New PointF(0, 0), Nothing)
+                oFont.Dispose()
+                g.Dispose()
                 DEFAULTWIDTH = CInt(oSizef.Width + 1)
                 DEFAULTHEIGHT = CInt(oSizef.Height + 1)
             End If
@@ -389,6 +395,7 @@ Public Class frmGrid
         For iCou = 0 To UBound(oCells)
             ' Only empty slots get new labels, and existing cells are reused. A cell's name must
             ' equal its array index for the RemoveByKey above.
+            Dim bNewCell As Boolean = oCells(iCou) Is Nothing
             If oCells(iCou) Is Nothing Then
                 oCells(iCou) = New System.Windows.Forms.Label
                 oCells(iCou).Name = "cell" & iCou
@@ -402,12 +409,16 @@ Public Class frmGrid
 
             oCells(iCou).TextAlign = ContentAlignment.MiddleCenter
             oCells(iCou).Anchor = AnchorStyles.None
-            oCells(iCou).Font = New Font(oCells(iCou).Font.Name, m_sFont, FontStyle.Bold)
+            Dim oOldFont As Font = oCells(iCou).Font
+            oCells(iCou).Font = New Font(oOldFont.Name, m_sFont, FontStyle.Bold)
+            If Not bNewCell Then oOldFont.Dispose()
             ' Cells pass their mouse events to the form's drag handlers, so dragging a cell moves
             ' the whole window.
-            AddHandler oCells(iCou).MouseDown, AddressOf Me.frmGrid_MouseDown
-            AddHandler oCells(iCou).MouseMove, AddressOf Me.frmGrid_MouseMove
-            AddHandler oCells(iCou).MouseUp, AddressOf Me.frmGrid_MouseUp
+            If bNewCell Then
+                AddHandler oCells(iCou).MouseDown, AddressOf Me.frmGrid_MouseDown
+                AddHandler oCells(iCou).MouseMove, AddressOf Me.frmGrid_MouseMove
+                AddHandler oCells(iCou).MouseUp, AddressOf Me.frmGrid_MouseUp
+            End If
             Me.Controls.Add(oCells(iCou))
             REM check to see if we need to move to the next row
             If (iCou + 1) Mod NumberOfColumns = 0 Then
@@ -429,6 +440,7 @@ Public Class frmGrid
             Dim oInfo As CellInformation
             Dim sText, data() As String
             Dim s As String
+            Dim iDeviceStop As Integer = -1
 
             ' A zero DEVICECOUNT clears everything and restarts both read positions at 0.
             If DEVICECOUNT = 0 Then
@@ -519,6 +531,7 @@ Public Class frmGrid
                             m_oDeviceList.Add(oInfo)
 
                         Else
+                            iDeviceStop = iCount
                             iCount = m_oResponseDevices.DeviceData.DeviceIDs.Count + 100000
                         End If
                     End If
@@ -534,7 +547,7 @@ Public Class frmGrid
             iDevices = m_oDeviceList.Count
             DEVICECOUNT = m_oDeviceHash.Count
             iLASTPARTICIPANTCOUNT = m_oData.m_oCurrentParticipantList.ParticipantCount
-            iLASTDEVICECOUNT = m_oResponseDevices.DeviceData.DeviceIDs.Count
+            If iDeviceStop >= 0 Then iLASTDEVICECOUNT = iDeviceStop Else iLASTDEVICECOUNT = m_oResponseDevices.DeviceData.DeviceIDs.Count
             ' The sort orders entries by DeviceID using VB string comparison.
             If bSorted Then m_oDeviceList.Sort(New Sorter)
         Catch ex As Exception
@@ -633,6 +646,7 @@ Public Class frmGrid
 
             Dim g As Graphics = Me.CreateGraphics()
             Dim sz As SizeF = g.MeasureString(lblNoResponses.Text, lblNoResponses.Font)
+            g.Dispose()
             Me.Width = CInt(sz.Width + 20)
             lblNoResponses.Width = Me.Width
             Me.Height = CInt(sz.Height + 20)
@@ -652,6 +666,7 @@ Public Class frmGrid
 
             Dim g As Graphics = Me.CreateGraphics()
             Dim sz As SizeF = g.MeasureString(lblNoResponses.Text, lblNoResponses.Font)
+            g.Dispose()
             Me.Width = CInt(sz.Width + 20)
             lblNoResponses.Width = Me.Width
             Me.Height = CInt(sz.Height + 20)
@@ -677,9 +692,9 @@ Public Class frmGrid
         End If
 
         ' A page below 1 means "before the first page" and selects the last page. With 25 devices
-        ' and 10 cells this gives (25 - 5) / 10 + 1 = 3, so going back from page 1 lands on page
+        ' and 10 cells this gives (25 - 1) \ 10 + 1 = 3, so going back from page 1 lands on page
         ' 3.
-        If iPage < 1 Then iPage = CInt((DEVICECOUNT - (DEVICECOUNT Mod CELLCOUNT)) / CELLCOUNT) + 1
+        If iPage < 1 Then iPage = ((DEVICECOUNT - 1) \ CELLCOUNT) + 1
         iStartingParticipant = (iPage - 1) * CELLCOUNT
         ' A page that starts past the last device wraps to page 1. This is how the rotate timer
         ' and the forward button cycle back to the start.
@@ -949,31 +964,31 @@ Rem a second key press.
         Select Case m_oSettings.PresentationSettings.GridPosition
             Case TPPresentationSettings.TPGridPosition.Top
                 ' Top positions sit just below m_oShowbar.
-                Me.Top = m_oShowbar.Height + 1
+                Me.Top = oScreen.WorkingArea.Top + m_oShowbar.Height + 1
                 Me.Left = CInt(oScreen.WorkingArea.Left + (oScreen.WorkingArea.Width / 2) - (Me.Width / 2))
             Case TPPresentationSettings.TPGridPosition.Bottom
-                Me.Top = oScreen.WorkingArea.Height - Me.Height
+                Me.Top = oScreen.WorkingArea.Top + oScreen.WorkingArea.Height - Me.Height
                 Me.Left = CInt(oScreen.WorkingArea.Left + (oScreen.WorkingArea.Width / 2) - (Me.Width / 2))
             Case TPPresentationSettings.TPGridPosition.Left
-                Me.Top = CInt((oScreen.WorkingArea.Height / 2) - (Me.Height / 2))
+                Me.Top = CInt(oScreen.WorkingArea.Top + (oScreen.WorkingArea.Height / 2) - (Me.Height / 2))
                 Me.Left = oScreen.WorkingArea.Left + 5
             Case TPPresentationSettings.TPGridPosition.Right
-                Me.Top = CInt((oScreen.WorkingArea.Height / 2) - (Me.Height / 2))
+                Me.Top = CInt(oScreen.WorkingArea.Top + (oScreen.WorkingArea.Height / 2) - (Me.Height / 2))
                 Me.Left = oScreen.WorkingArea.Left + (oScreen.WorkingArea.Width) - (Me.Width + 5)
             Case TPPresentationSettings.TPGridPosition.Center
-                Me.Top = CInt((oScreen.WorkingArea.Height / 2) - (Me.Height / 2))
+                Me.Top = CInt(oScreen.WorkingArea.Top + (oScreen.WorkingArea.Height / 2) - (Me.Height / 2))
                 Me.Left = CInt(oScreen.WorkingArea.Left + (oScreen.WorkingArea.Width / 2) - (Me.Width / 2))
             Case TPPresentationSettings.TPGridPosition.TopLeft
-                Me.Top = m_oShowbar.Height + 1
+                Me.Top = oScreen.WorkingArea.Top + m_oShowbar.Height + 1
                 Me.Left = oScreen.WorkingArea.Left + 5
             Case TPPresentationSettings.TPGridPosition.TopRight
-                Me.Top = m_oShowbar.Height + 1
+                Me.Top = oScreen.WorkingArea.Top + m_oShowbar.Height + 1
                 Me.Left = oScreen.WorkingArea.Left + (oScreen.WorkingArea.Width) - (Me.Width + 5)
             Case TPPresentationSettings.TPGridPosition.BottomLeft
-                Me.Top = oScreen.WorkingArea.Height - Me.Height
+                Me.Top = oScreen.WorkingArea.Top + oScreen.WorkingArea.Height - Me.Height
                 Me.Left = oScreen.WorkingArea.Left + 5
             Case TPPresentationSettings.TPGridPosition.BottomRight
-                Me.Top = oScreen.WorkingArea.Height - Me.Height
+                Me.Top = oScreen.WorkingArea.Top + oScreen.WorkingArea.Height - Me.Height
                 Me.Left = oScreen.WorkingArea.Left + (oScreen.WorkingArea.Width) - (Me.Width + 5)
         End Select
 
