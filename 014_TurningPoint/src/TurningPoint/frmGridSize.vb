@@ -16,7 +16,7 @@ Public Class frmGridSize
             MySize.Height = Me.txtHeight.Text
             ' Limits are inclusive: 1680 by 1020 is accepted. The typed values stay for
             ' correction.
-            If MySize.Width > 1680 OrElse MySize.Height > 1020 Then
+            If MySize.Width <= 0 OrElse MySize.Height <= 0 OrElse MySize.Width > 1680 OrElse MySize.Height > 1020 Then
                 TPMessageBox(DISPLAYTEXT("Settings-GridSizeInvalid"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
