@@ -77,6 +77,8 @@ Public Class frmIcons
             Next
             button.Picture = ConvertImage.ImageToIPicture(IconBitmap)
             button.Mask = ConvertImage.ImageToIPicture(MaskBitmap)
+            MaskBitmap.Dispose()
+            IconBitmap.Dispose()
         Else
             m = 16
             For n = 0 To m - 1
