@@ -221,6 +221,7 @@ Partial Public Class Charts
             Dim oTR As PowerPoint.TextRange
             oTR = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1)
             ControlModule.ClearEmptyParagraphs(oTR)
+            iNumAnswers = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
             If ChartType <> TPChartType.Offset Then
                 ' Offset places the question itself at Top 0 further down.
                 CurSlide.Shapes("TPQuestion").Top = 21.625
