@@ -231,6 +231,7 @@ Partial Public Class Charts
         If firstTime Then
             If bFormatObjects Then
                 ClearEmptyParagraphs(CurSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1))
+                answerParagraphs = CurSlide.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count
 
 
                 'making room for chart
