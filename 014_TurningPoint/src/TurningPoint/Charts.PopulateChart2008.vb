@@ -46,8 +46,9 @@ Partial Public Class Charts
             ' Paste to the clipboard the chart data
             System.Windows.Forms.Clipboard.SetDataObject(sValue)
         Catch ex As Exception
-            ' Failures here are shown in a message box, and execution continues with the method.
+            ' Failures here are shown in a message box, and the method stops after it.
             TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            Exit Sub
         End Try
 
         ' The answer count is the paragraph count of the TPAnswers shape on this slide, not the
