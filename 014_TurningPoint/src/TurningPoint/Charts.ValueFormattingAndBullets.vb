@@ -255,6 +255,7 @@ Partial Public Class Charts
         Dim tempFormat As String
         Dim EqnCount As Integer
         Dim Culture As Boolean
+        Dim bPasted As Boolean
 
         'Set TextRange = Shape containing Answers
         qTextRange = CurSlide.Shapes("TPAnswers").TextFrame.TextRange
@@ -355,6 +356,7 @@ Partial Public Class Charts
                 System.Windows.Forms.Clipboard.SetDataObject(sFormattedValues)
                 DataSheet.Range("A1", "A1").Paste()
             End If
+            bPasted = True
 
             ' Images and bullet labels end with orientation 0, and answer text is rotated 45.
             If bIsImage Then
@@ -366,6 +368,9 @@ Partial Public Class Charts
                 oGraph.Axes(1).TickLabels.Orientation = 0
             End If
         Catch ex As Exception
+            ' A failed paste is reported; a chart without axes (pie, doughnut) fails on the
+            ' orientation, which is left as it is.
+            If Not bPasted Then TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
         End Try
 
         If bRemovePic Then
