@@ -33,6 +33,7 @@ Partial Public Class Charts
         Dim HasBlanks As Boolean
         Dim UseNumbers As Boolean
         Dim ChartBullet() As String
+        Dim bPasted As Boolean
 
         tr = CurSlide.Shapes.Item("TPAnswers").TextFrame.TextRange
         xoWorkBook = CurSlide.Shapes.Item("TPChart").OLEFormat.Object
@@ -99,8 +100,8 @@ Partial Public Class Charts
             End If
         Next
 
-        ' Any failure in pasting or axis formatting is swallowed here, so the alias tag update and
-        ' the chart refresh below still run.
+        ' A failure in pasting is reported and one in axis formatting is swallowed; the alias tag
+        ' update and the chart refresh below still run.
         Try
             HasDollar = AnswerList.Contains("$")
             ' The clipboard contents are replaced. Each line break starts a new row, so labels
@@ -111,6 +112,7 @@ Partial Public Class Charts
                 Clipboard.SetDataObject(ValueList)
                 xoWorkSheet.Paste(xoWorkSheet.Range("B2"))
             End If
+            bPasted = True
             ' Labels containing "$" are drawn horizontally, and all other text labels are tilted
             ' 45 degrees.
             If HasDollar Then
@@ -125,6 +127,7 @@ Partial Public Class Charts
                 oExcelGraph.Axes(Excel.XlAxisType.xlCategory).TickLabels.Orientation = 0
             End If
         Catch excError As Exception
+            If Not bPasted Then TPMessageBox(excError.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
         End Try
 
         ' The AnswersAlias tag is rewritten only when a blank alias was filled from the slide
