@@ -287,8 +287,10 @@ Partial Public Class Charts2008
 
             ' 10 Answers always seem to be an issue with the layout
             If NumAnswers = 10 And CurChart.Legend.Height = 152 Then
-                ' Reapplies the bottom position and the height until the height reads back as 178.
+                ' Grows the chart 10 points and reapplies the bottom position and the height until
+                ' the height reads back as 178.
                 Do While CurChart.Legend.Height <> 178
+                    CurChart.ChartArea.Height += 10
                     CurChart.Legend.Position = XL.XlLegendPosition.xlLegendPositionBottom
                     CurChart.Legend.Height = 178
                 Loop
