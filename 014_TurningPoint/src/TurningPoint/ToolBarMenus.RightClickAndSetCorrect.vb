@@ -211,8 +211,14 @@ Partial Public Class ToolBarMenus
                             ' Update writes the changes back into the embedded chart before Quit
                             ' closes the server.
                             graphChart.Application.Update()
-                            graphChart.Application.Quit()
                         Catch excp As Exception
+                        Finally
+                            If graphChart IsNot Nothing Then
+                                Try
+                                    graphChart.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                         ' Outside the Try, so the reference is released even when the update
                         ' failed; graphChart may still be Nothing.
@@ -279,8 +285,14 @@ Partial Public Class ToolBarMenus
                             System.Windows.Forms.Application.DoEvents()
                         End If
                         graphChart.Application.Update()
-                        graphChart.Application.Quit()
                     Catch excp As Exception
+                    Finally
+                        If graphChart IsNot Nothing Then
+                            Try
+                                graphChart.Application.Quit()
+                            Catch
+                            End Try
+                        End If
                     End Try
                     ReleaseCOMObjects(graphChart)
                 End If
