@@ -499,10 +499,9 @@ Partial Public Class ToolBarMenus
             Next
 
         Catch ex As System.Exception
-
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         Finally
-            ' The progress form is closed even when adding a statistic throws. The error itself is
-            ' swallowed.
+            ' The progress form is closed even when adding a statistic throws.
             oProg.Close()
             oProg = Nothing
         End Try
