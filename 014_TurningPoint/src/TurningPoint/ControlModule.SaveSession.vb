@@ -73,8 +73,8 @@ Partial Module ControlModule
 #Region "SaveSession"
 
     ''' <summary>
-    ''' Returns False only when the user cancels the prompted save dialog. The current session
-    ''' folder is then kept so nothing is lost.
+    ''' Returns False only when the user cancels the prompted save dialog or the session archive
+    ''' cannot be written. The current session folder is then kept so nothing is lost.
     ''' </summary>
     Public Function CheckForSaveSession(Optional ByVal Shutdown As Boolean = False) As Boolean
         Dim SessionSaved As Boolean = False, fi() As IO.FileInfo, dice As IO.DirectoryInfo, Resp As Integer, Rslt As System.Windows.Forms.DialogResult, cancel As Boolean
@@ -88,10 +88,10 @@ Partial Module ControlModule
 
                     Rslt = SaveSession()
 
-                    ' In silent mode SaveSession always returns Cancel, because no dialog runs, so
-                    ' the SilentSave test keeps that from counting as a user cancel.
-                    If Rslt = DialogResult.Cancel AndAlso Not m_oSettings.PresentationSettings.SilentSave Then
-                        'The user clicked cancel, do not clean temp files
+                    ' In silent mode SaveSession returns Cancel even when it saves, because no dialog
+                    ' runs, so the SilentSave test keeps that from counting as a user cancel.
+                    If Rslt = DialogResult.Abort OrElse (Rslt = DialogResult.Cancel AndAlso Not m_oSettings.PresentationSettings.SilentSave) Then
+                        'The user clicked cancel or the archive was not written, do not clean temp files
                         Return False
                     End If
                 ElseIf m_oSettings.PresentationSettings.BackupSessions Then
@@ -293,7 +293,7 @@ Partial Module ControlModule
                 NewZip.AppendFromDir = m_oSettings.GetPath(Settings.TurningPointPaths.CurrentSession)
                 ' True includes subfolders of the session folder.
                 NewZip.AppendFiles("*", True)
-                NewZip.WriteZipAndClose()
+                If Not NewZip.WriteZipAndClose() Then Return Windows.Forms.DialogResult.Abort
 
                 Return SaveStatus
             End If

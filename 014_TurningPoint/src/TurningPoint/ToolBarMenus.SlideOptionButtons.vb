@@ -377,8 +377,9 @@ Partial Public Class ToolBarMenus
         If (m_oResponseDevices.FeedbackList.Count > 0 OrElse (m_oData.m_oSessionData.m_oQuestionData IsNot Nothing AndAlso _
         m_oData.m_oSessionData.m_oQuestionData.Count > 0)) Then
 
-            ' JustSaved is set for any result except Cancel.
-            If SaveSession(False, False, Nothing) <> System.Windows.Forms.DialogResult.Cancel Then
+            ' JustSaved is set for any result except Cancel and Abort (the archive was not written).
+            Dim Rslt As System.Windows.Forms.DialogResult = SaveSession(False, False, Nothing)
+            If Rslt <> System.Windows.Forms.DialogResult.Cancel AndAlso Rslt <> System.Windows.Forms.DialogResult.Abort Then
                 m_oData.JustSaved = True
             End If
         Else
