@@ -850,7 +850,7 @@ Closed:
                         oElement.SetAttribute("feedback", m_oResponseDevices.FeedbackList.Count)
 
                         If PPApp.SlideShowWindows.Count > 0 Then
-                            oElement.SetAttribute("index", PPApp.SlideShowWindows.Item(1).View.Slide.SlideNumber - 1)
+                            oElement.SetAttribute("index", PPApp.SlideShowWindows.Item(1).View.Slide.SlideIndex - 1)
                             oElement.SetAttribute("count", PPApp.ActivePresentation.Slides.Count)
                         End If
                     Else
@@ -870,7 +870,7 @@ Closed:
                     End If
 
                     If PPApp.SlideShowWindows.Count > 0 Then
-                        oElement.SetAttribute("index", PPApp.SlideShowWindows.Item(1).View.Slide.SlideNumber - 1)
+                        oElement.SetAttribute("index", PPApp.SlideShowWindows.Item(1).View.Slide.SlideIndex - 1)
                         oElement.SetAttribute("count", PPApp.ActivePresentation.Slides.Count)
                     End If
                 End If
