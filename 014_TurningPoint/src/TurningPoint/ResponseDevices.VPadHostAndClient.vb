@@ -483,9 +483,8 @@ Partial Public Class ResponseDevices
                     ClientSocket.ReceiveTimeout = 100
                     ns = New System.Net.Sockets.NetworkStream(ClientSocket, False)
                     While ContinueProcess
-                        ' Upper-bound sizing gives ReceiveBufferSize + 1 bytes, and the whole
-                        ' array goes out as textB. Only the first iNumRead bytes came from this
-                        ' read; the rest are zero.
+                        ' Upper-bound sizing gives ReceiveBufferSize + 1 bytes. Only the first
+                        ' iNumRead bytes come from a read, and only they go out as textB.
                         data = New Byte(ClientSocket.ReceiveBufferSize) {}
                         If ns.DataAvailable Then 'alive
                             dtLastRead = Now 'just to monitor disconnects
@@ -532,6 +531,7 @@ Partial Public Class ResponseDevices
                                     Dim oArg As New DataInEventArgs
                                     oArg.connectionId = iConnID
                                     oArg.text = da
+                                    ReDim Preserve data(iNumRead - 1)
                                     oArg.textB = data
                                     sClass.FireOnDataInEvent(oArg)
                                 End If
