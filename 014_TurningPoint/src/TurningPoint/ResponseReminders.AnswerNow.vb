@@ -71,8 +71,11 @@ Partial Public Class ResponseReminders
                 thisHeight = oSlide.Shapes(iIndex).Height
                 thisWidth = oSlide.Shapes(iIndex).Width
                 ' The tag string is converted to Integer implicitly under Option Strict Off. Its
-                ' value is the style written by g.Tags.Add on an earlier call.
-                OldStyle = oSlide.Shapes(iIndex).Tags("Style")
+                ' value is the style written by g.Tags.Add on an earlier call; a shape without
+                ' the tag keeps -1.
+                If oSlide.Shapes(iIndex).Tags("Style") <> "" Then
+                    OldStyle = oSlide.Shapes(iIndex).Tags("Style")
+                End If
                 oSlide.Shapes("AnswerNow").Delete()
                 ' Exit For is required. The For bound was fixed at entry, so after the delete the
                 ' later indexes shift and the last one would be out of range. Only the first shape

@@ -69,7 +69,9 @@ Partial Public Class ResponseReminders
                 iWidth = oSlide.Shapes(i).Width
                 ' Get the current style in case we need it - we are
                 ' about to delete this shape
-                iExstingStyle = oSlide.Shapes(i).Tags("Style")
+                If oSlide.Shapes(i).Tags("Style") <> "" Then
+                    iExstingStyle = oSlide.Shapes(i).Tags("Style")
+                End If
                 oSlide.Shapes("ResponseCounter").Delete()
                 ' Leaving the loop here is required: the loop bound was fixed at the original
                 ' shape count, and the delete has just shortened the collection, so further
