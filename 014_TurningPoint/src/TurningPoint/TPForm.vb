@@ -136,7 +136,11 @@ Public Class TPForm
         borderBrush2.Blend = topHalfBlend
         Dim bordPen As New Pen(borderBrush2)
         bordPen.Width = 1
-        pevent.Graphics.DrawPath(bordPen, RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All))
+        Dim clientPath As Drawing2D.GraphicsPath = RoundRectangle(Me.ClientRectangle, 0, TPFormCorners.All)
+        pevent.Graphics.DrawPath(bordPen, clientPath)
+        clientPath.Dispose()
+        bordPen.Dispose()
+        borderBrush2.Dispose()
 
 
         bordPen = New Pen(buttonBorderBrush)
@@ -144,6 +148,7 @@ Public Class TPForm
         pevent.Graphics.DrawPath(bordPen, middleButtonPath)
 
         bordPen.Dispose()
+        buttonBorderBrush.Dispose()
 
         Dim broke As Boolean = False
         While broke = False AndAlso (formRectangle.Width >= 1 AndAlso formRectangle.Height >= 1)
@@ -158,6 +163,9 @@ Public Class TPForm
             End If
             formRectangle.Inflate(-1, -1)
         End While
+        formPath.Dispose()
+        topHalfPath.Dispose()
+        middleButtonPath.Dispose()
     End Sub
 
     ''' <summary>
