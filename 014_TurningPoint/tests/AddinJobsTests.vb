@@ -154,6 +154,24 @@ Public Class AddinJobsTests
     End Sub
 
     <Fact>
+    Public Sub ChartRedrawOfADeletedSlideEndsQuietly()
+        ' Edited answers of a horizontal chart are redrawn by a timer once the slide is left; here
+        ' the slide is deleted before it fires.
+        Host.Execute("press HorizontalSlide")
+        Pres.Slides.Add(2, PowerPoint.PpSlideLayout.ppLayoutText)
+        Host.Execute("select slide 1")
+        Pres.Slides(1).Shapes("TPAnswers").Select()
+        Pres.Slides(1).Shapes("TPAnswers").TextFrame.TextRange.Text = "Red" & vbCr & "Green" & vbCr & "Blue"
+        Host.Execute("select slide 2")
+        Dim redraw As System.Windows.Forms.Timer = CType(Module_("m_oCharts"), TurningPoint.Charts).tmrGraphUpdate
+        Assert.True(redraw.Enabled)
+        Pres.Slides(1).Delete()
+        ' Both passes run; the second one's chart lookup threw out of the timer's handler.
+        Pump(Function() Not redraw.Enabled)
+        Assert.False(redraw.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub AnswerValuesPaneSetsTheCorrectAnswerAndItsIndicator()
         Host.Execute("press FourAnswer")
         Host.Execute("select slide 1")
