@@ -183,6 +183,22 @@ Public Class AddinJobsTests
     End Sub
 
     <Fact>
+    Public Sub AnswerValuesPaneFollowsTheSlideKind()
+        ' A deck opened on its fill-in-the-blank slide (no answers shape) shows the fill-in options;
+        ' a chart put on its question slide keeps that slide's answer values shown.
+        Host.Execute("press FillInTheBlankSlide")
+        Host.Execute("press FourAnswer")
+        Dim saved As String = Path.GetTempFileName()
+        Host.Execute("save " & saved)
+        Host.Execute("open " & saved)
+        Dim pane As System.Windows.Forms.Control = Host.TaskPanes.Panes.Last(Function(p) p.ContentControl.GetType().Name = "TPActionPane").ContentControl
+        Assert.True(pane.Controls("gbFIBSlide").Visible)
+        Host.Execute("select slide 2")
+        Host.Execute("press ThreeDColumnObject")
+        Assert.True(pane.Controls("gbAnsVals").Visible)
+    End Sub
+
+    <Fact>
     Public Sub SettingsPaneToggleShowsTheHiddenPane()
         Dim pane = Host.TaskPanes.Panes(Integer.Parse(AnswerPane().Substring(4)) - 1)
         pane.Visible = False
