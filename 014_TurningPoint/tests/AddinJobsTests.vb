@@ -199,6 +199,24 @@ Public Class AddinJobsTests
     End Sub
 
     <Fact>
+    Public Sub DeclinedChartWarningLeavesLaterPlainSlidesAlone()
+        ' Title-only slides ask once whether to convert them; a text slide between them is converted without asking.
+        For Each layout As PowerPoint.PpSlideLayout In {PowerPoint.PpSlideLayout.ppLayoutTitleOnly, PowerPoint.PpSlideLayout.ppLayoutText, PowerPoint.PpSlideLayout.ppLayoutTitleOnly}
+            Pres.Slides.Add(Pres.Slides.Count + 1, layout)
+        Next
+        Pres.Slides.Range().Select()
+        HandlerTests.Drive(Sub() Host.Execute("press VerticalObject"),
+                           Function()
+                               Dim f As Windows.Forms.Form = HandlerTests.Dialog("frmInsertChartWarning")
+                               If f Is Nothing Then Return False
+                               CType(HandlerTests.Ctl(f, "btnNo"), Windows.Forms.Button).PerformClick()
+                               Return True
+                           End Function)
+        Assert.NotEqual("", Pres.Slides(2).Tags("SlideGUID"))
+        Assert.Equal("", Pres.Slides(3).Tags("SlideGUID"))
+    End Sub
+
+    <Fact>
     Public Sub SettingsPaneToggleShowsTheHiddenPane()
         Dim pane = Host.TaskPanes.Panes(Integer.Parse(AnswerPane().Substring(4)) - 1)
         pane.Visible = False

@@ -312,6 +312,31 @@ Public Class PollingJobsTests
             CM.GetField("m_bRaceStarted").SetValue(Nothing, False)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub HorseRaceBeforeAnyPointsStartsOnAClick()
+        Dim sim As SimulatedReceiver = PollingTests.StartReceiver()
+        Try
+            Host.Execute("press TeamAssignmentSlide")
+            Host.Execute("press HorseRaceSlide")
+            Host.Execute("show start")
+            sim.Feed("A1B2C3 1")
+            sim.Feed("A1B2C4 2")
+            Pump(Function() Devices.ResponseCount = 2)
+            Do
+                Host.Execute("show next")
+            Loop Until Host.App.SlideShowWindows(1).View.Slide.SlideIndex = 2
+            ' Both teams are at zero: the leading lane still waits for the presenter's click.
+            Dim race As PowerPoint.Sequence = Slide(2).TimeLine.MainSequence
+            Dim lane As PowerPoint.Effect = Enumerable.Range(1, race.Count).Select(Function(i) race(i)).First(Function(e) e.Shape.Name = "lane1")
+            Assert.Equal(PowerPoint.MsoAnimTriggerType.msoAnimTriggerOnPageClick, lane.Timing.TriggerType)
+        Finally
+            PollingTests.StopReceiver(Host, sim)
+            CM.GetField("m_bRaceStarted").SetValue(Nothing, False)
+            ' The two keypads leave the session's device list, as they came.
+            Devices.DeviceData.Initialize()
+        End Try
+    End Sub
 #End Region
 
 #Region "Presenter"

@@ -138,5 +138,74 @@ Public Class SessionFileTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+
+    ''' <summary>Key 0 picks the tenth answer of a question without zero-based display.</summary>
+    <Fact>
+    Public Sub ContinueSessionScoresTheTenthAnswer()
+        Host.Execute("press FourAnswer")
+        Dim slideGuid As String = Host.App.ActivePresentation.Slides(1).Tags("SlideGUID")
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "cs" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(folder)
+        Host.Execute("save " & Path.Combine(folder, "Quiz.pptx"))
+        Dim session = <session id="0123456789ABCDEF0123456789ABCDEF" name="" application="TurningPoint" xmlversion="2008" simulated="False">
+                          <questions count="1">
+                              <question slideid=<%= slideGuid %> id=<%= slideGuid %> order="1" value="1" type="Q" demo="False" anonymous="False" zerobased="False" cvalue="7" ivalue="0">
+                                  <text>Make a selection</text>
+                                  <answers count="10">
+                                      <%= From i In Enumerable.Range(1, 10) Select <answer value=<%= If(i = 10, "Correct", "Incorrect") %>><text>Choice <%= i %></text><alias/></answer> %>
+                                  </answers>
+                                  <responses starttime="0" endtime="100">
+                                      <response id="A1B2C3" time="10" points="7">0</response>
+                                  </responses>
+                              </question>
+                          </questions>
+                          <ranking/><userfeedback count="0"/><comparativelinks count="0"/>
+                      </session>
+        Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
+        Using zip As ZipArchive = ZipFile.Open(tpz, ZipArchiveMode.Create)
+            zip.CreateEntryFromFile(Path.Combine(folder, "Quiz.pptx"), "Quiz.pptx")
+            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
+                session.Save(w)
+            End Using
+        End Using
+        Try
+            Answering(tpz, Sub() Host.Execute("press ContinueSession"))
+
+            Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
+            Assert.Equal(1, devices.DeviceData.DeviceInfoList(devices.DeviceData.DeviceIDs.IndexOf("A1B2C3")).TotalCorrect)
+        Finally
+            Answering("", Sub() Host.Execute("press Session"))
+            Answering("", Sub() Module_("m_oAnsTaskPane").SetPlistToAuto())
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    ''' <summary>Cancelling the Continue Session dialog leaves the real-time backup of the current session watching.</summary>
+    <Fact>
+    Public Sub CancelledContinueSessionKeepsTheRealTimeBackup()
+        Dim settings As Object = Module_("m_oSettings").PresentationSettings
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "rt" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(folder)
+        Try
+            settings.RealTimeBackupPath = folder
+            settings.RealTimeBackup = True
+            Dim watcher As FileSystemWatcher = Module_("m_oSessionWatcher")
+            Assert.True(watcher.EnableRaisingEvents)
+            ' The unsaved presentation is not saved (No); the file dialog is cancelled.
+            HandlerTests.Drive(Sub() Host.Execute("press ContinueSession"),
+                               Function()
+                                   If HandlerTests.AnswerBox("No") Then Return False
+                                   Dim dlg As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Visible AndAlso x.Modal)
+                                   If dlg Is Nothing Then Return False
+                                   dlg.Controls.OfType(Of Button).First(Function(b) b.Text = "Cancel").PerformClick()
+                                   Return True
+                               End Function)
+            Assert.True(watcher.EnableRaisingEvents)
+        Finally
+            settings.RealTimeBackup = False
+            settings.RealTimeBackupPath = ""
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class
 
