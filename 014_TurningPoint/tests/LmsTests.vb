@@ -347,6 +347,16 @@ Public Class LmsTests
         End If
     End Sub
 
+    ''' <summary>A column name with an ampersand reaches Blackboard as typed (the export's XML escapes it).</summary>
+    <Fact>
+    Public Sub BlackboardUploadsToAColumnNamedWithAnAmpersand()
+        Dim w = ExportWizard("Blackboard", SaveSessionFor("Blackboard", "1A2B3C"))
+        F(w, "rdoNewCol").PerformClick()
+        F(w, "txtCol").Text = "Labs & Quizzes"
+        Finish(w)
+        Assert.Equal("301=100 302=0 303=0", Scores("Labs & Quizzes"))
+    End Sub
+
     <Fact>
     Public Sub PerformanceMattersFindsTestByGradeAndSubjectAndUploadsResults()
         Dim w = ExportWizard("Performance Matters", SaveSessionFor("Performance Matters", "1A2B3D"))

@@ -168,6 +168,8 @@ Public Class ToolsTests
             Assert.Equal(Module_("DISPLAYTEXT")("EntMan-ConnectFail"), refused)
             Assert.Equal({"2B3C4D Kim Dan", "2B3C4E Novak Eve"},
                          XDocument.Load(tpl).Descendants("participant").Select(Function(p) p.@id & " " & p.<lastname>.Value & " " & p.<firstname>.Value))
+            ' Device ID heads the columns: loading a list puts the participant's ID in the first one.
+            Assert.Equal({"Device ID", "Last Name", "First Name"}, XDocument.Load(tpl).Descendants("item").Select(Function(i) i.Value))
         Finally
             File.Delete(tpl)
         End Try
