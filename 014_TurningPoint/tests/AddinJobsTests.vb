@@ -232,4 +232,29 @@ Public Class AddinJobsTests
         Host.Execute("press CurrentSlide")
         Assert.Equal("", Pres.Slides(1).Shapes("TPStandings").TextFrame.TextRange.Text)
     End Sub
+
+    <Fact>
+    Public Sub XmlImportKeepsEveryStandardAndTheAnswerValues()
+        ' The ribbon's XML Importer, into a new presentation: two standards (the second with a short
+        ' id), a value on the first answer only.
+        Dim xml As String = Path.Combine(Path.GetTempPath(), "import" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".xml")
+        Dim questions = <slides count="1">
+                            <slide type="Q">
+                                <question>Which number is even?</question>
+                                <answer value="Correct">Two</answer>
+                                <answer>Three</answer>
+                                <standard id="standard12">Counts to ten</standard>
+                                <standard id="A1">Adds numbers</standard>
+                            </slide>
+                        </slides>
+        questions.Save(xml)
+        Try
+            SessionFileTests.Answering(xml, Sub() Host.Execute("press controlXMLDocument"))
+            Dim s As PowerPoint.Slide = Pres.Slides(Pres.Slides.Count)
+            Assert.Equal("Counts to ten|slsh|12|smicln|Adds numbers|slsh|A1", s.Tags("TPStandards"))
+            Assert.Equal("Correct|smicln|Incorrect", s.Tags("Values"))
+        Finally
+            File.Delete(xml)
+        End Try
+    End Sub
 End Class
