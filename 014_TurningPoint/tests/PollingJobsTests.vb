@@ -404,6 +404,52 @@ Public Class PollingJobsTests
             Devices.oIPadPresHost.AcceptData = False
         End Try
     End Sub
+
+    ''' <summary>The vPad presenter's listener on a port already taken reports it and stops instead of failing on every pass.</summary>
+    <Fact>
+    Public Sub PresenterListenerOnATakenPortStops()
+        Using taken As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Dgram, Net.Sockets.ProtocolType.Udp)
+            ' Without address reuse (Mono turns it on for every socket) no other socket can bind the port.
+            taken.SetSocketOption(Net.Sockets.SocketOptionLevel.Socket, Net.Sockets.SocketOptionName.ReuseAddress, False)
+            taken.Bind(New Net.IPEndPoint(Net.IPAddress.Any, 0))
+            Dim listener As New ResponseDevices.vPadUDP With {.LocalPort = CType(taken.LocalEndPoint, Net.IPEndPoint).Port}
+            Dim errors As Integer = 0
+            AddHandler listener.OnError, Sub(e) Threading.Interlocked.Increment(errors)
+            listener.Active = True
+            Try
+                Pump(Function() errors > 0)
+                Assert.False(listener.Active)
+            Finally
+                listener.Active = False
+            End Try
+        End Using
+    End Sub
+#End Region
+
+#Region "Receiver settings and scores"
+    ''' <summary>A locations section of the receivers' settings: its first receiver's channel is the first receiver's.</summary>
+    <Fact>
+    Public Sub LocationsSectionSetsTheFirstReceiversChannel()
+        Dim file As String = Path.Combine(Path.GetDirectoryName(UserSettings), "responsedevices.xml")
+        Dim kept As String = If(IO.File.Exists(file), IO.File.ReadAllText(file), Nothing)
+        Try
+            IO.File.WriteAllText(file, "<responsedevices><locations><location description=""ResponseCard(R) RF Receiver"" channel=""41"" /></locations></responsedevices>")
+            Devices.GetRDSettings()
+            Assert.Equal({"41", "26"}, Devices.m_oRDSettings.RecvChannel.Take(2))
+        Finally
+            If kept Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllText(file, kept)
+            Devices.GetRDSettings()
+        End Try
+    End Sub
+
+    ''' <summary>A wager with no points banked, then a right answer (10 points) changed to a wrong one: the keypad has no points.</summary>
+    <Fact>
+    Public Sub WageredAnswerChangedToWrongKeepsNoPoints()
+        Dim keypad As New ResponseDevices.DeviceInfo("A1B2C3", "3", 0, 0, False, 0, True)
+        keypad.SetValues("A1B2C3", "1", 0, 10, True, 1)
+        keypad.SetValues("A1B2C3", "2", 0, 0, False, 1, False, True)
+        Assert.Equal(0.0, keypad.TotalPoints)
+    End Sub
 #End Region
 
 #Region "Insert Slide"
