@@ -257,4 +257,57 @@ Public Class AddinJobsTests
             File.Delete(xml)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Saves the active presentation, opens the file again (PresentationOpen converts older decks),
+    ''' checks the opened one and closes both.
+    ''' </summary>
+    Private Sub Reopened(check As Action)
+        Dim made As PowerPoint.Presentation = Pres
+        Dim f As String = Path.GetTempFileName()
+        Host.Execute("save " & f)
+        Try
+            Host.Execute("open " & f)
+            check()
+        Finally
+            If Pres IsNot made Then Pres.Close()
+            made.Close()
+            File.Delete(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OldDeckRankingSlideGetsItsOwnChartTitled()
+        ' A ranking slide of a deck older than 2008, followed by another chart slide.
+        Host.Execute("press FourAnswer")
+        Host.Execute("press FourAnswer")
+        Pres.Tags.Delete("TPVersion")
+        For Each s As PowerPoint.Slide In Pres.Slides
+            s.Tags.Delete("SlideGUID")
+        Next
+        Pres.Slides(1).Tags.Add("RankingChartSlide", "True")
+        Pres.Slides(1).Tags.Add("XTitle", "Taste")
+        Reopened(Sub()
+                     Assert.Equal("R", Pres.Slides(1).Tags("SlideType"))
+                     Assert.Equal("Taste", CType(Pres.Slides(1).Shapes("TPChart").OLEFormat.Object, Graph.Chart).ChartTitle.Text)
+                     Assert.False(CType(Pres.Slides(2).Shapes("TPChart").OLEFormat.Object, Graph.Chart).HasTitle)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MacDeckTakesEachEditedQuestionAsItsAlias()
+        ' Slide 1: answers edited on the Mac; slide 2: only its question; slide 3, an essay
+        ' question, has no answer list.
+        Host.Execute("press FourAnswer")
+        Host.Execute("press FourAnswer")
+        Host.Execute("press EssaySlide")
+        For i As Integer = 1 To 3
+            Pres.Slides(i).Tags.Add("AutoUpdateAliases", "True")
+            Pres.Slides(i).Shapes("TPQuestion").TextFrame.TextRange.Text = "Edited " & i
+        Next
+        Pres.Slides(1).Shapes("TPAnswers").TextFrame.TextRange.Text = "Red" & vbCr & "Blue"
+        Pres.Slides(2).Shapes("TPAnswers").Tags.Add("AnswerText", Pres.Slides(2).Shapes("TPAnswers").TextFrame.TextRange.Text)
+        Pres.Tags.Add("TPVersion", "2008M")
+        Reopened(Sub() Assert.Equal({"Edited 1", "Edited 2", "Edited 3"}, Pres.Slides.Cast(Of PowerPoint.Slide).Select(Function(s) s.Tags("QuestionAlias"))))
+    End Sub
 End Class
