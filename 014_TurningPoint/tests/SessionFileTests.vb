@@ -115,6 +115,22 @@ Public Class SessionFileTests
                           </questions>
                           <ranking/><userfeedback count="0"/><comparativelinks count="0"/>
                       </session>
+        Continued(folder, session,
+                  Sub()
+                      Assert.Equal(1, Host.App.Presentations.Count)
+                      Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
+                      Assert.Equal(slideGuid, slide.Tags("SlideGUID"))
+                      Assert.Equal(values, slide.Tags("Values"))
+                      Dim current As Xml.XmlDocument = Module_("m_oData").CurrentSession
+                      Assert.Equal(2, current.SelectNodes("/session/questions/question[@slideid='" & slideGuid & "']/responses/response").Count)
+                  End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Packs Quiz.pptx of the folder with the session into Quiz.tpz and continues it (Continue
+    ''' Session), checks, then starts a new session and deletes the folder.
+    ''' </summary>
+    Private Sub Continued(folder As String, session As XElement, check As Action)
         Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
         Using zip As ZipArchive = ZipFile.Open(tpz, ZipArchiveMode.Create)
             zip.CreateEntryFromFile(Path.Combine(folder, "Quiz.pptx"), "Quiz.pptx")
@@ -124,13 +140,7 @@ Public Class SessionFileTests
         End Using
         Try
             Answering(tpz, Sub() Host.Execute("press ContinueSession"))
-
-            Assert.Equal(1, Host.App.Presentations.Count)
-            Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
-            Assert.Equal(slideGuid, slide.Tags("SlideGUID"))
-            Assert.Equal(values, slide.Tags("Values"))
-            Dim current As Xml.XmlDocument = Module_("m_oData").CurrentSession
-            Assert.Equal(2, current.SelectNodes("/session/questions/question[@slideid='" & slideGuid & "']/responses/response").Count)
+            check()
         Finally
             ' A new session with the automatic participant list, as the add-in starts, for the tests that follow.
             Answering("", Sub() Host.Execute("press Session"))
@@ -161,23 +171,11 @@ Public Class SessionFileTests
                           </questions>
                           <ranking/><userfeedback count="0"/><comparativelinks count="0"/>
                       </session>
-        Dim tpz As String = Path.Combine(folder, "Quiz.tpz")
-        Using zip As ZipArchive = ZipFile.Open(tpz, ZipArchiveMode.Create)
-            zip.CreateEntryFromFile(Path.Combine(folder, "Quiz.pptx"), "Quiz.pptx")
-            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
-                session.Save(w)
-            End Using
-        End Using
-        Try
-            Answering(tpz, Sub() Host.Execute("press ContinueSession"))
-
-            Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
-            Assert.Equal(1, devices.DeviceData.DeviceInfoList(devices.DeviceData.DeviceIDs.IndexOf("A1B2C3")).TotalCorrect)
-        Finally
-            Answering("", Sub() Host.Execute("press Session"))
-            Answering("", Sub() Module_("m_oAnsTaskPane").SetPlistToAuto())
-            Directory.Delete(folder, True)
-        End Try
+        Continued(folder, session,
+                  Sub()
+                      Dim devices As TurningPoint.ResponseDevices = Module_("m_oResponseDevices")
+                      Assert.Equal(1, devices.DeviceData.DeviceInfoList(devices.DeviceData.DeviceIDs.IndexOf("A1B2C3")).TotalCorrect)
+                  End Sub)
     End Sub
 
     ''' <summary>Cancelling the Continue Session dialog leaves the real-time backup of the current session watching.</summary>
