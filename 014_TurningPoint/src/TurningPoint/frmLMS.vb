@@ -181,9 +181,8 @@ Public Class frmLMS
     End Sub
 
     ''' <summary>
-    ''' Positions in cboLMS are read back elsewhere as indices into getAvailableTemplates
-    ''' (SetDescriptor, ConnectToServer, the workers). Filtering or reordering items here changes
-    ''' which descriptor a selection maps to.
+    ''' Positions in cboLMS are mapped back to getAvailableTemplates through TemplateIndex
+    ''' (SetDescriptor, ConnectToServer, the workers), which repeats the filter used here.
     ''' </summary>
     Private Sub GetDescriptorList()
         oService = TurningPoint.LMS.TPLMSServiceManager.getTPLMSServiceInstance
@@ -219,6 +218,18 @@ Public Class frmLMS
 
         End If
         Return True
+    End Function
+
+    Private Function TemplateIndex(ByVal comboIndex As Integer) As Integer
+        Dim templates As List(Of ILMSDescriptor) = oService.getAvailableTemplates
+        Dim shown As Integer = -1
+        For i As Integer = 0 To templates.Count - 1
+            If CanDoTask(templates.Item(i)) Then
+                shown += 1
+                If shown = comboIndex Then Return i
+            End If
+        Next
+        Return -1
     End Function
 
 #End Region
@@ -295,7 +306,7 @@ Public Class frmLMS
         If Index < 0 Then Return
         cboInstitution.Items.Clear()
         bSsoLogin = False
-        oDescriptor = oService.getAvailableTemplates.Item(Index)
+        oDescriptor = oService.getAvailableTemplates.Item(TemplateIndex(Index))
         If Not oDescriptor Is Nothing Then
             oDescriptor.AllowInvalidSSL = False
             sLMSName = oDescriptor.Name
@@ -311,6 +322,7 @@ Public Class frmLMS
     ''' LMSException is caught and shown.
     ''' </summary>
     Private Sub SetInstitution(ByVal Index As Integer)
+        If Index < 0 Then Return
         Try
             oInstitutions = oService.getInstitutionList(oDescriptor)
             oInstitution = oInstitutions.Item(Index)
@@ -357,7 +369,7 @@ Public Class frmLMS
         cboInstitution.Items.Add(LOADING)
         cboInstitution.SelectedItem = LOADING
 
-        Dim worker = New ConnectToServiceWorker(Me, oService.getAvailableTemplates.Item(cboLMS.SelectedIndex))
+        Dim worker = New ConnectToServiceWorker(Me, oService.getAvailableTemplates.Item(TemplateIndex(cboLMS.SelectedIndex)))
         worker.start()
     End Sub
 
@@ -729,7 +741,7 @@ Public Class frmLMS
                 ' Next stays off until GetGradeDescriptorsWorker completes and re-enables it.
                 btnNext.Enabled = False
                 loadImage.Visible = True
-                Dim worker = New GetGradeDescriptorsWorker(Me, oService.getAvailableTemplates.Item(cboLMS.SelectedIndex))
+                Dim worker = New GetGradeDescriptorsWorker(Me, oService.getAvailableTemplates.Item(TemplateIndex(cboLMS.SelectedIndex)))
                 worker.start()
 
         End Select
@@ -859,7 +871,7 @@ Public Class frmLMS
             lstCourses.Enabled = False
             btnBack.Enabled = True
             btnNext.Enabled = False
-            Dim worker = New GetCoursesWorker(Me, oService.getAvailableTemplates.Item(cboLMS.SelectedIndex))
+            Dim worker = New GetCoursesWorker(Me, oService.getAvailableTemplates.Item(TemplateIndex(cboLMS.SelectedIndex)))
             worker.start()
         Else
             btnBack.Enabled = True
@@ -1739,8 +1751,10 @@ Public Class frmLMS
     ''' </summary>
     Private Sub cboExistingCols_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboExistingCols.SelectedValueChanged
         'Looks at our combobox and grabs the selected item and uses it as our highest grade possible
-        iMaxScore = cboExistingCols.SelectedItem.MaximumValue
-        txtMax.Text = iMaxScore
+        If Not cboExistingCols.SelectedItem Is Nothing Then
+            iMaxScore = cboExistingCols.SelectedItem.MaximumValue
+            txtMax.Text = iMaxScore
+        End If
     End Sub
 
     Private Sub btnFindTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFindTest.Click
