@@ -63,7 +63,7 @@ Public Class frmPListDisplay
     End Sub
     Private Sub SetToolTips()
         'Sets the tool tips of the move forward, move backward, and the play/pause buttons depending on the current state.
-        PListToolTip.SetToolTip(Me.btnPlay, DISPLAYTEXT("TT-RegPause"))
+        PListToolTip.SetToolTip(Me.btnPlay, DISPLAYTEXT(If(bIsCycling, "TT-RegPause", "TT-RegCycle")))
         PListToolTip.SetToolTip(Me.btnForward, DISPLAYTEXT("TT-RegForward"))
         PListToolTip.SetToolTip(Me.btnBack, DISPLAYTEXT("TT-RegBack"))
     End Sub
