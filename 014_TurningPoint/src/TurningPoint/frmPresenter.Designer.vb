@@ -362,7 +362,7 @@ Partial Class frmPresenter
         'lblSelect
         '
         Me.lblSelect.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.lblSelect.ForeColor = System.Drawing.Color.White
+        Me.lblSelect.ForeColor = System.Drawing.SystemColors.ControlText
         Me.lblSelect.Location = New System.Drawing.Point(97, 92)
         Me.lblSelect.Name = "lblSelect"
         Me.lblSelect.Size = New System.Drawing.Size(306, 22)
