@@ -24,17 +24,19 @@ Public Class frmProgress
     Private Sub frmProgress_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim colors() As Color = {Color.Empty}
         Try
-            Dim GP As New System.Drawing.Drawing2D.GraphicsPath
+            Using GP As New System.Drawing.Drawing2D.GraphicsPath
             ' The ellipse's centre falls at (Width - 20, Height), so the deepest orange sits on
             ' the bottom edge near the right.
             GP.AddEllipse(-20, Me.Height \ 2, Me.Width * 2, Me.Height)
-            Dim PB As New System.Drawing.Drawing2D.PathGradientBrush(GP)
+            Using PB As New System.Drawing.Drawing2D.PathGradientBrush(GP)
             ' Same as the form's BackColor, so the gradient's outer edge blends into the plain
             ' upper half.
             colors(0) = Color.FromArgb(246, 172, 103)
             PB.SurroundColors = colors
             PB.CenterColor = Color.FromArgb(240, 118, 0)
             e.Graphics.FillPath(PB, GP)
+            End Using
+            End Using
         Catch ex As Exception
         End Try
     End Sub
