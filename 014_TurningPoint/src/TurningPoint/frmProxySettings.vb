@@ -61,9 +61,9 @@ Public Class frmProxySettings
                 Dim sTmp() As String
 
                 sTmp = Split(passwordDecrypt, "||")
-                txtuser.Text = sTmp(0)
-                txtpass.Text = sTmp(1)
-                txtdomain.Text = sTmp(2)
+                If sTmp.Length > 0 Then txtuser.Text = sTmp(0)
+                If sTmp.Length > 1 Then txtpass.Text = sTmp(1)
+                If sTmp.Length > 2 Then txtdomain.Text = sTmp(2)
             End If
         End If
 
@@ -83,6 +83,7 @@ Public Class frmProxySettings
             webResponse = webRquest.GetResponse
 
             If Not webResponse.GetResponseStream() Is Nothing Then
+                webResponse.Close()
                 webResponse = Nothing
                 System.GC.Collect()
                 Return True
@@ -253,7 +254,10 @@ Public Class frmProxySettings
         'Determine which options the user chose and store them in the settings
 
         If radManual.Checked Then
-            SetProxyMode()
+            If SetProxyMode() = False Then
+                TPMessageBox(DISPLAYTEXT("Proxy-MsgTestFailed"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                Exit Sub
+            End If
         End If
 
         If radAuto.Checked Then
