@@ -296,6 +296,12 @@ Public Class frmQuickExport
 
         Catch
             Return Nothing
+        Finally
+            zip.CloseZip()
+            Try
+                If Directory.Exists(ExtractPath) Then Directory.Delete(ExtractPath, True)
+            Catch
+            End Try
         End Try
 
     End Function
@@ -384,6 +390,8 @@ Public Class frmQuickExport
         Dim SessionsToLoad As String() = result.FileNames
         Dim SourcePath As String
 
+        Try
+
         ' CopyError ends up holding the name the last imported file was stored under, so that file
         ' can be reselected after the refill.
         If UBound(SessionsToLoad) = 0 Then
@@ -422,11 +430,14 @@ Public Class frmQuickExport
                 SessionView.Items(I).Selected = False
             End If
         Next
+        Catch ex As Exception
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        Finally
+            Cursor = Cursors.Default
+            Application.DoEvents()
 
-        Cursor = Cursors.Default
-        Application.DoEvents()
-
-        m_bHold = False
+            m_bHold = False
+        End Try
 
     End Sub
 
