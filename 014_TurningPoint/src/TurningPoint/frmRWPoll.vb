@@ -399,6 +399,7 @@ Public Class frmRWPoll
             ' On failure the user is logged out and returned to the login panel.
             btnLogout_Click(Nothing, Nothing)
             ' The string matches no case, so the generic error text is shown.
+            Me.lblError.Visible = True
             Me.lblError.Text = LookupError("Unknown Error")
         End If
 
@@ -509,19 +510,19 @@ Public Class frmRWPoll
 
     'Check if the current user has already agreed before
     Private Function HasAgreed() As Boolean
-        ' Matches against the whole joined list string.
-        Return m_oResponseDevices.m_oRDSettings.AgreedUsers.Contains(Me.txtUserName.Text)
+        ' Matches whole names in the list.
+        Return Array.IndexOf(Split(m_oResponseDevices.m_oRDSettings.AgreedUsers, ";"), Me.txtUserName.Text) >= 0
     End Function
 
     'Reset the display, generate a session ID, and save the defaults
     Private Sub StartSession()
         pnlAgreement.Visible = False
         ShowLogin()
+        Me.lblError.Text = ""
         btnGenerateID_Click(Nothing, Nothing)
 
         Me.lblURL.Text = Me.txtURL.Text
         Me.txtURL.Visible = False
-        Me.lblError.Text = ""
 
         If oWebPadHost.SessionFlags(eSessionFlags.BasicMode) Then
             Me.lblBasicMode.Text = DISPLAYTEXT("True")
@@ -629,6 +630,7 @@ Public Class frmRWPoll
         Dim cScheduleSettings As New frmProxySettings()
 
         cScheduleSettings.ShowDialog()
+        cScheduleSettings.Dispose()
 
         m_oResponseDevices.UpdateRDSettings()
     End Sub
