@@ -210,6 +210,7 @@ Partial Public Class frmRanking
 
                                 End Try
                             End If
+                            If m_oWB IsNot Nothing Then ReleaseCOMObjects(m_oWB)
                             j = j + 1
                         End If
                     Next e
@@ -311,6 +312,7 @@ Partial Public Class frmRanking
         ' Releases the chart's COM reference once all settings are done; oChart is not used after
         ' this.
         ReleaseCOMObjects(oChart)
+        If m_oWB IsNot Nothing Then ReleaseCOMObjects(m_oWB)
     End Sub
 
 End Class
