@@ -347,7 +347,7 @@ Public Class frmRegistration
         Next
         ' Pages with fewer than ten people are never added inside the loop, so they are added
         ' here.
-        If Not oCurrentList Is Nothing AndAlso oCurrentList.Count > 0 Then
+        If Not oCurrentList Is Nothing AndAlso iCountOnPage > 0 Then
             'add the last remaining users to the list
             oPagesList.Add(oCurrentList)
         End If
@@ -547,12 +547,15 @@ Public Class frmRegistration
             ' device not yet linked.
             If oPartList.Participants(LTrimZeros(DeviceID)) IsNot Nothing Then
                 oPartList.Participants(LTrimZeros(DeviceID)).RemoveDeviceID()
+                Dim iMatchedBefore As Integer = iPartsMatchedCount
                 UnsetRow(LTrimZeros(DeviceID))
+                iPartsMatchedCount = iMatchedBefore
             Else
                 iPartsMatchedCount = iPartsMatchedCount + 1
             End If
             ' Any earlier device on the chosen participant is dropped before the new one is
             ' assigned.
+            If oPagesList(iCurrentPage)(iAnsIndex).DeviceID IsNot Nothing AndAlso oPagesList(iCurrentPage)(iAnsIndex).DeviceID <> "" Then iPartsMatchedCount -= 1
             oPagesList(iCurrentPage)(iAnsIndex).RemoveDeviceID()
             oPagesList(iCurrentPage)(iAnsIndex).AssignDeviceID(LTrimZeros(DeviceID))
             dgvRegistration.Rows(iAnsIndex).Cells(2).Value = LTrimZeros(DeviceID)
@@ -570,7 +573,7 @@ Public Class frmRegistration
         ' the file.
         oDoc.XmlResolver = Nothing
         oFileDialog.Filter = DISPLAYTEXT("TaskPane-PartLists") & " " & "(*.tpl)|*.tpl"
-        oFileDialog.InitialDirectory = Environment.SpecialFolder.SendTo
+        oFileDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.SendTo)
         res = oFileDialog.ShowDialog() 'show the dialog
         If res <> Windows.Forms.DialogResult.Cancel Then
             Try
