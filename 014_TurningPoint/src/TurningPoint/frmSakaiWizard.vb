@@ -518,6 +518,7 @@ Public Class frmSakaiWizard
 
                         If aCourses Is Nothing OrElse aCourses.Count < 1 Then
                             lblWarning.Text = DISPLAYTEXT("SakaiExp-NoCourses")
+                            lblWarning.Visible = True
                             PBar.Visible = False
                             Cursor.Current = Cursors.Default
                             btnBack.Enabled = True
@@ -615,9 +616,9 @@ Public Class frmSakaiWizard
                         Exit Sub
                     End Try
 
-                    ' PBar.Maximum is the number of checked courses, but the bar jumps to full
-                    ' after the first course.
-                    PBar.Value = PBar.Maximum
+                    ' PBar.Maximum is the number of checked courses, so the bar advances one step
+                    ' per course.
+                    PBar.Value = courses.IndexOf(mcourse) + 1
 
                     Try
 
@@ -816,7 +817,9 @@ Public Class frmSakaiWizard
 
                 Cursor.Current = Cursors.WaitCursor
 
-                If SessionView.SelectedItems.Count = 0 Then
+                If SessionView.Visible AndAlso SessionView.SelectedItems.Count = 0 Then
+                    lblWarning3.Text = DISPLAYTEXT("SakaiExp-MustSelSessionExp")
+                    lblWarning3.Visible = True
                     PBar.Visible = False
                     btnBack.Enabled = True
                     btnNext.Enabled = True
@@ -828,7 +831,7 @@ Public Class frmSakaiWizard
                 Try
                     ' The current-session entry is recognised by its localized display text. It
                     ' must match the text FillSessions inserts.
-                    If Not SessionView.SelectedItems(0).Text = DISPLAYTEXT("SakaiExp-CurSess") AndAlso SessionView.Visible Then
+                    If Not SessionView.Visible OrElse Not SessionView.SelectedItems(0).Text = DISPLAYTEXT("SakaiExp-CurSess") Then
 
                         If SessionView.Visible Then
 
@@ -1463,14 +1466,17 @@ Public Class frmSakaiWizard
 
         FillSessions()
 
-        For i = 0 To SessionView.Items.Count - 1
+        Dim sList As ListView = SessionView
+        If BackupView.Visible Then sList = BackupView
+
+        For i = 0 To sList.Items.Count - 1
             ' Selection is by the original file name. If CopySession had to rename the copy, the
             ' existing file with that name gets selected instead.
-            If SessionView.Items(i).Text = sName.Substring(sName.LastIndexOf("\") + 1) Then
-                SessionView.Items(i).Selected = True
+            If sList.Items(i).Text = sName.Substring(sName.LastIndexOf("\") + 1) Then
+                sList.Items(i).Selected = True
                 iCnt = i
             Else
-                SessionView.Items(i).Selected = False
+                sList.Items(i).Selected = False
             End If
         Next
 
