@@ -250,15 +250,17 @@ Public Class frmSampleCharts
                         ' object-layout slides are converted as well as text-layout slides.
                         If Val(PPApp.Version) > 11 Then
                             If oSlide.Layout = PpSlideLayout.ppLayoutObject Or oSlide.Layout = PpSlideLayout.ppLayoutText Then
-                                ' Here the chart is inserted whatever ConvertPowerPointSlide
-                                ' returns. Apply-to-all inserts only when it returns True.
-                                m_oSlides.ConvertPowerPointSlide(oSlide, False)
-                                m_oCharts.InsertChart(oSlide, False, iChartType, bShowLabels, False, True, False, False)
+                                ' As in apply-to-all, a chart is added only when
+                                ' ConvertPowerPointSlide returns True.
+                                If m_oSlides.ConvertPowerPointSlide(oSlide, False) Then
+                                    m_oCharts.InsertChart(oSlide, False, iChartType, bShowLabels, False, True, False, False)
+                                End If
                             End If
                         Else
                             If oSlide.Layout = PpSlideLayout.ppLayoutText Then
-                                m_oSlides.ConvertPowerPointSlide(oSlide, False)
-                                m_oCharts.InsertChart(oSlide, False, iChartType, bShowLabels, False, True, False, False)
+                                If m_oSlides.ConvertPowerPointSlide(oSlide, False) Then
+                                    m_oCharts.InsertChart(oSlide, False, iChartType, bShowLabels, False, True, False, False)
+                                End If
                             End If
                         End If
 
@@ -281,6 +283,7 @@ Public Class frmSampleCharts
                     End If
 
                 End If
+                TPMessageBox(ex.Message)
             End Try
         End If
     End Sub
@@ -378,6 +381,7 @@ Public Class frmSampleCharts
                     End If
 
                 End If
+                TPMessageBox(ex.Message)
             End Try
         End If
     End Sub
