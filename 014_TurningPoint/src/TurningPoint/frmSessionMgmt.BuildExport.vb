@@ -86,9 +86,9 @@ Partial Public Class frmSessionMgmt
 										bJoinRemoved = True
 										If Len(sLine) = 0 Then
 											' A join before any item opens the field itself, so
-											' the next item can follow the join delimiter
-											' directly.
-											sLine = m_tExport.Qualifier & m_tExport.JoinDelimiter
+											' the next item adds the join delimiter after the
+											' opening qualifier.
+											sLine = m_tExport.Qualifier
 										Else
 											' A "J" column cuts the trailing qualifier and
 											' delimiter off the previous item so that the next
@@ -205,7 +205,7 @@ Partial Public Class frmSessionMgmt
 											DataView.Items(Ndx_Txn).Tag = "J" Then
 											m_bJoin = True
 											If Len(sLine) = 0 Then
-												sLine = m_tExport.Qualifier & m_tExport.JoinDelimiter
+												sLine = m_tExport.Qualifier
 											Else
 												sline = sline.substring(0, sLine.Length - Len(m_tExport.qualifier & m_tExport.delimiter))
 											End If
@@ -278,7 +278,7 @@ Partial Public Class frmSessionMgmt
 									   DataView.Items(i - 1).Tag = "J" Then
 										m_bJoin = True
 										If Len(sLine) = 0 Then
-											sLine = m_tExport.Qualifier & m_tExport.JoinDelimiter
+											sLine = m_tExport.Qualifier
 										Else
 											sline = sline.substring(0, sLine.Length - Len(m_tExport.qualifier & m_tExport.delimiter))
 										End If
