@@ -57,8 +57,8 @@ Partial Public Class frmSessionMgmt
                             End If
                         Next
                         ' For one question, each response overwrites CorrectAns, and choosing the
-                        ' same position twice marks it wrong. Any exception below leaves
-                        ' CorrectAns as it stood when the exception hit.
+                        ' same position twice marks it wrong. Any exception below marks the
+                        ' question wrong.
                         CorrectAns = True
                         Try 'in case fewer answers in round than previous rounds, need to protect array
                             ' Responses are ";"-separated per question and ","-separated within
@@ -103,6 +103,7 @@ Partial Public Class frmSessionMgmt
                                 End If
                             Next
                         Catch
+                            CorrectAns = False
                         End Try
                         If CorrectAns Then
                             TNum = TNum + 1
@@ -124,9 +125,8 @@ Partial Public Class frmSessionMgmt
                                     ' A repeated choice, or one past AnswerCnt, adds no points.
                                     If Not PosLoc(BP) AndAlso BP <= m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).AnswerCnt Then
                                         If IsNumeric(m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal) Then
-                                            ' CLng rounds a fractional point value to a whole
-                                            ' number before adding.
-                                            TNum += CLng(m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal)
+                                            ' CDbl keeps a fractional point value when adding.
+                                            TNum += CDbl(m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal)
                                         ElseIf m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal = "Correct" Then
                                             TNum += m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).DefaultCorrect
                                         ElseIf m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal = "Incorrect" Then
@@ -140,7 +140,7 @@ Partial Public Class frmSessionMgmt
                                         If RA.ToUpper.Trim.Replace(" ", "").Replace(vbTab, "").Replace(vbNewLine, "") = _
                                             m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerTxt.ToUpper.Trim.Replace(" ", "").Replace(vbTab, "").Replace(vbNewLine, "") Then
                                             If IsNumeric(m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal) Then
-                                                TNum += CLng(m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal)
+                                                TNum += CDbl(m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal)
                                                 PosLoc(BP) = True
                                                 Exit For
                                             ElseIf m_tQnA(CInt(Bonusview.Items(i - 1).Tag)).Answers(BP).AnswerVal = "Correct" Then
