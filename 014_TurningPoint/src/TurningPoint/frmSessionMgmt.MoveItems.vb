@@ -346,18 +346,30 @@ Partial Public Class frmSessionMgmt
             Case Keys.Up
                 bKeyUsed = True
                 ' Alt+Up, Alt+Down, Alt+PageUp and Alt+PageDown map to directions 0 to 3. Only the
-                ' first selected entry moves. Unlike the toolbar, this skips the join checks made
+                ' first selected entry moves. As with the toolbar, the join checks are made
                 ' before calling MoveItem.
                 MoveItem(0, DataView.SelectedItems.Item(0).Index)
             Case Keys.Down
-                bKeyUsed = True
-                MoveItem(1, DataView.SelectedItems.Item(0).Index)
+                If (CType(DataView.SelectedItems.Item(0).Tag, String) = "J") AndAlso (DataView.SelectedItems.Item(0).Index = DataView.Items.Count - 2) Then
+                    TPMessageBox(DISPLAYTEXT("TB2CantMoveJoin"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+                Else
+                    bKeyUsed = True
+                    MoveItem(1, DataView.SelectedItems.Item(0).Index)
+                End If
             Case Keys.PageUp
-                bKeyUsed = True
-                MoveItem(2, DataView.SelectedItems.Item(0).Index)
+                If CType(DataView.SelectedItems.Item(0).Tag, String) = "J" Then
+                    TPMessageBox(DISPLAYTEXT("TB2CantMoveJoin"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+                Else
+                    bKeyUsed = True
+                    MoveItem(2, DataView.SelectedItems.Item(0).Index)
+                End If
             Case Keys.PageDown
-                bKeyUsed = True
-                MoveItem(3, DataView.SelectedItems.Item(0).Index)
+                If CType(DataView.SelectedItems.Item(0).Tag, String) = "J" Then
+                    TPMessageBox(DISPLAYTEXT("TB2CantMoveJoin"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+                Else
+                    bKeyUsed = True
+                    MoveItem(3, DataView.SelectedItems.Item(0).Index)
+                End If
             End Select
             ' The export is rebuilt only once data has loaded. DoEvents lets the list repaint
             ' before the handler returns.
