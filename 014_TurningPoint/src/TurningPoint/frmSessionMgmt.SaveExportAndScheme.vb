@@ -143,6 +143,7 @@ Partial Public Class frmSessionMgmt
                                         If (DataView.SelectedItems.Item(0).Index - 1 >= 0) AndAlso DataView.Items.Item((DataView.SelectedItems.Item(0).Index - 1)).Tag.ToString = "J" Then
                                             'Remove the join delimiter above the deleted item.
                                             DataView.Items.RemoveAt(DataView.SelectedItems.Item(0).Index - 1)
+                                            nSelIndex = nSelIndex - 1
                                         End If
                                 End Select
                             End If
