@@ -237,7 +237,6 @@ Partial Public Class frmSessionMgmt
         If SaveFileDialog1.ShowDialog() = DialogResult.Cancel Then Exit Sub
 
         sDest = SaveFileDialog1.FileName
-        If File.Exists(sDest) Then File.Delete(sDest)
 
         Cursor.Current = Cursors.WaitCursor
         ' Every exit from here on must clear m_bHold, or the extract button ignores later clicks.
@@ -314,6 +313,9 @@ Partial Public Class frmSessionMgmt
                     headerHash.Add(oX.InnerText, headerHash.Count + 1)
                 End If
             Next
+        Else
+            headers = oXML.CreateElement("headeritems")
+            partlist.AppendChild(headers)
         End If
 
         Dim qList As XmlElement
@@ -385,7 +387,7 @@ Partial Public Class frmSessionMgmt
                                                                     ' add group elements if not present
                                                                     bFound = False
                                                                     For Each ote As XmlElement In op.ChildNodes
-                                                                        If ote.Name = "group" AndAlso ote.InnerText = hVal Then
+                                                                        If ote.Name = "group" AndAlso ote.GetAttribute("name") = hVal Then
                                                                             ' group found
                                                                             bFound = True
                                                                             Exit For
@@ -429,6 +431,7 @@ Partial Public Class frmSessionMgmt
 
 
         ' The saved file holds only the participant list, imported as the root of a new document.
+        If File.Exists(sDest) Then File.Delete(sDest)
         oNewXml.Save(sDest)
 
         ' A failure showing the message is ignored so the cleanup below still runs.
