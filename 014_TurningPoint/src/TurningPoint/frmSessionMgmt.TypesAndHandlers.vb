@@ -68,6 +68,8 @@ Partial Public Class frmSessionMgmt
             End With
         Catch ex As Exception
             TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+        Finally
+            Proc.Dispose()
         End Try
 
     End Sub
