@@ -207,6 +207,7 @@ Partial Public Class frmSessionMgmt
             xmlDoc.Load(sTempPath & "\TPSession.xml")
         Catch xmlex As Exception
             Call TPMessageBox(xmlex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            Return False
         End Try
 
         If Not xmlDoc Is Nothing Then
@@ -339,6 +340,8 @@ Partial Public Class frmSessionMgmt
                                     m_tResponses.PartResps(iPartCount).Responses = m_tResponses.PartResps(iPartCount).Responses & sTemp & ";"
                                 End If
 
+                            Else
+                                m_tResponses.PartResps(iPartCount).Responses = m_tResponses.PartResps(iPartCount).Responses & "-;"
                             End If
                             'didn't respond to question
                         Else
@@ -500,7 +503,7 @@ Partial Public Class frmSessionMgmt
                                     sSplit(iQuestCount) = Replace(sSplit(iQuestCount), "|cma|", ",")
                                     sSplit(iQuestCount) = Replace(sSplit(iQuestCount), "|slsh|", "/")
 
-                                    ResultsView.Items(iPartCount).SubItems.Add(sSplit(iQuestCount))
+                                    ResultsView.Items(ResultsView.Items.Count - 1).SubItems.Add(sSplit(iQuestCount))
                                 Catch ex As Exception
 
                                 End Try
