@@ -280,6 +280,7 @@ Partial Public Class frmSessionMgmt
 
         End With
 
+        Try
         '*** Get the Number of Files Selected
         Dim strArr As String()
         ' UBound 0 means exactly one name was returned.
@@ -320,22 +321,25 @@ Partial Public Class frmSessionMgmt
 
         '*** Set the selection in the Session view to newly added session
         FileCount = 0
-        For i = 0 To SessionView.Items.Count - 1
+        Dim LoadView As ListView = CType(IIf(optSessions.Checked, Me.SessionView, Me.BackupView), ListView)
+        For i = 0 To LoadView.Items.Count - 1
             ' Stops at the first matching row. Rows before it are deselected, and rows after it
             ' are left untouched.
-            If SessionView.Items.Item(i).Text = RetStr.Substring(RetStr.LastIndexOf("\") + 1) Then
-                SessionView.Items(i).Selected = True
+            If LoadView.Items.Item(i).Text = RetStr.Substring(RetStr.LastIndexOf("\") + 1) Then
+                LoadView.Items(i).Selected = True
                 SelctedLitm = i
                 Exit For
             Else
-                SessionView.Items(i).Selected = False
+                LoadView.Items(i).Selected = False
             End If
         Next i
 
         '************************************************************************
+        Finally
         Me.Cursor = System.Windows.Forms.Cursors.Default
         System.Windows.Forms.Application.DoEvents()
         m_bHold = False
+        End Try
 
     End Sub
 
@@ -586,7 +590,7 @@ Partial Public Class frmSessionMgmt
     Public Sub SendIt()
         '*** Building the Email using Outlook
         'Create an instance of Microsoft Outlook
-        Dim oApp As New Microsoft.Office.Interop.Outlook.Application
+        Dim oApp As Microsoft.Office.Interop.Outlook.Application
         Dim i As Integer
         Dim FileName As String
         Dim oMsg As Microsoft.Office.Interop.Outlook.MailItem
@@ -602,6 +606,7 @@ Partial Public Class frmSessionMgmt
         End If
 
         Try
+            oApp = New Microsoft.Office.Interop.Outlook.Application
             'Create a new message
             oMsg = oApp.CreateItem(Microsoft.Office.Interop.Outlook.OlItemType.olMailItem)
 
