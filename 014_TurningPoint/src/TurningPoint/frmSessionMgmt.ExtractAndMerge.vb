@@ -97,9 +97,9 @@ Partial Public Class frmSessionMgmt
                             If SaveFileDialog1.ShowDialog() = DialogResult.Cancel Then
                                 Exit Sub
                             End If
-                            ' Only lower-case ".ppt" or ".pptx" is stripped here. Any other ending
+                            ' Only ".ppt" or ".pptx", in any case, is stripped here. Any other ending
                             ' stays, and the source extension is added after it.
-                            If (SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")) = ".ppt") Or (SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")) = ".pptx") Then
+                            If (SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")).ToLower = ".ppt") Or (SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")).ToLower = ".pptx") Then
                                 SaveFileDialog1.FileName = SaveFileDialog1.FileName.Remove(SaveFileDialog1.FileName.LastIndexOf("."))
                             End If
                             ' The chosen name always gets the source file's own extension, so the
@@ -109,9 +109,9 @@ Partial Public Class frmSessionMgmt
                             Dim bContinue As Boolean = False
 
                             If System.IO.File.Exists(SaveFileDialog1.FileName) Then
-                                ' The overwrite question is asked only for .pptx targets. An
-                                ' existing .ppt target is replaced without asking.
-                                If SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")) = ".pptx" Then
+                                ' The overwrite question is asked for existing .ppt and .pptx
+                                ' targets, in any case.
+                                If SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")).ToLower = ".pptx" Or SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf(".")).ToLower = ".ppt" Then
                                     If TPMessageBox(DISPLAYTEXT("TBar-PPTExistsOW"), "TurningPoint", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                                         bContinue = True
                                     Else
@@ -137,7 +137,8 @@ Partial Public Class frmSessionMgmt
                 End If
             End If
         Catch
-            ' Every error is logged and swallowed, so the user sees no message.
+            ' Every error is logged and shown to the user.
+            TPMessageBox(Err.Description, DISPLAYTEXT("TP-Reps"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             LogNewEvent("ExportPowerPoint " & Err.Number & " - " & Err.Description)
         End Try
 
@@ -218,7 +219,6 @@ Partial Public Class frmSessionMgmt
             If SaveFileDialog1.ShowDialog() = DialogResult.Cancel Then Exit Sub
 
             'Delete and copy the file to the chosen name and message to user that file has been copied successfully.
-            System.IO.File.Delete(SaveFileDialog1.FileName)
             sPath = USERAPPDATA & "\Temp"
             ' Older files are converted in place in the temp folder before copying, so the
             ' exported copy is in the 2008 format.
@@ -227,10 +227,12 @@ Partial Public Class frmSessionMgmt
                 ConvertTPSessionTo2008Format(sPath, "", False)
                 Cursor.Current = Cursors.Default
             End If
+            System.IO.File.Delete(SaveFileDialog1.FileName)
             System.IO.File.Copy(USERAPPDATA & "\Temp\" & sName, SaveFileDialog1.FileName)
             TPMessageBox((DISPLAYTEXT("ExpXMLSucc")), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) 'ExpXMLSucc=XML file successfully exported.
         Catch
-            ' Error 32755 is left out of the log. Every error ends the export quietly.
+            ' Error 32755 is left out of the log and not shown. Other errors are shown to the user.
+            If Err.Number <> 32755 Then TPMessageBox(Err.Description, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             If Err.Number <> 32755 Then LogNewEvent("ExportXMLData " & Err.Number & " - " & Err.Description)
             Err.Clear()
             Exit Sub
@@ -334,6 +336,7 @@ Partial Public Class frmSessionMgmt
                 Next y
             End If
         Next x
+        MergePlists = True
 
     End Function
 
