@@ -52,14 +52,9 @@ Partial Public Class frmSessionMgmt
                     SchemeName = arrSchemeFiles(s)
                     SchemeName = SchemeName.Substring(SchemeName.LastIndexOf("\") + 1)
                     CopySession(arrSchemeFiles(s), SchemeName)
-                    ' When more than one entry is returned, the first is treated as a folder and
-                    ' joined with each entry. A three-character folder such as a drive root
-                    ' already ends in a backslash, so none is added.
-                    If Len(arrSchemeFiles(0)) = 3 Then
-                        CopyScheme(arrSchemeFiles(0) & arrSchemeFiles(s), arrSchemeFiles(s))
-                    Else
-                        CopyScheme(arrSchemeFiles(0) & "\" & arrSchemeFiles(s), arrSchemeFiles(s))
-                    End If
+                    ' When more than one entry is returned, each entry is already a full path
+                    ' and is copied under its own file name.
+                    CopyScheme(arrSchemeFiles(s), SchemeName)
 
                     If s = 1 Then
                         schemeFile = arrSchemeFiles(s)
