@@ -171,6 +171,7 @@ Partial Public Class frmSessionMgmt
             'Export order nodes.
             ReDim m_sItemOrder(0)
             iCount = 0
+            m_bUseOrder = False
 
             Dim oExpNode As XmlElement = CType(oXD.DocumentElement.SelectSingleNode("exportorder"), XmlElement)
             For Each oNode As XmlElement In oExpNode
@@ -332,6 +333,7 @@ Partial Public Class frmSessionMgmt
                 Case Else
                     bFailed = True
             End Select
+            m_tExport.ScoreFormat = CInt(Val(sScoreformat))
 
             ReDim sTempScale(4)
 
@@ -409,11 +411,11 @@ Partial Public Class frmSessionMgmt
 
             Do
                 oLine = oRead.ReadLine
-                ' Reaching end of file leaves the method here. The code after the loop runs only
-                ' when an Exit Do stops the loop early.
+                ' Reaching end of file leaves the loop here, and the code after the loop closes
+                ' the file.
                 If oLine Is Nothing Then
                     Cursor = Cursors.Default
-                    Exit Sub
+                    Exit Do
                 End If
                 ' A line with no pipe gives a single field. Screens 5 and 6 use the raw line
                 ' instead, so pipes inside a custom delimiter are kept.
@@ -425,7 +427,7 @@ Partial Public Class frmSessionMgmt
                         ' Exactly six fields are required. Fields 0 to 3 become True for any
                         ' nonzero number.
                         If UBound(sSplit) = 5 Then
-                            If IsNumeric(sSplit(0)) And IsNumeric(sSplit(1)) And IsNumeric(sSplit(2)) And IsNumeric(sSplit(3)) And IsNumeric(sSplit(4)) Then
+                            If IsNumeric(sSplit(0)) And IsNumeric(sSplit(1)) And IsNumeric(sSplit(2)) And IsNumeric(sSplit(3)) And IsNumeric(sSplit(4)) And IsNumeric(sSplit(5)) Then
                                 m_tGroups.QnAInfo = CBool(sSplit(0))
                                 m_tGroups.ParInfo = CBool(sSplit(1))
                                 m_tGroups.ResInfo = CBool(sSplit(2))
@@ -464,7 +466,7 @@ Partial Public Class frmSessionMgmt
                     Case 2
                         'Participants
                         For iCount = 0 To UBound(sSplit)
-                            If IsNumeric(sSplit(iCount)) Then
+                            If IsNumeric(sSplit(iCount)) AndAlso Val(sSplit(iCount)) >= 0 AndAlso Val(sSplit(iCount)) <= UBound(m_bPartChecked) Then
                                 ' Each number is used as an index into m_bPartChecked, so it must
                                 ' fall inside that array's bounds.
                                 m_bPartChecked(CInt(sSplit(iCount))) = True
@@ -696,6 +698,18 @@ Partial Public Class frmSessionMgmt
             oRead.Close()
             oRead = Nothing
 
+            If bFailed Then
+                TPMessageBox(DISPLAYTEXT("ApSchemesInval"), _
+                DISPLAYTEXT("TP-Reps"), _
+                MessageBoxButtons.OK, _
+                MessageBoxIcon.Information, _
+                MessageBoxDefaultButton.Button1)
+
+                m_sCurScheme = "none"
+                Me.lblCurScheme.Text = DISPLAYTEXT("ApSchemesNone")
+                Me.lblCurScheme2.Text = DISPLAYTEXT("ApSchemesNone")
+            End If
+
             m_bInScheme = False
             Me.Cursor = Cursors.Default
             Application.DoEvents()
@@ -704,6 +718,7 @@ Partial Public Class frmSessionMgmt
 
         End Try
 
+        m_bInScheme = False
         Cursor = Cursors.Default
 
     End Sub
