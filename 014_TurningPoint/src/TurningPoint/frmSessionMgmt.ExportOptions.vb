@@ -177,10 +177,12 @@ Partial Public Class frmSessionMgmt
             ' address message appears.
             If Trim(TxtEmail.Text) = "" Then
                 TPMessageBox(DISPLAYTEXT("lblEClkNoAdd"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                lblEmailFile.ForeColor = Color.Black
                 Exit Sub
             Else
                 If EmailSessionView.Items.Count = 0 Then
                     TPMessageBox(DISPLAYTEXT("lblEClkNoSess"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+                    lblEmailFile.ForeColor = Color.Black
                     Exit Sub
                 Else
                     SendIt()
