@@ -15,7 +15,7 @@ Partial Class frmSessionMgmt
         TPSessionManagementOther.m_tResponses.Init()
         m_sCustomSaveLoc = ControlModule.m_oSettings.PresentationSettings.TPSavePath & "\TurningPoint"
         If Not System.IO.Directory.Exists(m_sCustomSaveLoc & "\Sessions") Then
-            m_sCustomSaveLoc = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint\Sessions"
+            m_sCustomSaveLoc = Environment.GetFolderPath(Environment.SpecialFolder.Personal) & "\TurningPoint"
         End If
         m_ButtonVal = ButtonVal
         m_ReportsExePath = ReportsPath
