@@ -19,8 +19,8 @@ Partial Public Class frmSessionMgmt
 	''' Declare statements are implicitly Shared. OpenIcon restores a minimized window and
 	''' SetForegroundWindow brings a window to the front. Both take a window handle.
 	''' </summary>
-	Declare Function OpenIcon Lib "user32" (ByVal hwnd As Long) As Long
-    Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+	Declare Function OpenIcon Lib "user32" (ByVal hwnd As IntPtr) As Integer
+    Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
     Private m_sCurScheme As String
 
 
