@@ -285,7 +285,7 @@ Partial Public Class frmSettings
                 ' absent.
                 Try
                     If Value Then
-                        CType(m_oSelectedSlide, _Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.ParagraphFormat.Bullet.Type = PpBulletType.ppBulletNumbered
+                        CType(m_oSelectedSlide, _Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.ParagraphFormat.Bullet.Type = PpBulletType.ppBulletUnnumbered
                         ' The bullet glyphs take the answer text's font so the digits match the
                         ' answers.
                         CType(m_oSelectedSlide, _Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.ParagraphFormat.Bullet.Font.Name = CType(m_oSelectedSlide, _Slide).Shapes.Item("TPAnswers").TextFrame.TextRange.Font.Name
@@ -385,17 +385,18 @@ Partial Public Class frmSettings
                 End If
             End Get
             Set(ByVal Value As String)
-                ' The point value must lie between -10000 and 10000. Outside that range, the tag
-                ' and the task pane are left unchanged. CDbl parses with the current culture.
-                If CDbl(Value) >= -10000 And CDbl(Value) <= 10000 Then
+                ' The point value must be empty (the presentation default) or lie between -10000
+                ' and 10000. Otherwise the tag and the task pane are left unchanged. CDbl parses
+                ' with the current culture.
+                If Value = "" OrElse (IsNumeric(Value) AndAlso CDbl(Value) >= -10000 AndAlso CDbl(Value) <= 10000) Then
                     CType(m_oSelectedSlide, _Slide).Tags.Add("CorrectPointValue", CStr(Value))
                     If Val(CType(PPApp, _Application).Version) > 11 Then
                         If m_oAnsTaskPane.m_bSettingsOpened Then
                             If m_oAnsTaskPane.GetCurrentSlideGUID() = CType(m_oSelectedSlide, _Slide).Tags.Item("SlideGUID") Then
                                 If Value = "" Then Value = m_oSettings.PresentationSettings.CorrectPointValue
-                                ' The other point value is passed as raw tag text, which is empty
-                                ' when that tag was never set.
-                                m_oAnsTaskPane.setDefaultValues(CStr(Value), CType(m_oSelectedSlide, _Slide).Tags.Item("IncorrectPointValue"))
+                                ' The other point value is read through its property, so an
+                                ' empty tag gives the presentation default.
+                                m_oAnsTaskPane.setDefaultValues(CStr(Value), IncorrectPointValue)
                             End If
                         End If
                     End If
@@ -414,13 +415,13 @@ Partial Public Class frmSettings
             End Get
             Set(ByVal Value As String)
                 ' The same -10000 to 10000 rule as CorrectPointValue applies.
-                If CDbl(Value) >= -10000 And CDbl(Value) <= 10000 Then
+                If Value = "" OrElse (IsNumeric(Value) AndAlso CDbl(Value) >= -10000 AndAlso CDbl(Value) <= 10000) Then
                     CType(m_oSelectedSlide, _Slide).Tags.Add("IncorrectPointValue", CStr(Value))
                     If Val(CType(PPApp, _Application).Version) > 11 Then
                         If m_oAnsTaskPane.m_bSettingsOpened Then
                             If m_oAnsTaskPane.GetCurrentSlideGUID() = CType(m_oSelectedSlide, _Slide).Tags.Item("SlideGUID") Then
                                 If Value = "" Then Value = m_oSettings.PresentationSettings.IncorrectPointValue
-                                m_oAnsTaskPane.setDefaultValues(CType(m_oSelectedSlide, _Slide).Tags.Item("CorrectPointValue"), CStr(Value))
+                                m_oAnsTaskPane.setDefaultValues(CorrectPointValue, CStr(Value))
                             End If
                         End If
                     End If
