@@ -133,6 +133,7 @@ Partial Public Class frmSettings
                         ' Update pushes the changes to the embedded Graph object before its server
                         ' is quit.
                         oChart.Application.Quit()
+                        ReleaseCOMObjects(oChart)
                     End If
                 Catch ex As Exception
                 End Try
@@ -290,7 +291,7 @@ Partial Public Class frmSettings
                 ' The task pane combos are refreshed only when settings are open and the pane is
                 ' showing this same slide.
                 If Val(PPApp.Version) > 11.0 AndAlso m_oAnsTaskPane.m_bSettingsOpened AndAlso m_oAnsTaskPane.GetCurrentSlideGUID() = m_oSelectedSlide.Tags("SlideGUID") Then
-                    m_oAnsTaskPane.FillAnsValCombos(m_iIndex, Value)
+                    m_oAnsTaskPane.FillAnsValCombos(m_iIndex, strValuesArr(m_iIndex))
                 End If
                 If bCultureChanged Then
                     RestoreCulture()
