@@ -357,6 +357,8 @@ Partial Public Class frmSettings
         ' near the middle. Calling again rebuilds the padding from nothing rather than adding to
         ' it.
         lvg.Header = HeaderName & strTemp & HeaderSubItem
+        sf.Dispose()
+        g.Dispose()
     End Sub
 End Class
 End Namespace
