@@ -26,6 +26,8 @@ Partial Public Class frmSettings
                 ' string, so ordinary slides are skipped.
                 If slide.Tags("SlideGUID") <> "" Then
 
+                    tmpNode = Nothing
+
                     Select Case slide.Tags("SlideType")
 
                         Case "Q", "E", "F", "M", "W"
@@ -331,6 +333,13 @@ Partial Public Class frmSettings
                 lblSettingDesc.Text = ""
                 lblSettingDescTitle.Text = ""
 
+            Case "RO"
+
+                SettingsView.Tag = "Slides"
+                FillSlideSettings(optAdvanced.Checked, SettingTypes.SlideSettings, False, False, True, False)
+                lblSettingDesc.Text = ""
+                lblSettingDescTitle.Text = ""
+
             Case "P"
 
                 FillSlideSettings(optAdvanced.Checked, SettingTypes.PartLeaderboardSettings, False, False, False, False)
@@ -364,6 +373,12 @@ Partial Public Class frmSettings
             Case "F"
 
                 FillSlideSettings(optAdvanced.Checked, SettingTypes.TextSlideSettings, True, False, False, False)
+                lblSettingDesc.Text = ""
+                lblSettingDescTitle.Text = ""
+
+            Case "N"
+
+                FillSlideSettings(optAdvanced.Checked, SettingTypes.TextSlideSettings, True, False, False, True)
                 lblSettingDesc.Text = ""
                 lblSettingDescTitle.Text = ""
 
