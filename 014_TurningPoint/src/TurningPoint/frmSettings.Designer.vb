@@ -56,6 +56,7 @@ Partial Public Class frmSettings
                                     End If
                                 End If
                                 oChart.Application.Quit()
+                                ReleaseCOMObjects(oChart)
                             Else 'chart type is fusion
                                 Try
                                     m_oCharts.SetFusionChartBullets(oSlide, oSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(, ).Count, True)
