@@ -86,13 +86,13 @@ Public Class frmSlicing
             Next
         End If
 
-        ' Only the root is counted. With no questions the root is never added, so both options are
-        ' disabled.
+        ' Only the root is counted. With no questions the root is never added, so the question option
+        ' is disabled, and the group option too unless groups are loaded.
         If QuesView.GetNodeCount(False) = 0 Then
             lblNo.Visible = True
             lblNo.BringToFront()
             optQuestion.Enabled = False
-            optGroups.Enabled = False
+            If Not m_oData.m_oGroupInfo.HasGroups Then optGroups.Enabled = False
         End If
     End Sub
 
