@@ -87,7 +87,7 @@ Partial Public Class frmStandards
         StanView.EndUpdate()
 
         'READ CURRENT STANDARDS AND ADD TO LISTVIEW
-        If cbxSldLst.SelectedItem.Equals("") = False Then
+        If cbxSldLst.SelectedItem IsNot Nothing AndAlso cbxSldLst.SelectedItem.Equals("") = False Then
             Dim strStandards As String, arrStans() As String
             If cbxSldLst.SelectedItem.Equals(DISPLAYTEXT("Standards-Presentation")) Then
                 Try
@@ -135,14 +135,18 @@ Partial Public Class frmStandards
                             StanView.Items.Add(arrStans(0), 1).Tag = arrStans(1)
                             strStandards = strStandards.Substring(strStandards.IndexOf(m_oSettings.DEL1) + m_oSettings.DEL1.Length)
                         Else
-                            ' In this slide branch, entries without DEL3 get no Tag, and the last
-                            ' entry is added whole without splitting.
+                            ' In this slide branch, entries without DEL3 get no Tag.
                             StanView.Items.Add(strStandards.Substring(0, strStandards.IndexOf(m_oSettings.DEL1)), 1)
                             strStandards = strStandards.Substring(strStandards.IndexOf(m_oSettings.DEL1) + m_oSettings.DEL1.Length)
                         End If
                     End While
                     If strStandards.Equals("") = False Then
-                        StanView.Items.Add(strStandards, 1)
+                        If strStandards.Contains(m_oSettings.DEL3) Then
+                            arrStans = Split(strStandards, m_oSettings.DEL3)
+                            StanView.Items.Add(arrStans(0), 1).Tag = arrStans(1)
+                        Else
+                            StanView.Items.Add(strStandards, 1)
+                        End If
                     End If
                     StanView.EndUpdate()
                 Catch ex As Exception
@@ -173,7 +177,7 @@ Partial Public Class frmStandards
             End If
         Next
 
-        If cbxFilLst.Items.Count > 0 Then
+        If cbxFilLst.Items.Count > 1 Then
             cbxFilLst.SelectedIndex = 0
             curFile = cbxFilLst.SelectedItem
             btnAddCategory.Enabled = True
