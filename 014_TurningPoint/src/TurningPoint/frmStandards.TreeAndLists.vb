@@ -186,7 +186,7 @@ Partial Public Class frmStandards
                         revSlide = ""
                     End Try
                     For j As Integer = 0 To StanView.Items.Count - 1
-                        If revSlide.IndexOf(StanView.Items(j).Text) < 0 Then
+                        If Not SlideHasStandard(revSlide, StanView.Items(j).Text) Then
                             If oldSID = "" Then
                                 oldSID = StanView.Items.Item(j).Text + m_oSettings.DEL3 + StanView.Items.Item(j).Tag.ToString
                             Else
@@ -343,11 +343,6 @@ Partial Public Class frmStandards
             ' empty tree throws, and the general catch reports it.
             m_xmld.DocumentElement.AppendChild(RecurseTree(trv.Nodes(0), m_xmld))
 
-            ' An existing file is deleted first so the new document fully replaces it.
-            If System.IO.File.Exists(outfile) Then
-                System.IO.File.Delete(outfile)
-            End If
-
             'save the output to a file
             If outfile.LastIndexOf("\") < 248 Then
                 If outfile.Length > 260 Then
@@ -356,13 +351,19 @@ Partial Public Class frmStandards
                     m_bBadStandardFilename = True
                     outfile = outfile.Substring(0, 255) + ".tps"
                 End If
-                Dim xmlstandards As XmlTextWriter = New XmlTextWriter(outfile, Nothing)
+                Dim tmpfile As String = System.IO.Path.GetTempFileName()
+                Dim xmlstandards As XmlTextWriter = New XmlTextWriter(tmpfile, Nothing)
                 ' No indentation is written, so the file holds the XML without added whitespace.
                 xmlstandards.Formatting = Formatting.None
                 m_xmld.Save(xmlstandards)
                 xmlstandards.WriteEndDocument()
                 xmlstandards.Close()
                 xmlstandards = Nothing
+                ' An existing file is deleted once the new document is written so it fully replaces it.
+                If System.IO.File.Exists(outfile) Then
+                    System.IO.File.Delete(outfile)
+                End If
+                System.IO.File.Move(tmpfile, outfile)
             End If
         Catch ex As System.IO.PathTooLongException
             TPMessageBox(DISPLAYTEXT.Item("Standards-FileTrunc"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
@@ -377,6 +378,14 @@ Partial Public Class frmStandards
         newChild = Nothing
         m_node = Nothing
     End Sub
+
+    Private Function SlideHasStandard(ByVal revSlide As String, ByVal stan As String) As Boolean
+        If revSlide = "" Then Return False
+        For Each entry As String In Split(revSlide, m_oSettings.DEL1)
+            If Split(entry, m_oSettings.DEL3)(0) = stan Then Return True
+        Next
+        Return False
+    End Function
 
     ''' <summary>
     ''' Mirrors AddTreeViewChildNodes: a node tagged "Standard" becomes a Standard element holding
