@@ -120,7 +120,7 @@ Partial Public Class frmStandards
                 formerTreeText = formerTreeText + m_oSettings.DEL1 + StanView.Items(x).Text + m_oSettings.DEL3 + StanView.Items(x).Tag.ToString
             End If
         Next x
-        If Not cbxSldLst.SelectedItem.Equals("") Then
+        If cbxSldLst.SelectedItem IsNot Nothing AndAlso Not cbxSldLst.SelectedItem.Equals("") Then
             If cbxSldLst.SelectedItem.Equals(DISPLAYTEXT("Standards-Presentation")) Then
                 'Still need to set the tag even if there is no standard checked under presentation
                 Try
@@ -146,10 +146,9 @@ Partial Public Class frmStandards
                     End Try
                     Dim y As Integer
                     For y = 0 To StanView.Items.Count - 1
-                        ' This is a substring test on the raw tag, so a name found anywhere in the
-                        ' existing value, even inside a longer entry, is treated as already
-                        ' present.
-                        If tagVal.IndexOf(StanView.Items(y).Text) < 0 Then
+                        ' An entry counts as already present only when its whole name (the part
+                        ' before DEL3) equals the standard's text.
+                        If Not SlideHasStandard(tagVal, StanView.Items(y).Text) Then
                             If curTreeText = "" Then
                                 curTreeText = StanView.Items(y).Text + m_oSettings.DEL3 + StanView.Items(y).Tag.ToString
                             Else
