@@ -143,12 +143,14 @@ Partial Public Class frmStandards
     ''' <summary>
     ''' chkNode returns False on a match, so this inverts it. True means the name already exists,
     ''' e.g. "math" when a node "MATH" exists. Categories and standards share one namespace, and
-    ''' only TopNode and its descendants are searched.
+    ''' every root node and its descendants are searched.
     ''' </summary>
     Private Function CheckContains(ByVal sT As String) As Boolean
-        Dim bResult As Boolean
+        Dim bResult As Boolean = True
 
-        bResult = chkNode(tvwStans.TopNode, sT)
+        For Each oRoot As TreeNode In tvwStans.Nodes
+            bResult = bResult And chkNode(oRoot, sT)
+        Next
         If bResult = True Then
             Return False
         Else
@@ -479,7 +481,7 @@ Partial Public Class frmStandards
 
         ' This runs whether or not the save prompt was answered Yes; it applies the current
         ' StanView list to the presentation or slide picked in cbxSldLst.
-        If cbxSldLst.SelectedItem.Equals("") = False Then
+        If cbxSldLst.SelectedItem IsNot Nothing AndAlso cbxSldLst.SelectedItem.Equals("") = False Then
             If cbxSldLst.SelectedItem.Equals(DISPLAYTEXT("Standards-Presentation")) = True Then
                 Try
                     PPApp.ActivePresentation.Tags.Delete("TPStandards")
@@ -504,10 +506,9 @@ Partial Public Class frmStandards
                     End Try
 
                     For intCount As Integer = 0 To StanView.Items.Count - 1
-                        ' This is a substring test: a standard already counts as present if its
-                        ' text appears anywhere in the slide's existing tag, including inside a
-                        ' longer name.
-                        If sETan.IndexOf(StanView.Items(intCount).Text) < 0 Then
+                        ' A standard already counts as present only if its text matches the name
+                        ' (the part before DEL3) of a whole entry of the slide's existing tag.
+                        If Not SlideHasStandard(sETan, StanView.Items(intCount).Text) Then
                             sSTan = sSTan & m_oSettings.DEL1 & StanView.Items(intCount).Text
                         End If
                     Next
