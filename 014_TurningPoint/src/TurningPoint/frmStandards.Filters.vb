@@ -47,6 +47,7 @@ Partial Public Class frmStandards
         ' While the topic list is rebuilt, bStartTop blocks the cboTopic handler. It is cleared
         ' before index 0 is selected, so that selection loads the subjects.
         bStartTop = True
+        Try
 
         'Display Topics for the selected State
         Dim filePaths As String() = IO.Directory.GetFiles(DefStands)
@@ -104,7 +105,9 @@ Partial Public Class frmStandards
         Next
 
         cboTopic.EndUpdate()
-        bStartTop = False
+        Finally
+            bStartTop = False
+        End Try
         'Select the First Topic in the Combo
         Try
             ' On an empty topic list, this throws and is swallowed, so nothing is selected.
@@ -270,6 +273,7 @@ Partial Public Class frmStandards
         ' already in progress.
         If bStartSub = True Or cboSubject.SelectedItem = "" Then Exit Sub
         bStartSub = True
+        Try
         'Find the Grades to show in cboGrade
         If IO.File.Exists(sStateFiles(cboSubject.SelectedIndex)) Then
             oDoc.Load(sStateFiles(cboSubject.SelectedIndex))
@@ -294,7 +298,9 @@ Partial Public Class frmStandards
             End Try
         End If
 
-        bStartSub = False
+        Finally
+            bStartSub = False
+        End Try
     End Sub
 
     Private Sub cboTopic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboTopic.SelectedIndexChanged
@@ -308,6 +314,7 @@ Partial Public Class frmStandards
         If bStartTop = True Or cboTopic.SelectedItem = "" Then Exit Sub
         ' This keeps the cboSubject handler from loading while the items are cleared and added.
         bStartSub = True
+        Try
 
         'Look for Subjects/Grades matching the selected Type/Topic
         cboSubject.BeginUpdate()
@@ -323,7 +330,7 @@ Partial Public Class frmStandards
                     'Pull out the Subject/Grade
                     sTitleGr = ExtractSubject(oDoc.DocumentElement) & " " & ExtractYear(oDoc.DocumentElement)
                     'Add it to the Subject combo along with its file path
-                    If sTitleGr <> "" Then
+                    If sTitleGr.Trim <> "" Then
                         sStateFiles.Add(oTL.oFiles(i))
                         cboSubject.Items.Add(sTitleGr)
                     End If
@@ -332,7 +339,9 @@ Partial Public Class frmStandards
         End If
         cboSubject.EndUpdate()
 
-        bStartSub = False
+        Finally
+            bStartSub = False
+        End Try
         'Select the First Subject in the Combo
         'This will cause the cboSubject_SelectedIndexChanged subroutine to be called which will find and display the appropriate grades
         Try
