@@ -47,6 +47,7 @@ Public Class frmTPInfo
     Private Sub btnFeedback_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFeedback.Click
         Dim dlg As New frmUserFeedback(False)
         dlg.ShowDialog()
+        dlg.Dispose()
         dlg = Nothing
     End Sub
 End Class
