@@ -46,6 +46,7 @@ Public Class frmTurningTalk
         'First time? - traverse through link list - you could also hard code a list.
         For i As Integer = 0 To wbTTown.Document.Links.Count - 1
             'Assign the OnClick Property of each Link
+            wbTTown.Document.Links(i).DetachEventHandler("onclick", New EventHandler(AddressOf LinkClick))
             wbTTown.Document.Links(i).AttachEventHandler("onclick", New EventHandler(AddressOf LinkClick))
         Next
     End Sub
