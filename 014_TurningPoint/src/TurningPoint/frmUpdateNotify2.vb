@@ -339,7 +339,7 @@ Partial Public Class frmUpdateNotify2
 
 
         Catch ex As Exception
-
+            DisplayUpdateError()
         End Try
     End Sub
 
