@@ -109,6 +109,7 @@ Public Class frmUserFeedback
                 Exit Sub
             End Try
         Else
+            m_oMail.To.Clear()
             m_oMail.To.Add("feedback@vendor.example")
         End If
 
@@ -146,6 +147,7 @@ Public Class frmUserFeedback
             ' On failure the message, fields and attachments are kept so the user can try again.
             TPMessageBox(DISPLAYTEXT("USERFEEDBACK - FailedSend"), "TurningPoint", _
                MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
+            oSMTP.Dispose()
             oSMTP = Nothing
             Exit Sub
         End Try
@@ -153,7 +155,10 @@ Public Class frmUserFeedback
 
         If m_bSendSession Then 'ground work for changes related to QP-784
             ' A new message drops the sent attachments, and txtFiles is cleared with it so the
-            ' list and the message stay in step.
+            ' list and the message stay in step. Its attachments are disposed one by one, since
+            ' Mono's MailMessage.Dispose leaves their file streams open.
+            ReleaseAttachments()
+            m_oMail.Dispose()
             m_oMail = New System.Net.Mail.MailMessage()
             txtTo.Clear()
             txtFrom.Clear()
@@ -166,6 +171,7 @@ Public Class frmUserFeedback
             Me.Close()
         End If
 
+        oSMTP.Dispose()
         oSMTP = Nothing
 
     End Sub
@@ -237,6 +243,9 @@ Public Class frmUserFeedback
             m_oResponseDevices.UpdateRDSettings()
         End If
 
+        ReleaseAttachments()
+        txtFiles.Clear()
+
     End Sub
 
     Private Sub frmUserFeedback_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -273,8 +282,15 @@ Public Class frmUserFeedback
 
     Private Sub mnuClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuClear.Click
         ' Attachments and their listed names are cleared together so they never disagree.
-        m_oMail.Attachments.Clear()
+        ReleaseAttachments()
         txtFiles.Clear()
+    End Sub
+
+    Private Sub ReleaseAttachments()
+        For Each oAttach As System.Net.Mail.Attachment In m_oMail.Attachments
+            oAttach.Dispose()
+        Next
+        m_oMail.Attachments.Clear()
     End Sub
 
     Private Sub mnuAttachSessions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuAttachSessions.Click
