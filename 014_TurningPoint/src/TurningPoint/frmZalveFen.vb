@@ -143,8 +143,8 @@ Public Class frmZalveFen
 
             Catch ex As Exception
                 Dim sXML As String = ""
-                sXML = "<tplogin><ZalveFen><server>" & txtServer.Text & "</server><username>" & _
-                    txtUsername.Text & "</username></ZalveFen></tplogin>"
+                sXML = "<tplogin><ZalveFen><server>" & System.Security.SecurityElement.Escape(txtServer.Text) & "</server><username>" & _
+                    System.Security.SecurityElement.Escape(txtUsername.Text) & "</username></ZalveFen></tplogin>"
                 oXdoc.LoadXml(sXML)
                 Dim oWriter As New System.Xml.XmlTextWriter(sSettingsFile, Nothing)
                 oWriter.Formatting = Xml.Formatting.None
@@ -220,7 +220,8 @@ Public Class frmZalveFen
                 Else
                     cboAssessment.Text = saAssessment(2)
                 End If
-           
+            Else
+                lblWarning.Text = DISPLAYTEXT("VntPnt-Error")
             End If
 
 
@@ -534,9 +535,9 @@ Public Class frmZalveFen
                 cboSession.SelectedIndex = 0
             End If
 
+        Else
+            btnNext.Enabled = True
         End If
-
-        btnNext.Enabled = True
 
     End Sub
 
