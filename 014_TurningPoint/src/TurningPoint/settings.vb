@@ -648,11 +648,12 @@ Class Settings
                             IntegrationSettings.SaveLMSInfo = CBool(nodeXML.InnerText)
 
                     End Select
-                    ' Every element, recognised or not, is also stored as a tag on the active
-                    ' presentation with its raw text. An element whose value failed to convert
+                    ' Every element apart from presentervpadpassword, recognised or not, is also
+                    ' stored as a tag on the active presentation with its raw text. An element
+                    ' whose value failed to convert
                     ' never reaches this point. Presentations.Count is checked first so
                     ' ActivePresentation is not read while nothing is open.
-                    If Not PPApp Is Nothing AndAlso PPApp.Presentations.Count > 0 Then
+                    If Not PPApp Is Nothing AndAlso PPApp.Presentations.Count > 0 AndAlso nodeXML.Name <> "presentervpadpassword" Then
                         If Not PPApp.ActivePresentation Is Nothing Then
                             PPApp.ActivePresentation.Tags.Add(nodeXML.Name, nodeXML.InnerText)
                         End If
@@ -691,8 +692,8 @@ Class Settings
 
             ' Elements are written in a different order from the cases in GetSettings. The reader
             ' does not depend on order, apart from tpsavepath calling SetPath the moment it is
-            ' read. The reader also accepts silentsave, rdpresenterid and rdpresentercommands,
-            ' which are not among the elements written here.
+            ' read. The reader also accepts rdpresenterid and customraceimagepath, which are not
+            ' among the elements written here.
             Dim nodeNew = docXML.CreateElement("bullettype")
             nodeNew.InnerText = PresentationSettings.AnswerBulletType
             nodeRoot.AppendChild(nodeNew)
@@ -1089,6 +1090,23 @@ Class Settings
 
             nodeNew = docXML.CreateElement("lmssavelmsinfo")
             nodeNew.InnerText = TPAppSettings.IntegrationSettings.SaveLMSInfo
+            nodeRoot.AppendChild(nodeNew)
+
+            ' The presenter window (frmPresenter) keeps its keys and presenter ID in its own
+            ' rdpresentercommands element (commands as text, ID as attribute): carried over.
+            If File.Exists(APPDATA + "\settings.xml") Then
+                Try
+                    Dim docOld As New XmlDocument
+                    docOld.XmlResolver = Nothing
+                    docOld.Load(APPDATA + "\settings.xml")
+                    Dim nodeOld = docOld.SelectSingleNode("settings/rdpresentercommands")
+                    If Not nodeOld Is Nothing Then nodeRoot.AppendChild(docXML.ImportNode(nodeOld, True))
+                Catch ex As Exception
+                End Try
+            End If
+
+            nodeNew = docXML.CreateElement("silentsave")
+            nodeNew.InnerText = PresentationSettings.SilentSave
             nodeRoot.AppendChild(nodeNew)
 
             nodeNew = docXML.CreateElement("fibdisplaykeywords")
