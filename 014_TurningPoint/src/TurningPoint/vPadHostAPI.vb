@@ -56,7 +56,7 @@ Public Class vPadHostAPI
         Public sb As New StringBuilder
     End Class
     Private Shared data As String = Nothing
-    Private Shared allDone As New ManualResetEvent(False)
+    Private allDone As New ManualResetEvent(False)
     Private Shared LBytesSent As Integer = 0
     Private Class ClientHandler
         Public ClientSocket As Socket
@@ -92,12 +92,18 @@ Public Class vPadHostAPI
                 Do While ContinueProcess ' When we should no longer continue, this loop will be exited
                     ' end this thread gracefully.
 
-                    ns = New NetworkStream(ClientSocket, False)
-                    ' A VB array bound is the last index, so this allocates ReceiveBufferSize + 1
-                    ' bytes, and Read fills at most ReceiveBufferSize of them.
-                    ReDim bData(ClientSocket.ReceiveBufferSize)
+                    Dim bAvail As Boolean = False
+                    Try
+                        ns = New NetworkStream(ClientSocket, False)
+                        ' A VB array bound is the last index, so this allocates ReceiveBufferSize + 1
+                        ' bytes, and Read fills at most ReceiveBufferSize of them.
+                        ReDim bData(ClientSocket.ReceiveBufferSize)
+                        bAvail = ns.DataAvailable
+                    Catch ex As Exception
+                        Exit Do
+                    End Try
 
-                    If ns.DataAvailable Then ' Only attempt to read when data is available
+                    If bAvail Then ' Only attempt to read when data is available
 
 
                         Try ' Since we are in a secondary thread (we dont care if we block), we can be lazy here
@@ -131,8 +137,7 @@ Public Class vPadHostAPI
                                 ' Fire the event
                                 sClass.FireOnDataInEvent(DIE)
                             End If
-                        Catch ex As IO.IOException
-                        Catch ex As SocketException
+                        Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is SocketException
                             disCon = True
                             Dim DE As New DisconnectedEventArgs
                             DE.connectionId = iConnID
@@ -145,8 +150,11 @@ Public Class vPadHostAPI
                     Else ' If no data is available, then we have to test to 
                         ' see if we are still alive, so we write
                         Try
-                            ' When no data is waiting, a write of zero bytes serves as a liveness
-                            ' probe. Any exception from it is treated as a lost connection.
+                            ' When no data is waiting, a read poll and a write of zero bytes serve
+                            ' as a liveness probe. Any exception from them is treated as a lost connection.
+                            If ClientSocket.Poll(0, SelectMode.SelectRead) AndAlso ClientSocket.Available = 0 Then
+                                Throw New IO.IOException("Connection closed")
+                            End If
                             ns.Write(System.Text.Encoding.ASCII.GetBytes(""), _
                             0, _
                             System.Text.Encoding.ASCII.GetBytes("").Length)
@@ -304,7 +312,7 @@ Public Class vPadHostAPI
     WriteOnly Property DataToSendB(ByVal connectionId As Integer) As Byte()
         Set(ByVal Value As Byte())
             ' Send a byte array
-            Send(connectionId, System.Text.ASCIIEncoding.ASCII.GetString(Value))
+            Send(connectionId, Value)
         End Set
     End Property
     ''' <summary>
@@ -405,7 +413,7 @@ Public Class vPadHostAPI
                 If c.iConnID = connectionId Then
                     Dim s As String
                     s = c.ClientSocket.RemoteEndPoint().ToString
-                    Return s.Substring(0, s.IndexOf(":"))
+                    Return CType(c.ClientSocket.RemoteEndPoint(), IPEndPoint).Address.ToString
                 End If
             Next
 
@@ -420,7 +428,7 @@ Public Class vPadHostAPI
                 If c.iConnID = connectionId Then
                     Dim s As String
                     s = c.ClientSocket.RemoteEndPoint().ToString
-                    s = s.Substring(s.IndexOf(":") + 1)
+                    s = s.Substring(s.LastIndexOf(":") + 1)
                     Return Integer.Parse(s)
                 End If
             Next
@@ -470,10 +478,11 @@ Public Class vPadHostAPI
     End Sub
     Public Sub Send(ByVal connectionId As Integer, ByVal data() As Byte)
         Dim i As Integer
-        For i = 0 To ClientSockets.Count - 1
-            Dim c As ClientHandler = ClientSockets(i)
+        Dim list As ArrayList = ClientList()
+        For i = 0 To list.Count - 1
+            Dim c As ClientHandler = list(i)
             If c.iConnID = connectionId Then
-                Send(c.ClientSocket, System.Text.ASCIIEncoding.ASCII.GetString(data))
+                SendBytes(c.ClientSocket, data)
                 Exit Sub
             End If
         Next
@@ -481,8 +490,9 @@ Public Class vPadHostAPI
     Public Sub Send(ByVal connectionId As Integer, ByVal data As String)
         ' This will send a string of data to a client
         Dim i As Integer
-        For i = 0 To ClientSockets.Count - 1
-            Dim c As ClientHandler = ClientSockets(i)
+        Dim list As ArrayList = ClientList()
+        For i = 0 To list.Count - 1
+            Dim c As ClientHandler = list(i)
             If c.iConnID = connectionId Then
                 Send(c.ClientSocket, data)
                 Exit Sub
@@ -502,8 +512,9 @@ Public Class vPadHostAPI
     ''' </summary>
     Public Sub Shutdown()
         Dim i As Integer
-        For i = 0 To ClientSockets.Count - 1
-            Dim c As ClientHandler = ClientSockets(i)
+        Dim list As ArrayList = ClientList()
+        For i = 0 To list.Count - 1
+            Dim c As ClientHandler = list(i)
             If c.Alive Then
                 c.StopSock()
             End If
@@ -648,6 +659,11 @@ Public Class vPadHostAPI
             New AsyncCallback(AddressOf SendCallback), handler)
 
     End Sub
+    Private Shared Sub SendBytes(ByVal handler As Socket, ByVal byteData() As Byte)
+        LBytesSent = byteData.Length
+        handler.BeginSend(byteData, 0, byteData.Length, 0, _
+            New AsyncCallback(AddressOf SendCallback), handler)
+    End Sub
     Private Shared Sub SendCallback(ByVal ar As IAsyncResult)
         Try
             ' retrieve the socket from the state object
@@ -671,6 +687,7 @@ Public Class vPadHostAPI
             m_bWork = False ' variable that says to stop the thread
             ' Close the server out and take down the listener
             allDone.Set()
+            m_sHost.Close()
             ' Joined, Closed anywhere in your application, will set off an exception
 
             ThreadListener.Join() ' Force the thread to halt
@@ -688,11 +705,13 @@ Public Class vPadHostAPI
     ' Thread that will reclaim ClientHandlers whose dead
     Private Sub Reclaim()
         Dim i As Integer
+        Dim list As ArrayList
         Do While ContinueReclaim
-            ' The list is walked backwards so that Remove does not shift entries that have not
-            ' been visited yet.
-            For i = ClientSockets.Count - 1 To 0 Step -1
-                Dim c As ClientHandler = ClientSockets(i)
+            ' The list is walked backwards over a copy taken under the lock, so handlers added
+            ' meanwhile are not visited until the next pass.
+            list = ClientList()
+            For i = list.Count - 1 To 0 Step -1
+                Dim c As ClientHandler = list(i)
                 ' A handler counts as dead once its thread has ended. disCon prevents a second
                 ' OnDisconnected when Process or Shutdown has already raised one.
                 If Not c.Alive Then ' Client has died, so dipose
@@ -707,13 +726,21 @@ Public Class vPadHostAPI
                         RaiseEvent OnDisconnected(DE)
                     End If
 
-                    ClientSockets.Remove(c)
+                    SyncLock ClientSockets.SyncRoot
+                        ClientSockets.Remove(c)
+                    End SyncLock
 
                 End If
             Next
             Thread.Sleep(200)
         Loop
     End Sub
+
+    Private Function ClientList() As ArrayList
+        SyncLock ClientSockets.SyncRoot
+            Return New ArrayList(ClientSockets)
+        End SyncLock
+    End Function
 
     Private Sub FireOnDataInEvent(ByVal e As DataInEventArgs)
         RaiseEvent OnDataIn(e)
@@ -801,12 +828,14 @@ Public Class vPadHostAPI
             ' The id is taken from iCounter before it is incremented. Ids start at 1 and are never
             ' reused, including across StartListening restarts, because iCounter is not reset
             ' there.
-            ClientSockets.Add(New ClientHandler(accSock, Me, iCounter))
-            ClientSockets(ClientSockets.Count - 1).Start() 'Start the thread off to serve the request
+            SyncLock ClientSockets.SyncRoot
+                ClientSockets.Add(New ClientHandler(accSock, Me, iCounter))
+                ClientSockets(ClientSockets.Count - 1).Start() 'Start the thread off to serve the request
+            End SyncLock
 
             Dim CE As New ConnectedEventArgs
             CE.connectionId = iCounter
-            CE.description = "0K"
+            CE.description = "OK"
             CE.statusCode = 0
 
             iCounter = iCounter + 1
