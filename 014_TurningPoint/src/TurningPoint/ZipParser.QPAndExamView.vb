@@ -54,7 +54,7 @@ Partial Public Class ZipParser
 					Else
 						oPres = PPApp.Presentations.Add(Core.MsoTriState.msoTrue)
 					End If
-					If PPApp.ActiveWindow.ViewType = PPT.PpViewType.ppViewNormal Then PPApp.ActiveWindow.ViewType = PPT.PpViewType.ppViewNormal
+					If PPApp.ActiveWindow.ViewType <> PPT.PpViewType.ppViewNormal Then PPApp.ActiveWindow.ViewType = PPT.PpViewType.ppViewNormal
 					oPres.Tags.Add("SessionID", SessionID)
 
 					'Get the current font
@@ -135,6 +135,8 @@ Partial Public Class ZipParser
 			' success it is left False before Exit Sub, which still runs Finally.
 			m_bDone = True
 		Catch ex As Exception
+			m_bDone = True
+			TPMessageBox(DISPLAYTEXT.Item("RandomError"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
 		Finally
 			' An empty file name means the dialog was cancelled; Exit Sub still runs this block,
 			' so the progress wait is skipped then.
@@ -164,11 +166,11 @@ Partial Public Class ZipParser
 	''' QuesImages, prefixed with path when one is given.
 	''' </summary>
 	Public Sub FindQuestionImages(ByRef slide As TPSlide, Optional ByVal path As String = "")
-		Dim iStartPos As Integer = -1, iEndPos As Integer = -1
+		Dim iStartPos As Integer = -1, iEndPos As Integer = -1, iNext As Integer = 0
 		Dim sTemp As String = ""
 
-		Do While slide.QuesText.Contains("<img")
-			iStartPos = slide.QuesText.IndexOf("<img")
+		Do While slide.QuesText.IndexOf("<img", iNext) >= 0
+			iStartPos = slide.QuesText.IndexOf("<img", iNext)
 			iEndPos = slide.QuesText.IndexOf(">", iStartPos)
 			sTemp = slide.QuesText.Substring(iStartPos, iEndPos - iStartPos + 1)
 			If sTemp.Contains("http:") = False Then
@@ -186,12 +188,15 @@ Partial Public Class ZipParser
 					' path\pic\a.gif.
 					slide.QuesImages.Add(path & "\" & sTemp.Replace("/", "\"))
 				End If
+			Else
+				iNext = iEndPos + 1
 			End If
 		Loop
 		' Contains and IndexOf are case-sensitive, so upper-case tags need their own pass; mixed
 		' case such as <Img is matched by neither.
-		Do While slide.QuesText.Contains("<IMG")
-			iStartPos = slide.QuesText.IndexOf("<IMG")
+		iNext = 0
+		Do While slide.QuesText.IndexOf("<IMG", iNext) >= 0
+			iStartPos = slide.QuesText.IndexOf("<IMG", iNext)
 			iEndPos = slide.QuesText.IndexOf(">", iStartPos)
 			sTemp = slide.QuesText.Substring(iStartPos, iEndPos - iStartPos + 1)
 			If sTemp.Contains("http:") = False Then
@@ -205,6 +210,8 @@ Partial Public Class ZipParser
 				Else
 					slide.QuesImages.Add(path & "\" & sTemp.Replace("/", "\"))
 				End If
+			Else
+				iNext = iEndPos + 1
 			End If
 		Loop
 	End Sub
@@ -487,9 +494,9 @@ NewRespCondFinished:
 				If oNode2.ChildNodes.Count > 0 Then
 					ParseRecursiveQTI(oNode2)
 				Else
-					' A childless node that is not an item ends the scan of this level, so its
-					' later siblings are not visited.
-					Exit For
+					' A childless node that is not an item is skipped, and its later siblings
+					' are still visited.
+					Continue For
 				End If
 			End If
 		Next
