@@ -60,6 +60,10 @@ Public Class TPUpdaterTests
         Thread.Sleep(1500)
     End Sub
 
+    Private Shared Sub WaitForWindow(windowName As String)
+        Run("sh", "-c ""for i in $(seq 40); do xdotool search --name '^" & windowName & "$' >/dev/null && break; sleep 0.5; done""").WaitForExit(30000)
+    End Sub
+
     <Fact>
     Public Sub InstallsWritesAddinKeyAndStartsLauncher()
         Registry.CurrentUser.DeleteSubKeyTree(AddinKey, False)
@@ -115,6 +119,7 @@ Public Class TPUpdaterTests
         Dim p As Process = StartUpdater()
         Try
             Click("Cancel")
+            WaitForWindow("No")
             ppt.Kill()
             ppt.WaitForExit()
             ' The detect timer ticks every 100 ms; the confirmation stays open past many ticks.
