@@ -221,6 +221,7 @@ Public Class frmPartMerge
         Dim sDup As String
         Dim sFirst As String
 
+        Try
 
         ' UBound of 0 means exactly one file was picked.
         If UBound(files) = 0 Then
@@ -261,10 +262,13 @@ Public Class frmPartMerge
                 lvSessions.Items(iCounter).Selected = False
             End If
         Next iCounter
-
-        Cursor = Cursors.Default
-        Application.DoEvents()
-        m_bHold = False
+        Catch ex As Exception
+            TPMessageBox(ex.Message, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        Finally
+            Cursor = Cursors.Default
+            Application.DoEvents()
+            m_bHold = False
+        End Try
 
     End Sub
 #Region "Merge Functions"
