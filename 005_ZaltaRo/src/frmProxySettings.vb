@@ -72,9 +72,9 @@ Public Class frmProxySettings
                                 strConvert = VellaRiaOther.DES.Decrypt(ndSettings.GetAttribute("auth"))
                                 chkAuth.Checked = True
                                 UsrPwdDomain = Split(strConvert, "||") 'divvy up the credentials
-                                txtuser.Text = UsrPwdDomain(0)
-                                txtpass.Text = UsrPwdDomain(1)
-                                txtdomain.Text = UsrPwdDomain(2)
+                                If UsrPwdDomain.Length > 0 Then txtuser.Text = UsrPwdDomain(0)
+                                If UsrPwdDomain.Length > 1 Then txtpass.Text = UsrPwdDomain(1)
+                                If UsrPwdDomain.Length > 2 Then txtdomain.Text = UsrPwdDomain(2)
                             Else
                                 chkAuth.Checked = False
                             End If
@@ -105,9 +105,9 @@ Public Class frmProxySettings
                 strConvert = VellaRiaOther.DES.Decrypt(VellaRiaOther.m_ProxyInfo.gAuth)
                 chkAuth.Checked = True
                 UsrPwdDomain = Split(strConvert, "||") 'divvy up the credentials
-                txtuser.Text = UsrPwdDomain(0)
-                txtpass.Text = UsrPwdDomain(1)
-                txtdomain.Text = UsrPwdDomain(2)
+                If UsrPwdDomain.Length > 0 Then txtuser.Text = UsrPwdDomain(0)
+                If UsrPwdDomain.Length > 1 Then txtpass.Text = UsrPwdDomain(1)
+                If UsrPwdDomain.Length > 2 Then txtdomain.Text = UsrPwdDomain(2)
             End If
         End If
 
