@@ -368,7 +368,7 @@ Namespace TurningPoint
 
             Catch ex As Exception
                 Dim docString As String = ""
-                docString = "<tplogin><TPEM><ip>" & server.Text & "</ip></TPEM></tplogin>"
+                docString = "<tplogin><TPEM><ip>" & System.Security.SecurityElement.Escape(server.Text) & "</ip></TPEM></tplogin>"
                 xmlDoc.LoadXml(docString)
 
                 Dim textWriter As New XmlTextWriter(sLogIn, Nothing)
