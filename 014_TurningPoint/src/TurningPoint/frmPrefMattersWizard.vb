@@ -364,9 +364,8 @@ Public Class frmPrefMattersWizard
 
                 Dim sXML As String = ""
                 ' If loginfo.xml is missing or cannot be loaded, the file is rebuilt holding only
-                ' this node, so any other entries are lost. Server text containing "<" or "&"
-                ' makes LoadXml throw, which ends in the outer Catch message.
-                sXML = "<tplogin>" & "<" & nodeName & ">" & "<ip>" & server.Text & "</ip></" & nodeName & "></tplogin>"
+                ' this node, so any other entries are lost.
+                sXML = "<tplogin>" & "<" & nodeName & ">" & "<ip>" & System.Security.SecurityElement.Escape(server.Text) & "</ip></" & nodeName & "></tplogin>"
                 xDoc.LoadXml(sXML)
                 Dim myXmlTextWriter As XmlTextWriter
                 myXmlTextWriter = New XmlTextWriter(path, Nothing)
