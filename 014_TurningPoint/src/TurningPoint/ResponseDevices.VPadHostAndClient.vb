@@ -132,14 +132,17 @@ Partial Public Class ResponseDevices
 
                     'ok, here we are no longer in acceptcallback, to start receiving data
 
-                    ClientSockets.Add(sBar)
                     ' Start the handler before raising OnConnected, so its receive thread and
-                    ' keep-alive clock are already running when listeners learn the id.
-                    sBar.Start()
+                    ' keep-alive clock are already running when listeners learn the id. Reclaim
+                    ' takes the same lock, so it never sees the handler before it has started.
+                    SyncLock ClientSockets.SyncRoot
+                        ClientSockets.Add(sBar)
+                        sBar.Start()
+                    End SyncLock
 
                     Dim oArg As New ConnectedEventArgs
                     oArg.connectionId = iConnectionID
-                    oArg.description = "0K"
+                    oArg.description = "OK"
                     oArg.statusCode = 0
 
                     ' bIdFromCounter is True only when the id came from iCounter, so iCounter moves
@@ -292,10 +295,13 @@ Partial Public Class ResponseDevices
         Private Sub Reclaim()
 
             Dim ix As Integer
+            Dim list As ArrayList
             While ContinueReclaim
-                ' Backwards walk so Remove does not skip the entry after a removed one.
-                For ix = ClientSockets.Count - 1 To 0 Step -1
-                    Dim cc As ClientHandler = ClientSockets(ix)
+                ' Backwards walk over a copy taken under the lock; handlers added meanwhile are
+                ' visited on the next pass.
+                list = ClientList()
+                For ix = list.Count - 1 To 0 Step -1
+                    Dim cc As ClientHandler = list(ix)
                     If Not cc.Alive Then
                         If Not cc.disCon Then
                             Dim oReturn As New DisconnectedEventArgs
@@ -305,13 +311,21 @@ Partial Public Class ResponseDevices
                             RaiseEvent OnDisconnected(oReturn)
                             oFreedConnIds.Add(cc.iConnID)
                         End If
-                        ClientSockets.Remove(cc)
+                        SyncLock ClientSockets.SyncRoot
+                            ClientSockets.Remove(cc)
+                        End SyncLock
                     End If
                 Next
                 Threading.Thread.Sleep(200)
             End While
 
         End Sub
+
+        Private Function ClientList() As ArrayList
+            SyncLock ClientSockets.SyncRoot
+                Return New ArrayList(ClientSockets)
+            End SyncLock
+        End Function
 
 #Region "A C T I V E   E V E N T S"
 
@@ -485,8 +499,15 @@ Partial Public Class ResponseDevices
                     While ContinueProcess
                         ' Upper-bound sizing gives ReceiveBufferSize + 1 bytes. Only the first
                         ' iNumRead bytes come from a read, and only they go out as textB.
-                        data = New Byte(ClientSocket.ReceiveBufferSize) {}
-                        If ns.DataAvailable Then 'alive
+                        Dim bAvail As Boolean = False
+                        Try
+                            data = New Byte(ClientSocket.ReceiveBufferSize) {}
+                            bAvail = ns.DataAvailable
+                        Catch ex As Exception
+                            ' The socket was closed (Disconnect, a restart) while the loop ran.
+                            Exit While
+                        End Try
+                        If bAvail Then 'alive
                             dtLastRead = Now 'just to monitor disconnects
                             bWaitingForPing = False
                             Try
