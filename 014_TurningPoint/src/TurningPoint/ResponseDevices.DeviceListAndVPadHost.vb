@@ -448,7 +448,7 @@ Partial Public Class ResponseDevices
         Private bKeepAlive As Boolean = False
         Private iCounter As Integer
         Private Shared data As String = Nothing
-        Private Shared allDone As New ManualResetEvent(False)
+        Private allDone As New ManualResetEvent(False)
         Protected oFreedConnIds As ArrayList
         ''' <summary>
         ''' This counter is Shared, so BytesSent totals all instances.
@@ -554,9 +554,7 @@ Partial Public Class ResponseDevices
 
         Public WriteOnly Property DataToSendB(ByVal connectionId As Integer) As Byte()
             Set(ByVal value() As Byte)
-                ' The bytes are decoded as UTF-8 before sending, so invalid UTF-8 sequences do not
-                ' pass through unchanged.
-                Send(connectionId, System.Text.Encoding.UTF8.GetString(value))
+                Send(connectionId, value)
             End Set
         End Property
 
@@ -741,19 +739,22 @@ Partial Public Class ResponseDevices
 
         Public Sub Send(ByVal connectionId As Integer, ByVal data() As Byte)
             Dim i As Integer
-            For i = 0 To ClientSockets.Count - 1
-                Dim oClientObject As ClientHandler = CType(ClientSockets.Item(i), ClientHandler)
+            Dim list As ArrayList = ClientList()
+            For i = 0 To list.Count - 1
+                Dim oClientObject As ClientHandler = CType(list.Item(i), ClientHandler)
                 If oClientObject.iConnID = connectionId Then
-                    ' Byte data is decoded as UTF-8 and sent through the string overload.
-                    Send(oClientObject.ClientSocket, System.Text.Encoding.UTF8.GetString(data))
+                    ' Byte data is sent as it is.
+                    LBytesSent = data.Length
+                    oClientObject.ClientSocket.BeginSend(data, 0, data.Length, SocketFlags.None, New AsyncCallback(AddressOf SendCallback), oClientObject.ClientSocket)
                     Return
                 End If
             Next
         End Sub
         Public Sub Send(ByVal connectionId As Integer, ByVal data As String)
             Dim i As Integer
-            For i = 0 To ClientSockets.Count - 1
-                Dim oClientObject As ClientHandler = CType(ClientSockets.Item(i), ClientHandler)
+            Dim list As ArrayList = ClientList()
+            For i = 0 To list.Count - 1
+                Dim oClientObject As ClientHandler = CType(list.Item(i), ClientHandler)
                 If oClientObject.iConnID = connectionId Then
                     Send(oClientObject.ClientSocket, data)
                     Return
