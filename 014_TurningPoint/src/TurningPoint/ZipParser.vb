@@ -173,7 +173,7 @@ Partial Public Class ZipParser
                         CreateTemplates(True)
                         'need to check on current view
 
-                        If PPApp.ActiveWindow.ViewType = PpViewType.ppViewNormal Then
+                        If PPApp.ActiveWindow.ViewType <> PpViewType.ppViewNormal Then
                             PPApp.ActiveWindow.ViewType = PpViewType.ppViewNormal
                         End If
 
@@ -399,7 +399,7 @@ Partial Public Class ZipParser
 
 
                     'need to check on current view
-                    If PPApp.ActiveWindow.ViewType = PpViewType.ppViewNormal Then
+                    If PPApp.ActiveWindow.ViewType <> PpViewType.ppViewNormal Then
                         PPApp.ActiveWindow.ViewType = PpViewType.ppViewNormal
                     End If
                     oPres.Tags.Add("SessionID", SessionID)
