@@ -179,7 +179,7 @@ Public Class QTIParser
                 Me.oPres = ControlModule.PPApp.Presentations.Add()
             End If
 
-            If ControlModule.PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal Then
+            If ControlModule.PPApp.ActiveWindow.ViewType <> PowerPoint.PpViewType.ppViewNormal Then
                 ControlModule.PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal
             End If
 
