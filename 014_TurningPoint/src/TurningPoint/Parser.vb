@@ -906,7 +906,7 @@ Public Class Parser
                 ' target presentation is chosen, so that presentation is the one left active.
                 CreateTemplates(True)
 
-                If PPApp.ActiveWindow.ViewType = PpViewType.ppViewNormal Then
+                If PPApp.ActiveWindow.ViewType <> PpViewType.ppViewNormal Then
                     PPApp.ActiveWindow.ViewType = PpViewType.ppViewNormal
                 End If
 
