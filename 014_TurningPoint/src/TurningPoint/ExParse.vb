@@ -305,7 +305,7 @@ Public Class ExParse
             Else
                 oPres = PPApp.Presentations.Add(True)
             End If
-            If PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal Then
+            If PPApp.ActiveWindow.ViewType <> PowerPoint.PpViewType.ppViewNormal Then
                 PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal
             End If
             ofrmProg.lblCaption.Text = DISPLAYTEXT.Item("Parser-ProgressBuild")
@@ -390,7 +390,7 @@ Public Class ExParse
         Else
             oPres = PPApp.Presentations.Add(True)
         End If
-        If PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal Then
+        If PPApp.ActiveWindow.ViewType <> PowerPoint.PpViewType.ppViewNormal Then
             PPApp.ActiveWindow.ViewType = PowerPoint.PpViewType.ppViewNormal
         End If
         ofrmProg.lblCaption.Text = DISPLAYTEXT.Item("Parser-ProgressBuild")
