@@ -95,7 +95,7 @@ Public Class frmRegistration
     End Sub
 
     Private Sub SetToolTips()
-        RegisterToolTip.SetToolTip(btnCycle, DISPLAYTEXT("TT-RegPause"))
+        RegisterToolTip.SetToolTip(btnCycle, DISPLAYTEXT(If(bIsCycling, "TT-RegPause", "TT-RegCycle")))
         RegisterToolTip.SetToolTip(btnForward, DISPLAYTEXT("TT-RegForward"))
         RegisterToolTip.SetToolTip(btnBack, DISPLAYTEXT("TT-RegBack"))
     End Sub
