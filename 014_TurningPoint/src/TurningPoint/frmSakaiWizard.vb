@@ -355,11 +355,9 @@ Public Class frmSakaiWizard
                 ' Reached when the file is missing or unreadable. The file is rewritten with only
                 ' the Sakai entry, so any other entries are lost.
                 Dim xml As String = ""
-                ' The server text is concatenated here without escaping. A "<" or "&" in it makes
-                ' LoadXml throw, which ends in the error message of the outer Catch.
                 xml = "<tplogin>" _
                     & "<Sakai>" _
-                    & "<ip>" & Me.server.Text & "</ip>" _
+                    & "<ip>" & System.Security.SecurityElement.Escape(Me.server.Text) & "</ip>" _
                     & "</Sakai>" _
                     & "</tplogin>"
                 myDoc.LoadXml(xml)
