@@ -1266,6 +1266,7 @@ Public Class frmPrefMattersWizard
         Cursor = Cursors.WaitCursor
         System.Windows.Forms.Application.DoEvents()
 
+        Try
         With OpenFileDialog1
 
             .Title = DISPLAYTEXT.Item("PrefMattersExp-OpenSessDlgTitle")
@@ -1314,22 +1315,25 @@ Public Class frmPrefMattersWizard
         FillSessions()
 
         ' Select newly loaded session in lv
-        For i = 0 To SessionView.Items.Count - 1
+        Dim lv As ListView = CType(IIf(optSessions.Checked, SessionView, BackupView), ListView)
+        For i = 0 To lv.Items.Count - 1
 
             ' The first chosen file is matched by its original name. If CopySession saved it under
             ' a "Copy of" name, nothing is selected.
-            If SessionView.Items(i).Text = sLoadName.Substring(sLoadName.LastIndexOf("\") + 1) Then
-                SessionView.Items(i).Selected = True
+            If lv.Items(i).Text = sLoadName.Substring(sLoadName.LastIndexOf("\") + 1) Then
+                lv.Items(i).Selected = True
                 j = i
             Else
-                SessionView.Items(i).Selected = False
+                lv.Items(i).Selected = False
             End If
 
         Next i
 
+        Finally
         Cursor = Cursors.Default
         System.Windows.Forms.Application.DoEvents()
         m_bOnHold = False
+        End Try
 
     End Sub
 
