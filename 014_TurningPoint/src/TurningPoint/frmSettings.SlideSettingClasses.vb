@@ -29,9 +29,10 @@ Partial Public Class frmSettings
             End Get
             Set(ByVal Value As String)
                 ' Value is a string compared with numbers, so it is converted before the range
-                ' test. Values outside -10000 to 10000 are dropped without a message, and the tag
-                ' keeps its old value.
-                If Value >= -10000 And Value <= 10000 Then
+                ' test. An empty value clears the slide's own value (the presentation default is
+                ' shown again). Text that is not a number and values outside -10000 to 10000 are
+                ' dropped without a message, and the tag keeps its old value.
+                If Value = "" OrElse (IsNumeric(Value) AndAlso Value >= -10000 AndAlso Value <= 10000) Then
                     m_oSelectedSlide.Tags.Add("CorrectPointValue", Value.ToString)
                     ' The answer task pane is synced only when the PowerPoint version number is
                     ' above 11, the settings pane is open, and the pane shows this same slide,
@@ -42,9 +43,9 @@ Partial Public Class frmSettings
                                 If CStr(Value) = "" Then
                                     Value = m_oSettings.PresentationSettings.CorrectPointValue
                                 End If
-                                ' The incorrect value is passed straight from the slide tag, so
-                                ' the pane receives whatever the slide holds for it.
-                                m_oAnsTaskPane.setDefaultValues(Value, m_oSelectedSlide.Tags("IncorrectPointValue"))
+                                ' The incorrect value is read through its property, so an empty
+                                ' slide tag gives the pane the presentation default.
+                                m_oAnsTaskPane.setDefaultValues(Value, IncorrectPointValue)
                             End If
                         End If
                     End If
@@ -62,7 +63,7 @@ Partial Public Class frmSettings
                 End If
             End Get
             Set(ByVal Value As String)
-                If Value >= -10000 And Value <= 10000 Then
+                If Value = "" OrElse (IsNumeric(Value) AndAlso Value >= -10000 AndAlso Value <= 10000) Then
                     m_oSelectedSlide.Tags.Add("IncorrectPointValue", Value.ToString)
                     If Val(PPApp.Version) > 11 Then
                         If m_oAnsTaskPane.m_bSettingsOpened Then
@@ -70,7 +71,7 @@ Partial Public Class frmSettings
                                 If CStr(Value) = "" Then
                                     Value = m_oSettings.PresentationSettings.IncorrectPointValue
                                 End If
-                                m_oAnsTaskPane.setDefaultValues(m_oSelectedSlide.Tags("CorrectPointValue"), Value)
+                                m_oAnsTaskPane.setDefaultValues(CorrectPointValue, Value)
                             End If
                         End If
                     End If
