@@ -317,6 +317,7 @@ Partial Public Class frmSettings
                         oSlide.Tags.Add("ChartColors", Value)
                         Try
                             fusionChart = False
+                            oChart = Nothing
                             ' A missing ChartType tag gives Val("") = 0.
                             [type] = Val(oSlide.Shapes("TPChart").Tags.Item("ChartType"))
                             Select Case [type]
@@ -355,6 +356,12 @@ Partial Public Class frmSettings
                                 oChart.Application.Quit()
                             End If
                         Catch ex As Exception
+                            If Not fusionChart AndAlso oChart IsNot Nothing Then
+                                Try
+                                    oChart.Application.Quit()
+                                Catch
+                                End Try
+                            End If
                         End Try
                     End If
                 Next oSlide
