@@ -223,6 +223,12 @@ Partial Public Class frmSettings
                     End If
                 Catch ex As Exception
                     'chart has not been created yet
+                    If oChart IsNot Nothing Then
+                        Try
+                            oChart.Application.Quit()
+                        Catch
+                        End Try
+                    End If
                 End Try
 
                 ReleaseCOMObjects(oChart)
