@@ -417,7 +417,7 @@ Partial Public Class ToolBarMenus
                             ' value.
                             Slide.Tags.Add("CorrectPointValue", strValue)
                             'update the anstaskpane default CorrectPointValue. 
-                            If Val(PPApp.Version) > 11 Then m_oAnsTaskPane.setDefaultValues(strValue, Slide.Tags("IncorrectPointValue"))
+                            If Val(PPApp.Version) > 11 Then m_oAnsTaskPane.setDefaultValues(strValue, IIf(Slide.Tags("IncorrectPointValue") = "", m_oSettings.PresentationSettings.IncorrectPointValue, Slide.Tags("IncorrectPointValue")))
 
                             i += 1
                         Next
@@ -492,7 +492,7 @@ Partial Public Class ToolBarMenus
                             prg.PBar.Value = i
                             Slide.Tags.Add("IncorrectPointValue", strValue)
                             'update the anstaskpane default IncorrectPointValue.
-                            If Val(PPApp.Version) > 11 Then m_oAnsTaskPane.setDefaultValues(Slide.Tags("CorrectPointValue"), strValue)
+                            If Val(PPApp.Version) > 11 Then m_oAnsTaskPane.setDefaultValues(IIf(Slide.Tags("CorrectPointValue") = "", m_oSettings.PresentationSettings.CorrectPointValue, Slide.Tags("CorrectPointValue")), strValue)
                             i += 1
                         Next
 
