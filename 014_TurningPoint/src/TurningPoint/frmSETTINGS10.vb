@@ -416,7 +416,7 @@ Valid:
                                 oSlide.Tags.Add("ZeroBased", value.ToString)
                                 Try
                                     If value Then
-                                        oSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(1, -1).ParagraphFormat.Bullet.Type = PowerPoint.PpBulletType.ppBulletNumbered
+                                        oSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(1, -1).ParagraphFormat.Bullet.Type = PowerPoint.PpBulletType.ppBulletUnnumbered
                                         oSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat.Bullet.Font.Name = oSlide.Shapes("TPAnswers").TextFrame.TextRange.Font.Name
                                         Dim iNumParas As Integer
                                         For iNumParas = 1 To oSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count
