@@ -535,4 +535,33 @@ Public Class WebPollingTests
             If devices.m_oWebPadHost IsNot Nothing Then devices.m_oWebPadHost.Disconnect()
         End Try
     End Sub
+
+    ''' <summary>Only "ajsmith" has accepted the agreement: "jsmith" signing in is shown it.</summary>
+    <Fact>
+    Public Sub AgreementIsShownToAUserWhoHasNotAcceptedIt()
+        Dim devices As ResponseDevices = Module_("m_oResponseDevices")
+        Dim agreed As String = devices.m_oRDSettings.AgreedUsers
+        Dim shown As Boolean
+        Try
+            devices.m_oRDSettings.AgreedUsers = ";ajsmith"
+            HandlerTests.Drive(Sub() Fx.Host.Press("ResponseWareWeb"),
+                Function()
+                    Dim f As Form = HandlerTests.Dialog("frmRWPoll")
+                    If f Is Nothing Then Return False
+                    CType(HandlerTests.Ctl(f, "btnChangeURL"), Button).PerformClick()
+                    HandlerTests.Ctl(f, "txtURL").Text = Fx.Url.Replace("http://", "")
+                    CType(HandlerTests.Ctl(f, "optAllowGuests"), RadioButton).PerformClick()
+                    HandlerTests.Ctl(f, "txtUserName").Text = "jsmith"
+                    HandlerTests.Ctl(f, "txtPassword").Text = "teach123"
+                    CType(HandlerTests.Ctl(f, "btnLogin"), Button).PerformClick()
+                    shown = HandlerTests.Ctl(f, "pnlAgreement").Visible
+                    CType(HandlerTests.Ctl(f, "btnClose"), Button).PerformClick()
+                    Return True
+                End Function)
+            Assert.True(shown)
+        Finally
+            devices.m_oRDSettings.AgreedUsers = agreed
+            If devices.m_oWebPadHost IsNot Nothing Then devices.m_oWebPadHost.Disconnect()
+        End Try
+    End Sub
 End Class
