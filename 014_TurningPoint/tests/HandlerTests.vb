@@ -286,6 +286,43 @@ Public Class HandlerTests
             File.Delete(gone) : File.Delete(kept)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Real-time registration of the participant list chosen in the participant pane: ten named
+    ''' participants are one page of the grid, so paging stays off (the full last page was added twice).
+    ''' </summary>
+    <Fact>
+    Public Sub RegistrationShowsTenParticipantsOnOnePage()
+        Dim name As String = "reg" & Guid.NewGuid().ToString("N").Substring(0, 6)
+        Dim list As String = Path.Combine(Path.GetTempPath(), name & ".tpl")
+        Dim people = Enumerable.Range(1, 10).Select(Function(i) <participant id=<%= "A1B2D" & i %>><lastname>Last<%= i %></lastname><firstname>First<%= i %></firstname></participant>)
+        Dim doc = <participantlist plistversion="2008">
+                      <headeritems count="3"><item type="field">Device ID</item><item type="field">Last Name</item><item type="field">First Name</item></headeritems>
+                      <participants count="10"><%= people %></participants>
+                  </participantlist>
+        doc.Save(list)
+        Dim paging As Boolean = True
+        Try
+            SessionFileTests.Answering(list, Sub() Host.Execute("press ImportPartList"))
+            Dim pane As String = "pane" & (Host.TaskPanes.Panes.FindLastIndex(Function(p) p.ContentControl.GetType().Name = "PartTaskPane") + 1)
+            Host.Execute("set " & pane & " lstAllLists " & name)
+            Host.Execute("click " & pane & " btnSet")
+            Drive(Sub() Host.Press("RealTimeRegistration"),
+                  Function()
+                      Dim f As Form = Dialog("frmRegistration")
+                      If f Is Nothing Then Return False
+                      paging = Ctl(f, "btnForward").Enabled
+                      f.Close()
+                      Return True
+                  End Function,
+                  Function() AnswerBox("No"))
+        Finally
+            SessionFileTests.Answering("", Sub() Module_("m_oAnsTaskPane").SetPlistToAuto())
+            File.Delete(list)
+            File.Delete(Path.Combine(Module_("m_oSettings").GetPath(9), name & ".tpl"))
+        End Try
+        Assert.False(paging)
+    End Sub
 #End Region
 
 End Class
