@@ -230,6 +230,30 @@ Public Class SessionMgmtTests
     End Sub
 
     <Fact>
+    Public Sub ExtractParticipantListOverAListKeepsItWhenTheSessionHasNone()
+        Dim file As String = Path.Combine(Fx.Out, "kept.tpl")
+        SessionMgmtFixture.WriteList(file)
+        ' Session 1 without its participant list.
+        Dim session As XElement = SessionXml(Fx.Session("1"))
+        session.Element("participantlist").Remove()
+        Using zip As ZipArchive = ZipFile.Open(Fx.Session("nolist"), ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
+                session.Save(w)
+            End Using
+        End Using
+        Drive(Sub() Fx.Host.Execute("press ExPartList"),
+              OnForm("frmSessionMgmt", Sub(f)
+                                           Pick(f, "SessionView", Path.GetFileName(Fx.Session("nolist")))
+                                           CType(Ctl(f, "BtnExtractPartList"), Button).PerformClick()
+                                       End Sub),
+              FileName(file),
+              Function() AnswerBox("OK"), ' replace the file
+              Function() AnswerBox("OK"), ' the session has no participant list
+              OnForm("frmSessionMgmt", Click("btnCancel")))
+        Assert.Equal({"A1B2C3", "A1B2C4", "A1B2C5"}, XElement.Load(file).Descendants("participant").Select(Function(p) p.@id))
+    End Sub
+
+    <Fact>
     Public Sub ExtractPowerPointWritesTheSessionsPresentation()
         ' Each presentation of the session is offered in its own save dialog: deck1.pptx, deck2.pptx ...
         Dim decks As Integer = 0
