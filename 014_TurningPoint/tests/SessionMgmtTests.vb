@@ -347,6 +347,54 @@ Public Class SessionMgmtTests
     End Sub
 
     <Fact>
+    Public Sub LoadSessionIntoTheBackupListSelectsIt()
+        Dim loaded As String = Path.Combine(Fx.Sessions, "Backup", Path.GetFileName(Fx.Session("1")))
+        Dim selected As String() = Nothing
+        Try
+            Drive(Sub() Fx.Host.Execute("press ExSessionXML"),
+                  OnForm("frmSessionMgmt", Sub(f)
+                                               CType(Ctl(f, "optBackup"), RadioButton).PerformClick()
+                                               Dim bar As ToolBar = CType(Ctl(f, "ToolBar5"), ToolBar)
+                                               Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(0)))
+                                           End Sub),
+                  FileName(Fx.Sessions & "\" & Path.GetFileName(loaded)),
+                  OnForm("frmSessionMgmt", Sub(f)
+                                               selected = CType(Ctl(f, "BackupView"), ListView).SelectedItems.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()
+                                               f.Close()
+                                           End Sub, Function(f) f.Cursor Is Cursors.Default))
+            Assert.Equal({Path.GetFileName(loaded)}, selected)
+        Finally
+            IO.File.Delete(loaded)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LoadTwoExportSchemesCopiesBoth()
+        Dim schemes As String = Fx.Sessions.Substring(0, Fx.Sessions.Length - "Sessions".Length) & "Export Schemes"
+        Dim names As String() = {Fx.Name & "-a.tpx", Fx.Name & "-b.tpx"}
+        ' The add-in takes a file's name after the last backslash.
+        Dim folder As String = "/" & Fx.Out.TrimStart("/"c).Replace("/"c, "\"c)
+        For Each n In names
+            IO.File.WriteAllText(Path.Combine(Fx.Out, n), "<exportscheme />")
+        Next
+        Try
+            Drive(Sub() Fx.Host.Execute("press ExportSessionData"),
+                  OnForm("frmSessionMgmt", Sub(f)
+                                               CType(Ctl(f, "ChkUseSchemes"), CheckBox).Checked = True
+                                               Dim bar As ToolBar = CType(Ctl(f, "ToolBar3"), ToolBar)
+                                               Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(0)))
+                                           End Sub),
+                  FileName(String.Join(" ", names.Select(Function(n) """" & folder & "\" & n & """"))),
+                  OnForm("frmSessionMgmt", Sub(f) f.Close()))
+            Assert.All(names, Sub(n) Assert.True(IO.File.Exists(Path.Combine(schemes, n)), n))
+        Finally
+            For Each n In names
+                IO.File.Delete(Path.Combine(schemes, n))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ImportThenDeleteParticipantList()
         Dim list As String = Path.Combine(Fx.Out, Fx.Name & "-import.tpl")
         Dim imported As String = Path.Combine(Fx.Participants, Path.GetFileName(list))
