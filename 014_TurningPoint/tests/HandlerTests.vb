@@ -198,6 +198,62 @@ Public Class HandlerTests
                 Return True
             End Function)
     End Sub
+
+    <Fact>
+    Public Sub SettingsWindowClearedPointValueTakesThePresentationValue()
+        Dim pres As PowerPoint.Presentation = Host.App.ActivePresentation
+        Host.Press("FillInTheBlankSlide")
+        Dim presValue As String = CStr(Module_("m_oSettings").PresentationSettings.CorrectPointValue)
+        Drive(Sub() Host.Press("Settings"),
+            Function()
+                Dim settings As Form = Dialog("frmSettings")
+                If settings Is Nothing Then Return False
+                Try
+                    ' The slide's own value, then the value cleared: the slide goes back to the
+                    ' presentation's.
+                    SelectNode(settings, "F")
+                    Dim row As ListViewItem = ClickRow(settings, "CorrectPointValue")
+                    TypeValue(settings, "50")
+                    Assert.Equal("50", pres.Slides(1).Tags("CorrectPointValue"))
+                    ClickRow(settings, "CorrectPointValue")
+                    TypeValue(settings, "")
+                    Assert.Equal("", pres.Slides(1).Tags("CorrectPointValue"))
+                    Assert.Equal(presValue, row.SubItems(1).Text)
+                Finally
+                    settings.Close()
+                End Try
+                Return True
+            End Function)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsWindowZeroBasedNumbersTheAnswersFromZero()
+        Dim pres As PowerPoint.Presentation = Host.App.ActivePresentation
+        Host.Press("FourAnswer")
+        Dim settings As Form = Nothing
+        Dim combo As ComboBox = Nothing
+        Drive(Sub() Host.Press("Settings"),
+            Function()
+                settings = Dialog("frmSettings")
+                If settings Is Nothing Then Return False
+                SelectNode(settings, "Q")
+                ClickRow(settings, "ZeroBased")
+                combo = CType(Ctl(settings, "SettingCombo1"), ComboBox)
+                combo.SelectedIndex = combo.FindStringExact("True")
+                Return True
+            End Function,
+            Function()
+                ' tmrApply writes the choice once the list has closed.
+                If combo.Visible Then Return False
+                settings.Close()
+                Return True
+            End Function)
+        ' The bullets are the digits 0, 1, ... (symbols), not numbers counted from 1.
+        Dim answers As PowerPoint.TextRange = pres.Slides(1).Shapes("TPAnswers").TextFrame.TextRange
+        Assert.Equal("True", pres.Slides(1).Tags("ZeroBased"))
+        Assert.Equal(PowerPoint.PpBulletType.ppBulletUnnumbered, answers.ParagraphFormat.Bullet.Type)
+        Assert.Equal(AscW("0"), answers.Paragraphs(1).ParagraphFormat.Bullet.Character)
+    End Sub
 #End Region
 
 #Region "Presenter commands"
