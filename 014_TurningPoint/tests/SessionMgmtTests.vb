@@ -317,6 +317,9 @@ Public Class SessionMgmtTests
         End Try
         Assert.Contains("To: teacher@school.example", IO.File.ReadAllText(Path.Combine(mail, "1.eml")))
         Assert.Equal(IO.File.ReadAllBytes(Fx.Session("1")), IO.File.ReadAllBytes(Path.Combine(mail, "1-" & Path.GetFileName(Fx.Session("1")))))
+        ' Once sent, the session file is no longer held open by the mail.
+        Using IO.File.Open(Fx.Session("1"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
     End Sub
 
     <Fact>

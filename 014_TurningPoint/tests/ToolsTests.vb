@@ -120,6 +120,27 @@ Public Class ToolsTests
         End Try
     End Sub
 
+    ''' <summary>A slide's standard whose name only contains the chosen one's does not keep it off that slide.</summary>
+    <Fact>
+    Public Sub StandardsDoneAddsAStandardWhoseNameIsPartOfASlidesStandard()
+        Dim downloaded As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "AlvaTra", "Standards", "WY_Science.xml")
+        Dim settings As Object = Module_("m_oSettings")
+        Dim before As String = "1.a - Cells are enclosed by a membrane and a wall" & settings.DEL3 & "NA"
+        File.Delete(downloaded)
+        Host.Execute("press FourAnswer")
+        Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
+        slide.Tags.Add("TPStandards", before)
+        Try
+            Drive(Sub() Host.Press("Standards"),
+                  Function() Dialog("frmStandards") IsNot Nothing AndAlso Run("click dialog Add/Remove"),
+                  Function() Dialog("StandardsSelection") IsNot Nothing AndAlso Run("click dialog Wyoming", "click dialog Done"),
+                  Function() TopIs("frmStandards") AndAlso Run("set dialog cboState WY - Wyoming", "set dialog tvwStans 1.a - Cells are enclosed by a membrane", "click dialog Add the selected standard", "click dialog Done"))
+            Assert.Equal(before & settings.DEL1 & "1.a - Cells are enclosed by a membrane" & settings.DEL3 & "101", slide.Tags("TPStandards"))
+        Finally
+            File.Delete(downloaded)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub UpdateDownloadedAndInstalledByTPUpdater()
         Dim info As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Northwind Devices", "DraleZa", "Common", "info.xml")
