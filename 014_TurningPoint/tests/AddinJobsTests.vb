@@ -258,6 +258,49 @@ Public Class AddinJobsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub QtiImportReadsTheItemsAfterAnEmptyElement()
+        ' The ribbon's QTI importer, into a new presentation: a package whose assessment opens with
+        ' an empty metadata element before its section.
+        Dim zip As String = Path.Combine(Path.GetTempPath(), "qti" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".zip")
+        Dim manifest = <manifest><resources><resource identifier="RESOURCE1" href="quiz.xml"/></resources></manifest>
+        Dim quiz = <questestinterop>
+                       <assessment title="Colours">
+                           <qtimetadata/>
+                           <section ident="s1">
+                               <item ident="i1">
+                                   <presentation>
+                                       <material><mattext>Which colour is the sky?</mattext></material>
+                                       <response_lid ident="r1" rcardinality="Single">
+                                           <render_choice>
+                                               <response_label ident="a"><material><mattext>Blue</mattext></material></response_label>
+                                               <response_label ident="b"><material><mattext>Red</mattext></material></response_label>
+                                           </render_choice>
+                                       </response_lid>
+                                   </presentation>
+                               </item>
+                           </section>
+                       </assessment>
+                   </questestinterop>
+        Using z As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(zip, IO.Compression.ZipArchiveMode.Create)
+            Using s As Stream = z.CreateEntry("imsmanifest.xml").Open()
+                manifest.Save(s)
+            End Using
+            Using s As Stream = z.CreateEntry("quiz.xml").Open()
+                quiz.Save(s)
+            End Using
+        End Using
+        Dim before As Integer = Host.App.Presentations.Count
+        Try
+            SessionFileTests.Answering(zip, Sub() Host.Execute("press QTIDocument"))
+            Assert.Equal(before + 1, Host.App.Presentations.Count)
+            Assert.Contains("Which colour is the sky?", SavedSlide(1).ToString())
+        Finally
+            If Host.App.Presentations.Count > before Then Pres.Close()
+            File.Delete(zip)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Saves the active presentation, opens the file again (PresentationOpen converts older decks),
     ''' checks the opened one and closes both.

@@ -308,6 +308,34 @@ Public Class HandlerTests
             Host.Execute("show end")
         End Try
     End Sub
+
+    ''' <summary>The presenter window's setup outlives a rewrite of the user's settings file, as every LMS log-in makes.</summary>
+    <Fact>
+    Public Sub PresenterSetupOutlivesASettingsRewrite()
+        Dim presenter As Type = GetType(TurningPoint.Connect).Assembly.GetType("TurningPoint.frmPresenter")
+        Drive(Sub() CType(Activator.CreateInstance(presenter), Form).ShowDialog(),
+              Function()
+                  Dim setup As Form = Dialog("frmPresenter")
+                  If setup Is Nothing Then Return False
+                  Ctl(setup, "txtDeviceID").Text = "1A2B3C"
+                  CType(Ctl(setup, "cboB7"), ComboBox).SelectedItem = Module_("DISPLAYTEXT")("Pres-NextAnim")
+                  CType(Ctl(setup, "btnDone"), Button).PerformClick()
+                  Return True
+              End Function)
+        Module_("m_oSettings").UpdateSettings(False)
+        Drive(Sub() CType(Activator.CreateInstance(presenter), Form).ShowDialog(),
+              Function()
+                  Dim setup As Form = Dialog("frmPresenter")
+                  If setup Is Nothing Then Return False
+                  Try
+                      Assert.Equal("1A2B3C", Ctl(setup, "txtDeviceID").Text)
+                      Assert.Equal(Module_("DISPLAYTEXT")("Pres-NextAnim"), Ctl(setup, "cboB7").Text)
+                  Finally
+                      setup.Close()
+                  End Try
+                  Return True
+              End Function)
+    End Sub
 #End Region
 
 #Region "Session management"

@@ -112,6 +112,31 @@ Public Class PollingJobsTests
             Devices.m_oRDSettings.vPadPortNum = oldPort
         End Try
     End Sub
+
+    ''' <summary>A new vPad port (as the settings window sets it) restarts the host: a connected pad is let go and the new port answers.</summary>
+    <Fact>
+    Public Sub VPadPortChangeLetsAConnectedPadGo()
+        Dim oldPort As String = Devices.m_oRDSettings.vPadPortNum
+        Devices.m_oRDSettings.vPadPortNum = FreePort().ToString()
+        Dim pads As New List(Of Net.Sockets.TcpClient)
+        Try
+            Devices.InitializevPadHost(True)
+            pads.Add(New Net.Sockets.TcpClient("127.0.0.1", CInt(Devices.m_oRDSettings.vPadPortNum)))
+            Say(pads(0), "vp2HELLO_|AA0001_]", "vp2ACCEPT")
+            Dim handler As Object = CType(GetType(ResponseDevices.vPadHostAPI).GetField("ClientSockets", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Devices.m_ovPadHost), ArrayList)(0)
+            Dim thread As Threading.Thread = handler.GetType().GetField("ClientThread").GetValue(handler)
+            Devices.m_oRDSettings.vPadPortNum = FreePort().ToString()
+            Devices.InitializevPadHost(True)
+            Pump(Function() Not thread.IsAlive)
+            Assert.False(thread.IsAlive)
+            pads.Add(New Net.Sockets.TcpClient("127.0.0.1", CInt(Devices.m_oRDSettings.vPadPortNum)))
+            Assert.Contains("vp2ACCEPT", Say(pads(1), "vp2HELLO_|AA0002_]", "vp2ACCEPT"))
+        Finally
+            pads.ForEach(Sub(p) p.Close())
+            Devices.StopListening()
+            Devices.m_oRDSettings.vPadPortNum = oldPort
+        End Try
+    End Sub
 #End Region
 
 #Region "Keyboard and simulated input"
