@@ -81,12 +81,7 @@ Partial Module ControlModule
                         oChart.Application.Update()
                     Catch ex As Exception
                     Finally
-                        If oChart IsNot Nothing Then
-                            Try
-                                oChart.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(oChart)
                     End Try
                     ' Runs whether or not the chart update failed; oChart is Nothing if the shape
                     ' lookup threw.

@@ -363,6 +363,19 @@ Partial Module ControlModule
     End Sub
 
     ''' <summary>
+    ''' Closes the Graph server of a chart opened for editing. Nothing happens when the chart was
+    ''' never opened, and a failing Quit is swallowed.
+    ''' </summary>
+    Public Sub CloseGraph(ByVal oChart As Graph.Chart)
+        If oChart IsNot Nothing Then
+            Try
+                oChart.Application.Quit()
+            Catch
+            End Try
+        End If
+    End Sub
+
+    ''' <summary>
     ''' COM references are released before the module objects are cleared. m_oCurrentShowSlide needs
     ''' PPApp and an active presentation at this point, because reading it fetches the slide.
     ''' </summary>

@@ -213,12 +213,7 @@ Partial Public Class ToolBarMenus
                             graphChart.Application.Update()
                         Catch excp As Exception
                         Finally
-                            If graphChart IsNot Nothing Then
-                                Try
-                                    graphChart.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            CloseGraph(graphChart)
                         End Try
                         ' Outside the Try, so the reference is released even when the update
                         ' failed; graphChart may still be Nothing.
@@ -287,12 +282,7 @@ Partial Public Class ToolBarMenus
                         graphChart.Application.Update()
                     Catch excp As Exception
                     Finally
-                        If graphChart IsNot Nothing Then
-                            Try
-                                graphChart.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(graphChart)
                     End Try
                     ReleaseCOMObjects(graphChart)
                 End If

@@ -93,12 +93,7 @@ Partial Public Class ToolBarMenus
                             oChart1.Application.Update()
                         Catch ex As Exception
                         Finally
-                            If oChart1 IsNot Nothing Then
-                                Try
-                                    oChart1.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            CloseGraph(oChart1)
                         End Try
                         ' Runs after the Try, so it is reached even when opening or updating the
                         ' chart failed.
@@ -164,12 +159,7 @@ Partial Public Class ToolBarMenus
                         oChart1.Application.Update()
                     Catch ex As Exception
                     Finally
-                        If oChart1 IsNot Nothing Then
-                            Try
-                                oChart1.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(oChart1)
                     End Try
                     ReleaseCOMObjects(oChart1)
                 End If
@@ -239,12 +229,7 @@ Partial Public Class ToolBarMenus
                             oChart1.Application.Update()
                         Catch ex As Exception
                         Finally
-                            If oChart1 IsNot Nothing Then
-                                Try
-                                    oChart1.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            CloseGraph(oChart1)
                         End Try
                         ReleaseCOMObjects(oChart1)
                     End If
@@ -299,12 +284,7 @@ Partial Public Class ToolBarMenus
                         oChart1.Application.Update()
                     Catch ex As Exception
                     Finally
-                        If oChart1 IsNot Nothing Then
-                            Try
-                                oChart1.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(oChart1)
                     End Try
                     ReleaseCOMObjects(oChart1)
                 End If

@@ -126,12 +126,7 @@ Partial Public Class ToolBarMenus
                         Catch ex As Exception
 
                         Finally
-                            If oChart IsNot Nothing Then
-                                Try
-                                    oChart.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            CloseGraph(oChart)
                         End Try
                         ' Runs after the Try block, so it is reached even when getting or updating
                         ' the chart failed.
@@ -226,12 +221,7 @@ Partial Public Class ToolBarMenus
                     Catch ex As Exception
 
                     Finally
-                        If oChart IsNot Nothing Then
-                            Try
-                                oChart.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(oChart)
                     End Try
                     ControlModule.ReleaseCOMObjects(oChart)
                 End If
@@ -331,12 +321,7 @@ Partial Public Class ToolBarMenus
                         Catch ex As Exception
 
                         Finally
-                            If oChart IsNot Nothing Then
-                                Try
-                                    oChart.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            CloseGraph(oChart)
                         End Try
                         ControlModule.ReleaseCOMObjects(oChart)
                     End If
@@ -416,12 +401,7 @@ Partial Public Class ToolBarMenus
                     Catch ex As Exception
 
                     Finally
-                        If oChart IsNot Nothing Then
-                            Try
-                                oChart.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(oChart)
                     End Try
                     ControlModule.ReleaseCOMObjects(oChart)
                 End If

@@ -208,12 +208,7 @@ Partial Public Class ToolBarMenus
                             ch.Application.Update()
                         Catch ex As Exception
                         Finally
-                            If ch IsNot Nothing Then
-                                Try
-                                    ch.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            CloseGraph(ch)
                         End Try
                         ' Runs after the inner Try, so the chart reference is released even when
                         ' recolouring fails.
@@ -349,12 +344,7 @@ Partial Public Class ToolBarMenus
                         ch.Application.Update()
                     Catch ex As Exception
                     Finally
-                        If ch IsNot Nothing Then
-                            Try
-                                ch.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(ch)
                     End Try
                     ReleaseCOMObjects(ch)
                 End If

@@ -356,12 +356,7 @@ Partial Public Class frmSettings
                                 oChart.Application.Quit()
                             End If
                         Catch ex As Exception
-                            If Not fusionChart AndAlso oChart IsNot Nothing Then
-                                Try
-                                    oChart.Application.Quit()
-                                Catch
-                                End Try
-                            End If
+                            If Not fusionChart Then CloseGraph(oChart)
                         End Try
                     End If
                 Next oSlide

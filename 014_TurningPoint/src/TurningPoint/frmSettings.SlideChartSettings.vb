@@ -223,12 +223,7 @@ Partial Public Class frmSettings
                     End If
                 Catch ex As Exception
                     'chart has not been created yet
-                    If oChart IsNot Nothing Then
-                        Try
-                            oChart.Application.Quit()
-                        Catch
-                        End Try
-                    End If
+                    CloseGraph(oChart)
                 End Try
 
                 ReleaseCOMObjects(oChart)
@@ -308,12 +303,7 @@ Partial Public Class frmSettings
                         oChart.Application.Quit()
 
                     Catch ex As Exception
-                        If oChart IsNot Nothing Then
-                            Try
-                                oChart.Application.Quit()
-                            Catch
-                            End Try
-                        End If
+                        CloseGraph(oChart)
                     End Try
                     ReleaseCOMObjects(oChart)
                 End If
