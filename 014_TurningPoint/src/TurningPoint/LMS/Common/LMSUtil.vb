@@ -68,6 +68,15 @@ Namespace LMS
                 Return lmsu.DoIsAlive(siteURL)
             End Function
             ''' <summary>
+            ''' True when sender is a web request to the server that serverURL names (same host and
+            ''' port): the adapters accept an invalid certificate only from their LMS server.
+            ''' </summary>
+            Public Shared Function IsRequestTo(ByVal sender As Object, ByVal serverURL As String) As Boolean
+                Dim request As HttpWebRequest = TryCast(sender, HttpWebRequest)
+                Dim serverUri As System.Uri = Nothing
+                Return request IsNot Nothing AndAlso System.Uri.TryCreate(serverURL, UriKind.Absolute, serverUri) AndAlso String.Equals(request.RequestUri.Host, serverUri.Host, StringComparison.OrdinalIgnoreCase) AndAlso request.RequestUri.Port = serverUri.Port
+            End Function
+            ''' <summary>
             ''' A URL that is Nothing or does not start with lowercase "https" counts as valid
             ''' without any request. validSSL also stays True when the request fails before a TLS
             ''' handshake.

@@ -30,12 +30,7 @@ Namespace TurningPoint.LMS.Services.Moodle
         End Sub
 
         Private Function ValidateAll(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
-            If sslPolicyErrors = System.Net.Security.SslPolicyErrors.None Then
-                Return True
-            End If
-            Dim request As HttpWebRequest = TryCast(sender, HttpWebRequest)
-            Dim serverUri As System.Uri = Nothing
-            Return allowInvalidSSL AndAlso request IsNot Nothing AndAlso System.Uri.TryCreate(host, UriKind.Absolute, serverUri) AndAlso String.Equals(request.RequestUri.Host, serverUri.Host, StringComparison.OrdinalIgnoreCase) AndAlso request.RequestUri.Port = serverUri.Port
+            Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None OrElse (allowInvalidSSL AndAlso LMSUtil.IsRequestTo(sender, host))
         End Function
 
         ''' <summary>
