@@ -211,7 +211,7 @@ Public Class ToolsTests
         Drive(Sub() Host.Press("controlResponseDeviceWizard"), Function() Dialog("frmSettings") IsNot Nothing AndAlso Run("click dialog Done"))
     End Sub
 
-    ''' <summary>The log-in encrypts with the first commit's all-zero DES key (kept): it ends in the code's own message.</summary>
+    ''' <summary>The log-in encrypts with the form's all-zero DES key: it ends in the code's own message.</summary>
     <Fact>
     Public Sub ZalveFenLoginEndsInTheCodesMessage()
         Dim message As String = Nothing
