@@ -197,7 +197,7 @@ Partial Public Class TPActionPane
         End If
 
         Dim objCombo As ComboBox = CType(sender, ComboBox)
-        Dim pb As String = ""
+        Dim defaultPoints As String = ""
 
         ' The answer number comes from the fifth character from the end of the combo name:
         ' "cboAns7Vals" gives 7, while "cboAns10Vals" gives 0, which is mapped to 10.
@@ -237,12 +237,12 @@ Partial Public Class TPActionPane
             ' -99999 means no custom value. It lies outside the accepted range, so it cannot be
             ' confused with a real entry.
             If points(index - 1) = -99999 Then
-                pb = "0"
+                defaultPoints = "0"
             Else
-                pb = points(index - 1).ToString
+                defaultPoints = points(index - 1).ToString
             End If
 
-            Dim resultText As String = TPInputBox.ShowForm(AppName, Prompt, pb, False)
+            Dim resultText As String = TPInputBox.ShowForm(AppName, Prompt, defaultPoints, False)
             ' An empty result is taken as a cancel. The previous selection is restored with events
             ' suppressed, so nothing is reported.
             If resultText = "" Then
@@ -259,7 +259,7 @@ Partial Public Class TPActionPane
             While Not (bResultValid AndAlso (dValue >= -10000) AndAlso (dValue <= 10000))
 
                 TPMessageBox(Warning, AppName, MessageBoxButtons.OK, MessageBoxIcon.Information)
-                resultText = TPInputBox.ShowForm(AppName, Prompt, pb, False)
+                resultText = TPInputBox.ShowForm(AppName, Prompt, defaultPoints, False)
                 If resultText = "" Then
                     m_bUpdating = True
                     objCombo.SelectedIndex = m_iIndices(index - 1)
@@ -435,7 +435,7 @@ Partial Public Class TPActionPane
                 Dim mysum As Integer = myGroup.Controls("Ans" & x & "ValLabel").Height + 5 + _
                     myGroup.Controls("cboAns" & x & "Vals").Height
 
-                Dim myheight As Integer = IIf(myGroup.Controls("cboAns" & x & "Vals").Width > myGroup.Controls("Ans" & x & "ValLabel").Width, _
+                Dim maxWidth As Integer = IIf(myGroup.Controls("cboAns" & x & "Vals").Width > myGroup.Controls("Ans" & x & "ValLabel").Width, _
                                               myGroup.Controls("cboAns" & x & "Vals").Width, _
                                               myGroup.Controls("Ans" & x & "ValLabel").Width)
 
