@@ -100,8 +100,8 @@ Public Class PartTaskPane
                 ' Reset before the fill so the loop below waits for this fill and not an earlier
                 ' one.
                 m_bDone = False
-                Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-                lstAllLists.Invoke(GlobalNext)
+                Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+                lstAllLists.Invoke(fillDelegate)
                 Do Until m_bDone
                     Application.DoEvents()
                 Loop
@@ -114,8 +114,8 @@ Public Class PartTaskPane
                 If justFile.LastIndexOf(".") <> -1 Then
                     justFile = justFile.Substring(0, justFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-                lstAllLists.Invoke(GlobalNext2, New Object() {justFile})
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
+                lstAllLists.Invoke(selectDelegate, New Object() {justFile})
             End If
         Catch ex As Exception
             TPMessageBox(ex.Message, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -144,9 +144,9 @@ Public Class PartTaskPane
         If newFile.LastIndexOf(".") <> -1 Then
             newFile = newFile.Substring(0, newFile.LastIndexOf("."))
         End If
-        Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+        Dim selectDelegate As New ListSelect(AddressOf SelectList)
         m_bSuppressEvent = True
-        lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+        lstAllLists.Invoke(selectDelegate, New Object() {newFile})
         m_bSuppressEvent = False
         SetCurrentList()
         Dim selfChangeList As New SelectedListChangedEventArgs
@@ -176,9 +176,9 @@ Public Class PartTaskPane
                 If newFile.LastIndexOf(".") <> -1 Then
                     newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
                 m_bSuppressEvent = True
-                lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                 m_bSuppressEvent = False
                 SetCurrentList()
                 Dim selfChangeList As New SelectedListChangedEventArgs
@@ -195,9 +195,9 @@ Public Class PartTaskPane
                 If newFile.LastIndexOf(".") <> -1 Then
                     newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
                 m_bSuppressEvent = True
-                lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                 m_bSuppressEvent = False
                 SetCurrentList()
                 Dim selfChangeList As New SelectedListChangedEventArgs
@@ -218,9 +218,9 @@ Public Class PartTaskPane
                     If newFile.LastIndexOf(".") <> -1 Then
                         newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                     End If
-                    Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                    Dim selectDelegate As New ListSelect(AddressOf SelectList)
                     m_bSuppressEvent = True
-                    lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                    lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                     m_bSuppressEvent = False
                     SetCurrentList()
                     Dim selfChangeList As New SelectedListChangedEventArgs
@@ -237,9 +237,9 @@ Public Class PartTaskPane
                     If newFile.LastIndexOf(".") <> -1 Then
                         newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                     End If
-                    Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                    Dim selectDelegate As New ListSelect(AddressOf SelectList)
                     m_bSuppressEvent = True
-                    lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                    lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                     m_bSuppressEvent = False
                     SetCurrentList()
                     Dim selfChangeList As New SelectedListChangedEventArgs
@@ -254,9 +254,9 @@ Public Class PartTaskPane
                     If newFile.LastIndexOf(".") <> -1 Then
                         newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                     End If
-                    Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                    Dim selectDelegate As New ListSelect(AddressOf SelectList)
                     m_bSuppressEvent = True
-                    lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                    lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                     m_bSuppressEvent = False
                     SetCurrentList()
                     Dim selfChangeList As New SelectedListChangedEventArgs
@@ -274,9 +274,9 @@ Public Class PartTaskPane
             If newFile.LastIndexOf(".") <> -1 Then
                 newFile = newFile.Substring(0, newFile.LastIndexOf("."))
             End If
-            Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+            Dim selectDelegate As New ListSelect(AddressOf SelectList)
             m_bSuppressEvent = True
-            lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+            lstAllLists.Invoke(selectDelegate, New Object() {newFile})
             m_bSuppressEvent = False
             SetCurrentList()
             Dim selfChangeList As New SelectedListChangedEventArgs
@@ -325,8 +325,8 @@ Public Class PartTaskPane
             If m_bLock = False Then
                 m_bLock = True
                 m_bDone = False
-                Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-                lstAllLists.Invoke(GlobalNext)
+                Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+                lstAllLists.Invoke(fillDelegate)
                 Do Until m_bDone
                     Application.DoEvents()
                 Loop
@@ -337,8 +337,8 @@ Public Class PartTaskPane
                 If justFile.LastIndexOf(".") <> -1 Then
                     justFile = justFile.Substring(0, justFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-                lstAllLists.Invoke(GlobalNext2, New Object() {justFile})
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
+                lstAllLists.Invoke(selectDelegate, New Object() {justFile})
                 m_bLock = False
             End If
         Catch ex As Exception
@@ -355,8 +355,8 @@ Public Class PartTaskPane
             If m_bLock = False Then
                 m_bLock = True
                 m_bDone = False
-                Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-                lstAllLists.Invoke(GlobalNext)
+                Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+                lstAllLists.Invoke(fillDelegate)
                 Do Until m_bDone
                     Application.DoEvents()
                 Loop
@@ -367,8 +367,8 @@ Public Class PartTaskPane
                 If justFile.LastIndexOf(".") <> -1 Then
                     justFile = justFile.Substring(0, justFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-                lstAllLists.Invoke(GlobalNext2, New Object() {justFile})
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
+                lstAllLists.Invoke(selectDelegate, New Object() {justFile})
                 m_bLock = False
             End If
         Catch ex As Exception
@@ -532,8 +532,8 @@ Public Class PartTaskPane
             m_bJustLoaded = False
             m_sCurList = m_sDefaultList
             m_bDone = False
-            Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-            lstAllLists.Invoke(GlobalNext)
+            Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+            lstAllLists.Invoke(fillDelegate)
             Do Until m_bDone
                 Application.DoEvents()
             Loop
@@ -544,8 +544,8 @@ Public Class PartTaskPane
             If justFile.LastIndexOf(".") <> -1 Then
                 justFile = justFile.Substring(0, justFile.LastIndexOf("."))
             End If
-            Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-            lstAllLists.Invoke(GlobalNext2, New Object() {justFile})
+            Dim selectDelegate As New ListSelect(AddressOf SelectList)
+            lstAllLists.Invoke(selectDelegate, New Object() {justFile})
             SetCurrentList()
         End If
     End Sub
@@ -577,8 +577,8 @@ Public Class PartTaskPane
         End If
         m_bSuppressEvent = True
         m_bDone = False
-        Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-        lstAllLists.Invoke(GlobalNext)
+        Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+        lstAllLists.Invoke(fillDelegate)
         Do Until m_bDone
             Application.DoEvents()
         Loop
@@ -591,8 +591,8 @@ Public Class PartTaskPane
         End If
         m_bDone = False
         m_bRaiseRenameEvent = True
-        Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-        lstAllLists.Invoke(GlobalNext2, New Object() {justFile})
+        Dim selectDelegate As New ListSelect(AddressOf SelectList)
+        lstAllLists.Invoke(selectDelegate, New Object() {justFile})
         Do Until m_bDone
             Application.DoEvents()
         Loop
@@ -626,8 +626,8 @@ Public Class PartTaskPane
         End If
         SetCurrentList()
         m_bDone = False
-        Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-        lstAllLists.Invoke(GlobalNext)
+        Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+        lstAllLists.Invoke(fillDelegate)
         Do Until m_bDone
             Application.DoEvents()
         Loop
@@ -639,8 +639,8 @@ Public Class PartTaskPane
             useFile = useFile.Substring(0, useFile.LastIndexOf("."))
         End If
         m_bSuppressEvent = True
-        Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-        lstAllLists.Invoke(GlobalNext2, New Object() {useFile})
+        Dim selectDelegate As New ListSelect(AddressOf SelectList)
+        lstAllLists.Invoke(selectDelegate, New Object() {useFile})
         m_bSuppressEvent = False
         ' SelectedListChanged is raised only on request. The SelectList call above is always
         ' silenced.
@@ -665,8 +665,8 @@ Public Class PartTaskPane
         End If
         SetCurrentList()
         m_bDone = False
-        Dim GlobalNext As New FillLists(AddressOf FillParticipantLists)
-        lstAllLists.Invoke(GlobalNext)
+        Dim fillDelegate As New FillLists(AddressOf FillParticipantLists)
+        lstAllLists.Invoke(fillDelegate)
         Do Until m_bDone
             Application.DoEvents()
         Loop
@@ -677,8 +677,8 @@ Public Class PartTaskPane
         If useFile.LastIndexOf(".") <> -1 Then
             useFile = useFile.Substring(0, useFile.LastIndexOf("."))
         End If
-        Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
-        lstAllLists.Invoke(GlobalNext2, New Object() {useFile})
+        Dim selectDelegate As New ListSelect(AddressOf SelectList)
+        lstAllLists.Invoke(selectDelegate, New Object() {useFile})
         If throwEvent Then
             Dim selfChangeList As New SelectedListChangedEventArgs
             selfChangeList.NewList = m_sCurList
@@ -739,9 +739,9 @@ Public Class PartTaskPane
                 If newFile.LastIndexOf(".") <> -1 Then
                     newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
                 m_bSuppressEvent = True
-                lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                 m_bSuppressEvent = False
                 SetCurrentList()
                 Dim selfChangeList As New SelectedListChangedEventArgs
@@ -758,9 +758,9 @@ Public Class PartTaskPane
                 If newFile.LastIndexOf(".") <> -1 Then
                     newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                 End If
-                Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                Dim selectDelegate As New ListSelect(AddressOf SelectList)
                 m_bSuppressEvent = True
-                lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                 m_bSuppressEvent = False
                 SetCurrentList()
                 Dim selfChangeList As New SelectedListChangedEventArgs
@@ -779,9 +779,9 @@ Public Class PartTaskPane
                     If newFile.LastIndexOf(".") <> -1 Then
                         newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                     End If
-                    Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                    Dim selectDelegate As New ListSelect(AddressOf SelectList)
                     m_bSuppressEvent = True
-                    lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                    lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                     m_bSuppressEvent = False
                     SetCurrentList()
                     Dim selfChangeList As New SelectedListChangedEventArgs
@@ -798,9 +798,9 @@ Public Class PartTaskPane
                     If newFile.LastIndexOf(".") <> -1 Then
                         newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                     End If
-                    Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                    Dim selectDelegate As New ListSelect(AddressOf SelectList)
                     m_bSuppressEvent = True
-                    lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                    lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                     m_bSuppressEvent = False
                     SetCurrentList()
                     Dim selfChangeList As New SelectedListChangedEventArgs
@@ -815,9 +815,9 @@ Public Class PartTaskPane
                     If newFile.LastIndexOf(".") <> -1 Then
                         newFile = newFile.Substring(0, newFile.LastIndexOf("."))
                     End If
-                    Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+                    Dim selectDelegate As New ListSelect(AddressOf SelectList)
                     m_bSuppressEvent = True
-                    lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+                    lstAllLists.Invoke(selectDelegate, New Object() {newFile})
                     m_bSuppressEvent = False
                     SetCurrentList()
                     Dim selfChangeList As New SelectedListChangedEventArgs
@@ -835,9 +835,9 @@ Public Class PartTaskPane
             If newFile.LastIndexOf(".") <> -1 Then
                 newFile = newFile.Substring(0, newFile.LastIndexOf("."))
             End If
-            Dim GlobalNext2 As New ListSelect(AddressOf SelectList)
+            Dim selectDelegate As New ListSelect(AddressOf SelectList)
             m_bSuppressEvent = True
-            lstAllLists.Invoke(GlobalNext2, New Object() {newFile})
+            lstAllLists.Invoke(selectDelegate, New Object() {newFile})
             m_bSuppressEvent = False
             SetCurrentList()
             Dim selfChangeList As New SelectedListChangedEventArgs
