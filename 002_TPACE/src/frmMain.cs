@@ -24,17 +24,17 @@ namespace TPACE
         public static void Main()
         { 
             double OSVersion = Conversion.Val(Environment.OSVersion.Version.ToString());
-            string FileFormat;
+            string FileSystemName;
             if (OSVersion >= 5.0)
             {
-                FileFormat = GetDriveInfo();
-                Console.WriteLine(FileFormat);
+                FileSystemName = GetDriveInfo();
+                Console.WriteLine(FileSystemName);
             }
             else
             {
-                FileFormat = "";
+                FileSystemName = "";
             }
-            if (string.CompareOrdinal(FileFormat, "NTFS") == 0)
+            if (string.CompareOrdinal(FileSystemName, "NTFS") == 0)
             {
                 APPDATA[0] = System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + @"\AlvaTra";
                 if (!Directory.Exists(APPDATA[0]))
@@ -52,7 +52,7 @@ namespace TPACE
         #region "File Info"
         public static string GetDriveInfo()
         {
-            string FileSystemInfo;
+            string FileSystemName;
 
             //Initialize Variables
             int VolumeSerialNumber = default;
@@ -70,14 +70,14 @@ namespace TPACE
             int Flags = default;
             int ret = default;
             string VolumeName = Strings.Space(256);
-            FileSystemInfo = Strings.Space(10);
+            FileSystemName = Strings.Space(10);
             //Get the Volume information
-            ret = GetVolumeInformation(ref DriveLetter, ref VolumeName, Strings.Len(VolumeName), VolumeSerialNumber, MaxComponentLength, Flags, ref FileSystemInfo, Strings.Len(FileSystemInfo));
+            ret = GetVolumeInformation(ref DriveLetter, ref VolumeName, Strings.Len(VolumeName), VolumeSerialNumber, MaxComponentLength, Flags, ref FileSystemName, Strings.Len(FileSystemName));
             //Strip off trailing chars
-            FileSystemInfo = FileSystemInfo.Trim();
-            FileSystemInfo = FileSystemInfo.Remove(FileSystemInfo.Length - 1, 1);
-            Console.WriteLine(FileSystemInfo.Length);
-            return FileSystemInfo;
+            FileSystemName = FileSystemName.Trim();
+            FileSystemName = FileSystemName.Remove(FileSystemName.Length - 1, 1);
+            Console.WriteLine(FileSystemName.Length);
+            return FileSystemName;
         }
 
         public static void SetACL() 
@@ -96,18 +96,18 @@ namespace TPACE
         }
         public static string GetInfo(string Drive)
         {
-            string FileSystemInfo;
+            string FileSystemName;
             int VolSerial = default;
             int MaxLength = default;
             int ret = default;
             string VolName = Strings.Space(256);
-            FileSystemInfo = Strings.Space(10);
+            FileSystemName = Strings.Space(10);
             Drive = Drive + @":\\";
-            ret = GetVolumeInformation(ref Drive,ref VolName, Strings.Len(VolName), VolSerial, MaxLength, ret, ref FileSystemInfo, Strings.Len(FileSystemInfo));
-            FileSystemInfo = FileSystemInfo.Trim();
-            FileSystemInfo = FileSystemInfo.Remove(FileSystemInfo.Length - 1, 1);
-            Console.WriteLine(FileSystemInfo.Length);
-            return FileSystemInfo;
+            ret = GetVolumeInformation(ref Drive,ref VolName, Strings.Len(VolName), VolSerial, MaxLength, ret, ref FileSystemName, Strings.Len(FileSystemName));
+            FileSystemName = FileSystemName.Trim();
+            FileSystemName = FileSystemName.Remove(FileSystemName.Length - 1, 1);
+            Console.WriteLine(FileSystemName.Length);
+            return FileSystemName;
         }
 
     }
