@@ -3,7 +3,7 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Visible = False
 
-        Dim filesLocation, netshCommand, progname, extension As String
+        Dim filesLocation, netshCommand, progname, netshOptions As String
         Dim Args As String() = Environment.GetCommandLineArgs()
         Dim FirstCommandLineParam As String
         ' Args(0) is the program path, so the option is Args(1); with none, nothing is added.
@@ -16,21 +16,21 @@ Public Class Form1
                 netshCommand = "netsh firewall add allowedprogram "
                 filesLocation = filesLocation & "\Microsoft Office\OFFICE11\POWERPNT.EXE"
                 progname = "Microsoft Office PowerPoint"
-                extension = " ENABLE ALL"
+                netshOptions = " ENABLE ALL"
                 ' Each version has its own Try so a failure on the first still lets the second
                 ' run.
                 Try
                     ' Paths and names contain spaces, so each is quoted, e.g. netsh firewall add
                     ' allowedprogram "C:\Program Files\Microsoft Office\OFFICE11\POWERPNT.EXE"
                     ' "Microsoft Office PowerPoint" ENABLE ALL
-                    Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & extension, AppWinStyle.Hide)
+                    Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & netshOptions, AppWinStyle.Hide)
                 Catch ex As Exception
                     'Do nothing if this fails.
                 End Try
                 filesLocation = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles)
                 filesLocation = filesLocation & "\Microsoft Office\Office12\POWERPNT.EXE"
                 Try
-                    Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & extension, AppWinStyle.Hide)
+                    Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & netshOptions, AppWinStyle.Hide)
                 Catch ex As Exception
                     'Do nothing if this fails.
                 End Try
@@ -39,29 +39,29 @@ Public Class Form1
                 netshCommand = "netsh firewall add allowedprogram "
                 filesLocation = filesLocation & "\Contoso Systems\ContosoPoint AnyWhere 2008\ContosoPoint AnyWhere.exe"
                 progname = "ContosoPoint AnyWhere 2008"
-                extension = " ENABLE ALL"
-                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & extension, AppWinStyle.Hide)
+                netshOptions = " ENABLE ALL"
+                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & netshOptions, AppWinStyle.Hide)
             Case "RWAPP"
                 'Adds to firewall exception list
                 netshCommand = "netsh firewall add allowedprogram "
                 filesLocation = filesLocation & "\Contoso Systems\ResponseWare App\ResponseWare App.exe"
                 progname = "Contoso vPad 2008 for PC"
-                extension = " ENABLE ALL"
-                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & extension, AppWinStyle.Hide)
+                netshOptions = " ENABLE ALL"
+                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & netshOptions, AppWinStyle.Hide)
             Case "REMOTEPOLL"
                 'Adds to firewall exception list
                 netshCommand = "netsh firewall add allowedprogram "
                 filesLocation = filesLocation & "\Contoso Systems\RemotePoll\RemotePoll.exe"
                 progname = "RemotePoll"
-                extension = " ENABLE ALL"
-                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & extension, AppWinStyle.Hide)
+                netshOptions = " ENABLE ALL"
+                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & netshOptions, AppWinStyle.Hide)
             Case "REMOTEPOLLMONITOR"
                 'Adds to firewall exception list
                 netshCommand = "netsh firewall add allowedprogram "
                 filesLocation = filesLocation & "\Contoso Systems\RemotePoll\RemotePoll Monitor.exe"
                 progname = "RemotePoll Monitor"
-                extension = " ENABLE ALL"
-                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & extension, AppWinStyle.Hide)
+                netshOptions = " ENABLE ALL"
+                Shell(netshCommand & """" & filesLocation & """" & " """ & progname & """" & netshOptions, AppWinStyle.Hide)
         End Select
         ' Shell does not wait for netsh, and closing the main form ends the program.
         Me.Close()
