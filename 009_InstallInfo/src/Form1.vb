@@ -26,15 +26,15 @@ Public Class Form1
                 path = Replace(path, Chr(34), "")
 
                 ' create an xml document
-                Dim tmelXmlDoc As XmlDocument = New XmlDocument
+                Dim infoXmlDoc As XmlDocument = New XmlDocument
 
                 ' create the root element {information}
-                Dim informationNode As XmlNode = tmelXmlDoc.CreateElement("information")
-                tmelXmlDoc.AppendChild(informationNode)
+                Dim informationNode As XmlNode = infoXmlDoc.CreateElement("information")
+                infoXmlDoc.AppendChild(informationNode)
 
-                Dim elemP As XmlNode = tmelXmlDoc.CreateElement("installpath")
-                elemP.InnerText = path
-                informationNode.AppendChild(elemP)
+                Dim installPathNode As XmlNode = infoXmlDoc.CreateElement("installpath")
+                installPathNode.InnerText = path
+                informationNode.AppendChild(installPathNode)
 
 
                 'Create the folder if needed and remove the original file if it's there
@@ -47,7 +47,7 @@ Public Class Form1
 
                 Dim textWriter As XmlTextWriter = New XmlTextWriter(commonTPdir + "\info.xml", New UTF8Encoding(False))
 
-                tmelXmlDoc.Save(textwriter)
+                infoXmlDoc.Save(textwriter)
                 textwriter.WriteEndDocument()
                 textwriter.Close()
             End If
