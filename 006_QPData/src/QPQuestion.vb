@@ -464,8 +464,8 @@ Public Class QPQuestion
 
         'Now create a child element for the classifications
         Dim oSubElm As XmlElement = oDoc.CreateElement("classification")
-        For Each ID As String In _Classifications.Keys
-            oSubElm.SetAttribute(ID, _Classifications.Item(ID))
+        For Each PropertyKey As String In _Classifications.Keys
+            oSubElm.SetAttribute(PropertyKey, _Classifications.Item(PropertyKey))
         Next
         oQuestion.AppendChild(oSubElm)
 
