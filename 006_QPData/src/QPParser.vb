@@ -110,8 +110,7 @@ Public Class QPParser
 
             oRoot = oDoc.SelectSingleNode("securefile")
             If Not oRoot Is Nothing Then
-                Dim questiondatastring As String = oRoot.Attributes("type").Value
-                Select Case questiondatastring
+                Select Case oRoot.Attributes("type").Value
                     Case "TurningPoint Question File"
                         'The file is either a question file or a question pool.  Import okay.
                         'Decrypt the contents of oRoot, and pass the contents to questiondoc 
