@@ -49,9 +49,8 @@ Friend Class AESEncryption
 
    Public Function Encrypt(ByVal text As String) As String
       Dim input() As Byte = m_utf8.GetBytes(text)
-      Dim output() As Byte = Transform(input, m_AES.CreateEncryptor(m_key, m_iv))
 
-      Return Convert.ToBase64String(output)
+      Return Convert.ToBase64String(Transform(input, m_AES.CreateEncryptor(m_key, m_iv)))
    End Function
 
    ''' <summary>
