@@ -166,7 +166,7 @@ Public Class AddinJobsTests
         Dim redraw As System.Windows.Forms.Timer = CType(Module_("m_oCharts"), TurningPoint.Charts).tmrGraphUpdate
         Assert.True(redraw.Enabled)
         Pres.Slides(1).Delete()
-        ' Both passes run; the second one's chart lookup threw out of the timer's handler.
+        ' Both passes run; the second one's chart lookup of the deleted slide does not throw out of the timer's handler.
         Pump(Function() Not redraw.Enabled)
         Assert.False(redraw.Enabled)
     End Sub
