@@ -373,7 +373,7 @@ Public Class HandlerTests
 
     ''' <summary>
     ''' Real-time registration of the participant list chosen in the participant pane: ten named
-    ''' participants are one page of the grid, so paging stays off (the full last page was added twice).
+    ''' participants are one page of the grid, so paging stays off (a full last page is not added a second time).
     ''' </summary>
     <Fact>
     Public Sub RegistrationShowsTenParticipantsOnOnePage()
