@@ -633,14 +633,11 @@ Partial Public Module ReportingMethods
 
                                             Case "H"
                                                 '--To handle if matching answers are over 9
-                                                Dim rABCD_SelectSingleNode_Keywords_InnerText_Replace As String
                                                 ' Each matching key has to be a single character so
                                                 ' it can be compared with one digit of FR, so "10"
                                                 ' is stored as "0". For example, "3;10;1" becomes
                                                 ' "3;0;1".
-                                                rABCD_SelectSingleNode_Keywords_InnerText_Replace = rABCD.SelectSingleNode("keywords").InnerText.Replace("10", "0")
-
-                                                arrKW = Split(rABCD_SelectSingleNode_Keywords_InnerText_Replace, ";")
+                                                arrKW = Split(rABCD.SelectSingleNode("keywords").InnerText.Replace("10", "0"), ";")
 
                                                 ' For matching questions iScenario is a zero-based
                                                 ' position into both FR and arrKW, whatever the
