@@ -14,8 +14,8 @@ Partial Public Module ReportingMethods
         Dim objXLApp As Excel.Application
         Dim objSheet As Excel.Worksheet
         Dim i, lRow As Integer
-        Dim rABCD As Xml.XmlElement
-        Dim rMC As Xml.XmlElement
+        Dim xQuestion As Xml.XmlElement
+        Dim xQuestions As Xml.XmlElement
         Dim objText As Excel.Range
         Dim strTemp As String
         Dim strName As String
@@ -162,9 +162,9 @@ Partial Public Module ReportingMethods
         lParts = 0
         hStds = 0
 
-        rMC = xmlDoc.DocumentElement.SelectSingleNode("questions")
+        xQuestions = xmlDoc.DocumentElement.SelectSingleNode("questions")
 
-        If Not rMC Is Nothing Then
+        If Not xQuestions Is Nothing Then
 
             'need to get horiz count for resp for each std
             Dim rStd As Xml.XmlElement
@@ -172,9 +172,9 @@ Partial Public Module ReportingMethods
             ' at least one response. Names are kept in first-seen order, and that order sets the
             ' order of the standard sections for every participant. Comparison is exact, so names
             ' that differ only in case are kept as separate standards.
-            For Each rABCD In rMC.ChildNodes
-                If rABCD.SelectSingleNode("responses").ChildNodes.Count > 0 Then
-                    rStd = rABCD.SelectSingleNode("standards")
+            For Each xQuestion In xQuestions.ChildNodes
+                If xQuestion.SelectSingleNode("responses").ChildNodes.Count > 0 Then
+                    rStd = xQuestion.SelectSingleNode("standards")
                     If Not rStd Is Nothing Then
                         For Each tmpElement In rStd.ChildNodes
                             If Not tmpElement.InnerText Is Nothing AndAlso tmpElement.InnerText <> "" Then
@@ -196,7 +196,7 @@ Partial Public Module ReportingMethods
         qIndex = 0
         ' Standard sections are built only when at least one standard was found. Otherwise a
         ' single "NoStds" line goes in row 7.
-        If StdsFound AndAlso Not rMC Is Nothing Then
+        If StdsFound AndAlso Not xQuestions Is Nothing Then
             Call FillReportInfo(FullResp, xmlDoc, False, Part, CBool(frmMain.chkAnsLetters.CheckState), False)
             If FullResp.HasResponses Then
 
@@ -227,9 +227,9 @@ Partial Public Module ReportingMethods
                         objSheet = Nothing
                         objXLApp = Nothing
 
-                        rMC = Nothing
+                        xQuestions = Nothing
                         ansNodes = Nothing
-                        rABCD = Nothing
+                        xQuestion = Nothing
                         stdElement = Nothing
 
                         xmlDoc = Nothing
@@ -309,18 +309,18 @@ Partial Public Module ReportingMethods
                         sMQCount = 0
                         CorrectTotal = 0.0
 
-                        For Each rABCD In rMC.ChildNodes
-                            If rABCD.SelectSingleNode("responses").ChildNodes.Count > 0 Then
+                        For Each xQuestion In xQuestions.ChildNodes
+                            If xQuestion.SelectSingleNode("responses").ChildNodes.Count > 0 Then
 
                                 Try
                                     ' GetAttribute returns "" for a missing attribute, and
                                     ' CBool("") throws, so a missing or bad flag is read as False.
-                                    bAnon = CBool(rABCD.GetAttribute("anonymous"))
+                                    bAnon = CBool(xQuestion.GetAttribute("anonymous"))
                                 Catch ex As Exception
                                     bAnon = False
                                 End Try
                                 Try
-                                    bNumeric = CBool(rABCD.GetAttribute("numericresponse"))
+                                    bNumeric = CBool(xQuestion.GetAttribute("numericresponse"))
                                 Catch ex As Exception
                                     bNumeric = False
                                 End Try
@@ -329,12 +329,12 @@ Partial Public Module ReportingMethods
                                 ' not scored and not numbered.
                                 If Not bAnon Then
 
-                                    sType = rABCD.GetAttribute("type")
+                                    sType = xQuestion.GetAttribute("type")
 
                                     ' The attribute is checked first so that CBool is never called
                                     ' on an empty string.
-                                    If rABCD.HasAttribute("zerobased") AndAlso rABCD.GetAttribute("zerobased") <> "" Then
-                                        zeroBased = CBool(rABCD.GetAttribute("zerobased"))
+                                    If xQuestion.HasAttribute("zerobased") AndAlso xQuestion.GetAttribute("zerobased") <> "" Then
+                                        zeroBased = CBool(xQuestion.GetAttribute("zerobased"))
                                     Else
                                         zeroBased = False
                                     End If
@@ -343,14 +343,14 @@ Partial Public Module ReportingMethods
                                     If sType = "F" Then
                                         ' arrAnswer and strKeywds are set only for F questions and
                                         ' are read only in the F branch below.
-                                        arrAnswer = Split(rABCD.SelectSingleNode("keywords").InnerText, ";")
-                                        strKeywds = rABCD.SelectSingleNode("keywords").InnerText
+                                        arrAnswer = Split(xQuestion.SelectSingleNode("keywords").InnerText, ";")
+                                        strKeywds = xQuestion.SelectSingleNode("keywords").InnerText
                                     End If
 
                                     'is the question a member of the standard?  if not just skip to next question
                                     bOK = False
 
-                                    stdElement = rABCD.SelectSingleNode("standards")
+                                    stdElement = xQuestion.SelectSingleNode("standards")
                                     If Not stdElement Is Nothing Then
                                         For Each tmpElement In stdElement.ChildNodes
                                             ' Membership uses the same exact text match that built
@@ -363,7 +363,7 @@ Partial Public Module ReportingMethods
                                     If bOK Then
                                         iDisplay = 0
                                         'write the question number to the left and the question text to the doc
-                                        strTemp = Replace(rABCD.SelectSingleNode("text").InnerText, Chr(11) & "", "")
+                                        strTemp = Replace(xQuestion.SelectSingleNode("text").InnerText, Chr(11) & "", "")
                                         strTemp = Replace(strTemp, Chr(9), "  ")
 
                                         Select Case sType
@@ -426,7 +426,7 @@ Partial Public Module ReportingMethods
                                                 ElseIf sType = "Q" Then
                                                     strTemp += " " & Language.DisplayText("MultChoice")
                                                 End If
-                                                ansNodes = CType(rABCD.SelectSingleNode("answers"), Xml.XmlElement)
+                                                ansNodes = CType(xQuestion.SelectSingleNode("answers"), Xml.XmlElement)
                                                 ' Assumes every scored question has an answers
                                                 ' element. A missing count attribute gives Val = 0,
                                                 ' which makes a one-element array.
@@ -454,7 +454,7 @@ Partial Public Module ReportingMethods
                                                 ' after LTrimZeros, and the first match is used.
                                                 bIsOpenText = True
 
-                                                For Each ansNode In rABCD.SelectSingleNode("responses")
+                                                For Each ansNode In xQuestion.SelectSingleNode("responses")
                                                     If ansNode.Name = "response" Then
                                                         If Part.Participant(ndxST).ID = TPReportsOther.LTrimZeros(ansNode.GetAttribute("id")) Then
                                                             FR = ansNode.InnerText
@@ -508,7 +508,7 @@ Partial Public Module ReportingMethods
                                                 ' Fill-in questions take their scored status from
                                                 ' the keywords element's value attribute. This can
                                                 ' set bCorrect to True but never back to False.
-                                                tmpString = rABCD.SelectSingleNode("keywords").Attributes("value").Value
+                                                tmpString = xQuestion.SelectSingleNode("keywords").Attributes("value").Value
 
                                                 If tmpString.ToUpper = "CORRECT" OrElse (IsNumeric(tmpString) AndAlso CDbl(tmpString) > 0) Then
                                                     bCorrect = True
@@ -637,7 +637,7 @@ Partial Public Module ReportingMethods
                                                 ' it can be compared with one digit of FR, so "10"
                                                 ' is stored as "0". For example, "3;10;1" becomes
                                                 ' "3;0;1".
-                                                arrKW = Split(rABCD.SelectSingleNode("keywords").InnerText.Replace("10", "0"), ";")
+                                                arrKW = Split(xQuestion.SelectSingleNode("keywords").InnerText.Replace("10", "0"), ";")
 
                                                 ' For matching questions iScenario is a zero-based
                                                 ' position into both FR and arrKW, whatever the
@@ -986,9 +986,9 @@ skip:
         objSheet = Nothing
         objXLApp = Nothing
 
-        rMC = Nothing
+        xQuestions = Nothing
         ansNodes = Nothing
-        rABCD = Nothing
+        xQuestion = Nothing
         stdElement = Nothing
 
         xmlDoc = Nothing
