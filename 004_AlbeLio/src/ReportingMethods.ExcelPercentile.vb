@@ -20,13 +20,13 @@ Partial Public Module ReportingMethods
         ' bFormatChanged records whether the culture was switched to match Excel's UI language.
         ' The cancel path and the normal end both call RestoreCulture when it is set.
         Dim bFormatChanged As Boolean = SetCulture(objExcel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
-        Dim method As New XmlDocument
+        Dim xmlDoc As New XmlDocument
         Dim excelRange As Microsoft.Office.Interop.Excel.Range
         Dim excelSheet As Microsoft.Office.Interop.Excel.Worksheet
         Dim strSheet As String
         Dim i, j, h, z, mainRow, subRow As Integer
         Dim RI As ReportInfo
-        Dim m_Percentile As Double
+        Dim PartScore As Double
         Dim PercentileValue As Double
         ' Starts with one slot, which serves as the next write position while valid values are
         ' collected.
@@ -41,21 +41,21 @@ Partial Public Module ReportingMethods
         ' whether row 6 is replaced by a message.
         Dim bNorptToAll As Boolean = True
         Dim strDyAdd As String
-        Dim PartInd As Double
+        Dim PercentileScore As Double
         Dim iSheet As Integer
 
         Try
-            ' If the file cannot be loaded, method is cleared, Excel is quit and no report is built.
-            method.Load(Path & "\TPSession.xml")
+            ' If the file cannot be loaded, xmlDoc is cleared, Excel is quit and no report is built.
+            xmlDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
-            method = Nothing
+            xmlDoc = Nothing
             objExcel.Quit()
         End Try
 
-        If Not method Is Nothing Then
+        If Not xmlDoc Is Nothing Then
 
-            If PartList.HasParticipants = False Then Call FillPartInfo(PartList, method)
-            Call FillReportInfo(RI, method, True, PartList, frmMain.chkAnsLetters.CheckState, False)
+            If PartList.HasParticipants = False Then Call FillPartInfo(PartList, xmlDoc)
+            Call FillReportInfo(RI, xmlDoc, True, PartList, frmMain.chkAnsLetters.CheckState, False)
 
             ' Both flags start True and are cleared once any listed participant has a non-empty
             ' name. Columns B and C are hidden only when every listed name in them is empty.
@@ -306,7 +306,7 @@ Partial Public Module ReportingMethods
                                 objExcel = Nothing
 
                                 'Releasing the MSXML classes
-                                method = Nothing
+                                xmlDoc = Nothing
 
                                 System.GC.Collect()
                                 System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -326,13 +326,13 @@ Partial Public Module ReportingMethods
                         mainRow = subRow
                         subRow += 1
 
-                        m_Percentile = 0
+                        PartScore = 0
                         bNorpt = False
 
                         excelRange = excelSheet.Range("I1:I1") 'Store percentile value
                         ' Participants are listed only when their score is strictly greater than
                         ' this threshold; an equal score is not listed.
-                        PartInd = ReturnPercentileValue(PercentileValue, lstScores)
+                        PercentileScore = ReturnPercentileValue(PercentileValue, lstScores)
                         excelRange.Clear()
 
                         For j = 0 To PartList.Participant.Length - 1
@@ -344,14 +344,14 @@ Partial Public Module ReportingMethods
                             If h >= 0 Then
 
                                 If ShowPoints Then
-                                    m_Percentile = Math.Round(RI.PartResps(h).PTotal, 2)
+                                    PartScore = Math.Round(RI.PartResps(h).PTotal, 2)
                                 Else
                                     ' Percent correct is rounded to two places. For example, 7 of
                                     ' 9 graded questions gives 77.78.
-                                    m_Percentile = Math.Round(RI.PartResps(h).CTotal / RI.GradedQuesCnt * 100, 2)
+                                    PartScore = Math.Round(RI.PartResps(h).CTotal / RI.GradedQuesCnt * 100, 2)
                                 End If
 
-                                If m_Percentile > PartInd Then
+                                If PartScore > PercentileScore Then
                                     bNorpt = True
                                     bNorptToAll = False
                                     If (PartList.Participant(j).LastName <> "") Then HideLastName = False
@@ -379,9 +379,9 @@ Partial Public Module ReportingMethods
                                     With excelRange
                                         .HorizontalAlignment = Microsoft.Office.Interop.Excel.Constants.xlRight
                                         If ShowPoints Then
-                                            .FormulaR1C1 = m_Percentile
+                                            .FormulaR1C1 = PartScore
                                         Else
-                                            .FormulaR1C1 = CStr(m_Percentile) & "%"
+                                            .FormulaR1C1 = CStr(PartScore) & "%"
                                         End If
                                     End With
                                     subRow += 1
@@ -498,7 +498,7 @@ ReleaseExcel:
         objExcel = Nothing
 
         'Releasing the MSXML classes
-        method = Nothing
+        xmlDoc = Nothing
 
         System.GC.Collect()
         System.Windows.Forms.Cursor.Current = Cursors.Default
