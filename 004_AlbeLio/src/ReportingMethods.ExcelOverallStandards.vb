@@ -876,16 +876,16 @@ skipIsCorrect:
         ' closed. Otherwise Excel is made visible and left open for the user.
         If Bundled Then
             ' Excel before version 12 saves in its default .xls format. A newer Excel in
-            ' compatibility mode saves as .xls with FileFormat 56 (xlExcel8), and otherwise the
-            ' file is .xlsx. The last argument, 1, is the xlNoChange access mode.
+            ' compatibility mode saves as .xls in the xlExcel8 format, and otherwise the file is
+            ' .xlsx.
             If Val(xlApp.Version) < 12 OrElse xlApp.ActiveWorkbook.Excel8CompatibilityMode Then
                 If Val(xlApp.Version) < 12 Then
-                    xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, 1)
+                    xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Excel.XlSaveAsAccessMode.xlNoChange)
                 Else
-                    xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", 56, Type.Missing, Type.Missing, Type.Missing, Type.Missing, 1)
+                    xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", Excel.XlFileFormat.xlExcel8, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Excel.XlSaveAsAccessMode.xlNoChange)
                 End If
             Else
-                xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, 1)
+                xlApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx", Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Excel.XlSaveAsAccessMode.xlNoChange)
             End If
             xlApp.ActiveWorkbook.Close()
             xlApp.Quit()

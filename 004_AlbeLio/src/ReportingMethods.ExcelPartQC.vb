@@ -272,7 +272,7 @@ Partial Public Module ReportingMethods
                 If Val(app.Version) < 12 Then
                     app.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls")
                 Else
-                    app.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", 56)
+                    app.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", excel.XlFileFormat.xlExcel8)
                 End If
 
             Else

@@ -181,7 +181,7 @@ Partial Public Module ReportingMethods
                         If Val(objExcel.Version) < 12 Then
                             CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
                         Else
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", CType(56, Microsoft.Office.Interop.Excel.XlFileFormat))
+                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
                         End If
                     Else
                         CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
@@ -213,7 +213,7 @@ Partial Public Module ReportingMethods
                         If Val(objExcel.Version) < 12 Then
                             CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
                         Else
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", CType(56, Microsoft.Office.Interop.Excel.XlFileFormat))
+                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
                         End If
                     Else
                         CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
@@ -470,7 +470,7 @@ Partial Public Module ReportingMethods
                         If Val(objExcel.Version) < 12 Then
                             CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
                         Else
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", CType(56, Microsoft.Office.Interop.Excel.XlFileFormat))
+                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
                         End If
                     Else
                         CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")

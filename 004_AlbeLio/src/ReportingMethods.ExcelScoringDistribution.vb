@@ -940,7 +940,7 @@ Partial Public Module ReportingMethods
                     If Val(objApp.Version) < 12 Then
                         objApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls")
                     Else
-                        objApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", 56)
+                        objApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", XlFileFormat.xlExcel8)
                     End If
                 Else
                     objApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")

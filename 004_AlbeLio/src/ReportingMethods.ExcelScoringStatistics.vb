@@ -447,7 +447,7 @@ Partial Public Module ReportingMethods
                     If Val(xlApp.Version) < 12 Then
                         xlApp.ActiveWorkbook.SaveAs(FileName:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls")
                     Else
-                        xlApp.ActiveWorkbook.SaveAs(FileName:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", FileFormat:=56)
+                        xlApp.ActiveWorkbook.SaveAs(FileName:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xls", FileFormat:=Excel.XlFileFormat.xlExcel8)
                     End If
                 Else
                     xlApp.ActiveWorkbook.SaveAs(FileName:=USERAPPDATA & "\Bundle\" & m_iReportBundNum & ".xlsx")
