@@ -121,8 +121,7 @@ Partial Public Module ReportingMethods
                 .Merge()
                 .FormulaR1C1 = DISPLAYTEXT("ColumnHeader1") & " "
                 .Font.Bold = True
-                ' 2 is xlUnderlineStyleSingle.
-                .Font.Underline = 2
+                .Font.Underline = excel.XlUnderlineStyle.xlUnderlineStyleSingle
             End With
             'Question and Comment 
             tr = ws.Range("E" & iQandAcount & ":G" & iQandAcount)
@@ -131,7 +130,7 @@ Partial Public Module ReportingMethods
                 .HorizontalAlignment = excel.Constants.xlLeft
                 .FormulaR1C1 = DISPLAYTEXT("PartQCQuesCom")
                 .Font.Bold = True
-                .Font.Underline = 2
+                .Font.Underline = excel.XlUnderlineStyle.xlUnderlineStyleSingle
             End With
             ' The header is on row 6, so the first entry starts on row 9. Each entry then takes
             ' three rows (label row, second text row, blank row): entries land on rows 9, 12, 15
@@ -217,8 +216,8 @@ Partial Public Module ReportingMethods
                         ' Vertical tabs are dropped and tabs become two spaces before the text is
                         ' written to the cell as literal text.
                         .FormulaR1C1 = "'" & xfeed.InnerText.Replace(vbVerticalTab, "").Replace(vbTab, "  ")
-                        ' -4160 is xlTop, so wrapped text starts at the top of the merged block.
-                        .VerticalAlignment = -4160
+                        ' Wrapped text starts at the top of the merged block.
+                        .VerticalAlignment = excel.Constants.xlTop
                         .WrapText = True
                     End With
                     iQandAcount = iQandAcount + 3
@@ -245,7 +244,7 @@ Partial Public Module ReportingMethods
 
         'Sets the printing orientation to landscape.
         Try
-            ws.PageSetup.Orientation = 2
+            ws.PageSetup.Orientation = excel.XlPageOrientation.xlLandscape
         Catch
             'Nothing we can do here.
         End Try
