@@ -207,29 +207,28 @@ Partial Public Module ReportingMethods
                                     xlM2MSeries.Values = xlTempSheet.Range(xlTempSheet.Cells(1, j + 1), xlTempSheet.Cells(UBound(tokArray) + 1, j + 1))
                                     With .Chart.SeriesCollection(1).Border
                                         .ColorIndex = 57
-                                        .Weight = 4
-                                        .LineStyle = 1
+                                        .Weight = Excel.XlBorderWeight.xlThick
+                                        .LineStyle = Excel.XlLineStyle.xlContinuous
                                     End With
                                     With .Chart.SeriesCollection(1)
-                                        ' -4142 is xlNone, so the series has no markers.
-                                        .MarkerBackgroundColorIndex = -4142
-                                        .MarkerForegroundColorIndex = -4142
-                                        .MarkerStyle = -4142
+                                        ' The series has no markers.
+                                        .MarkerBackgroundColorIndex = Excel.XlColorIndex.xlColorIndexNone
+                                        .MarkerForegroundColorIndex = Excel.XlColorIndex.xlColorIndexNone
+                                        .MarkerStyle = Excel.XlMarkerStyle.xlMarkerStyleNone
                                         .Smooth = False
                                         .MarkerSize = 3
                                         .Shadow = False
                                     End With
                                     With .Chart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).Border
-                                        .Weight = 1
-                                        ' -4105 is xlAutomatic.
-                                        .LineStyle = -4105
+                                        .Weight = Excel.XlBorderWeight.xlHairline
+                                        .LineStyle = Excel.Constants.xlAutomatic
                                     End With
                                     With .Chart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary)
-                                        .MajorTickMark = 3
-                                        .MinorTickMark = -4142
+                                        .MajorTickMark = Excel.XlTickMark.xlTickMarkOutside
+                                        .MinorTickMark = Excel.XlTickMark.xlTickMarkNone
                                         ' Tick labels are hidden, so only the axis title shows the
                                         ' duration.
-                                        .TickLabelPosition = -4142
+                                        .TickLabelPosition = Excel.XlTickLabelPosition.xlTickLabelPositionNone
                                     End With
                                     .Chart.HasTitle = True
                                     .Chart.ChartTitle.Characters.Text = xmlQuestionNode.SelectSingleNode("alias").InnerText.Replace(vbVerticalTab, " ").Replace(vbTab, "  ")
@@ -259,8 +258,8 @@ Partial Public Module ReportingMethods
                                         x += iAdivider & IIf(iAdivider = 1, " " & DISPLAYTEXT.Item("M2MSec"), " " & DISPLAYTEXT.Item("M2MSecs"))
                                     End If
                                     .Chart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).AxisTitle.Characters.Text = x
-                                    .Chart.PlotArea.Border.LineStyle = -4142
-                                    .Chart.PlotArea.Interior.ColorIndex = -4142
+                                    .Chart.PlotArea.Border.LineStyle = Excel.XlLineStyle.xlLineStyleNone
+                                    .Chart.PlotArea.Interior.ColorIndex = Excel.XlColorIndex.xlColorIndexNone
                                     ' Make sure there is enough space before the next chart
                                     If SheetCount - iNewM2Mvalue < 17 Then
                                         SheetCount = SheetCount + 28 - (SheetCount - iNewM2Mvalue)
