@@ -177,18 +177,18 @@ Partial Public Module ReportingMethods
                     ' Before version 12 the default save format is already .xls. A later version
                     ' in compatibility mode is given format 56, the Excel 97-2003 workbook, so the
                     ' content matches the .xls name. Otherwise .xlsx is used.
-                    If Val(objExcel.Version) < 12 OrElse CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Excel8CompatibilityMode = True Then
+                    If Val(objExcel.Version) < 12 OrElse objExcel.ActiveWorkbook.Excel8CompatibilityMode = True Then
                         If Val(objExcel.Version) < 12 Then
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
+                            objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
                         Else
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
+                            objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
                         End If
                     Else
-                        CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
+                        objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
                     End If
                     ' Closing after the save leaves no workbook open in the hidden instance. The
                     ' file is named by m_iReportBundNum.
-                    CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close()
+                    objExcel.ActiveWorkbook.Close()
                     objExcel.Quit()
                 Else
                     objExcel.Visible = True
@@ -209,16 +209,16 @@ Partial Public Module ReportingMethods
 
                 'Save report as XLS if in Bundled mode to preserve layout
                 If Bundled Then
-                    If Val(objExcel.Version) < 12 OrElse CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Excel8CompatibilityMode = True Then
+                    If Val(objExcel.Version) < 12 OrElse objExcel.ActiveWorkbook.Excel8CompatibilityMode = True Then
                         If Val(objExcel.Version) < 12 Then
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
+                            objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
                         Else
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
+                            objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
                         End If
                     Else
-                        CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
+                        objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
                     End If
-                    CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close()
+                    objExcel.ActiveWorkbook.Close()
                     objExcel.Quit()
                     GoTo ReleaseExcel
                 Else
@@ -294,7 +294,7 @@ Partial Public Module ReportingMethods
                             ' without saving.
                             If m_bCancelReport = True Then
                                 m_bCancelReport = False
-                                CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close(False)
+                                objExcel.ActiveWorkbook.Close(False)
                                 objExcel.Quit()
                                 'Release Excel objects
                                 m_frmMain.PBar.Value = 0
@@ -418,7 +418,7 @@ Partial Public Module ReportingMethods
                                 Else
                                     strDyAdd = "th"
                                 End If
-                                .FormulaR1C1 = CStr(CStr(PercentileValue) & strDyAdd) & " " & DISPLAYTEXT("Percentile")
+                                .FormulaR1C1 = CStr(PercentileValue) & strDyAdd & " " & DISPLAYTEXT("Percentile")
 
                             End With
                             ' subRow already points past the last participant, so this leaves one
@@ -466,16 +466,16 @@ Partial Public Module ReportingMethods
                 'Releasing Excel objects
                 If Bundled Then
 
-                    If Val(objExcel.Version) < 12 OrElse CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Excel8CompatibilityMode = True Then
+                    If Val(objExcel.Version) < 12 OrElse objExcel.ActiveWorkbook.Excel8CompatibilityMode = True Then
                         If Val(objExcel.Version) < 12 Then
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
+                            objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls")
                         Else
-                            CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
+                            objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xls", Microsoft.Office.Interop.Excel.XlFileFormat.xlExcel8)
                         End If
                     Else
-                        CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
+                        objExcel.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CStr(m_iReportBundNum) & ".xlsx")
                     End If
-                    CType(objExcel.ActiveWorkbook, Microsoft.Office.Interop.Excel.Workbook).Close()
+                    objExcel.ActiveWorkbook.Close()
                     objExcel.Quit()
                 Else
                     objExcel.Visible = True
