@@ -19,10 +19,10 @@ Partial Public Module ReportingMethods
         Dim ExlApp As New Excel.Application
         Dim pList As TPReportsOther.ParticipantList
         Dim isSlideSRVRSession As Boolean
-        Dim IndexCultureWasChanged As Boolean
+        Dim bCultureChanged As Boolean
         ' The thread culture is switched to Excel's UI language so Excel calls use matching
         ' formats. Every exit path must restore it when this returns True.
-        IndexCultureWasChanged = SetCulture(ExlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        bCultureChanged = SetCulture(ExlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
         'Counters
         Dim i As Integer
         Dim maxCount As Integer
@@ -175,7 +175,7 @@ Partial Public Module ReportingMethods
                                         pList = Nothing
                                         GC.Collect()
                                         System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
-                                        If (IndexCultureWasChanged) Then
+                                        If (bCultureChanged) Then
                                             RestoreCulture()
                                         End If
 
@@ -388,7 +388,7 @@ Partial Public Module ReportingMethods
             ReleaseCOMObjects(TheXWkSht)
             ReleaseCOMObjects(ExlApp)
             System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
-            If (IndexCultureWasChanged) Then
+            If (bCultureChanged) Then
                 RestoreCulture()
             End If
             Throw
@@ -409,7 +409,7 @@ Partial Public Module ReportingMethods
         pList = Nothing
         GC.Collect()
         System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
-        If (IndexCultureWasChanged) Then
+        If (bCultureChanged) Then
             RestoreCulture()
         End If
     End Sub

@@ -21,7 +21,7 @@ Partial Public Module ReportingMethods
         Dim lnElem As XmlElement
         Dim rxElem As XmlElement
         Dim Part As TPReportsOther.ParticipantList
-        Dim CurCulture As Boolean
+        Dim bCultureChanged As Boolean
         Dim sPasteData As String
         Dim sPartColRange As String
         Dim sPartTextColRange As String
@@ -36,9 +36,9 @@ Partial Public Module ReportingMethods
         Dim xmlDoc As XmlDocument
 
         xlApp = New Excel.Application
-        ' CurCulture records whether SetCulture changed the culture. Both exit paths call
+        ' bCultureChanged records whether SetCulture changed the culture. Both exit paths call
         ' RestoreCulture only in that case.
-        CurCulture = SetCulture(xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
+        bCultureChanged = SetCulture(xlApp.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
         xmlDoc = New XmlDocument
 
         Cursor.Current = Cursors.WaitCursor
@@ -274,7 +274,7 @@ Partial Public Module ReportingMethods
                                 xmlDoc = Nothing
                                 GC.Collect()
                                 Cursor.Current = Cursors.Default
-                                If CurCulture = True Then RestoreCulture()
+                                If bCultureChanged = True Then RestoreCulture()
                                 Exit Sub
                             End If
 
@@ -475,7 +475,7 @@ Partial Public Module ReportingMethods
         xmlDoc = Nothing
         GC.Collect()
         Cursor.Current = Cursors.Default
-        If CurCulture = True Then RestoreCulture()
+        If bCultureChanged = True Then RestoreCulture()
     End Sub
 
 #End Region
