@@ -305,11 +305,11 @@ Partial Public Module ReportingMethods
 
                 m_frmMain.PBar.Maximum = UBound(ParticipantInfo.Participant, 1) + 1
 
-                Dim partlist As Integer = 0
+                Dim iProgress As Integer = 0
                 For inte As Integer = 0 To UBound(ParticipantInfo.Participant, 1)
-                    partlist += 1
+                    iProgress += 1
                     Try
-                        m_frmMain.PBar.Value = partlist
+                        m_frmMain.PBar.Value = iProgress
                         ' DoEvents lets a Cancel click set m_bCancelReport while this loop runs.
                         Application.DoEvents()
                         ' The flag is reset before cleanup so the next report does not start
@@ -348,8 +348,8 @@ Partial Public Module ReportingMethods
 
                         ' Participants are matched to response entries by device ID. A participant
                         ' with no entry, or an empty response string, gets no row.
-                        Dim GetPartID As Integer = ReportInfo.DeviceIDList.IndexOf(ParticipantInfo.Participant(inte).ID)
-                        If GetPartID >= 0 AndAlso Not ReportInfo.PartResps(GetPartID).Responses = "" Then
+                        Dim iRespIndex As Integer = ReportInfo.DeviceIDList.IndexOf(ParticipantInfo.Participant(inte).ID)
+                        If iRespIndex >= 0 AndAlso Not ReportInfo.PartResps(iRespIndex).Responses = "" Then
 
                             bParticipantHasResponses = True
                             ' Only participants who answered but are marked as not attended are
@@ -380,25 +380,25 @@ Partial Public Module ReportingMethods
                                     ' token becomes a tab so each answer pastes into its own cell,
                                     ' and the other tokens restore ";", "," and "/". CRLFs are
                                     ' then stripped so one participant stays on one pasted row.
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "^/*|_DELIM4_|", vbTab)
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "¤", ";")
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "§", ",")
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "¬", "/")
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "|smicln|", ";")
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "|cma|", ",")
-                                    ReportInfo.PartResps(GetPartID).ResponsesAndTimes = Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, "|slsh|", "/")
-                                    WriteString = WriteString + Replace(ReportInfo.PartResps(GetPartID).ResponsesAndTimes, vbCrLf, "")
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "^/*|_DELIM4_|", vbTab)
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "¤", ";")
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "§", ",")
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "¬", "/")
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "|smicln|", ";")
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "|cma|", ",")
+                                    ReportInfo.PartResps(iRespIndex).ResponsesAndTimes = Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, "|slsh|", "/")
+                                    WriteString = WriteString + Replace(ReportInfo.PartResps(iRespIndex).ResponsesAndTimes, vbCrLf, "")
                                 Else
                                     ' Same decoding as the timed branch, applied to the
                                     ' answers-only string.
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "^/*|_DELIM4_|", vbTab)
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "¤", ";")
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "§", ",")
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "¬", "/")
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "|smicln|", ";")
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "|cma|", ",")
-                                    ReportInfo.PartResps(GetPartID).Responses = Replace(ReportInfo.PartResps(GetPartID).Responses, "|slsh|", "/")
-                                    WriteString = WriteString + Replace(ReportInfo.PartResps(GetPartID).Responses, vbCrLf, "")
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "^/*|_DELIM4_|", vbTab)
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "¤", ";")
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "§", ",")
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "¬", "/")
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "|smicln|", ";")
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "|cma|", ",")
+                                    ReportInfo.PartResps(iRespIndex).Responses = Replace(ReportInfo.PartResps(iRespIndex).Responses, "|slsh|", "/")
+                                    WriteString = WriteString + Replace(ReportInfo.PartResps(iRespIndex).Responses, vbCrLf, "")
                                 End If
                             End If
 
@@ -408,20 +408,20 @@ Partial Public Module ReportingMethods
                                         ' Ratio total, for example CTotal 7 with 10 graded
                                         ' questions gives "7 / 10". With no graded questions it is
                                         ' written as "0 / 0".
-                                        WriteString = WriteString & CStr(ReportInfo.PartResps(GetPartID).CTotal) & " / " & CStr(ReportInfo.GradedQuesCnt)
+                                        WriteString = WriteString & CStr(ReportInfo.PartResps(iRespIndex).CTotal) & " / " & CStr(ReportInfo.GradedQuesCnt)
                                     Else
                                         WriteString = WriteString + "0 / 0"
                                     End If
                                 ElseIf ShowPoints Then
                                     ' Points total rounded to two decimals, for example 12.345
                                     ' becomes 12.35.
-                                    WriteString = WriteString + CStr(Math.Round(ReportInfo.PartResps(GetPartID).PTotal, 2))
+                                    WriteString = WriteString + CStr(Math.Round(ReportInfo.PartResps(iRespIndex).PTotal, 2))
                                 Else
                                     If ReportInfo.GradedQuesCnt <> 0 Then
                                         ' Percent total, for example 7 of 10 gives 70% and 2 of 3
                                         ' gives 66.67%. The zero check keeps the division from
                                         ' producing a non-number.
-                                        WriteString = WriteString & CStr(Math.Round(CDbl(ReportInfo.PartResps(GetPartID).CTotal) / CDbl(ReportInfo.GradedQuesCnt) * 100, 2)) & "%"
+                                        WriteString = WriteString & CStr(Math.Round(CDbl(ReportInfo.PartResps(iRespIndex).CTotal) / CDbl(ReportInfo.GradedQuesCnt) * 100, 2)) & "%"
                                     Else
                                         WriteString = WriteString & DISPLAYTEXT("0%")
                                     End If
@@ -429,7 +429,7 @@ Partial Public Module ReportingMethods
                             End If
 
                             If ShowTimesPResults = True Then
-                                WriteString = WriteString & vbTab & CStr(Math.Round(ReportInfo.PartResps(GetPartID).TotalRespTime, 2))
+                                WriteString = WriteString & vbTab & CStr(Math.Round(ReportInfo.PartResps(iRespIndex).TotalRespTime, 2))
                             End If
 
                             WriteString = WriteString + vbCrLf
