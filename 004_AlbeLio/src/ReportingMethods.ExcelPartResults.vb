@@ -45,8 +45,8 @@ Partial Public Module ReportingMethods
         Dim bAnon As Boolean
         Dim bParticipantHasResponses As Boolean
 
-        Dim ShowTimesPResults As Boolean = CBool(m_frmMain.chkShowTimesPResults.Checked)
-        Dim ExcludeQues As Boolean = CBool(m_frmMain.chkExcludeQues.Checked)
+        Dim ShowTimesPResults As Boolean = m_frmMain.chkShowTimesPResults.Checked
+        Dim ExcludeQues As Boolean = m_frmMain.chkExcludeQues.Checked
 
         'Progress bar
         m_frmMain.PBar.Value = 0
@@ -106,7 +106,7 @@ Partial Public Module ReportingMethods
 
             ' Val reads the leading number of the version, for example "14.0" gives 14.
             ' CheckCompatibility is only set from Excel 12 on.
-            If CType(Val(oApp.Version), Double) > 11 Then
+            If Val(oApp.Version) > 11 Then
                 oApp.ActiveWorkbook.CheckCompatibility = False
             End If
 
@@ -601,8 +601,8 @@ Partial Public Module ReportingMethods
                     ' in compatibility mode is saved explicitly as xlExcel8 (.xls). Otherwise it
                     ' is saved as .xlsx. The file name is the bundle number in the Bundle folder
                     ' under USERAPPDATA.
-                    If CType(Val(oApp.Version), Double) < 12 OrElse oApp.ActiveWorkbook.Excel8CompatibilityMode() = True Then
-                        If CType(Val(oApp.Version), Double) < 12 Then
+                    If Val(oApp.Version) < 12 OrElse oApp.ActiveWorkbook.Excel8CompatibilityMode() = True Then
+                        If Val(oApp.Version) < 12 Then
                             oApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CType(m_iReportBundNum, String) & ".xls", _
                             System.Type.Missing, System.Type.Missing, System.Type.Missing, _
                             System.Type.Missing, System.Type.Missing, _
@@ -659,8 +659,8 @@ Partial Public Module ReportingMethods
                 End Try
 
                 If Bundled = True Then
-                    If CType(Val(oApp.Version), Double) < 12 OrElse oApp.ActiveWorkbook.Excel8CompatibilityMode() = True Then
-                        If CType(Val(oApp.Version), Double) < 12 Then
+                    If Val(oApp.Version) < 12 OrElse oApp.ActiveWorkbook.Excel8CompatibilityMode() = True Then
+                        If Val(oApp.Version) < 12 Then
                             oApp.ActiveWorkbook.SaveAs(USERAPPDATA & "\Bundle\" & CType(m_iReportBundNum, String) & ".xls", _
                             System.Type.Missing, System.Type.Missing, System.Type.Missing, _
                             System.Type.Missing, System.Type.Missing, _
