@@ -26,8 +26,8 @@ Partial Public Module ReportingMethods
         Dim particDoc As New TPReportsOther.ParticipantList
         Dim NumericResponse As Boolean
         Dim PriortyRanking As Boolean
-        Dim ka() As String
-        Dim scs As String
+        Dim saKeywords() As String
+        Dim sKeywords As String
         Dim cnt As Integer
         Dim bCultureChanged As Boolean
         Dim IsZeroBased As Boolean
@@ -272,11 +272,11 @@ Partial Public Module ReportingMethods
                             If sQuestionType = "F" AndAlso NumericResponse = True Then
                                 sQuestionText = sQuestionText + " " + CStr(DISPLAYTEXT("NumericResponse"))
                                 responseNode = scopeNode.SelectSingleNode("keywords")
-                                ka = Nothing
+                                saKeywords = Nothing
                                 ReDim aResponseCount(2)
                                 If Not responseNode Is Nothing Then
-                                    ka = Split(responseNode.InnerText, ";")
-                                    scs = responseNode.InnerText
+                                    saKeywords = Split(responseNode.InnerText, ";")
+                                    sKeywords = responseNode.InnerText
                                 End If
                                 Dim weight As Int64
 
@@ -314,9 +314,9 @@ Partial Public Module ReportingMethods
                                         ' Every response adds to the total, whether accepted or
                                         ' not, so the two rows' percentages add up to 100.
                                         liTotalResponses = liTotalResponses + weight
-                                        ' With no keywords node, ka stays Nothing and every
+                                        ' With no keywords node, saKeywords stays Nothing and every
                                         ' response counts as accepted.
-                                        If ka Is Nothing OrElse CheckNumericResponse(RespAttr, ka) = True Then
+                                        If saKeywords Is Nothing OrElse CheckNumericResponse(RespAttr, saKeywords) = True Then
                                             aResponseCount(1) = aResponseCount(1) + weight
                                         Else
                                             aResponseCount(2) = aResponseCount(2) + weight
@@ -330,10 +330,10 @@ Partial Public Module ReportingMethods
                                 sQuestionText = sQuestionText + " " + CStr(DISPLAYTEXT("FillBlank"))
                                 ReDim aResponseCount(2)
                                 responseNode = scopeNode.SelectSingleNode("keywords")
-                                ka = Nothing
+                                saKeywords = Nothing
                                 If Not responseNode Is Nothing Then
-                                    ka = Split(responseNode.InnerText, ";")
-                                    scs = responseNode.InnerText
+                                    saKeywords = Split(responseNode.InnerText, ";")
+                                    sKeywords = responseNode.InnerText
                                 End If
                                 Dim weight As Int64
                                 For Each qaNode In scopeNode.SelectSingleNode("responses")
@@ -356,7 +356,7 @@ Partial Public Module ReportingMethods
                                             weight = 1
                                         End If
                                         liTotalResponses = liTotalResponses + weight
-                                        If ka Is Nothing OrElse CheckKeywords(ka, RespAttr) = True Then
+                                        If saKeywords Is Nothing OrElse CheckKeywords(saKeywords, RespAttr) = True Then
                                             aResponseCount(1) = aResponseCount(1) + weight
                                         Else
                                             aResponseCount(2) = aResponseCount(2) + weight
@@ -367,11 +367,11 @@ Partial Public Module ReportingMethods
                                     End If
                                 Next
                             ElseIf sQuestionType = "H" Then
-                                Dim sa() As String
+                                Dim saMatchKeys() As String
                                 ' Responses are read one character per matched pair, so a key of
                                 ' "10" is replaced by "0". That way it can be compared against a
                                 ' single digit.
-                                sa = Split(scopeNode.SelectSingleNode("keywords").InnerText.Replace("10", "0"), ";")
+                                saMatchKeys = Split(scopeNode.SelectSingleNode("keywords").InnerText.Replace("10", "0"), ";")
                                 sQuestionText = sQuestionText & " " & CStr(DISPLAYTEXT("Matching"))
                                 responseNode = scopeNode.SelectSingleNode("answers")
                                 ReDim aResponseCount(Val(responseNode.GetAttribute("count")))
@@ -405,7 +405,7 @@ Partial Public Module ReportingMethods
                                                 ' number of correctly matched pairs. Example: keys
                                                 ' "2;1;3" with response "213" give m = 3; response
                                                 ' "231" gives m = 1.
-                                                If Val(Mid(sResp, length, 1)) = Val(sa(length - 1)) Then
+                                                If Val(Mid(sResp, length, 1)) = Val(saMatchKeys(length - 1)) Then
                                                     m = m + 1
                                                 End If
                                             Next
@@ -561,13 +561,13 @@ Partial Public Module ReportingMethods
                                     For i = 1 To 2
                                         If NumericResponse = True Then
                                             If i = 1 Then
-                                                sQuestionText = ReturnFormattedNumericResponseString2(ka)
+                                                sQuestionText = ReturnFormattedNumericResponseString2(saKeywords)
                                             Else
                                                 sQuestionText = CStr(DISPLAYTEXT("RespOther")) + ": "
                                             End If
                                         Else
                                             If i = 1 Then
-                                                sQuestionText = CStr(DISPLAYTEXT("KeyWds")) + ": " + scs
+                                                sQuestionText = CStr(DISPLAYTEXT("KeyWds")) + ": " + sKeywords
                                             Else
                                                 sQuestionText = CStr(DISPLAYTEXT("RespOther")) + ": "
                                             End If
@@ -576,7 +576,7 @@ Partial Public Module ReportingMethods
                                         If i = 1 Then
                                             If Not scopeNode.SelectSingleNode("keywords") Is Nothing Then
                                                 Dim keywordValue As String = scopeNode.SelectSingleNode("keywords").Attributes("value").Value
-                                                If Not scs = "" Then
+                                                If Not sKeywords = "" Then
                                                     ' keywordValue is compared as a number only after
                                                     ' IsNumeric passes. A positive value or the text
                                                     ' CORRECT highlights the accepted row.
