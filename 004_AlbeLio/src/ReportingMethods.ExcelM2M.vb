@@ -17,7 +17,7 @@ Partial Public Module ReportingMethods
         Dim count As Integer
         Dim j As Integer
         Dim ChartM2M As ChartObject
-        Dim iAdivider As Integer
+        Dim iWholeSeconds As Integer
         Dim sTempData As String
         Dim xlApp As New Excel.Application
         Dim xlM2MSheet As Excel.Worksheet
@@ -31,7 +31,7 @@ Partial Public Module ReportingMethods
         Dim SheetCount As Integer
         Dim bM2M As Boolean = False
         Dim xmlSessionReport As New System.Xml.XmlDocument
-        Dim xmlQuestionTextElement As System.Xml.XmlElement
+        Dim xmlQuestionsElement As System.Xml.XmlElement
         Dim xmlQuestionNode As System.Xml.XmlElement
         Dim xmlResponseRecord As System.Xml.XmlElement
         Dim sReportName As String
@@ -63,10 +63,10 @@ Partial Public Module ReportingMethods
             If bCultureChanged Then RestoreCulture()
             Exit Sub
         End Try
-        xmlQuestionTextElement = xmlSessionReport.DocumentElement.SelectSingleNode("questions")
+        xmlQuestionsElement = xmlSessionReport.DocumentElement.SelectSingleNode("questions")
         'Check there is at least a single M2M question
-        If xmlQuestionTextElement IsNot Nothing Then
-            For Each xmlQuestionNode In xmlQuestionTextElement.ChildNodes
+        If xmlQuestionsElement IsNot Nothing Then
+            For Each xmlQuestionNode In xmlQuestionsElement.ChildNodes
                 If xmlQuestionNode.GetAttribute("type") = "M" Then
                     bM2M = True
                     Exit For
@@ -140,11 +140,11 @@ Partial Public Module ReportingMethods
             iChartIndex = 1
             iNewM2Mvalue = SheetCount - 1
             iNewM2Mincrement = CInt(SheetCount * 12.875)
-            count = CInt(Val(xmlQuestionTextElement.GetAttribute("count")))
+            count = CInt(Val(xmlQuestionsElement.GetAttribute("count")))
             ' A missing "count" attribute gives 0. iChartIndex only advances per chart drawn, not
             ' per question.
             m_frmMain.PBar.Maximum = count
-            For Each xmlQuestionNode In xmlQuestionTextElement.ChildNodes
+            For Each xmlQuestionNode In xmlQuestionsElement.ChildNodes
                 ' If setting Value throws, for example above Maximum, the empty Catch swallows it.
                 ' The cancel check is then skipped for that question.
                 Try
@@ -239,23 +239,23 @@ Partial Public Module ReportingMethods
                                     ' 123.4 Mod 60 ≈ 3.4.
                                     Dim minutes As Integer = Int(Val(xmlResponseRecord.GetAttribute("counter")) / 10 / 60)
                                     Dim seconds As Double = (Val(xmlResponseRecord.GetAttribute("counter")) / 10) Mod 60
-                                    iAdivider = CInt(Int(seconds))
+                                    iWholeSeconds = CInt(Int(seconds))
                                     If CStr(seconds).Contains(".") Then
                                         ' The whole seconds are cut from the text before the
                                         ' decimal separator. Both "." and "," are checked because
                                         ' the separator depends on the current culture.
-                                        iAdivider = CInt(CStr(seconds).Remove(seconds.ToString.IndexOf(".")))
+                                        iWholeSeconds = CInt(CStr(seconds).Remove(seconds.ToString.IndexOf(".")))
                                     End If
                                     If CStr(seconds).Contains(",") Then
-                                        iAdivider = CInt(CStr(seconds).Remove(seconds.ToString.IndexOf(",")))
+                                        iWholeSeconds = CInt(CStr(seconds).Remove(seconds.ToString.IndexOf(",")))
                                     End If
                                     ' Odd seconds are rounded down to even, so 3.4 s is labelled
                                     ' 2. With 1234, the label reads "2 mins and 2 secs".
-                                    If iAdivider Mod 2 <> 0 Then iAdivider = iAdivider - 1
+                                    If iWholeSeconds Mod 2 <> 0 Then iWholeSeconds = iWholeSeconds - 1
                                     If minutes > 0 Then x = minutes & IIf(minutes = 1, " " & DISPLAYTEXT.Item("M2MMin"), " " & DISPLAYTEXT.Item("M2MMins"))
-                                    If iAdivider > 0 Then
+                                    If iWholeSeconds > 0 Then
                                         If x <> "" Then x += " " & DISPLAYTEXT.Item("M2MAnd") & " "
-                                        x += iAdivider & IIf(iAdivider = 1, " " & DISPLAYTEXT.Item("M2MSec"), " " & DISPLAYTEXT.Item("M2MSecs"))
+                                        x += iWholeSeconds & IIf(iWholeSeconds = 1, " " & DISPLAYTEXT.Item("M2MSec"), " " & DISPLAYTEXT.Item("M2MSecs"))
                                     End If
                                     .Chart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary).AxisTitle.Characters.Text = x
                                     .Chart.PlotArea.Border.LineStyle = Excel.XlLineStyle.xlLineStyleNone
