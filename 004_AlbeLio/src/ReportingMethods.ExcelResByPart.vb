@@ -30,7 +30,7 @@ Partial Public Module ReportingMethods
 		Dim lTimes() As Long
 		Dim iQuesRow() As Integer
 		Dim vers As Integer
-		Dim ops As Integer
+		Dim iExtraRows As Integer
 
 		' May need to change display language
 		Dim changedDisplayCulture As Boolean = TPReportsOther.SetCulture(oExcel.LanguageSettings.LanguageID(Microsoft.Office.Core.MsoAppLanguageID.msoLanguageIDUI))
@@ -39,9 +39,9 @@ Partial Public Module ReportingMethods
 
 		Dim xmlDoc As New System.Xml.XmlDocument
 		Dim dr As System.Xml.XmlElement
-		Dim csh As System.Xml.XmlElement
-		Dim dca As System.Xml.XmlElement
-		Dim ch As System.Xml.XmlElement
+		Dim xQuestions As System.Xml.XmlElement
+		Dim xAnswer As System.Xml.XmlElement
+		Dim xQuestion As System.Xml.XmlElement
 
 		Dim ansArr() As String
 		Dim resArr() As String
@@ -177,10 +177,10 @@ Partial Public Module ReportingMethods
 						r1 = Nothing
 						currentSheet = Nothing
 						oExcel = Nothing
-						csh = Nothing
+						xQuestions = Nothing
 						dr = Nothing
-						ch = Nothing
-						dca = Nothing
+						xQuestion = Nothing
+						xAnswer = Nothing
 						xmlDoc = Nothing
 						System.GC.Collect()
 						System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -442,28 +442,28 @@ Partial Public Module ReportingMethods
 									' This is the first block on the sheet: question text and
 									' correct answers are written from the session XML starting at
 									' row 7.
-									csh = CType(xmlDoc.DocumentElement.SelectSingleNode("questions"), System.Xml.XmlElement)
-									If Not csh Is Nothing Then
+									xQuestions = CType(xmlDoc.DocumentElement.SelectSingleNode("questions"), System.Xml.XmlElement)
+									If Not xQuestions Is Nothing Then
 										n = 0
 
-										For Each ch In csh.ChildNodes
+										For Each xQuestion In xQuestions.ChildNodes
 											' Slot n is overwritten by the next question when this
 											' one gets no row, because n only advances for
 											' questions that are written.
 											ReDim Preserve iQuesRow(n)
 											ReDim Preserve lTimes(n)
-											lTimes(n) = CType(ch.SelectSingleNode("responses").Attributes("starttime").Value, Long)
+											lTimes(n) = CType(xQuestion.SelectSingleNode("responses").Attributes("starttime").Value, Long)
 											' Questions with no responses (statements) get no row.
-											If ch.SelectSingleNode("responses").ChildNodes.Count > 0 Then
+											If xQuestion.SelectSingleNode("responses").ChildNodes.Count > 0 Then
 												Try
 													' A missing or unreadable attribute counts as not
 													' anonymous.
-													bAnonymous = CBool(ch.GetAttribute("anonymous"))
+													bAnonymous = CBool(xQuestion.GetAttribute("anonymous"))
 												Catch exb As Exception
 													bAnonymous = False
 												End Try
 												If Not bAnonymous Then
-													text = Replace(ch.SelectSingleNode("text").InnerText, vbVerticalTab, "")
+													text = Replace(xQuestion.SelectSingleNode("text").InnerText, vbVerticalTab, "")
 													text = Replace(text, vbTab, "  ")
 													RemoveVBChars(text)
 													' About 65 characters fit per line, and the extra
@@ -471,9 +471,9 @@ Partial Public Module ReportingMethods
 													' rounding up: 130 characters give 2 extra rows, 97
 													' give 1.
 													If Len(text) > 65 Then
-														ops = CInt(Len(text) / 65)
-														r1 = currentSheet.Range("A" & row & ":F" & ops + row)
-														row = row + ops
+														iExtraRows = CInt(Len(text) / 65)
+														r1 = currentSheet.Range("A" & row & ":F" & iExtraRows + row)
+														row = row + iExtraRows
 													Else
 														r1 = currentSheet.Range("A" & row & ":F" & row)
 													End If
@@ -495,19 +495,19 @@ Partial Public Module ReportingMethods
 													' question.
 													iQuesRow(n) = row - 7
 													row = row + 1
-													If ch.SelectSingleNode("answers") IsNot Nothing Then
-														For Each dca In ch.SelectSingleNode("answers")
+													If xQuestion.SelectSingleNode("answers") IsNot Nothing Then
+														For Each xAnswer In xQuestion.SelectSingleNode("answers")
 															' An answer counts as correct when its value is
 															' "correct" or a positive number.
-															If LCase(dca.GetAttribute("value")) = "correct" OrElse
-															   (IsNumeric(dca.GetAttribute("value")) AndAlso
-																Val(dca.GetAttribute("value")) > 0) Then
-																text = dca.SelectSingleNode("text").InnerText.Replace(vbCrLf, " ")
+															If LCase(xAnswer.GetAttribute("value")) = "correct" OrElse
+															   (IsNumeric(xAnswer.GetAttribute("value")) AndAlso
+																Val(xAnswer.GetAttribute("value")) > 0) Then
+																text = xAnswer.SelectSingleNode("text").InnerText.Replace(vbCrLf, " ")
 																'The above line needs to be added to replace the line feed character in the text node.
 																If Len(text) > 65 Then
-																	ops = CInt(Len(text) / 65)
-																	r1 = currentSheet.Range("B" & row & ":F" & ops + row)
-																	row = row + ops
+																	iExtraRows = CInt(Len(text) / 65)
+																	r1 = currentSheet.Range("B" & row & ":F" & iExtraRows + row)
+																	row = row + iExtraRows
 																Else
 																	r1 = currentSheet.Range("B" & row & ":F" & row)
 																End If
@@ -688,10 +688,10 @@ Partial Public Module ReportingMethods
 		r1 = Nothing
 		currentSheet = Nothing
 		oExcel = Nothing
-		csh = Nothing
+		xQuestions = Nothing
 		dr = Nothing
-		ch = Nothing
-		dca = Nothing
+		xQuestion = Nothing
+		xAnswer = Nothing
 		xmlDoc = Nothing
 		System.GC.Collect()
 		System.Windows.Forms.Cursor.Current = Cursors.Default
