@@ -27,7 +27,7 @@ Partial Public Module ReportingMethods
         Dim Series1 As Microsoft.Office.Interop.Excel.Series
         Dim CellRange As Microsoft.Office.Interop.Excel.Range
         Dim Sheet As Microsoft.Office.Interop.Excel.Worksheet
-        Dim Str As Integer
+        Dim iDeviceIndex As Integer
         Dim Newstr As String
         ''''''''''''''''''''''
         ' XML Variables
@@ -482,8 +482,8 @@ Partial Public Module ReportingMethods
                                                                     If Not AnswerKeywords = "" Then
                                                                         ' A response counts only when its device is in this
                                                                         ' group and also in the device list.
-                                                                        Str = Array.IndexOf(Struct.Groups(a).Device, AnswerKeywords)
-                                                                        If Not Str = -1 Then
+                                                                        iDeviceIndex = Array.IndexOf(Struct.Groups(a).Device, AnswerKeywords)
+                                                                        If Not iDeviceIndex = -1 Then
                                                                             If Struct.DeviceIDList.Contains(AnswerKeywords) Then
                                                                                 If NR Then
                                                                                     If CheckNumericResponse(ResponseText, ResponseKeywords) Then
@@ -526,8 +526,8 @@ Partial Public Module ReportingMethods
                                                                     End If
                                                                 Next 'Loop
                                                                 Try
-                                                                    Str = Array.IndexOf(Struct.Groups(a).Device, AnswerKeywords)
-                                                                    If Not Str = -1 Then
+                                                                    iDeviceIndex = Array.IndexOf(Struct.Groups(a).Device, AnswerKeywords)
+                                                                    If Not iDeviceIndex = -1 Then
                                                                         ' The match count is the index, so slot k holds the
                                                                         ' devices in this group that matched k pairs.
                                                                         ArrLetter(Count) += 1
@@ -565,8 +565,8 @@ Partial Public Module ReportingMethods
                                                                         ' participants.
                                                                         If IsNumeric(ResponseText.Substring(CurCount, 1)) AndAlso CDbl(ResponseText.Substring(CurCount, 1)) = Count Then
                                                                             Try
-                                                                                Str = Array.IndexOf(Struct.Groups(a).Device, AnswerKeywords)
-                                                                                If Not Str = -1 Then
+                                                                                iDeviceIndex = Array.IndexOf(Struct.Groups(a).Device, AnswerKeywords)
+                                                                                If Not iDeviceIndex = -1 Then
                                                                                     ArrLetter(i) += 1
                                                                                 End If
                                                                             Catch
