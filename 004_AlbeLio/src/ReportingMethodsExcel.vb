@@ -598,7 +598,7 @@ Partial Public Module ReportingMethods
                                                             ' 25.00%. A group with no counted responses divides
                                                             ' 0 by 0, which is NaN as a Double, and that text is
                                                             ' written as 0.00% instead.
-                                                            Newstr = FormatPercent(CDbl(ArrLetter(i) / CDbl(TotalRespondents)))
+                                                            Newstr = FormatPercent(ArrLetter(i) / CDbl(TotalRespondents))
                                                             If Newstr = "NaN" Then
                                                                 Newstr = "0.00%"
                                                             End If
@@ -607,7 +607,7 @@ Partial Public Module ReportingMethods
 
                                                     Else
                                                         For i = 0 To UBound(ArrLetter)
-                                                            Newstr = FormatPercent(CDbl(ArrLetter(i) / CDbl(TotalRespondents)))
+                                                            Newstr = FormatPercent(ArrLetter(i) / CDbl(TotalRespondents))
                                                             If Newstr = "NaN" Then
                                                                 Newstr = "0.00%"
                                                             End If
