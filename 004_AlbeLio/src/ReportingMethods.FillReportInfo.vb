@@ -51,7 +51,7 @@ Partial Public Module ReportingMethods
         Dim Index As Integer
         Dim Index1 As Integer
         Dim IndexResponse As Integer
-        Dim SkipEl As XmlElement
+        Dim ParticipantEl As XmlElement
         Dim RespEl As XmlElement
         Dim QuesEl As XmlElement
         Dim PartsEl As XmlElement
@@ -91,9 +91,9 @@ Partial Public Module ReportingMethods
             ReDim Preserve CurInfo.PartResps(0 To PartList.DeviceIDList.Count - 1)
 
             ' Each participant element supplies a device ID and optional starting points.
-            For Each SkipEl In PartsEl
+            For Each ParticipantEl In PartsEl
                 'Get response device id and adjust for possible leading zeros
-                CurDeviceID = LTrimZeros(SkipEl.GetAttribute("id"))
+                CurDeviceID = LTrimZeros(ParticipantEl.GetAttribute("id"))
                 Index = -1
 
                 'Skip participant if already in list
@@ -127,12 +127,12 @@ Partial Public Module ReportingMethods
                         ' Starting points come from initialpoints, rounded to two places, so 7.456
                         ' becomes 7.46. A missing node or non-numeric text leaves the total at 0.
                         ' Response points are added on top of this later.
-                        CurInfo.PartResps(Index).PTotal = Math.Round(CDbl(SkipEl.SelectSingleNode("initialpoints").InnerText), 2)
+                        CurInfo.PartResps(Index).PTotal = Math.Round(CDbl(ParticipantEl.SelectSingleNode("initialpoints").InnerText), 2)
                     Catch
                         CurInfo.PartResps(Index).PTotal = 0
                     End Try
                 End If
-            Next SkipEl
+            Next ParticipantEl
 
         Else 'If the response file does not have a participant list, then do it the original way
             ' Without a participant list every database device ID is taken in order. PartResps is
@@ -150,7 +150,7 @@ Partial Public Module ReportingMethods
         CurInfo.AttendanceCount = PartList.AttendanceCount
         'For each Question/Skip in file process responses
         PartsEl = Nothing
-        SkipEl = Nothing
+        ParticipantEl = Nothing
 
         'check skip element existence
         Dim Elem As XmlElement = XMLDoc.DocumentElement.SelectSingleNode("questions")
