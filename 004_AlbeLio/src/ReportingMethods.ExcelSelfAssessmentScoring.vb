@@ -153,7 +153,7 @@ Partial Public Module ReportingMethods
             With xlResultsTbl
                 .HorizontalAlignment = XlHAlign.xlHAlignLeft
                 .Merge()
-                .FormulaR1C1 = DISPLAYTEXT("Created") & ": " & CStr(Now.ToShortDateString) & " " & Now.ToShortTimeString
+                .FormulaR1C1 = DISPLAYTEXT("Created") & ": " & Now.ToShortDateString & " " & Now.ToShortTimeString
                 .Font.Bold = True
             End With
 
