@@ -1306,22 +1306,22 @@ Public Class frmMain
 #Region "Variable Declarations"
     Dim proc_ As New Process
     Dim processes_ As Process()
-    Dim lpClassName As Long
+    Dim hWndPrevInstance As Long
     Dim iSts As Long 'API return Values
 #End Region
 
     processes_ = Process.GetProcesses
     For Each proc_ In processes_
       If UCase(proc_.MainWindowTitle).Contains(UCase(Language.DISPLAYTEXT("tabReports").ToString)) Then
-        lpClassName = proc_.MainWindowHandle.ToInt32
+        hWndPrevInstance = proc_.MainWindowHandle.ToInt32
         Exit For
       End If
     Next proc_
     ' With no matching window this returns and the caller keeps running. Otherwise End below
     ' terminates this instance.
-    If lpClassName = 0 Then Exit Sub
-    iSts = OpenIcon(New IntPtr(lpClassName))
-    iSts = SetForegroundWindow(New IntPtr(lpClassName))
+    If hWndPrevInstance = 0 Then Exit Sub
+    iSts = OpenIcon(New IntPtr(hWndPrevInstance))
+    iSts = SetForegroundWindow(New IntPtr(hWndPrevInstance))
 
     End 'This is the only exit!
 #End Region
