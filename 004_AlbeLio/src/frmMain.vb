@@ -1042,14 +1042,12 @@ Public Class frmMain
     'session already saved
     Dim sDate As String
     Dim sTimeOfDay As String
-    Dim sName As String
 
 #End Region
 
     sDate = Now.Month & "-" & Now.Day & "-" & Now.Year
     sTimeOfDay = Now.Hour & "." & Now.Minute & "." & Now.Second
-    sName = CurName & " " & sDate & " " & sTimeOfDay
-    Return sName
+    Return CurName & " " & sDate & " " & sTimeOfDay
 #End Region
   End Function
 
