@@ -18,7 +18,7 @@ Partial Public Module ReportingMethods
         '
         'Outputs:   None
         '**************************************************************
-        Dim t As ReportInfo
+        Dim rInfo As ReportInfo
         Dim oRespDataRange As Microsoft.Office.Interop.Excel.Range
         Dim pList As ParticipantList
         Dim xApp As New Microsoft.Office.Interop.Excel.Application
@@ -90,16 +90,16 @@ Partial Public Module ReportingMethods
         If Not pList.HasParticipants Then
             FillPartInfo(pList, xDoc)
         End If
-        FillReportInfo(t, xDoc, False, pList, frmMain.chkAnsLetters.CheckState, False)
+        FillReportInfo(rInfo, xDoc, False, pList, frmMain.chkAnsLetters.CheckState, False)
 
-        If t.HasResponses Then 'continue if there are responses in the session
-            If t.PartResps.Length > 0 Then  'this check is probably redundant in this function
-                m_frmMain.PBar.Maximum = t.PartResps.Length
+        If rInfo.HasResponses Then 'continue if there are responses in the session
+            If rInfo.PartResps.Length > 0 Then  'this check is probably redundant in this function
+                m_frmMain.PBar.Maximum = rInfo.PartResps.Length
             Else
                 m_frmMain.PBar.Maximum = 100
             End If
 
-            For l = 0 To UBound(t.PartResps) 'iterate through the participants' responses
+            For l = 0 To UBound(rInfo.PartResps) 'iterate through the participants' responses
                 Try
                     ' Maximum equals the participant count, so l stays in range. Any failure only
                     ' costs the progress display.
@@ -131,22 +131,22 @@ Partial Public Module ReportingMethods
                 ' The delimiter token becomes a tab first, so TextToColumns below splits on it.
                 ' The remaining escape tokens turn back into punctuation that must stay inside one
                 ' cell.
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "^/*|_DELIM4_|", Chr(9))
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "¤", ";")
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "§", ",")
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "¬", "/")
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "|smicln|", ";")
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "|cma|", ",")
-                t.PartResps(l).Responses = Replace(t.PartResps(l).Responses, "|slsh|", "/")
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "^/*|_DELIM4_|", Chr(9))
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "¤", ";")
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "§", ",")
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "¬", "/")
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "|smicln|", ";")
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "|cma|", ",")
+                rInfo.PartResps(l).Responses = Replace(rInfo.PartResps(l).Responses, "|slsh|", "/")
                 ' Device ID sits before the first tab, so it lands in column A and each answer
                 ' goes into the following columns. CRLFs are stripped so the whole row stays in
                 ' one cell before the split.
-                xSheet.Cells(iLine, 1).formular1c1 = " (" & Language.DISPLAYTEXT("Device ID") & ": " & t.PartResps(l).DeviceID & ") " & vbTab & Replace(t.PartResps(l).Responses, vbCrLf, "")
+                xSheet.Cells(iLine, 1).formular1c1 = " (" & Language.DISPLAYTEXT("Device ID") & ": " & rInfo.PartResps(l).DeviceID & ") " & vbTab & Replace(rInfo.PartResps(l).Responses, vbCrLf, "")
 
                 '09/06/2010 - add bold formatting to participant info line
                 xSheet.Cells(iLine, 1).Font.Bold = True
 
-                If Not t.PartResps(l).Attended Then 'if not attended, set the row's font colour
+                If Not rInfo.PartResps(l).Attended Then 'if not attended, set the row's font colour
                     ' Grey-index font marks participants who did not attend.
                     xSheet.Rows(iLine).font.colorindex = 48
                 End If
@@ -198,7 +198,7 @@ Partial Public Module ReportingMethods
             .Font.Bold = True
         End With
 
-        If Not t.HasResponses Then
+        If Not rInfo.HasResponses Then
             '  Insert No Data if there are no data
             oRespDataRange = xSheet.Range("A6:I6")
             With oRespDataRange
