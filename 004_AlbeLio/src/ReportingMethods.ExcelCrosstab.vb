@@ -61,7 +61,7 @@ Partial Public Module ReportingMethods
         Dim nextQuest As XmlElement
         Dim nextAns As XmlElement
 
-        Dim params As TPReportsOther.ParticipantList
+        Dim partList As TPReportsOther.ParticipantList
         Dim tempReturn As String
 
         Try
@@ -143,8 +143,8 @@ Partial Public Module ReportingMethods
 
         'Get all of the ListBox information up to the first question
         If FillDemoInfo(xmlDoc, grpInfo) Then
-            If Not params.HasParticipants Then
-                Call FillPartInfo(params, xmlDoc)
+            If Not partList.HasParticipants Then
+                Call FillPartInfo(partList, xmlDoc)
             End If
 
             'Used as a counter for the row in which data is placed
