@@ -98,21 +98,21 @@ Partial Public Module ReportingMethods
             'name of the results sheet
             Dim shtName As String = CheckReportNameLength(DISPLAYTEXT("SelfAssName"))
 
-            Dim xlSht As String
+            Dim sSheetName As String
 
             ' The first sheet gets the report name and sheets 2 and 3 are hidden. A workbook with
             ' fewer default sheets simply skips those cases.
             For x = 1 To xlApp.ActiveWorkbook.Sheets.Count
                 Select Case x
                     Case 1
-                        xlSht = xlApp.ActiveWorkbook.Sheets(x).name
-                        xlApp.ActiveWorkbook.Sheets(xlSht).Name = shtName
+                        sSheetName = xlApp.ActiveWorkbook.Sheets(x).name
+                        xlApp.ActiveWorkbook.Sheets(sSheetName).Name = shtName
                     Case 2
-                        xlSht = xlApp.ActiveWorkbook.Sheets(x).name
-                        xlApp.ActiveWorkbook.Sheets(xlSht).Visible = False
+                        sSheetName = xlApp.ActiveWorkbook.Sheets(x).name
+                        xlApp.ActiveWorkbook.Sheets(sSheetName).Visible = False
                     Case 3
-                        xlSht = xlApp.ActiveWorkbook.Sheets(x).name
-                        xlApp.ActiveWorkbook.Sheets(xlSht).Visible = False
+                        sSheetName = xlApp.ActiveWorkbook.Sheets(x).name
+                        xlApp.ActiveWorkbook.Sheets(sSheetName).Visible = False
                 End Select
             Next
             ' Versions above 11 have the compatibility checker. It is turned off so saving as .xls
@@ -216,9 +216,9 @@ Partial Public Module ReportingMethods
                             ri.PartResps(n).Responses = Replace(ri.PartResps(n).Responses, "|cma|", ",")
                             ri.PartResps(n).Responses = Replace(ri.PartResps(n).Responses, "|slsh|", "/")
 
-                            Dim saS() As String = Split(ri.PartResps(n).Responses, vbTab)
+                            Dim saResponses() As String = Split(ri.PartResps(n).Responses, vbTab)
 
-                            Dim PartNamer As String = ""
+                            Dim sPartName As String = ""
                             If Not ParticipantList.Anonymous Then
                                 'get and write the name of the scorer
                                 If ParticipantList.HeaderNameHash.Contains(DISPLAYTEXT("First Name")) Then
@@ -227,7 +227,7 @@ Partial Public Module ReportingMethods
                                         Is Nothing Then
                                         If ParticipantList.Participant(ctr).Pfields(CInt(ParticipantList.HeaderNameHash.Item(DISPLAYTEXT("First Name")))) <> "" Then
 
-                                            PartNamer &= ParticipantList.Participant(ctr).Pfields( _
+                                            sPartName &= ParticipantList.Participant(ctr).Pfields( _
                                             CInt(ParticipantList.HeaderNameHash.Item(DISPLAYTEXT("First Name"))))
 
                                         End If
@@ -238,7 +238,7 @@ Partial Public Module ReportingMethods
                                     CInt(ParticipantList.HeaderNameHash.Item( _
                                     DISPLAYTEXT("Last Name")))) Is Nothing Then
                                         If ParticipantList.Participant(ctr).Pfields(CInt(ParticipantList.HeaderNameHash.Item(DISPLAYTEXT("Last Name")))) <> "" Then
-                                            PartNamer &= " " & ParticipantList.Participant(ctr).Pfields( _
+                                            sPartName &= " " & ParticipantList.Participant(ctr).Pfields( _
                                             CInt(ParticipantList.HeaderNameHash.Item( _
                                             DISPLAYTEXT("Last Name"))))
                                         End If
@@ -247,11 +247,11 @@ Partial Public Module ReportingMethods
 
                                 ' When the first and last name fields are missing or blank, the
                                 ' device ID and running number are used instead.
-                                If Replace(PartNamer, " ", "") = "" Then
-                                    PartNamer = DISPLAYTEXT("Part") & " (" & ParticipantList.Participant(ctr).ID & ")" & m_iNumParticipantsWhoAnswered
+                                If Replace(sPartName, " ", "") = "" Then
+                                    sPartName = DISPLAYTEXT("Part") & " (" & ParticipantList.Participant(ctr).ID & ")" & m_iNumParticipantsWhoAnswered
                                 End If
                             Else
-                                PartNamer = DISPLAYTEXT("Part") & " " & m_iNumParticipantsWhoAnswered
+                                sPartName = DISPLAYTEXT("Part") & " " & m_iNumParticipantsWhoAnswered
                             End If
 
                             'create the first line i.e. 'Part 1'
@@ -263,7 +263,7 @@ Partial Public Module ReportingMethods
                                 .Font.Bold = True
                                 .Interior.ColorIndex = 24
                             End With
-                            xlSheet.Cells.Range("A" & iFirstParticipantRow & ":A" & iFirstParticipantRow).FormulaR1C1 = PartNamer
+                            xlSheet.Cells.Range("A" & iFirstParticipantRow & ":A" & iFirstParticipantRow).FormulaR1C1 = sPartName
 
                             iFirstParticipantRow = iFirstParticipantRow + 1
 
@@ -393,15 +393,15 @@ Partial Public Module ReportingMethods
                                 xlSheet.Cells.Range("A" & 16 & ":H" & iLatestRow).Copy(xlSheet.Cells.Range("A" & iFirstParticipantRow))
 
                                 ' Answers are written only when the response list has at least one
-                                ' entry per listed question, so saS(h) cannot run past its end.
-                                If UBound(m_rowOfQuestionsStartingRow) <= UBound(saS) Then
+                                ' entry per listed question, so saResponses(h) cannot run past its end.
+                                If UBound(m_rowOfQuestionsStartingRow) <= UBound(saResponses) Then
                                     Dim h As Int32
                                     For h = 0 To UBound(m_rowOfQuestionsStartingRow)
                                         ' The stored offset is the question row minus 7, and the
                                         ' copied block starts where row 16 was. So the target row
                                         ' is the block start plus offset minus 9. For example, the
                                         ' first question, stored as 9, lands on the block start.
-                                        xlSheet.Cells(iFirstParticipantRow + m_rowOfQuestionsStartingRow(h) - 9, 3).FormulaR1C1 = saS(h)
+                                        xlSheet.Cells(iFirstParticipantRow + m_rowOfQuestionsStartingRow(h) - 9, 3).FormulaR1C1 = saResponses(h)
                                     Next
                                 End If
 
@@ -610,22 +610,22 @@ Partial Public Module ReportingMethods
 
 
                                 'loop through the values and add the % correct info
-                                If UBound(m_rowOfQuestionsStartingRow) <= UBound(saS) Then
+                                If UBound(m_rowOfQuestionsStartingRow) <= UBound(saResponses) Then
                                     Dim h As Int32
                                     For h = 0 To UBound(m_rowOfQuestionsStartingRow)
 
-                                        Dim bNumeric As Boolean = (saS(h).Length <= 3 And Not InStr(saS(h), " ") = -1)
+                                        Dim bNumeric As Boolean = (saResponses(h).Length <= 3 And Not InStr(saResponses(h), " ") = -1)
                                         Dim bAlpha As Integer
-                                        If Not (saS(h).EndsWith("i") OrElse saS(h).EndsWith("c")) Then
+                                        If Not (saResponses(h).EndsWith("i") OrElse saResponses(h).EndsWith("c")) Then
                                             bAlpha = 0
                                         Else
                                             bAlpha = 1
                                         End If
 
                                         If bNumeric And bAlpha Then
-                                            xlSheet.Cells(m_rowOfQuestionsStartingRow(h) + 7, 3).FormulaR1C1 = saS(h)
+                                            xlSheet.Cells(m_rowOfQuestionsStartingRow(h) + 7, 3).FormulaR1C1 = saResponses(h)
                                         Else
-                                            xlSheet.Cells(m_rowOfQuestionsStartingRow(h) + 7, 3).FormulaR1C1 = saS(h)
+                                            xlSheet.Cells(m_rowOfQuestionsStartingRow(h) + 7, 3).FormulaR1C1 = saResponses(h)
                                         End If
                                         ' A NaN or -1 per-question percentage is shown as a dash
                                         ' instead of a number.
