@@ -234,11 +234,11 @@ Partial Public Module ReportingMethods
                                 .Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Excel.XlLineStyle.xlDouble
 
                                 'Question Number and label
-                                .FormulaR1C1 = CType(LinkInfo.QuesLinkInfo(counter), QuestionLinkInfo).QuestionNumber & ".)  " & question.QuestionText
+                                .FormulaR1C1 = LinkInfo.QuesLinkInfo(counter).QuestionNumber & ".)  " & question.QuestionText
                             End With
 
                             'Set Response Label
-                            With xlWorkSheet.Range("F" & CStr(row) & ":" & colLetters.Substring(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo.Length, 1) & CStr(row))
+                            With xlWorkSheet.Range("F" & CStr(row) & ":" & colLetters.Substring(LinkInfo.QuesLinkInfo.Item(counter).LinkedTo.Length, 1) & CStr(row))
                                 ' The label sits over every percentage column of this question,
                                 ' from F to the column of the last linked slide.
                                 .Borders(Excel.XlBordersIndex.xlEdgeBottom).LineStyle = Excel.XlLineStyle.xlDouble
@@ -263,9 +263,9 @@ Partial Public Module ReportingMethods
 
                             ' When ZeroBased is False, element 0 of AnswersText is not written, so
                             ' the first answer comes from element 1.
-                            For ansIndex = IIf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).ZeroBased, 0, 1) To CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersText.Length - 1
+                            For ansIndex = IIf(LinkInfo.QuesLinkInfo.Item(counter).ZeroBased, 0, 1) To LinkInfo.QuesLinkInfo.Item(counter).AnswersText.Length - 1
                                 'add the answer text
-                                answerText = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersText(ansIndex)
+                                answerText = LinkInfo.QuesLinkInfo.Item(counter).AnswersText(ansIndex)
 
                                 ' A 60-character answer is cut to its first 45 characters plus
                                 ' "...", 48 in all.
@@ -319,27 +319,27 @@ Partial Public Module ReportingMethods
                                 ' New style: F holds the question found through LinkedTo(0), the
                                 ' first slide. Every later column holds this question's own
                                 ' counts.
-                                For linkIndex = 0 To CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo.Length
+                                For linkIndex = 0 To LinkInfo.QuesLinkInfo.Item(counter).LinkedTo.Length
                                     maxLength = row
                                     letter = CType(colLetters.Chars(linkIndex), String)
                                     'add the answer text
 
                                     If linkIndex = 0 Then
                                         'first set
-                                        column = LinkInfo.GUIDList.IndexOf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo(linkIndex))
+                                        column = LinkInfo.GUIDList.IndexOf(LinkInfo.QuesLinkInfo.Item(counter).LinkedTo(linkIndex))
                                         ' counts is reset for each question and holds this
                                         ' question's answer count, and row spacing below uses it.
-                                        If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers > counts Then counts = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers
+                                        If LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers > counts Then counts = LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers
                                         ' When LinkedTo(0) is not in GUIDList, column F stays
                                         ' empty for this question.
                                         If column >= 0 Then
                                             'first (blue slide)
-                                            If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersCount.Length < CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).AnswersCount.Length Then
-                                                prevCount = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersCount.Length
+                                            If LinkInfo.QuesLinkInfo.Item(counter).AnswersCount.Length < LinkInfo.QuesLinkInfo.Item(column).AnswersCount.Length Then
+                                                prevCount = LinkInfo.QuesLinkInfo.Item(counter).AnswersCount.Length
                                             Else
-                                                prevCount = CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).AnswersCount.Length
+                                                prevCount = LinkInfo.QuesLinkInfo.Item(column).AnswersCount.Length
                                             End If
-                                            For j = IIf(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).ZeroBased, 0, 1) To prevCount - 1
+                                            For j = IIf(LinkInfo.QuesLinkInfo.Item(column).ZeroBased, 0, 1) To prevCount - 1
                                                 With xlWorkSheet.Range(letter & CType(maxLength, String) & ":" & letter & CType(maxLength, String))
                                                     .HorizontalAlignment = Excel.Constants.xlLeft
                                                     .VerticalAlignment = Excel.Constants.xlBottom
@@ -352,15 +352,15 @@ Partial Public Module ReportingMethods
                                                     ' can plot. Math.Round rounds halves to even: 1 of 8
                                                     ' is 12.5 and shows as "12%", while 7 of 23 is 30.43
                                                     ' and shows as "30%".
-                                                    .FormulaR1C1 = Math.Round(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).AnswersCount(j) * 100 / CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).TotalResponses, 0) & "%"
+                                                    .FormulaR1C1 = Math.Round(LinkInfo.QuesLinkInfo.Item(column).AnswersCount(j) * 100 / LinkInfo.QuesLinkInfo.Item(column).TotalResponses, 0) & "%"
                                                 End With
                                                 maxLength = maxLength + 1
                                             Next
                                         End If
                                     Else
-                                        If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers > counts Then counts = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers
+                                        If LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers > counts Then counts = LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers
                                         'second or more (green slide(s))
-                                        For j = IIf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).ZeroBased, 0, 1) To UBound(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersCount, 1)
+                                        For j = IIf(LinkInfo.QuesLinkInfo.Item(counter).ZeroBased, 0, 1) To UBound(LinkInfo.QuesLinkInfo.Item(counter).AnswersCount, 1)
                                             With xlWorkSheet.Range(letter & CType(maxLength, String) & ":" & letter & CType(maxLength, String))
                                                 .HorizontalAlignment = Excel.Constants.xlLeft
                                                 .VerticalAlignment = Excel.Constants.xlBottom
@@ -368,7 +368,7 @@ Partial Public Module ReportingMethods
                                                 .WrapText = True
                                                 .Merge()
 
-                                                .FormulaR1C1 = Math.Round(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersCount(j) * 100 / CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).TotalResponses, 0) & "%"
+                                                .FormulaR1C1 = Math.Round(LinkInfo.QuesLinkInfo.Item(counter).AnswersCount(j) * 100 / LinkInfo.QuesLinkInfo.Item(counter).TotalResponses, 0) & "%"
                                             End With
                                             maxLength = maxLength + 1
                                         Next
@@ -376,18 +376,18 @@ Partial Public Module ReportingMethods
                                 Next
                             Else
                                 'old link style
-                                For linkIndex = 0 To CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo.Length
+                                For linkIndex = 0 To LinkInfo.QuesLinkInfo.Item(counter).LinkedTo.Length
                                     maxLength = row
                                     letter = CType(colLetters.Chars(linkIndex), String)
                                     'add the answer text
 
                                     If linkIndex = 0 Then
                                         'old first question
-                                        If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers > counts Then counts = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers
+                                        If LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers > counts Then counts = LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers
                                         ' Old style reverses the new-style layout. F holds this
                                         ' question's own counts in bold, and each later column
                                         ' holds the linked question at LinkedTo(linkIndex - 1).
-                                        For j = IIf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).ZeroBased, 0, 1) To UBound(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersCount, 1)
+                                        For j = IIf(LinkInfo.QuesLinkInfo.Item(counter).ZeroBased, 0, 1) To UBound(LinkInfo.QuesLinkInfo.Item(counter).AnswersCount, 1)
                                             With xlWorkSheet.Range(letter & CType(maxLength, String) & ":" & letter & CType(maxLength, String))
                                                 .HorizontalAlignment = Excel.Constants.xlLeft
                                                 .VerticalAlignment = Excel.Constants.xlBottom
@@ -396,17 +396,17 @@ Partial Public Module ReportingMethods
                                                 .Merge()
                                                 .Font.Bold = True
 
-                                                .FormulaR1C1 = Math.Round(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).AnswersCount(j) * 100 / CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).TotalResponses, 0) & "%"
+                                                .FormulaR1C1 = Math.Round(LinkInfo.QuesLinkInfo.Item(counter).AnswersCount(j) * 100 / LinkInfo.QuesLinkInfo.Item(counter).TotalResponses, 0) & "%"
                                             End With
                                             maxLength = maxLength + 1
                                         Next
                                     Else
                                         'second or more
                                         'first look to find the index of the linked question.  Necessary to accomodate flipping.
-                                        column = LinkInfo.GUIDList.IndexOf(CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo(linkIndex - 1))
-                                        If CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers > counts Then counts = CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers
+                                        column = LinkInfo.GUIDList.IndexOf(LinkInfo.QuesLinkInfo.Item(counter).LinkedTo(linkIndex - 1))
+                                        If LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers > counts Then counts = LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers
                                         If column >= 0 Then
-                                        For j = IIf(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).ZeroBased, 0, 1) To UBound(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).AnswersCount, 1)
+                                        For j = IIf(LinkInfo.QuesLinkInfo.Item(column).ZeroBased, 0, 1) To UBound(LinkInfo.QuesLinkInfo.Item(column).AnswersCount, 1)
                                             With xlWorkSheet.Range(letter & CType(maxLength, String) & ":" & letter & CType(maxLength, String))
                                                 .HorizontalAlignment = Excel.Constants.xlLeft
                                                 .VerticalAlignment = Excel.Constants.xlBottom
@@ -414,7 +414,7 @@ Partial Public Module ReportingMethods
                                                 .WrapText = True
                                                 .Merge()
 
-                                                .FormulaR1C1 = Math.Round(CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).AnswersCount(j) * 100 / CType(LinkInfo.QuesLinkInfo.Item(column), QuestionLinkInfo).TotalResponses, 0) & "%"
+                                                .FormulaR1C1 = Math.Round(LinkInfo.QuesLinkInfo.Item(column).AnswersCount(j) * 100 / LinkInfo.QuesLinkInfo.Item(column).TotalResponses, 0) & "%"
                                             End With
                                             maxLength = maxLength + 1
                                         Next
@@ -448,7 +448,7 @@ Partial Public Module ReportingMethods
                                     .AutoScaling = True
                                 End With
 
-                                For linkIndex = 0 To CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo.Length
+                                For linkIndex = 0 To LinkInfo.QuesLinkInfo.Item(counter).LinkedTo.Length
                                     letter = CType(colLetters.Chars(linkIndex), String)
 
                                     'add the answer text
@@ -465,7 +465,7 @@ Partial Public Module ReportingMethods
                                 Next
 
                                 'set the overall chart properties
-                                chart.SetSourceData(xlWorkSheet.Range("A" & CType(startRow, String) & ":" & letter & CType(startRow + CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).NumberOfAnswers, String)), 2)
+                                chart.SetSourceData(xlWorkSheet.Range("A" & CType(startRow, String) & ":" & letter & CType(startRow + LinkInfo.QuesLinkInfo.Item(counter).NumberOfAnswers, String)), 2)
                                 chart.Axes(Excel.XlAxisType.xlValue, Excel.XlAxisGroup.xlPrimary).TickLabelPosition = Excel.XlTickLabelPosition.xlTickLabelPositionNone
                                 chart.HasAxis(Excel.XlAxisType.xlCategory, Missing.Value) = True
                                 chart.HasAxis(Excel.XlAxisType.xlSeries, Missing.Value) = False
@@ -515,7 +515,7 @@ Partial Public Module ReportingMethods
                                     .AutoScaling = True
                                 End With
 
-                                For linkIndex = 0 To CType(LinkInfo.QuesLinkInfo.Item(counter), QuestionLinkInfo).LinkedTo.Length
+                                For linkIndex = 0 To LinkInfo.QuesLinkInfo.Item(counter).LinkedTo.Length
                                     letter = CType(colLetters.Chars(linkIndex), String)
 
                                     'add the answer text
