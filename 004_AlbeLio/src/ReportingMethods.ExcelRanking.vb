@@ -462,11 +462,11 @@ Partial Public Module ReportingMethods
 								.MinimumScale = 0
 								' Unlike Val above, this conversion throws on non-numeric text.
 								' The outer catch then drops the rest of this chart.
-								.MaximumScale = CType(ranks(i).AxisScale, Double)
+								.MaximumScale = ranks(i).AxisScale
 								.MinorUnit = 0.5
 								' Half the scale gives three major marks, e.g. a scale of 10 shows
 								' 0, 5 and 10. Crossing at 0 makes both axes meet at the origin.
-								.MajorUnit = CType(ranks(i).AxisScale, Double) / 2
+								.MajorUnit = ranks(i).AxisScale / 2
 								'''' CHANGED FOR CASE #SB
 								.Crosses = Excel.Constants.xlCustom
 								.CrossesAt = 0
@@ -490,9 +490,9 @@ Partial Public Module ReportingMethods
 							End With
 							With oChart.Chart.Axes(Excel.XlAxisType.xlCategory, Excel.XlAxisGroup.xlPrimary)
 								.MinimumScale = 0
-								.MaximumScale = CType(ranks(i).AxisScale, Double)
+								.MaximumScale = ranks(i).AxisScale
 								.MinorUnit = 0.5
-								.MajorUnit = CType(ranks(i).AxisScale, Double) / 2
+								.MajorUnit = ranks(i).AxisScale / 2
 								'''' CHANGED FOR CASE #SB
 								.Crosses = Excel.Constants.xlCustom
 								.CrossesAt = 0
