@@ -256,7 +256,7 @@ Partial Public Module ReportingMethods
 
                             ' Skipping two rows leaves row - 1, which equals startRow, free for
                             ' the slide labels.
-                            row = CType(row + 2, Integer)
+                            row = row + 2
                             maxLength = row
                             dataRange = dataRange & row
                             answers = "A" & CType(row, String)
