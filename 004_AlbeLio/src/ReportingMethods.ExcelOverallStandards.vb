@@ -310,7 +310,7 @@ Partial Public Module ReportingMethods
                                         .Merge()
                                         ' Question numbers restart at 1 under each standard
                                         ' because currentIndex is reset for each standard.
-                                        .FormulaR1C1 = CInt(currentIndex + 1) & ".)  " & textString
+                                        .FormulaR1C1 = (currentIndex + 1) & ".)  " & textString
                                     End With
                                     startRow += 2
                                 Case ""
@@ -498,7 +498,7 @@ skipNonnumeric:
                                         .WrapText = True
                                         .MergeCells = False
                                         .Merge()
-                                        .FormulaR1C1 = CInt(currentIndex + 1) & ".)  " & textString
+                                        .FormulaR1C1 = (currentIndex + 1) & ".)  " & textString
                                     End With
                                     startRow = startRow + 1
 
