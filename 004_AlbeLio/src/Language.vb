@@ -720,15 +720,14 @@ Public Module Language
                 End If
             Next
         ElseIf CTRL.GetType Is GetType(ToolBar) Then
-            ' Enhancement # 18885
-            ' Tooltips not been set for toolbar buttons  
+            ' Sets the tooltips of the toolbar buttons.
             Dim tc As ToolBar = CType(CTRL, ToolBar)
             ' Only the listed buttons get a tooltip, and only when a "TTip-" key for the name
             ' exists. The English table defines such keys only for ToolBarButton11 and
             ' ToolBarButton12, so the other buttons get a tooltip only from a language file.
             For Each objControl In tc.Buttons
 
-                ' If statement added for enhancement # 18885, ToolBarButton11 and TootlBarButton12 are the import . 
+                ' ToolBarButton11 and ToolBarButton12 are the import
                 ' and delete session buttons. Giving the tooptip to them depending on the connected reports.
 
                 If objControl.Name = "tbbOpenExportScheme" OrElse objControl.Name = "tbbDeleteExportScheme" OrElse _
