@@ -45,9 +45,8 @@ Public Module Language
     Public Sub RTLAlignForm(ByVal oForm As Form)
         Dim oControl As Control
 
-        ' 19950
         If frmMain.m_bRightToLeft Then
-            ' 21456: Added to make combo box text right alligned
+            ' Right aligns combo box text as well.
             oForm.SuspendLayout()
             ' RightToLeftLayout mirrors the form only when RightToLeft is Yes, so both properties
             ' are set.
@@ -186,15 +185,15 @@ Public Module Language
                     frmMain.m_eLangSelection = frmMain.LangSelection.German
                 ElseIf sLanguageName = "RUSSIAN-RU" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Russian
-                ElseIf sLanguageName = "ARABIC-SA" Then '23423
+                ElseIf sLanguageName = "ARABIC-SA" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Arabic
-                ElseIf sLanguageName = "HUNGARIAN-HU" Then '22758
+                ElseIf sLanguageName = "HUNGARIAN-HU" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Hungarian
-                ElseIf sLanguageName = "ITALIAN-IT" Then '22738
+                ElseIf sLanguageName = "ITALIAN-IT" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Italian
-                ElseIf sLanguageName = "SWEDISH-SE" Then '22740
+                ElseIf sLanguageName = "SWEDISH-SE" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Swedish
-                ElseIf sLanguageName = "DANISH-DK" Then '24744
+                ElseIf sLanguageName = "DANISH-DK" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Danish
                 End If
 
@@ -245,15 +244,15 @@ Public Module Language
                     frmMain.m_eLangSelection = frmMain.LangSelection.German
                 ElseIf sLanguageName = "RUSSIAN-RU" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Russian
-                ElseIf sLanguageName = "ARABIC-SA" Then '23423
+                ElseIf sLanguageName = "ARABIC-SA" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Arabic
-                ElseIf sLanguageName = "HUNGARIAN-HU" Then '22758
+                ElseIf sLanguageName = "HUNGARIAN-HU" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Hungarian
-                ElseIf sLanguageName = "ITALIAN-IT" Then '22738
+                ElseIf sLanguageName = "ITALIAN-IT" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Italian
-                ElseIf sLanguageName = "SWEDISH-SE" Then '22740
+                ElseIf sLanguageName = "SWEDISH-SE" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Swedish
-                ElseIf sLanguageName = "DANISH-DK" Then '24744
+                ElseIf sLanguageName = "DANISH-DK" Then
                     frmMain.m_eLangSelection = frmMain.LangSelection.Danish
                 End If
 
@@ -926,7 +925,6 @@ Public Module Language
 
             ' Display the DraleZa style message box for Arabic (bidirectional input).
             ' Added in order to fix the scrolling issue.
-            ' 23423
             ' Added the condition to checking the Arabic language in the reports.
             messageBoxResult = MessageBox.Show(text, caption, buttons, icon, defaultButton, MessageBoxOptions.RtlReading, False)
 
