@@ -99,11 +99,9 @@ Partial Public Module ReportingMethods
 
 		If GetRankingInfo(Path, ranks) Then
 
-			''#SO 6601
 			Dim iStartRow As Integer
 			Dim iMerge As Integer
 
-			''#SO 6699
 			iStartRow = 8
 
 			oWSheet.Columns(1).ColumnWidth = 12
