@@ -27,7 +27,7 @@ Partial Public Module ReportingMethods
         Dim lList() As String
         Dim startRow, rowIncrement, currentIndex, counter, tmpNumResponses, varTimes As Integer
         Dim userIndex, standardRowStart, standardRowEnd, questionCount, correctCount, voteWeight, iWBlockCount2 As Integer
-        Dim doc, xBlock, xStandard, tResponse, answer, answers As System.Xml.XmlElement
+        Dim xKeywords, xBlock, xStandard, tResponse, answer, answers As System.Xml.XmlElement
         Dim docu As System.Xml.XmlDocument
         Dim tempResponse As System.Xml.XmlElement
         Dim textString, userID, uResp, keywords As String
@@ -237,12 +237,12 @@ Partial Public Module ReportingMethods
                         End Try
 
                         If oType = "F" Then
-                            doc = xBlock.SelectSingleNode("keywords")
+                            xKeywords = xBlock.SelectSingleNode("keywords")
                             ' Only the text after the last comma of the keywords element is used,
                             ' split on ';'. Example: "x,red;blue" gives keywords "red;blue" and
                             ' lList {"red","blue"}. With no comma the whole text is kept, because
                             ' LastIndexOf returns -1.
-                            keywords = doc.InnerText.Substring(doc.InnerText.LastIndexOf(",") + 1)
+                            keywords = xKeywords.InnerText.Substring(xKeywords.InnerText.LastIndexOf(",") + 1)
                             lList = keywords.Split(CChar(";"))
                         End If
                         Try
