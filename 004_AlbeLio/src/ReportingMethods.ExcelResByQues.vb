@@ -19,7 +19,7 @@ Partial Public Module ReportingMethods
     ''' cleanup, so a change to one must be made in both.
     ''' </summary>
     Public Sub ExcelResByQues(ByVal Path As String, Optional ByVal Bundled As Boolean = False)
-        Dim iRowNum, i, lngPctNum, iNumResps As Integer
+        Dim iRowNum, i, iExtraRows, iNumResps As Integer
         Dim xlApp As New Microsoft.Office.Interop.Excel.Application
         ' Switches the thread culture to match Excel's UI language. The returned flag decides
         ' whether RestoreCulture runs on both exit paths.
@@ -42,7 +42,7 @@ Partial Public Module ReportingMethods
         End Try
 
         Dim shtname, shtnumname, shtmapname As String
-        Dim shtremap As Integer
+        Dim iBorderRow As Integer
         Dim reportTermSeries As String
         With xlApp
             .Workbooks.Add()
@@ -248,9 +248,9 @@ Partial Public Module ReportingMethods
                                 ' the even number. This adds roughly one extra merged row per 90
                                 ' characters: 135 chars gives 1.5, so 2 rows are added; 120 gives
                                 ' 1; 225 gives 2.5, so 2.
-                                lngPctNum = Len(strv) / 90
-                                rg = xls.Range("A" & iRowNum & ":I" & iRowNum + lngPctNum)
-                                iRowNum += lngPctNum
+                                iExtraRows = Len(strv) / 90
+                                rg = xls.Range("A" & iRowNum & ":I" & iRowNum + iExtraRows)
+                                iRowNum += iExtraRows
                             Else
                                 rg = xls.Range("A" & iRowNum & ":I" & iRowNum)
                             End If
@@ -511,9 +511,9 @@ Partial Public Module ReportingMethods
                             End Select
 
                             If Len(strv) > 90 Then
-                                lngPctNum = Len(strv) / 90
-                                rg = xls.Range("A" & iRowNum & ":I" & iRowNum + lngPctNum)
-                                iRowNum += lngPctNum
+                                iExtraRows = Len(strv) / 90
+                                rg = xls.Range("A" & iRowNum & ":I" & iRowNum + iExtraRows)
+                                iRowNum += iExtraRows
                             Else
                                 rg = xls.Range("A" & iRowNum & ":I" & iRowNum)
                             End If
@@ -616,26 +616,26 @@ Partial Public Module ReportingMethods
 
                                         ' add the response and other here...
                                         If Len(elementval) > 60 Then
-                                            lngPctNum = Len(elementval) / 60
-                                            For shtremap = iRowNum To iRowNum + lngPctNum
-                                                rg = xls.Range("H" & shtremap & ":" & "H" & shtremap)
+                                            iExtraRows = Len(elementval) / 60
+                                            For iBorderRow = iRowNum To iRowNum + iExtraRows
+                                                rg = xls.Range("H" & iBorderRow & ":" & "H" & iBorderRow)
                                                 With rg
 
                                                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Excel.XlLineStyle.xlContinuous
                                                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = Excel.XlLineStyle.xlContinuous
 
                                                 End With
-                                                rg = xls.Range("I" & shtremap & ":" & "I" & shtremap)
+                                                rg = xls.Range("I" & iBorderRow & ":" & "I" & iBorderRow)
                                                 With rg
 
                                                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Excel.XlLineStyle.xlContinuous
                                                 End With
-                                            Next shtremap
+                                            Next iBorderRow
                                             ' iRowNum moves to the last row of the block, so the
                                             ' count and percentage line up with the bottom-aligned
                                             ' text.
-                                            rg = xls.Range("A" & iRowNum & ":" & "F" & iRowNum + lngPctNum)
-                                            iRowNum += lngPctNum
+                                            rg = xls.Range("A" & iRowNum & ":" & "F" & iRowNum + iExtraRows)
+                                            iRowNum += iExtraRows
                                         Else
                                             rg = xls.Range("A" & iRowNum & ":" & "F" & iRowNum)
                                         End If
@@ -793,23 +793,23 @@ Partial Public Module ReportingMethods
                                         End If
 
                                         If Len(elementval) > 60 Then
-                                            lngPctNum = Len(elementval) / 60
-                                            For shtremap = iRowNum To iRowNum + lngPctNum
-                                                rg = xls.Range("H" & shtremap & ":" & "H" & shtremap)
+                                            iExtraRows = Len(elementval) / 60
+                                            For iBorderRow = iRowNum To iRowNum + iExtraRows
+                                                rg = xls.Range("H" & iBorderRow & ":" & "H" & iBorderRow)
                                                 With rg
 
                                                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Excel.XlLineStyle.xlContinuous
 
                                                     .Borders(Excel.XlBordersIndex.xlEdgeLeft).LineStyle = Excel.XlLineStyle.xlContinuous
                                                 End With
-                                                rg = xls.Range("I" & shtremap & ":" & "I" & shtremap)
+                                                rg = xls.Range("I" & iBorderRow & ":" & "I" & iBorderRow)
                                                 With rg
                                                     .Borders(Excel.XlBordersIndex.xlEdgeRight).LineStyle = Excel.XlLineStyle.xlContinuous
                                                 End With
 
-                                            Next shtremap
-                                            rg = xls.Range("A" & iRowNum & ":" & "F" & iRowNum + lngPctNum)
-                                            iRowNum += lngPctNum
+                                            Next iBorderRow
+                                            rg = xls.Range("A" & iRowNum & ":" & "F" & iRowNum + iExtraRows)
+                                            iRowNum += iExtraRows
                                         Else
                                             rg = xls.Range("A" & iRowNum & ":" & "F" & iRowNum)
                                         End If
