@@ -884,7 +884,7 @@ Public Module TPReportsOther
 
     Public Sub ConvertTPSessionTo2008Format(ByVal CurrentReport As String)
 
-        Dim b As Boolean
+        Dim bSpeed As Boolean
         Dim bChangeAnswerKeys As Boolean
         Dim bDeviceID As Boolean
         Dim dAttemptTimer As Double
@@ -1034,9 +1034,9 @@ Public Module TPReportsOther
             Try
                 ' A missing or non-Boolean speed attribute reads as False through the caught
                 ' conversion error.
-                b = xQuestion.GetAttribute("speed")
+                bSpeed = xQuestion.GetAttribute("speed")
             Catch
-                b = False
+                bSpeed = False
             End Try
             sInvertTypeCheck = xQuestion.GetAttribute("type")
             ' Questions of type "M" are left as they are, responses included.
@@ -1343,7 +1343,7 @@ Public Module TPReportsOther
                                 Case "E"
                                     dValue = 0
                             End Select
-                            If b = True Then
+                            If bSpeed = True Then
                                 If iStarted <= CLng(sTimeValues(i)) And dValue > 0 Then
                                     dAttemptTimer = iSeconds - CLng(sTimeValues(i))
                                     If dAllowedTime > 0 And dAttemptTimer <= dAllowedTime Then
