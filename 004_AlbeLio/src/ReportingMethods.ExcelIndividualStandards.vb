@@ -123,14 +123,12 @@ Partial Public Module ReportingMethods
         ' ReportName.
         objSheet = objXLApp.ActiveWorkbook.Sheets(ReportName)
 
-        ' -4131, -4108, -4152 and -4107 are Excel's left, center, right and bottom alignment
-        ' constants.
-        objSheet.Cells.HorizontalAlignment = -4131
+        objSheet.Cells.HorizontalAlignment = Excel.Constants.xlLeft
         Call SetExcelFontFormat(objSheet)
 
         objText = objSheet.Range("A1:I1")
         With objText
-            .HorizontalAlignment = -4108
+            .HorizontalAlignment = Excel.Constants.xlCenter
             .Merge()
             .FormulaR1C1 = Language.DisplayText("IndStdsTitle")
             .Font.Bold = True
@@ -138,7 +136,7 @@ Partial Public Module ReportingMethods
 
         objText = objSheet.Range("A3:I3")
         With objText
-            .HorizontalAlignment = -4131
+            .HorizontalAlignment = Excel.Constants.xlLeft
             .Merge()
             .FormulaR1C1 = Language.DisplayText("SessName") & ": " & TPReportsOther.m_sSessionName
             .Font.Bold = True
@@ -146,7 +144,7 @@ Partial Public Module ReportingMethods
 
         objText = objSheet.Range("A4:I4")
         With objText
-            .HorizontalAlignment = -4131
+            .HorizontalAlignment = Excel.Constants.xlLeft
             .Merge()
             .FormulaR1C1 = Language.DisplayText("Created") & ": " & Now.ToShortDateString & " " & Now.ToShortTimeString
             .Font.Bold = True
@@ -265,7 +263,7 @@ Partial Public Module ReportingMethods
                     stdTotalEnd = lRow
 
                     With objText
-                        .HorizontalAlignment = -4131
+                        .HorizontalAlignment = Excel.Constants.xlLeft
                         .Merge()
                         .FormulaR1C1 = tmpString
                         .Font.Bold = True
@@ -291,7 +289,7 @@ Partial Public Module ReportingMethods
                         stdTotalLoc = lRow
                         stdTotalEnd = lRow
                         With objText
-                            .HorizontalAlignment = -4131
+                            .HorizontalAlignment = Excel.Constants.xlLeft
                             .Merge()
                             .FormulaR1C1 = arrStds(iStds)
                             .Font.Bold = True
@@ -392,8 +390,8 @@ Partial Public Module ReportingMethods
                                                     objText = objSheet.Range("B" & lRow & ":" & "I" & lRow)
                                                 End If
                                                 With objText
-                                                    .HorizontalAlignment = -4131
-                                                    .VerticalAlignment = -4107
+                                                    .HorizontalAlignment = Excel.Constants.xlLeft
+                                                    .VerticalAlignment = Excel.Constants.xlBottom
                                                     .Font.Bold = True
                                                     .WrapText = True
                                                     .MergeCells = False
@@ -476,8 +474,8 @@ Partial Public Module ReportingMethods
 
                                                 End If
                                                 With objText
-                                                    .HorizontalAlignment = -4131
-                                                    .VerticalAlignment = -4107
+                                                    .HorizontalAlignment = Excel.Constants.xlLeft
+                                                    .VerticalAlignment = Excel.Constants.xlBottom
                                                     .Font.Bold = True
                                                     .WrapText = True
                                                     .MergeCells = False
@@ -530,8 +528,8 @@ Partial Public Module ReportingMethods
 
                                                 End If
                                                 With objText
-                                                    .HorizontalAlignment = -4131
-                                                    .VerticalAlignment = -4107
+                                                    .HorizontalAlignment = Excel.Constants.xlLeft
+                                                    .VerticalAlignment = Excel.Constants.xlBottom
                                                     .MergeCells = False
                                                     .WrapText = True
                                                     .Merge()
@@ -545,8 +543,8 @@ Partial Public Module ReportingMethods
 
                                                     objText = objSheet.Range("A" & lRow & ":" & "A" & lRow)
                                                     With objText
-                                                        .HorizontalAlignment = -4152
-                                                        .VerticalAlignment = -4107
+                                                        .HorizontalAlignment = Excel.Constants.xlRight
+                                                        .VerticalAlignment = Excel.Constants.xlBottom
                                                         .MergeCells = False
                                                         .WrapText = True
                                                         .Merge()
@@ -570,8 +568,8 @@ Partial Public Module ReportingMethods
                                                 Else
                                                     objText = objSheet.Range("A" & lRow & ":" & "A" & lRow)
                                                     With objText
-                                                        .HorizontalAlignment = -4152
-                                                        .VerticalAlignment = -4107
+                                                        .HorizontalAlignment = Excel.Constants.xlRight
+                                                        .VerticalAlignment = Excel.Constants.xlBottom
                                                         .MergeCells = False
                                                         .WrapText = True
                                                         .Merge()
@@ -612,8 +610,8 @@ Partial Public Module ReportingMethods
 
                                                 End If
                                                 With objText
-                                                    .HorizontalAlignment = -4131
-                                                    .VerticalAlignment = -4107
+                                                    .HorizontalAlignment = Excel.Constants.xlLeft
+                                                    .VerticalAlignment = Excel.Constants.xlBottom
                                                     .MergeCells = False
                                                     .WrapText = True
                                                     .Merge()
@@ -657,8 +655,8 @@ Partial Public Module ReportingMethods
 
                                                     End If
                                                     With objText
-                                                        .HorizontalAlignment = -4131
-                                                        .VerticalAlignment = -4107
+                                                        .HorizontalAlignment = Excel.Constants.xlLeft
+                                                        .VerticalAlignment = Excel.Constants.xlBottom
                                                         .MergeCells = False
                                                         .WrapText = True
                                                         .Merge()
@@ -692,8 +690,8 @@ Partial Public Module ReportingMethods
                                                         End If
                                                         objText = objSheet.Range("A" & lRow & ":" & "A" & lRow)
                                                         With objText
-                                                            .HorizontalAlignment = -4152
-                                                            .VerticalAlignment = -4107
+                                                            .HorizontalAlignment = Excel.Constants.xlRight
+                                                            .VerticalAlignment = Excel.Constants.xlBottom
                                                             .MergeCells = False
                                                             .WrapText = True
                                                             .Merge()
@@ -743,8 +741,8 @@ Partial Public Module ReportingMethods
 
                                                     End If
                                                     With objText
-                                                        .HorizontalAlignment = -4131
-                                                        .VerticalAlignment = -4107
+                                                        .HorizontalAlignment = Excel.Constants.xlLeft
+                                                        .VerticalAlignment = Excel.Constants.xlBottom
                                                         .MergeCells = False
                                                         .WrapText = True
                                                         .Merge()
@@ -767,8 +765,8 @@ Partial Public Module ReportingMethods
                                                             If FR.Contains(iScenario) OrElse (iScenario = 10 AndAlso FR.Contains("0")) Then
                                                                 objText = objSheet.Range("A" & lRow & ":" & "A" & lRow)
                                                                 With objText
-                                                                    .HorizontalAlignment = -4152
-                                                                    .VerticalAlignment = -4107
+                                                                    .HorizontalAlignment = Excel.Constants.xlRight
+                                                                    .VerticalAlignment = Excel.Constants.xlBottom
                                                                     .MergeCells = False
                                                                     .WrapText = True
                                                                     .Merge()
@@ -803,8 +801,8 @@ Partial Public Module ReportingMethods
                                                         If FR.Replace(" ", "") = "-" AndAlso Part.Participant(ndxST).Attended Then
                                                             objText = objSheet.Range("A" & lRow & ":" & "A" & lRow)
                                                             With objText
-                                                                .HorizontalAlignment = -4152
-                                                                .VerticalAlignment = -4107
+                                                                .HorizontalAlignment = Excel.Constants.xlRight
+                                                                .VerticalAlignment = Excel.Constants.xlBottom
                                                                 .MergeCells = False
                                                                 .WrapText = True
                                                                 .Merge()
@@ -817,8 +815,8 @@ Partial Public Module ReportingMethods
                                                             If IsNumeric(FR) AndAlso CDbl(FR) = iScenario Then
                                                                 objText = objSheet.Range("A" & lRow & ":" & "A" & lRow)
                                                                 With objText
-                                                                    .HorizontalAlignment = -4152
-                                                                    .VerticalAlignment = -4107
+                                                                    .HorizontalAlignment = Excel.Constants.xlRight
+                                                                    .VerticalAlignment = Excel.Constants.xlBottom
                                                                     .MergeCells = False
                                                                     .WrapText = True
                                                                     .Merge()
@@ -876,7 +874,7 @@ skip:
                         'Insert the previously saved cell.
                         objText = objSheet.Range("B" & stdTotalLoc & ":" & "I" & stdTotalEnd)
                         With objText
-                            .HorizontalAlignment = -4131
+                            .HorizontalAlignment = Excel.Constants.xlLeft
                             .Merge()
                             Try
                                 If Part.Participant(ndxST).Attended Then
@@ -919,7 +917,7 @@ skip:
             Else
                 objText = objSheet.Range("A7:I7")
                 With objText
-                    .HorizontalAlignment = -4131
+                    .HorizontalAlignment = Excel.Constants.xlLeft
                     .Merge()
                     .FormulaR1C1 = Language.DisplayText("NoStds")
                     .Font.Bold = True
@@ -930,7 +928,7 @@ skip:
         Else
             objText = objSheet.Range("A7:I7")
             With objText
-                .HorizontalAlignment = -4131
+                .HorizontalAlignment = Excel.Constants.xlLeft
                 .Merge()
                 .FormulaR1C1 = Language.DisplayText("NoStds")
                 .Font.Bold = True
