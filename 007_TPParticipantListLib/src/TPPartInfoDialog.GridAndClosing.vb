@@ -512,7 +512,6 @@ Partial Public Class TPPartInfoDialog
 
                 sCurID = CStr(PLGridView.Item("fld-Device ID", iCtr).Value)
 
-                ' BC4219
                 ' remove all spaces from string before checking for duplicate values
                 If Not sCurID Is Nothing Then
                     ' Inner spaces are ignored for matching, so " 12 34 " and "1234" collide. Only
@@ -528,7 +527,7 @@ Partial Public Class TPPartInfoDialog
                     ' not hide a duplicate.
                     If Array.IndexOf(sIDArray, sCurID.ToUpper()) = -1 Then
                         'no duplicate found
-                        PLGridView.Rows(iCtr).Cells("fld-Device ID").Style = Me.NormalStyle  ' BC7679
+                        PLGridView.Rows(iCtr).Cells("fld-Device ID").Style = Me.NormalStyle
 
                         If sCurID = vbNullString Or sCurID = "" Then
                             ' Each blank row gets a unique key, such as "3Blank" for row 3, so
@@ -546,11 +545,11 @@ Partial Public Class TPPartInfoDialog
                             sIDArray(iCtr) = CStr(iCtr) + "Blank"
                         Else
                             'we have a dup
-                            PLGridView.Rows(iCtr).Cells("fld-Device ID").Style = DuplicateStyle   ' BC7679
+                            PLGridView.Rows(iCtr).Cells("fld-Device ID").Style = DuplicateStyle
                             ' The first occurrence keeps its ID in its slot, so IndexOf always
                             ' finds it. For a third copy of the same ID, both that copy and the
                             ' first row are marked again.
-                            PLGridView.Rows(Array.IndexOf(sIDArray, sCurID.ToUpper)).Cells("fld-Device ID").Style = DuplicateStyle   'BC7679
+                            PLGridView.Rows(Array.IndexOf(sIDArray, sCurID.ToUpper)).Cells("fld-Device ID").Style = DuplicateStyle
                             ' Example: rows 0 and 2 both hold A12, so slot 2 becomes "Dup-0-2".
                             ' The lowercase letters mean no upper-cased ID can ever match this
                             ' key.
@@ -562,7 +561,7 @@ Partial Public Class TPPartInfoDialog
                         End If
                     End If
                 Else
-                    PLGridView.Rows(iCtr).Cells("fld-Device ID").Style = Me.NormalStyle  ' BC7679
+                    PLGridView.Rows(iCtr).Cells("fld-Device ID").Style = Me.NormalStyle
                 End If
             Next iCtr
 
