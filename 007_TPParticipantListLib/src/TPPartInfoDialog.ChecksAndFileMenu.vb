@@ -354,7 +354,7 @@ Partial Public Class TPPartInfoDialog
         Dim tmpPath As String
         Dim arPath() As String
 
-        '-- If there's something in the "current" cell, the save messed up (see Dev Defect 1085)
+        '-- If there's something in the "current" cell, the save messed up
         If PLGridView.IsCurrentCellInEditMode Then
             PLGridView.EndEdit()
         End If
