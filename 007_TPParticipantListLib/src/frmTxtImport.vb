@@ -28,7 +28,6 @@ Friend Class frmTxtImport
 
             Dim arstrTemp() As String = Split(FileType, "\", , CompareMethod.Binary)
 
-            ' - MT: 3001 -
             Text = Language.DISPLAYTEXT("txtimport-ExcelImp") & " - " & arstrTemp(arstrTemp.Length - 1)
         Else
             Dim arstrTemp() As String = Split(FileType, "\", , CompareMethod.Binary)
@@ -233,7 +232,6 @@ Friend Class frmTxtImport
         Dim Row As Integer
         Dim Col As Integer
 
-        ' - MT: 3001 -
         If TPMessageBox(Language.DISPLAYTEXT("txtimport-ImportWarn"), "TurningPoint", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
             Row = Val(cbxRow.SelectedItem())
             Col = Val(cbxCol.SelectedItem())
