@@ -23,7 +23,7 @@ Class Settings
     Public Sub GetSettings()
         Dim oXmlDoc As New XmlDocument
         Dim xmlNode As XmlElement
-        Dim root As XmlNode
+        Dim child As XmlNode
         Dim attrib As XmlAttribute
         If File.Exists(APPDATA & "\settings.xml") Then
             Try
@@ -32,15 +32,15 @@ Class Settings
                 oXmlDoc.Load(APPDATA & "\settings.xml")
                 ' Only direct children of the root are checked. The last tpsavepath wins, and
                 ' without one TPSavePath stays Nothing.
-                For Each root In oXmlDoc.DocumentElement.ChildNodes
-                    If root.Name = "tpsavepath" Then _TPSavePath = root.InnerText
+                For Each child In oXmlDoc.DocumentElement.ChildNodes
+                    If child.Name = "tpsavepath" Then _TPSavePath = child.InnerText
                 Next
             Catch ex As Exception
                 DataMethods.TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             End Try
         End If
         oXmlDoc = Nothing
-        root = Nothing
+        child = Nothing
         xmlNode = Nothing
         attrib = Nothing
     End Sub
