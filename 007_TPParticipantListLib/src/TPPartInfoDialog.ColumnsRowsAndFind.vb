@@ -255,11 +255,11 @@ Partial Public Class TPPartInfoDialog
 
         'When checked
         If sender.checked = True Then
-            Dim iCol As Integer
+            Dim iItem As Integer
             ' Only edit menu items from index 6 onward are toggled, so the first six stay enabled
             ' in both modes. Inserting items before index 6 changes which ones are affected.
-            For iCol = 6 To MnuEdit.DropDownItems.Count - 1
-                MnuEdit.DropDownItems(iCol).Enabled = False
+            For iItem = 6 To MnuEdit.DropDownItems.Count - 1
+                MnuEdit.DropDownItems(iItem).Enabled = False
             Next
 
             MenuStrip1.Items("mnuImport").Enabled = False
@@ -270,9 +270,9 @@ Partial Public Class TPPartInfoDialog
 
             PLGridView.SelectionMode = DataGridViewSelectionMode.CellSelect
         Else
-            Dim iCol As Integer
-            For iCol = 6 To MnuEdit.DropDownItems.Count - 1
-                MnuEdit.DropDownItems(iCol).Enabled = True
+            Dim iItem As Integer
+            For iItem = 6 To MnuEdit.DropDownItems.Count - 1
+                MnuEdit.DropDownItems(iItem).Enabled = True
             Next
 
             MenuStrip1.Items("mnuImport").Enabled = True
