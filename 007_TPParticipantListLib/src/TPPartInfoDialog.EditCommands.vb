@@ -404,7 +404,7 @@ Partial Public Class TPPartInfoDialog
         'The following dialog allows multiple additions of fields.
         Dim oDlgAddField As frmAddFieldGroup
         Dim aNewHeaders As Hashtable
-        Dim bCellsEditable As Boolean
+        Dim bFrozen As Boolean
         Dim iIndex As Integer
         Dim iNewInsertAt As Integer
         Dim i As Integer
@@ -421,7 +421,7 @@ Partial Public Class TPPartInfoDialog
             'User clicked on a column
             If Me.PLGridView.Columns(iIndex).Frozen = True Then
                 'if frozen, then new column also frozen
-                bCellsEditable = True
+                bFrozen = True
             End If
         Else
             'User right-clicked elsewhere in form
@@ -484,7 +484,7 @@ Partial Public Class TPPartInfoDialog
                         .HeaderCell.ContextMenuStrip = Me.ColumnMenu
                         ' A field added next to a frozen column is frozen too, so it stays with
                         ' the frozen block.
-                        .Frozen = bCellsEditable
+                        .Frozen = bFrozen
                     End With
                     Me.PLGridView.Columns.Insert(iIndex, oFldColumn)
                 Next
