@@ -131,13 +131,13 @@ Partial Public Class TPPartInfoDialog
                                     ' the root element to be "participantlist". Without this
                                     ' attribute, aRows is sized after this loop from the element's
                                     ' participant nodes.
-                                    Dim iCount As Xml.XmlNodeList = oDoc.SelectNodes("/participantlist/participants/participant")
+                                    Dim oParticipants As Xml.XmlNodeList = oDoc.SelectNodes("/participantlist/participants/participant")
 
-                                    If Not iCount Is Nothing Then
+                                    If Not oParticipants Is Nothing Then
                                         ' For example, 3 participant nodes give aRows(0 To 2). No
                                         ' nodes give a zero-length array, which is handled after
                                         ' the loop.
-                                        ReDim aRows(iCount.Count - 1)
+                                        ReDim aRows(oParticipants.Count - 1)
                                     Else
                                         ReDim aRows(0)
                                     End If
