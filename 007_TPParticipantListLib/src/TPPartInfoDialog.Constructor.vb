@@ -110,17 +110,17 @@ Partial Public Class TPPartInfoDialog
         ' Convert file from .tpp to .tpl file type
         counter = 1
         ' This assumes a four-character extension such as ".tpp": "class.tpp" becomes "class.tpl".
-        Dim sTemp As String = TPPFileName.Remove(TPPFileName.Length - 4) & ".tpl"
-        If File.Exists(sTemp) = True Then
+        Dim sTplFile As String = TPPFileName.Remove(TPPFileName.Length - 4) & ".tpl"
+        If File.Exists(sTplFile) = True Then
             ' If "class.tpl" exists, the suffix goes before the extension, giving "class(1).tpl",
             ' "class(2).tpl" and so on, so an existing list is never replaced.
-            While File.Exists(sTemp.Remove(sTemp.Length - 4) & "(" & counter & ")" & ".tpl")
+            While File.Exists(sTplFile.Remove(sTplFile.Length - 4) & "(" & counter & ")" & ".tpl")
                 counter += 1
             End While
-            sTemp = sTemp.Remove(sTemp.Length - 4) & "(" & counter & ")" & ".tpl"
+            sTplFile = sTplFile.Remove(sTplFile.Length - 4) & "(" & counter & ")" & ".tpl"
         End If
 
-        DataMethods.ConvertPListTo2008Format(TPPFileName, sTemp)
+        DataMethods.ConvertPListTo2008Format(TPPFileName, sTplFile)
 
 
         ' Delete the file with the older extension
@@ -137,7 +137,7 @@ Partial Public Class TPPartInfoDialog
         DataMethods.TPMessageBox(Language.DISPLAYTEXT("InfoDlg-ChangeExtensionMsg"), Language.DISPLAYTEXT("InfoDlg-ChangeExtensionMsgTitle"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
 
 
-        Return sTemp
+        Return sTplFile
 
     End Function
 
