@@ -980,10 +980,10 @@ Public Class frmPList
                 Exit Sub
             End If
 
-            Dim sGroupType As String
+            Dim sField As String
             For i = 0 To lstFieldsAdded.Items.Count - 1
-                sGroupType = lstFieldsAdded.Items(i)
-                If sNewGroup.ToUpper = sGroupType.ToUpper Then
+                sField = lstFieldsAdded.Items(i)
+                If sNewGroup.ToUpper = sField.ToUpper Then
                     TPMessageBox(DISPLAYTEXT("plwiz-MsgFieldExists1") & " """ & sNewGroup & """. " & _
                             DISPLAYTEXT("plwiz-MsgGrpExists2"), "TurningPoint" & " - " & _
                             DISPLAYTEXT("plwiz-PListWiz"), MessageBoxButtons.OK, _
@@ -992,8 +992,8 @@ Public Class frmPList
                 End If
             Next
             For i = 0 To lstFields.Items.Count - 1
-                sGroupType = lstFields.Items(i)
-                If sNewGroup.ToUpper = sGroupType.ToUpper Then
+                sField = lstFields.Items(i)
+                If sNewGroup.ToUpper = sField.ToUpper Then
                     TPMessageBox(DISPLAYTEXT("plwiz-MsgFieldExists1") & " """ & sNewGroup & """. " & _
                             DISPLAYTEXT("plwiz-MsgGrpExists2"), "TurningPoint" & " - " & _
                             DISPLAYTEXT("plwiz-PListWiz"), MessageBoxButtons.OK, _
