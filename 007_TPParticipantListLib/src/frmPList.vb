@@ -287,15 +287,15 @@ Public Class frmPList
                         Exit Sub
                     End If
 
-                    Dim fileName As String
+                    Dim fileNameFormat As String
                     Dim templateFile As String
                     Dim indexer As Integer = 1
                     If m_sCustomSaveLoc <> "" Then
-                        fileName = m_sCustomSaveLoc & "\Participants\Templates\{0}.tpc"
+                        fileNameFormat = m_sCustomSaveLoc & "\Participants\Templates\{0}.tpc"
                         templateFile = m_sCustomSaveLoc & "\Participants\Templates\" & m_sCustomName & ".tpc"
 
                     Else
-                        fileName = m_oSettings.TEMPLATEPATH & "\{0}.tpc"
+                        fileNameFormat = m_oSettings.TEMPLATEPATH & "\{0}.tpc"
                         templateFile = m_oSettings.TEMPLATEPATH & "\" & m_sCustomName & ".tpc"
 
                     End If
@@ -304,7 +304,7 @@ Public Class frmPList
                     ' on until it is free: if Team.tpc exists, Team(1).tpc is used.
                     If File.Exists(templateFile) Then
                         While File.Exists(templateFile)
-                            templateFile = String.Format(fileName, m_sCustomName & "(" & indexer.ToString & ")")
+                            templateFile = String.Format(fileNameFormat, m_sCustomName & "(" & indexer.ToString & ")")
                             indexer += 1
                         End While
                     End If
