@@ -1303,21 +1303,21 @@ Public Class frmPList
         Dim bIsSaved As Boolean = False
         Dim iLoopVar As Integer, iLoopVar2 As Integer
         Dim xmlParticipantDoc As New XmlDocument()
-        Dim xmlDeviceNode As XmlElement = Nothing
+        Dim xmlListNode As XmlElement = Nothing
         Dim xmlParticipantItem As XmlElement = Nothing
         Dim xmlDocFragment As XmlDocumentFragment = xmlParticipantDoc.CreateDocumentFragment()
         Dim xmlWriter As XmlTextWriter
         bIsSaved = True
 
         Try
-            xmlDeviceNode = xmlParticipantDoc.CreateElement("participantlist")
-            xmlDeviceNode.SetAttribute("plistversion", "2008")
-            xmlParticipantDoc.AppendChild(xmlDeviceNode)
-            xmlDeviceNode = xmlParticipantDoc.CreateElement("headeritems")
+            xmlListNode = xmlParticipantDoc.CreateElement("participantlist")
+            xmlListNode.SetAttribute("plistversion", "2008")
+            xmlParticipantDoc.AppendChild(xmlListNode)
+            xmlListNode = xmlParticipantDoc.CreateElement("headeritems")
             ' The count covers every header item written below: the selected fields, the groups,
             ' and the Device ID column that is always added first. With 3 fields and 2 groups it
             ' is 3 + 2 + 1 = 6.
-            xmlDeviceNode.SetAttribute("count", CStr(CDbl(CStr(lstFieldsAdded.Items.Count + GroupsView.Items.Count)) + 1))
+            xmlListNode.SetAttribute("count", CStr(CDbl(CStr(lstFieldsAdded.Items.Count + GroupsView.Items.Count)) + 1))
             ' Device ID is always written as the first column, whatever fields were selected. This
             ' is why the wizard refuses "Device ID" as a custom field or group name, and why
             ' LoadTemplate skips it.
@@ -1325,30 +1325,30 @@ Public Class frmPList
             'Add Device Code to front of PList
             xmlParticipantItem.InnerText = "Device ID"
             xmlParticipantItem.SetAttribute("type", "field")
-            xmlDeviceNode.AppendChild(xmlParticipantItem)
+            xmlListNode.AppendChild(xmlParticipantItem)
             For iLoopVar = 0 To lstFieldsAdded.Items.Count - 1
                 xmlParticipantItem = xmlParticipantDoc.CreateElement("item")
                 xmlParticipantItem.InnerText = getKeyFromValue(lstFieldsAdded.Items(iLoopVar).ToString)
                 xmlParticipantItem.SetAttribute("type", "field")
-                xmlDeviceNode.AppendChild(xmlParticipantItem)
+                xmlListNode.AppendChild(xmlParticipantItem)
             Next
             For iLoopVar = 0 To GroupsView.Items.Count - 1
                 xmlParticipantItem = xmlParticipantDoc.CreateElement("item")
                 xmlParticipantItem.InnerText = GroupsView.Items(iLoopVar).Text
                 xmlParticipantItem.SetAttribute("type", "group")
                 xmlParticipantItem.SetAttribute("checked", GroupsView.Items(iLoopVar).Checked.ToString)
-                xmlDeviceNode.AppendChild(xmlParticipantItem)
+                xmlListNode.AppendChild(xmlParticipantItem)
             Next
 
             ' The fragment attaches headeritems and then participants to the root in one call, in
             ' that order.
-            xmlDocFragment.AppendChild(xmlDeviceNode)
+            xmlDocFragment.AppendChild(xmlListNode)
 
-            xmlDeviceNode = xmlParticipantDoc.CreateElement("participants")
+            xmlListNode = xmlParticipantDoc.CreateElement("participants")
             ' iLoopVar2 is never assigned in this method, so a new list always records a
             ' participant count of 0.
-            xmlDeviceNode.SetAttribute("count", iLoopVar2.ToString)
-            xmlDocFragment.AppendChild(xmlDeviceNode)
+            xmlListNode.SetAttribute("count", iLoopVar2.ToString)
+            xmlDocFragment.AppendChild(xmlListNode)
             xmlParticipantDoc.DocumentElement.AppendChild(xmlDocFragment)
 
             If IO.File.Exists(outfile) Then
@@ -1372,7 +1372,7 @@ Public Class frmPList
         End Try
         xmlParticipantDoc = Nothing
         xmlDocFragment = Nothing
-        xmlDeviceNode = Nothing
+        xmlListNode = Nothing
         xmlParticipantItem = Nothing
 
         Return bIsSaved
