@@ -284,7 +284,7 @@ Module DataMethods
         Dim bValid As Boolean
         Dim f, g, r As Integer
         Dim RowBlank As Boolean = False
-        Dim CurSessionString As String
+        Dim CurElementName As String
         Dim CurElementTitle As String
         Dim xmlPinfo As XmlDocument
         Dim Fragment As XmlDocumentFragment
@@ -293,10 +293,10 @@ Module DataMethods
         Dim newPData As XmlElement
         Dim strCurText As String = ""
 
-        CurSessionString = ""
+        CurElementName = ""
         xmlPinfo = New XmlDocument
         Fragment = xmlPinfo.CreateDocumentFragment
-        Dim colContainsData As Boolean
+        Dim bCustomOrGroup As Boolean
         ' The result is True unless an exception below is caught, in which case it is False and
         ' outfile may be missing or incomplete.
         ConvertToXml = True
@@ -383,56 +383,56 @@ Module DataMethods
                         End If
                         Select Case CurElementTitle
                             Case Language.DISPLAYTEXT("First Name").ToString
-                                CurSessionString = "firstname"
+                                CurElementName = "firstname"
                             Case Language.DISPLAYTEXT("Last Name").ToString
-                                CurSessionString = "lastname"
+                                CurElementName = "lastname"
                             Case Language.DISPLAYTEXT("Voting Weight").ToString
-                                CurSessionString = "weight"
+                                CurElementName = "weight"
                             Case Language.DISPLAYTEXT("Address 1").ToString
-                                CurSessionString = "address1"
+                                CurElementName = "address1"
                             Case Language.DISPLAYTEXT("Address 2").ToString
-                                CurSessionString = "address2"
+                                CurElementName = "address2"
                             Case Language.DISPLAYTEXT("City").ToString
-                                CurSessionString = "city"
+                                CurElementName = "city"
                             Case Language.DISPLAYTEXT("State/Province").ToString
-                                CurSessionString = "stateprovince"
+                                CurElementName = "stateprovince"
                             Case Language.DISPLAYTEXT("Zip/Postal Code").ToString
-                                CurSessionString = "zippostalcode"
+                                CurElementName = "zippostalcode"
                             Case Language.DISPLAYTEXT("Country").ToString
-                                CurSessionString = "country"
+                                CurElementName = "country"
                             Case Language.DISPLAYTEXT("Phone").ToString
-                                CurSessionString = "phone"
+                                CurElementName = "phone"
                             Case Language.DISPLAYTEXT("Mobile").ToString
-                                CurSessionString = "mobile"
+                                CurElementName = "mobile"
                             Case Language.DISPLAYTEXT("Fax").ToString
-                                CurSessionString = "fax"
+                                CurElementName = "fax"
                             Case Language.DISPLAYTEXT("Company").ToString
-                                CurSessionString = "company"
+                                CurElementName = "company"
                             Case Language.DISPLAYTEXT("Title").ToString
-                                CurSessionString = "title"
+                                CurElementName = "title"
                             Case Language.DISPLAYTEXT("Email").ToString
-                                CurSessionString = "email"
+                                CurElementName = "email"
                             Case Language.DISPLAYTEXT("Department").ToString
-                                CurSessionString = "department"
+                                CurElementName = "department"
                             Case Language.DISPLAYTEXT("Student ID").ToString
-                                CurSessionString = "studentid"
+                                CurElementName = "studentid"
                             Case Language.DISPLAYTEXT("User ID").ToString
-                                CurSessionString = "userdata"
+                                CurElementName = "userdata"
                             Case Language.DISPLAYTEXT("Initial Points").ToString
-                                CurSessionString = "initialpoints"
+                                CurElementName = "initialpoints"
                             ' A header matching no known field becomes a group element if it is a
                             ' checkbox column, otherwise a custom element; either way its
                             ' displayed header goes into the name attribute.
                             Case Else
-                                colContainsData = True
+                                bCustomOrGroup = True
                         End Select
                         bValid = True
-                        If Not colContainsData Then
-                            newPData = xmlPinfo.CreateElement(CurSessionString)
+                        If Not bCustomOrGroup Then
+                            newPData = xmlPinfo.CreateElement(CurElementName)
                         Else
                             ' Reset the flag here so the next cell starts from the named-field
                             ' case.
-                            colContainsData = False
+                            bCustomOrGroup = False
                             If PLGridView.Columns(c).CellType Is GetType(DataGridViewCheckBoxCell) Then
                                 newPData = xmlPinfo.CreateElement("group")
                                 If strCurText Is Nothing OrElse Trim(strCurText) = "" Then
@@ -454,7 +454,7 @@ Module DataMethods
                         End If
                         ' Commas are removed from Initial Points only, so "1,500" is saved as
                         ' "1500"; every other field keeps its text as typed, after trimming.
-                        newPData.InnerText = IIf(CurSessionString = "initialpoints", strCurText.Replace(",", ""), strCurText)
+                        newPData.InnerText = IIf(CurElementName = "initialpoints", strCurText.Replace(",", ""), strCurText)
                         If bValid Then
                             newPNode.AppendChild(newPData)
                         End If
@@ -476,12 +476,12 @@ Module DataMethods
             If File.Exists(outfile) Then
                 File.Delete(outfile)
             End If
-            Dim XMtemp As New XmlTextWriter(outfile, Nothing)
-            XMtemp.Formatting = Formatting.None
-            xmlPinfo.Save(XMtemp)
-            XMtemp.WriteEndDocument()
-            XMtemp.Close()
-            XMtemp = Nothing
+            Dim xmlWriter As New XmlTextWriter(outfile, Nothing)
+            xmlWriter.Formatting = Formatting.None
+            xmlPinfo.Save(xmlWriter)
+            xmlWriter.WriteEndDocument()
+            xmlWriter.Close()
+            xmlWriter = Nothing
 
         Catch e As Exception
             ConvertToXml = False
