@@ -222,10 +222,10 @@ Public Class frmProxySettings
 
             If Not oProxy.Address Is Nothing Then
 
-                Dim sTempProxyInfo As String = oProxy.Address.ToString
-                Dim aTemp(2) As String
+                Dim sProxyAddress As String = oProxy.Address.ToString
+                Dim aHostAndPort(2) As String
 
-                If sTempProxyInfo.LastIndexOf(":") > -1 Then
+                If sProxyAddress.LastIndexOf(":") > -1 Then
                     'Why the LastIndexOf?  Proxy addresses can look like
                     'http://203.0.113.1:8080
                     'and some like simply:
@@ -235,15 +235,15 @@ Public Class frmProxySettings
                     'So on a LastIndexOf(":") another test gets called.  If the text from
                     'the LastIndexOf(":") is ":/" then just take the whole string.
 
-                    If sTempProxyInfo.Substring(sTempProxyInfo.LastIndexOf(":"), 2) = ":/" Then
+                    If sProxyAddress.Substring(sProxyAddress.LastIndexOf(":"), 2) = ":/" Then
                         'stock configured proxy without a port
-                        txtAddress.Text = sTempProxyInfo
+                        txtAddress.Text = sProxyAddress
                     Else
-                        aTemp(0) = (sTempProxyInfo.Substring(0, sTempProxyInfo.LastIndexOf(":")))
-                        aTemp(1) = (sTempProxyInfo.Substring(sTempProxyInfo.LastIndexOf(":") + 1, sTempProxyInfo.Length - 1 - sTempProxyInfo.LastIndexOf(":"))).Replace("/", "")
+                        aHostAndPort(0) = (sProxyAddress.Substring(0, sProxyAddress.LastIndexOf(":")))
+                        aHostAndPort(1) = (sProxyAddress.Substring(sProxyAddress.LastIndexOf(":") + 1, sProxyAddress.Length - 1 - sProxyAddress.LastIndexOf(":"))).Replace("/", "")
 
-                        txtAddress.Text = aTemp(0)
-                        txtPort.Text = aTemp(1)
+                        txtAddress.Text = aHostAndPort(0)
+                        txtPort.Text = aHostAndPort(1)
                     End If
 
                 End If
