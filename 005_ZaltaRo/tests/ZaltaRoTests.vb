@@ -81,26 +81,26 @@ Public Class ZaltaRoTests
     Public Sub ActivationIsRefusedOverTheWebAndByPhoneAndNothingIsWritten()
         Dim oRI As PriteRo.PriteRo = Receivers()
         Dim sBefore As String = oRI.UserArea(0)
-        Dim bPanels As New List(Of String)
+        Dim oPanels As New List(Of String)
         Dim bResult As Boolean = RunWizard(New Global.ZaltaRo.ZaltaRo(oRI),
             Sub(f) f.optOnline.Checked = True,
             Sub(f) f.btnNext.PerformClick(),
             Sub(f) FillIn(f, "12A4-5678-90AB-C123"),
             Sub(f) f.btnNext.PerformClick(),
-            Sub(f) bPanels.Add("web:" & f.pnlStep4.Visible & ":" & f.btnNext.Text),
+            Sub(f) oPanels.Add("web:" & f.pnlStep4.Visible & ":" & f.btnNext.Text),
             Sub(f) f.btnNext.PerformClick(),
             Sub(f) f.btnBack.PerformClick(),
             Sub(f) f.btnBack.PerformClick(),
             Sub(f) f.optPhone.Checked = True,
             Sub(f) f.btnNext.PerformClick(),
             Sub(f) f.btnNext.PerformClick(),
-            Sub(f) bPanels.Add("phone:" & f.pnlStep5.Visible & ":" & f.lblCode.Text),
+            Sub(f) oPanels.Add("phone:" & f.pnlStep5.Visible & ":" & f.lblCode.Text),
             Sub(f) f.txtActivation.Text = "0",
             Sub(f) f.btnNext.PerformClick(),
             Sub(f) f.btnCancel.PerformClick())
 
         Assert.False(bResult)
-        Assert.Equal({"web:True:Finish", "phone:True:12A4-5678-90AB-C123"}, bPanels)
+        Assert.Equal({"web:True:Finish", "phone:True:12A4-5678-90AB-C123"}, oPanels)
         Assert.Equal(3, Messages.Count)
         Assert.StartsWith("Unable to contact", Messages(0))
         Assert.StartsWith("Activation failed.", Messages(1))
