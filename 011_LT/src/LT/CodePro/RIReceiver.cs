@@ -441,7 +441,7 @@ internal partial class RIReceiver : IDisposable
   [return:MarshalAs(UnmanagedType.U1)]
   public virtual unsafe bool StartPolling( int pollingMode )
   {
-    bool sync = false;
+    bool started = false;
     ResetEvent( recvEvent );
     ResetEvent( startEvent );
     ResetEvent( stopEvent );
@@ -453,10 +453,10 @@ internal partial class RIReceiver : IDisposable
       this.pollingMode = (PollingMode) pollingMode;
 
       deviceMode = Mode.Polling;
-      sync = WakeUpReceiveThread();
+      started = WakeUpReceiveThread();
     }
     
-    return sync;     
+    return started;     
   }
       
   /// <summary>
@@ -475,7 +475,7 @@ internal partial class RIReceiver : IDisposable
   [return:MarshalAs(UnmanagedType.U1)]
   public virtual unsafe bool StartMatching()
   {
-    bool sync = false;
+    bool started = false;
     ResetEvent( recvEvent );
     ResetEvent( startEvent );
     ResetEvent( stopEvent );
@@ -484,9 +484,9 @@ internal partial class RIReceiver : IDisposable
     if ( deviceState == State.Idle )  
     {
       deviceMode = Mode.Matching;
-      sync = WakeUpReceiveThread();
+      started = WakeUpReceiveThread();
     }
-    return sync;
+    return started;
   }
       
   public virtual unsafe void EndMatching()
@@ -501,7 +501,7 @@ internal partial class RIReceiver : IDisposable
   [return:MarshalAs(UnmanagedType.U1)]
   public virtual unsafe bool StartCorrectPoll( char [] answers )
   {
-    bool sync = false;
+    bool started = false;
     ResetEvent( recvEvent );
     ResetEvent( startEvent );
     ResetEvent( stopEvent );
@@ -513,9 +513,9 @@ internal partial class RIReceiver : IDisposable
     if ( deviceState == State.Idle )  
     {
       deviceMode = Mode.CorrectPoll;
-      sync = WakeUpReceiveThread();
+      started = WakeUpReceiveThread();
     }
-    return sync;     
+    return started;     
   }
       
   public virtual unsafe void EndCorrectPoll()
