@@ -68,13 +68,11 @@ internal class LargePacketData : System.IDisposable
 		}
 		else
 		{
-			string text = this.data;
-			string text2 = text = text + data;
-			this.data = text;
+			this.data += data;
 			// Byte arithmetic wraps, so after piece 255 the next expected number is 0.
 			msgNumber = (byte)(msgNumber + 1u);
 			// The piece is already appended when this overrun returns 0.
-			if (text2.Length > length)
+			if (this.data.Length > length)
 			{
 				result = 0;
 			}
