@@ -164,7 +164,7 @@ Public Class GarmeNexs
     Friend Function Initialize() As Boolean
         ' used to initialize the device information
 
-        Dim sTmp As String = ""
+        Dim sDescription As String = ""
         ' Shutdown sets the list to Nothing, so it is recreated here.
         If _Receivers Is Nothing Then
             _Receivers = New List(Of FTDIReceiver)
@@ -180,17 +180,17 @@ Public Class GarmeNexs
                 For idx = 0 To _ReceiversDetected - 1
                     ' A 64-character buffer for the call to fill. If the call throws, the buffer
                     ' stays all spaces and matches neither prefix test, so the index is skipped.
-                    sTmp = Space(64)
+                    sDescription = Space(64)
                     Try
-                        FT_Status = FT_GetDeviceString(idx, sTmp, &H40000002)
+                        FT_Status = FT_GetDeviceString(idx, sDescription, &H40000002)
                     Catch ex As Exception
                     End Try
                     ' A "ResponseCard(R) RF" device is taken only when its name also contains
                     ' "Receiver".
-                    If sTmp.StartsWith("ResponseCard(R) RF") And (Not sTmp.Contains("Receiver")) Then
+                    If sDescription.StartsWith("ResponseCard(R) RF") And (Not sDescription.Contains("Receiver")) Then
                         Continue For
                     End If
-                    If sTmp.StartsWith("ResponseCard") Then
+                    If sDescription.StartsWith("ResponseCard") Then
                         Dim oRec As FTDIReceiver = New FTDIReceiver(idx, Me)
                         ' A disabled receiver ends the whole scan. Later indices are not examined,
                         ' _Initialized stays unchanged, and receivers already added stay in the
