@@ -837,7 +837,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                 {
                     // The send was already received, acknowledge it again.
                     iData = new byte[36];
-                    iData[0] = (byte)2;
+                    iData[0] = CMD_MESSAGE;
                     iData[1] = (byte)'T';
                     for (i = 0; i <= 5; i++)
                     {
@@ -979,7 +979,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
 
                 // Send complete.
                 iData = new byte[36];
-                iData[0] = (byte)2;
+                iData[0] = CMD_MESSAGE;
                 iData[1] = (byte)'T';
                 for (i = 0; i <= 5; i++)
                 {
@@ -999,7 +999,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             {
                 // Send failure message.
                 iData = new byte[36];
-                iData[0] = (byte)2;
+                iData[0] = CMD_MESSAGE;
                 iData[1] = (byte)'T';
                 for (i = 0; i <= 5; i++)
                 {
