@@ -1038,7 +1038,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                 {
                     iPacket.PacketCount = iLocation;
 
-                    int decrypt = 0;
+                    int bufOffset = 0;
                     i = 0;
                     byte* bufDec2 = Buffer + 11;
                     do
@@ -1052,11 +1052,11 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                         TempNum = oAES.Decrypt(TempNum);
                     }
                     i = 0;
-                    decrypt = (iLocation * 16) - 16;
+                    bufOffset = (iLocation * 16) - 16;
                     do
                     {
                         // Transfer over the buffer
-                        iPacket.Buffer[decrypt + i] = TempNum[i];
+                        iPacket.Buffer[bufOffset + i] = TempNum[i];
                         i = i + 1;
                     } while (i < 16);
                     iPacket.Length = iPacket.Length + 16;
@@ -1200,11 +1200,11 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                         }
 
                         i = 0;
-                        int decrypt = iLocation * 16 - 16;
+                        int bufOffset = iLocation * 16 - 16;
                         do
                         {
                             // Transfer over the buffer
-                            iPacket.Buffer[decrypt + i] = TempNum[i];
+                            iPacket.Buffer[bufOffset + i] = TempNum[i];
                             i = i + 1;
                         } while (i < 16);
                         iPacket.Length = iPacket.Length + 16;
