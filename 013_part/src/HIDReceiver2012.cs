@@ -1179,10 +1179,10 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             else if (iPacket.Length <= iPacket.FinalLength)
             {
                 // Check the last packet count
-                int ans = iPacket.PacketCount;
-                if (ans > -1)
+                int LastPacketCount = iPacket.PacketCount;
+                if (LastPacketCount > -1)
                 {
-                    if (ans == iLocation - 1)
+                    if (LastPacketCount == iLocation - 1)
                     {
                         iPacket.PacketCount = iLocation;
                         i = 0;
@@ -1209,7 +1209,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                         } while (i < 16);
                         iPacket.Length = iPacket.Length + 16;
                     }
-                    else if (ans < iLocation)
+                    else if (LastPacketCount < iLocation)
                     {
                         iPacket.PacketCount = -1;
                     }
@@ -1837,10 +1837,10 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
         else if ((iPacket.Length <= iPacket.FinalLength))
         {
             // Check the last packet count
-            int ans = iPacket.PacketCount;
-            if (ans > -1)
+            int LastPacketCount = iPacket.PacketCount;
+            if (LastPacketCount > -1)
             {
-                if (ans == iLocation - 1)
+                if (LastPacketCount == iLocation - 1)
                 {
                     iPacket.PacketCount = iLocation;
                     i = 0;
@@ -1854,7 +1854,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                     } while (i < 16);
                     iPacket.Length = iPacket.Length + 16;
                 }
-                else if ((ans < iLocation))
+                else if ((LastPacketCount < iLocation))
                 {
                     iPacket.PacketCount = -1;
                 }
