@@ -251,11 +251,8 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
     /// </remarks>
     public override bool StartPolling()
     {
-        // Legacy mode returns true.
-        bool iRet = true;
-
         // If the device is a legacy device.
-        if (Legacy == iRet)
+        if (Legacy)
         {
             // Set polling to be true
             bIsPolling = true;
@@ -396,7 +393,6 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
             while (_WaitingForAck)
             {
                 // Let the thread release its lock
-                System.Threading.Thread XThread = Thread.CurrentThread;
                 Thread.Sleep(1);
 
                 // Reset the date/time error trapper
@@ -456,9 +452,6 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
     {
         get
         {
-            // Return value.
-            int Value = 0;
-
             // Check if the index exists.
             if (LineIndex.Count > Index)
             {
@@ -466,7 +459,7 @@ public partial class HIDReceiver2012 : IHIDReceiver, IDisposable
                 return LineIndex[Index];
             }
             // Return the value.
-            return Value;
+            return 0;
         }
     }
     #endregion
