@@ -453,9 +453,9 @@ Public Class PriteRo
         ' This is an all-bits test, not an equality test: any mode containing every bit of
         ' &H6D (109) passes. So 109 passes, and 127 would too. Matches here go to
         ' MultiDigitData instead of AlphaData.
-        If (iAdvancedReceiveMode And &H6D) = 109 Then
+        If (iAdvancedReceiveMode And AdvancedReceiverModes.MultRespNumeric) = AdvancedReceiverModes.MultRespNumeric Then
             RaiseEvent MultiDigitData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, e.Response))
-        ElseIf (iAdvancedReceiveMode And &H89) = 137 AndAlso iAdvancedReceiveMode <> AdvancedReceiverModes.SingleAlpha Then
+        ElseIf (iAdvancedReceiveMode And AdvancedReceiverModes.MultRespAlpha) = AdvancedReceiverModes.MultRespAlpha AndAlso iAdvancedReceiveMode <> AdvancedReceiverModes.SingleAlpha Then
             RaiseEvent MultiDigitData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, e.Response))
         Else
             RaiseEvent AlphaData(sender, New TTDeviceDataArgs(e.SerialNumber, e.DeviceId, e.Response))
