@@ -360,10 +360,10 @@ Partial Module ControlModule
     End Function
 
     Public Function BuildSlicingChartStrings(ByRef CurSlide As PowerPoint.Slide, ByVal AnswerCount As Integer, Optional ByVal Responses As String = "", Optional ByVal ZeroBased As Boolean = False, Optional ByVal bIsPriorityRanking As Boolean = False) As String()
-        Dim tmp1 As String
-        Dim tmp2 As String
-        Dim tmp3 As String
-        Dim tmp4 As String
+        Dim SliceStringRev As String
+        Dim SliceStringRevPer As String
+        Dim SliceStringStd As String
+        Dim SliceStringStdPer As String
         Dim Pad As String
         ' There is one slot per answer plus index 0, so digits 0..AnswerCount can be used directly
         ' as indexes.
@@ -550,14 +550,14 @@ Partial Module ControlModule
         ' Numbers are formatted with the current culture.
         If bZeroBased Then
             For i = 0 To AnswerCount - 1
-                tmp3 = tmp3 & vbTab & Sliced(i)
-                tmp1 = tmp1 & vbTab & Sliced(AnswerCount - i - 1)
+                SliceStringStd = SliceStringStd & vbTab & Sliced(i)
+                SliceStringRev = SliceStringRev & vbTab & Sliced(AnswerCount - i - 1)
                 If TotalCount > 0 Then
-                    tmp4 = tmp4 & vbTab & (Sliced(i) / TotalCount)
-                    tmp2 = tmp2 & vbTab & (Sliced(AnswerCount - i - 1) / TotalCount)
+                    SliceStringStdPer = SliceStringStdPer & vbTab & (Sliced(i) / TotalCount)
+                    SliceStringRevPer = SliceStringRevPer & vbTab & (Sliced(AnswerCount - i - 1) / TotalCount)
                 Else
-                    tmp4 = tmp4 + vbTab + "0"
-                    tmp2 = tmp2 + vbTab + "0"
+                    SliceStringStdPer = SliceStringStdPer + vbTab + "0"
+                    SliceStringRevPer = SliceStringRevPer + vbTab + "0"
                 End If
             Next
         Else
@@ -567,16 +567,16 @@ Partial Module ControlModule
                 Sliced(10) = Sliced(0)
             End If
             For i = 1 To AnswerCount
-                tmp3 = tmp3 & vbTab & Sliced(i)
-                tmp1 = tmp1 & vbTab & Sliced(AnswerCount - i + 1)
+                SliceStringStd = SliceStringStd & vbTab & Sliced(i)
+                SliceStringRev = SliceStringRev & vbTab & Sliced(AnswerCount - i + 1)
                 ' With no counts, "0" is written instead of dividing by zero, which would produce
                 ' NaN text.
                 If TotalCount > 0 Then
-                    tmp4 = tmp4 & vbTab & (Sliced(i) / TotalCount)
-                    tmp2 = tmp2 & vbTab & (Sliced(AnswerCount - i + 1) / TotalCount)
+                    SliceStringStdPer = SliceStringStdPer & vbTab & (Sliced(i) / TotalCount)
+                    SliceStringRevPer = SliceStringRevPer & vbTab & (Sliced(AnswerCount - i + 1) / TotalCount)
                 Else
-                    tmp4 = tmp4 + vbTab + "0"
-                    tmp2 = tmp2 + vbTab + "0"
+                    SliceStringStdPer = SliceStringStdPer + vbTab + "0"
+                    SliceStringRevPer = SliceStringRevPer + vbTab + "0"
                 End If
             Next
         End If
@@ -585,17 +585,17 @@ Partial Module ControlModule
         ' StdPer, RevPer.
         If Not CurSlide Is Nothing Then
             CurSlide.Tags.Add("Sliced", "True")
-            CurSlide.Tags.Add("SliceStringStd", tmp3.Substring(1))
-            CurSlide.Tags.Add("SliceStringRev", tmp1.Substring(1))
-            CurSlide.Tags.Add("SliceStringStdPer", tmp4.Substring(1))
-            CurSlide.Tags.Add("SliceStringRevPer", tmp2.Substring(1))
+            CurSlide.Tags.Add("SliceStringStd", SliceStringStd.Substring(1))
+            CurSlide.Tags.Add("SliceStringRev", SliceStringRev.Substring(1))
+            CurSlide.Tags.Add("SliceStringStdPer", SliceStringStdPer.Substring(1))
+            CurSlide.Tags.Add("SliceStringRevPer", SliceStringRevPer.Substring(1))
         End If
         ReDim SlicingInfo(3)
 
-        SlicingInfo(0) = tmp3.Substring(1)
-        SlicingInfo(1) = tmp1.Substring(1)
-        SlicingInfo(2) = tmp4.Substring(1)
-        SlicingInfo(3) = tmp2.Substring(1)
+        SlicingInfo(0) = SliceStringStd.Substring(1)
+        SlicingInfo(1) = SliceStringRev.Substring(1)
+        SlicingInfo(2) = SliceStringStdPer.Substring(1)
+        SlicingInfo(3) = SliceStringRevPer.Substring(1)
 
         Return SlicingInfo
 
