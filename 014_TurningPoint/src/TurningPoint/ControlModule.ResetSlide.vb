@@ -41,13 +41,13 @@ Partial Module ControlModule
         bHasGrid = False
         ' RestoreCulture is called at the end only when this returns True. The FL and TR branches
         ' make the same call before they return.
-        Dim currentThread As Boolean = SetCulture()
+        Dim bCultureChanged As Boolean = SetCulture()
 
         'Delete fl slides
         If CurSlide.Tags("SlideType") = "FL" Then
             ' The slide object is gone after Delete, so nothing below may touch CurSlide.
             CurSlide.Delete()
-            If currentThread = True Then RestoreCulture()
+            If bCultureChanged = True Then RestoreCulture()
             Return
         End If
 
@@ -76,7 +76,7 @@ Partial Module ControlModule
                 End If
                 iCount -= 1
             End While
-            If currentThread = True Then RestoreCulture()
+            If bCultureChanged = True Then RestoreCulture()
             Return
         End If
 
@@ -386,7 +386,7 @@ Partial Module ControlModule
         Catch ex As Exception
         End Try
 
-        If currentThread = True Then
+        If bCultureChanged = True Then
             RestoreCulture()
         End If
     End Sub
