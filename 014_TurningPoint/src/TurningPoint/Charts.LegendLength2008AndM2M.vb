@@ -188,7 +188,7 @@ Partial Public Class Charts
 
     Sub InsertM2M(ByRef CurSlide As PowerPoint.Slide, ByRef ChartType As TPChartType)
 
-        Dim prevCulture As Boolean = SetCulture()
+        Dim bCultureChanged As Boolean = SetCulture()
 
         ' Set Left to width of current slide, so it's off to the right.
         ' PPT won't do this and I haven't found a way to animate it.
@@ -216,7 +216,7 @@ Partial Public Class Charts
         ReleaseCOMObjects(AppChart)
 
         ' Culture is restored only when SetCulture reports that this call changed it.
-        If prevCulture Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
 
     End Sub
 
@@ -249,7 +249,7 @@ Partial Public Class Charts
 
     Private Sub FormatM2M(ByRef CurSlide As PowerPoint.Slide, ByRef CurChart As Graph.Chart)
 
-        Dim prevCulture As Boolean = SetCulture()
+        Dim bCultureChanged As Boolean = SetCulture()
 
         Dim objSheetOverall As Graph.DataSheet = CurChart.Application.DataSheet
 
@@ -351,7 +351,7 @@ Partial Public Class Charts
         End Try
 
         ' Culture is restored only when SetCulture reports that this call changed it.
-        If prevCulture Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
 
     End Sub
 
