@@ -239,7 +239,7 @@ Partial Public Class Charts
 
         ' The flag returned here decides whether RestoreCulture runs at the end, so keep the two
         ' together.
-        Dim IsCultureEnUs = SetCulture()
+        Dim bCultureChanged = SetCulture()
 
         Try 'paste into chart
             oChart = oShape.OLEFormat.Object
@@ -253,7 +253,7 @@ Partial Public Class Charts
         Catch ex As Exception
             TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
             If oChart Is Nothing Then
-                If IsCultureEnUs = True Then RestoreCulture()
+                If bCultureChanged = True Then RestoreCulture()
                 Exit Sub
             End If
         End Try
@@ -280,7 +280,7 @@ Partial Public Class Charts
             oShape.IncrementTop(-0.01)
         End If
 
-        If IsCultureEnUs = True Then 'Need to restore the culture to what the user expects
+        If bCultureChanged = True Then 'Need to restore the culture to what the user expects
             RestoreCulture()
         End If
     End Sub
