@@ -16,7 +16,7 @@ Partial Module ControlModule
 
         Dim CorrectAnswerExists As Boolean = False
         Dim Index As Integer
-        Dim iIndex As Integer = -1
+        Dim iDemoQuestionIndex As Integer = -1
         Dim iMainQuestionIndex As Integer = -1
         Dim strDemoSlideID As String
         strDemoSlideID = _
@@ -43,8 +43,8 @@ Partial Module ControlModule
             ' m_oDataSlicing.
             For Index = m_oDataSlicing.Count - 1 To 0 Step -1
 
-                If iIndex = -1 And m_oDataSlicing.Questions(Index).SlideGUID = _
-                    strDemoSlideID Then iIndex = Index
+                If iDemoQuestionIndex = -1 And m_oDataSlicing.Questions(Index).SlideGUID = _
+                    strDemoSlideID Then iDemoQuestionIndex = Index
                 If iMainQuestionIndex = -1 And _
                     m_oDataSlicing.Questions(Index).SlideGUID = _
                     strQuestionSlideID Then iMainQuestionIndex = Index
@@ -55,8 +55,8 @@ Partial Module ControlModule
             ' stays the "not found" value in both modes.
             For Index = 1 To PPApp.ActivePresentation.Slides.Count
                 strCurAnswerString = PPApp.ActivePresentation.Slides(Index).Tags("SlideGUID")
-                If iIndex = -1 And _
-                    strCurAnswerString = strDemoSlideID Then iIndex = Index
+                If iDemoQuestionIndex = -1 And _
+                    strCurAnswerString = strDemoSlideID Then iDemoQuestionIndex = Index
                 If iMainQuestionIndex = -1 And _
                     strCurAnswerString = strQuestionSlideID Then iMainQuestionIndex = Index
 
@@ -65,16 +65,16 @@ Partial Module ControlModule
 
         ' Both slides must resolve; if either is missing, no tags are written and the slide keeps
         ' its old tables.
-        If iIndex > -1 And iMainQuestionIndex > -1 Then
+        If iDemoQuestionIndex > -1 And iMainQuestionIndex > -1 Then
 
             If Not NewData Then
 
                 CurSlide.Tags.Add("DCTitle", m_oDataSlicing.Questions(iMainQuestionIndex).Question)
-                m_oDataSlicing.SelectedQuestion = iIndex
+                m_oDataSlicing.SelectedQuestion = iDemoQuestionIndex
                 m_oDataSlicing.SelectedGroup = vbNullString
 
                 Answers = m_oDataSlicing.Questions(iMainQuestionIndex).Answers
-                strAnswerString = m_oDataSlicing.Questions(iIndex).Answers
+                strAnswerString = m_oDataSlicing.Questions(iDemoQuestionIndex).Answers
                 If m_oDataSlicing.Questions(iMainQuestionIndex).Priority = True Then _
                     CorrectAnswerExists = True
             Else
@@ -86,10 +86,10 @@ Partial Module ControlModule
                 ' the wrong separator would leave all answers in one element.
                 If Val(PPApp.Version) > 11 Then    'PPT 2007 or higher
                     Answers = Split(PPApp.ActivePresentation.Slides(iMainQuestionIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCr)
-                    strAnswerString = Split(PPApp.ActivePresentation.Slides(iIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCr)
+                    strAnswerString = Split(PPApp.ActivePresentation.Slides(iDemoQuestionIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCr)
                 Else        'PPT 2003 version
                     Answers = Split(PPApp.ActivePresentation.Slides(iMainQuestionIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCrLf)
-                    strAnswerString = Split(PPApp.ActivePresentation.Slides(iIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCrLf)
+                    strAnswerString = Split(PPApp.ActivePresentation.Slides(iDemoQuestionIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCrLf)
                 End If
 
                 If Not PPApp.ActivePresentation.Slides(iMainQuestionIndex) Is Nothing Then
@@ -205,7 +205,7 @@ Partial Module ControlModule
         Dim strDemoSlideID As String
 
         Dim iIndex As Integer
-        Dim iIndex2 As Integer = -1
+        Dim iDemoQuestionIndex As Integer = -1
         Dim iMainQuestionIndex As Integer = -1
 
         strDemoSlideID = _
@@ -232,8 +232,8 @@ Partial Module ControlModule
 
             For iIndex = m_oDataSlicing.Count - 1 To 0 Step -1
 
-                If iIndex2 = -1 And m_oDataSlicing.Questions(iIndex).SlideGUID = _
-                    strDemoSlideID Then iIndex2 = iIndex
+                If iDemoQuestionIndex = -1 And m_oDataSlicing.Questions(iIndex).SlideGUID = _
+                    strDemoSlideID Then iDemoQuestionIndex = iIndex
                 If iMainQuestionIndex = -1 And _
                     m_oDataSlicing.Questions(iIndex).SlideGUID = _
                     strQuestionSlideID Then iMainQuestionIndex = iIndex
@@ -241,23 +241,23 @@ Partial Module ControlModule
         Else
             For iIndex = 1 To PPApp.ActivePresentation.Slides.Count
                 strCurAnswerString = PPApp.ActivePresentation.Slides(iIndex).Tags("SlideGUID")
-                If iIndex2 = -1 And strCurAnswerString = strDemoSlideID Then iIndex2 = iIndex
+                If iDemoQuestionIndex = -1 And strCurAnswerString = strDemoSlideID Then iDemoQuestionIndex = iIndex
                 If iMainQuestionIndex = -1 And strCurAnswerString = strQuestionSlideID Then iMainQuestionIndex = iIndex
 
             Next
         End If
 
-        If iIndex2 > -1 And iMainQuestionIndex > -1 Then
+        If iDemoQuestionIndex > -1 And iMainQuestionIndex > -1 Then
             If Not NewData Then
                 CurSlide.Tags.Add("DCTitle", m_oDataSlicing.Questions(iMainQuestionIndex).Question)
-                m_oDataSlicing.SelectedQuestion = iIndex2
+                m_oDataSlicing.SelectedQuestion = iDemoQuestionIndex
                 m_oDataSlicing.SelectedGroup = vbNullString
                 Demos = m_oDataSlicing.Questions(iMainQuestionIndex).Answers
-                strAnswerString = m_oDataSlicing.Questions(iIndex2).Answers
+                strAnswerString = m_oDataSlicing.Questions(iDemoQuestionIndex).Answers
             Else
                 CurSlide.Tags.Add("DCTitle", PPApp.ActivePresentation.Slides(iMainQuestionIndex).Shapes("TPQuestion").TextFrame.TextRange.Text)
                 Demos = Split(PPApp.ActivePresentation.Slides(iMainQuestionIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCr)
-                strAnswerString = Split(PPApp.ActivePresentation.Slides(iIndex2).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCr)
+                strAnswerString = Split(PPApp.ActivePresentation.Slides(iDemoQuestionIndex).Shapes("TPAnswers").TextFrame.TextRange.Text, vbCr)
             End If
 
             ' Unlike the PowerPoint version, demographic-slide answers form the columns in forward
