@@ -294,13 +294,13 @@ Partial Module ControlModule
                                              "   " & DISPLAYTEXT.Item("Slides-RFChannelChoices") & " " & m_oResponseDevices.GetRFChannels() & vbCrLf & vbCrLf & DISPLAYTEXT.Item("Slides-RFSetChanInst3") & vbCrLf & vbCrLf & DISPLAYTEXT.Item("Slides-RFSetChanInst4")
                                 End Select
                                 Dim strSetRFChan As String = DISPLAYTEXT.Item("Slides-SetRFChan")
-                                Dim i9 As Integer = strSetRFChan.LastIndexOf("ResponseCard RF")
-                                Dim i10 As Integer = strSetRFChan.Length
-                                If i9 >= 0 Then
-                                    Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(i9 + 1, 16).Font.Bold = True
-                                    Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(i9 + 1, 16).Font.Italic = True
+                                Dim iRFPos As Integer = strSetRFChan.LastIndexOf("ResponseCard RF")
+                                Dim iRFLength As Integer = strSetRFChan.Length
+                                If iRFPos >= 0 Then
+                                    Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(iRFPos + 1, 16).Font.Bold = True
+                                    Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(iRFPos + 1, 16).Font.Italic = True
                                 End If
-                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(1, i10).Font.Underline = True
+                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Characters(1, iRFLength).Font.Underline = True
                             Else
                                 ' With no channels reported, the text is only rewritten when a
                                 ' channel change is forced and a receive channel is set; otherwise
@@ -486,25 +486,25 @@ Partial Module ControlModule
                                         bRevealType = True
                                     End If
 
-                                    Dim dValue As Double
-                                    Dim dValue2 As Double
+                                    Dim dCorrectPoints As Double
+                                    Dim dIncorrectPoints As Double
                                     Try
-                                        dValue = Val(m_oCurrentShowSlide.Tags.Item("CorrectPointValue"))
+                                        dCorrectPoints = Val(m_oCurrentShowSlide.Tags.Item("CorrectPointValue"))
                                     Catch ex As Exception
 
                                     End Try
                                     Try
-                                        dValue2 = Val(m_oCurrentShowSlide.Tags.Item("IncorrectPointValue"))
+                                        dIncorrectPoints = Val(m_oCurrentShowSlide.Tags.Item("IncorrectPointValue"))
                                     Catch ex As Exception
 
                                     End Try
                                     ' Only the larger of the two point values counts toward the
                                     ' slide maximum. For example, correct 10 and incorrect -5
                                     ' gives 10. A missing tag reads as 0 through Val.
-                                    If dValue > dValue2 Then
-                                        oPreviousValues.Add(dValue)
+                                    If dCorrectPoints > dIncorrectPoints Then
+                                        oPreviousValues.Add(dCorrectPoints)
                                     Else
-                                        oPreviousValues.Add(dValue2)
+                                        oPreviousValues.Add(dIncorrectPoints)
                                     End If
                                     If m_oCurrentShowSlide.Tags.Item("Values") <> "" Then
                                         If IsNumeric(m_oCurrentShowSlide.Tags.Item("Values")) Then
@@ -516,9 +516,9 @@ Partial Module ControlModule
                                             ' for "Correct".
                                             If m_oCurrentShowSlide.Tags.Item("Values") = "Correct" Then
                                                 m_oCurShowSlideInfo.CorrectAnswers(0) = True
-                                                m_oCurShowSlideInfo.AnswerPoints(0) = dValue
+                                                m_oCurShowSlideInfo.AnswerPoints(0) = dCorrectPoints
                                             End If
-                                            m_oCurShowSlideInfo.AnswerPoints(1) = dValue2
+                                            m_oCurShowSlideInfo.AnswerPoints(1) = dIncorrectPoints
                                         End If
                                         m_dPrevSlideMaxPoints = CalculateSlideMaxPoints(1, oPreviousValues)
                                     Else
