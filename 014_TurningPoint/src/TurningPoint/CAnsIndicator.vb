@@ -31,8 +31,8 @@ Public Class CAnsIndicator
         Dim o As PowerPoint.Shape = Nothing
         Dim RepeatShp As Boolean
         Dim xHeight As Double = 1
-        Dim xTop As Integer
-        Dim ansRegex As String
+        Dim iMarkerSize As Integer
+        Dim ansValues As String
         Dim Tf As PowerPoint.TextRange
         Dim stadd As PowerPoint.Effect
         Dim p As PowerPoint.Shape
@@ -66,12 +66,12 @@ Public Class CAnsIndicator
         Tf = CurSlide.Shapes("TPAnswers").TextFrame.TextRange
         o = Nothing
 
-        ansRegex = CurSlide.Tags.Item("Values")
+        ansValues = CurSlide.Tags.Item("Values")
         ' Holds one entry per answer paragraph, in paragraph order. If there are fewer values than
         ' paragraphs, the array is padded; the padded entries are Nothing and never match
         ' "Correct". Example: 2 values and 4 paragraphs gives UBound 1 < 3, so it is resized to
         ' 0..3.
-        Dim ansArray() As String = Split(ansRegex, m_oSettings.DEL1)
+        Dim ansArray() As String = Split(ansValues, m_oSettings.DEL1)
         If UBound(ansArray) < (Tf.Paragraphs(-1).Count - 1) Then
             ReDim Preserve ansArray(Tf.Paragraphs(-1).Count - 1)
         End If
@@ -85,7 +85,7 @@ Public Class CAnsIndicator
                     ' The marker size is 60% of a paragraph's height, for example 30 pt gives 18.
                     ' The first answer takes paragraph 2's height here.
                     If Val(PPApp.Version) > 11 AndAlso i = 1 AndAlso Tf.Paragraphs(-1).Count > 1 Then
-                        xTop = CInt(Tf.Paragraphs(2).BoundHeight * 0.6)
+                        iMarkerSize = CInt(Tf.Paragraphs(2).BoundHeight * 0.6)
                         Try
                             ' Shapes("TPChart") throws when the slide has no such shape. The empty
                             ' Catch then keeps the full size. For chart type "4" the size is
@@ -93,7 +93,7 @@ Public Class CAnsIndicator
                             ' so it stays 2 for the later answers too.
                             If (CurSlide.Shapes("TPChart")) Is Nothing = False Then
                                 If CurSlide.Shapes("TPChart").Tags("ChartType") = "4" Then
-                                    xTop = CInt(xTop / 2)
+                                    iMarkerSize = CInt(iMarkerSize / 2)
                                     xHeight = 2
                                 End If
                             End If
@@ -101,12 +101,12 @@ Public Class CAnsIndicator
 
                         End Try
                     Else
-                        xTop = CInt(Tf.Paragraphs(i).BoundHeight * 0.6)
+                        iMarkerSize = CInt(Tf.Paragraphs(i).BoundHeight * 0.6)
                         Try
                             If Val(PPApp.Version) > 11 Then
                                 If (CurSlide.Shapes("TPChart")) Is Nothing = False Then
                                     If CurSlide.Shapes("TPChart").Tags("ChartType") = "4" Then
-                                        xTop = CInt(xTop / 2)
+                                        iMarkerSize = CInt(iMarkerSize / 2)
                                         xHeight = 2
                                     End If
                                 End If
@@ -121,9 +121,9 @@ Public Class CAnsIndicator
                                 ' Right-to-left places the marker just right of the answer box.
                                 ' Otherwise it sits 0.8 of its size left of the box and overlaps
                                 ' it by 0.2. Example: size 20 starts 16 pt before the box.
-                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeLeftArrow, p.Left + CurSlide.Shapes("TPAnswers").Width, CSng(Tf.Paragraphs(i).BoundTop + xTop / 3), xTop, xTop)
+                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeLeftArrow, p.Left + CurSlide.Shapes("TPAnswers").Width, CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3), iMarkerSize, iMarkerSize)
                             Else
-                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeRightArrow, CSng(p.Left - xTop * 0.8), CSng(Tf.Paragraphs(i).BoundTop + xTop / 3), xTop, xTop)
+                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeRightArrow, CSng(p.Left - iMarkerSize * 0.8), CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3), iMarkerSize, iMarkerSize)
                             End If
                             ' The removal loop finds markers by these tags. InsertEffect finds the
                             ' previous marker by the "CorShape" & number name to chain the next
@@ -156,8 +156,8 @@ Public Class CAnsIndicator
                                 .AddNodes(MsoSegmentType.msoSegmentLine, MsoEditingType.msoEditingAuto, -48, -426)
                                 oShp = .ConvertToShape()
                                 oShp.Rotation = 180
-                                oShp.Height = xTop
-                                oShp.Width = xTop
+                                oShp.Height = iMarkerSize
+                                oShp.Width = iMarkerSize
                                 oShp.Fill.ForeColor.RGB = RGB(0, 200, 0)
                                 oShp.Line.ForeColor.RGB = 0
                                 oShp.Line.Visible = MsoTriState.msoFalse
@@ -168,9 +168,9 @@ Public Class CAnsIndicator
                             If m_bRightToLeft Then
                                 oShp.Left = CSng(p.Left + CurSlide.Shapes("TPAnswers").Width)
                             Else
-                                oShp.Left = CSng(p.Left - xTop * 0.8)
+                                oShp.Left = CSng(p.Left - iMarkerSize * 0.8)
                             End If
-                            oShp.Top = CSng(Tf.Paragraphs(i).BoundTop + xTop / 3)
+                            oShp.Top = CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3)
                             oShp.ZOrder(MsoZOrderCmd.msoBringToFront)
                             oShp.Tags.Add("CorShape", "True")
                             oShp.Tags.Add("ShapeType", CStr(CInt(IndicatorType)))
@@ -191,9 +191,9 @@ Public Class CAnsIndicator
                             oShp.Line.Weight = 2
                         Case CAIndicator.Smiley
                             If m_bRightToLeft Then
-                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeSmileyFace, p.Left + CurSlide.Shapes("TPAnswers").Width, CSng(Tf.Paragraphs(i).BoundTop + xTop / 3), xTop, xTop)
+                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeSmileyFace, p.Left + CurSlide.Shapes("TPAnswers").Width, CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3), iMarkerSize, iMarkerSize)
                             Else
-                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeSmileyFace, CSng(p.Left - xTop * 0.8), CSng(Tf.Paragraphs(i).BoundTop + xTop / 3), xTop, xTop)
+                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShapeSmileyFace, CSng(p.Left - iMarkerSize * 0.8), CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3), iMarkerSize, iMarkerSize)
                             End If
                             oShp.Name = "CorShape" & iFigureNum
                             oShp.Tags.Add("CorShape", "True")
@@ -212,9 +212,9 @@ Public Class CAnsIndicator
                             End If
                         Case CAIndicator.Star
                             If m_bRightToLeft Then
-                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShape5pointStar, p.Left + CurSlide.Shapes("TPAnswers").Width, CSng(Tf.Paragraphs(i).BoundTop + xTop / 3), xTop, xTop)
+                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShape5pointStar, p.Left + CurSlide.Shapes("TPAnswers").Width, CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3), iMarkerSize, iMarkerSize)
                             Else
-                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShape5pointStar, CSng(p.Left - xTop * 0.8), CSng(Tf.Paragraphs(i).BoundTop + xTop / 3), xTop, xTop)
+                                oShp = CurSlide.Shapes.AddShape(MsoAutoShapeType.msoShape5pointStar, CSng(p.Left - iMarkerSize * 0.8), CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3), iMarkerSize, iMarkerSize)
                             End If
                             oShp.Name = "CorShape" & iFigureNum
                             oShp.Tags.Add("CorShape", "True")
@@ -247,18 +247,18 @@ Public Class CAnsIndicator
                                 If m_bRightToLeft Then
                                     oShp.Left = CSng(p.Left + CurSlide.Shapes("TPAnswers").Width)
                                 Else
-                                    oShp.Left = CSng(p.Left - xTop * 0.8)
+                                    oShp.Left = CSng(p.Left - iMarkerSize * 0.8)
                                 End If
-                                oShp.Top = CSng(Tf.Paragraphs(i).BoundTop + xTop / 3)
+                                oShp.Top = CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3)
                                 oShp.Visible = MsoTriState.msoTrue
                             Else
                                 ' Without an existing file, no picture is added for this answer.
                                 If ((CustomFile <> "") AndAlso (System.IO.File.Exists(CustomFile))) Then
                                     oShp = CurSlide.Shapes.AddPicture(CustomFile, MsoTriState.msoFalse, MsoTriState.msoTrue,
-                                                    CSng(If(m_bRightToLeft, p.Left + CurSlide.Shapes("TPAnswers").Width, p.Left - xTop * 0.8)),
-                                                    CSng(Tf.Paragraphs(i).BoundTop + xTop / 3),
-                                                    xTop,
-                                                    xTop)
+                                                    CSng(If(m_bRightToLeft, p.Left + CurSlide.Shapes("TPAnswers").Width, p.Left - iMarkerSize * 0.8)),
+                                                    CSng(Tf.Paragraphs(i).BoundTop + iMarkerSize / 3),
+                                                    iMarkerSize,
+                                                    iMarkerSize)
                                     oShp.Name = "CorShape" & iFigureNum
                                     oShp.Tags.Add("CorShape", "True")
                                     oShp.Tags.Add("ShapeType", CStr(CInt(IndicatorType)))
