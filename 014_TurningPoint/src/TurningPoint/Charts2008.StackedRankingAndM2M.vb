@@ -36,20 +36,20 @@ Namespace TurningPoint
 
             'resize the chart and stretch it to the full slide width
             Dim oShape As PPT.Shape = CurSlide.Shapes("TPChart")
-            Dim lMaxLeft As Integer, lMaxTop As Integer
-            lMaxLeft = 0
+            Dim paraHeightTotal As Integer, lMaxTop As Integer
+            paraHeightTotal = 0
             lMaxTop = CurSlide.Shapes("TPAnswers").Top
             Dim lMaxBottom As Integer = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
             lMaxBottom -= 1
             For i = 1 To CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
-                ' Despite its name, lMaxLeft collects the total height of all answer paragraphs.
+                ' paraHeightTotal collects the total height of all answer paragraphs.
                 ' For example, four paragraphs of 30 points each give 120.
-                lMaxLeft = lMaxLeft + CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(i, -1).BoundHeight
+                paraHeightTotal = paraHeightTotal + CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(i, -1).BoundHeight
             Next
             If CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count <> 1 Then
                 ' With more than one answer, the top moves down by a quarter of the total answer
                 ' height. For example, a total of 120 moves it down 30 points.
-                lMaxTop = lMaxTop + (lMaxLeft / 4)
+                lMaxTop = lMaxTop + (paraHeightTotal / 4)
             End If
             'this moves the top of the chart down some based on the number of paragraphs in the answers
             Select Case CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
@@ -75,60 +75,60 @@ Namespace TurningPoint
                     lMaxTop = lMaxTop + 10
             End Select
 
-            Dim y As Integer
-            Dim z As Integer
+            Dim iChartHeight As Integer
+            Dim iChartLeft As Integer
 
             '//this is the adjustment step//
             '------------------------------------------------------------------------------------------
 
-            y = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(1).BoundHeight
+            iChartHeight = CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(1).BoundHeight
             ' The chart starts 100 points left of the answers but never left of the slide edge.
             ' Its width is always the full slide width, whatever this offset is.
-            z = CurSlide.Shapes("TPAnswers").Left - 100
-            If z < 0 Then
-                z = 0
+            iChartLeft = CurSlide.Shapes("TPAnswers").Left - 100
+            If iChartLeft < 0 Then
+                iChartLeft = 0
             End If
             Select Case CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1).Count
                 Case 1
                     ' Chart height is a share of the total answer height that shrinks as the count
                     ' grows. For example, four paragraphs totalling 120 give 120 * 0.73 = 87.6,
-                    ' stored as 88 in the Integer. Counts outside 1 to 10 keep y as the first
-                    ' paragraph's height.
-                    y = lMaxLeft * 0.3
+                    ' stored as 88 in the Integer. Counts outside 1 to 10 keep iChartHeight as the
+                    ' first paragraph's height.
+                    iChartHeight = paraHeightTotal * 0.3
                     lMaxTop = lMaxTop + 14
                 Case 2
-                    y = lMaxLeft
+                    iChartHeight = paraHeightTotal
                     lMaxTop = lMaxTop - 12
                 Case 3
-                    y = lMaxLeft * 0.81
+                    iChartHeight = paraHeightTotal * 0.81
                     lMaxTop = lMaxTop - 14
                 Case 4
-                    y = lMaxLeft * 0.73
+                    iChartHeight = paraHeightTotal * 0.73
                     lMaxTop = lMaxTop - 11
                 Case 5
-                    y = lMaxLeft * 0.68
+                    iChartHeight = paraHeightTotal * 0.68
                     lMaxTop = lMaxTop - 10
                 Case 6
-                    y = lMaxLeft * 0.65
+                    iChartHeight = paraHeightTotal * 0.65
                     lMaxTop = lMaxTop - 10
                 Case 7
-                    y = lMaxLeft * 0.64
+                    iChartHeight = paraHeightTotal * 0.64
                     lMaxTop = lMaxTop - 9
                 Case 8
-                    y = lMaxLeft * 0.63
+                    iChartHeight = paraHeightTotal * 0.63
                     lMaxTop = lMaxTop - 8
                 Case 9
-                    y = lMaxLeft * 0.62
+                    iChartHeight = paraHeightTotal * 0.62
                     lMaxTop = lMaxTop - 6
                 Case 10
-                    y = lMaxLeft * 0.62
+                    iChartHeight = paraHeightTotal * 0.62
                     lMaxTop = lMaxTop - 8
             End Select
 
             'set the size and position of the chart
-            oShape.Left = z
+            oShape.Left = iChartLeft
             oShape.Top = lMaxTop
-            oShape.Height = y
+            oShape.Height = iChartHeight
             oShape.Width = ControlModule.PPApp.ActivePresentation.PageSetup.SlideWidth
             oShape.Visible = O.Core.MsoTriState.msoFalse
 
