@@ -15,16 +15,16 @@ Partial Module ControlModule
         Dim rTable As PowerPoint.Table
         Dim kTable As PowerPoint.Table
 
-        Dim y As Integer
+        Dim iExactMatches As Integer
         Dim x As Integer
         Dim i As Integer
         Dim j As Integer
         Dim m As Integer
-        Dim n As Integer
-        Dim sh As Integer
+        Dim iInRange As Integer
+        Dim iShownTotal As Integer
         Dim Results(,) As String
         Dim arrExplicitMatch As List(Of FIBResponse) = New List(Of FIBResponse)()
-        sh = 0
+        iShownTotal = 0
         Dim hashFrequency As Hashtable = New Hashtable()
 
 
@@ -54,13 +54,13 @@ Partial Module ControlModule
                         ' The range test is inclusive at both ends and only runs when RangeMin is
                         ' set.
                         If IsNumeric(curResponseText) AndAlso CDbl(curResponseText) >= CDbl(m_oCurShowSlideInfo.RangeMin) AndAlso CDbl(curResponseText) <= CDbl(m_oCurShowSlideInfo.RangeMax) Then
-                            n = n + 1
+                            iInRange = iInRange + 1
                         End If
                     End If
 
                     If m_oCurShowSlideInfo.Keywords <> "" Then
                         If IsNumeric(curResponseText) AndAlso CDbl(curResponseText) = CDbl(m_oCurShowSlideInfo.Keywords) Then
-                            y = y + 1
+                            iExactMatches = iExactMatches + 1
                         End If
                     End If
 
@@ -126,13 +126,13 @@ Partial Module ControlModule
                         Results(i, 0) = DISPLAYTEXT("Slides-Other").ToString.ToUpper
                         ' Other is all responses minus those counted in the rows above it. For
                         ' example, 50 responses with the nine shown rows summing to 42 gives Other
-                        ' = 8. sh is only added to in the Else branch, so the Other row is never
-                        ' subtracted from itself.
-                        Results(i, 1) = m_oResponseDevices.DeviceData.ResponseCount - sh
+                        ' = 8. iShownTotal is only added to in the Else branch, so the Other row is
+                        ' never subtracted from itself.
+                        Results(i, 1) = m_oResponseDevices.DeviceData.ResponseCount - iShownTotal
                     Else
                         Results(i, 0) = CType(FIBRArray(i), FIBResponse).Response
                         Results(i, 1) = CType(FIBRArray(i), FIBResponse).Frequency
-                        sh = sh + CType(FIBRArray(i), FIBResponse).Frequency
+                        iShownTotal = iShownTotal + CType(FIBRArray(i), FIBResponse).Frequency
                     End If
                 Next
             End If
@@ -237,7 +237,7 @@ Partial Module ControlModule
                 ' The count is the exact numeric matches found earlier, not text matches.
                 If m_oCurShowSlideInfo.Keywords <> "" AndAlso m_oCurShowSlideInfo.NumericResponse Then
 
-                    m = y ' if we last determined the response was a numeric one match
+                    m = iExactMatches ' if we last determined the response was a numeric one match
                     ' then just take the number of those found
                 Else
 
@@ -282,7 +282,7 @@ Partial Module ControlModule
                     If m_oCurShowSlideInfo.RangeMin <> "" Then
                         ' Only the first cell text was length-trimmed. The range text appended
                         ' here is not trimmed.
-                        kTable.Cell(1, 1).Shape.TextFrame.TextRange.Text &= n
+                        kTable.Cell(1, 1).Shape.TextFrame.TextRange.Text &= iInRange
                         kTable.Cell(2, 1).Shape.TextFrame.TextRange.Text += ", " & DISPLAYTEXT("NRAcceptableRange") & ": {" & String.Format("{0}, {1}", m_oCurShowSlideInfo.RangeMin, m_oCurShowSlideInfo.RangeMax) & "}"
                     Else
                         kTable.Cell(1, 1).Shape.TextFrame.TextRange.Text += DISPLAYTEXT("NA")
