@@ -329,7 +329,7 @@ Partial Public Class Connect
             End If
         Else
             'These are allowable changes
-            m_iInputSourceSelectedIndex = CInt(selectedIndex)
+            m_iInputSourceSelectedIndex = selectedIndex
             m_oToolBarMenus.InputSourceIndex = selectedIndex + 1
             'Call the list change event so that code can recompile list of responses for new input type
             CallChangeListEvent()
