@@ -259,7 +259,7 @@ Partial Public Class Charts
             nInterline = nInterline * 2
         End With
 
-        If CInt(nInterline) = 0 Then nInterline = 160
+        If nInterline = 0 Then nInterline = 160
 
         oShape = CurSlide.Shapes.Item("TPChart")
 
