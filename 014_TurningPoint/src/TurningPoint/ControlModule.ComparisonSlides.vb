@@ -178,8 +178,8 @@ Partial Module ControlModule
             strCountReverse = strCountReverse & vbTab & CStr(intDataArray(AnswerCount - iIndex + 1))
             ' Percent is count / 100, e.g. 33 gives 0.33; CStr formats it with the current
             ' culture's decimal separator.
-            strPercentString = strPercentString & vbTab & CStr(CDbl(intDataArray(iIndex) / intBaseValue))
-            strPercentReverse = strPercentReverse & vbTab & CStr(CDbl(intDataArray(AnswerCount - iIndex + 1) / intBaseValue))
+            strPercentString = strPercentString & vbTab & CStr(intDataArray(iIndex) / intBaseValue)
+            strPercentReverse = strPercentReverse & vbTab & CStr(intDataArray(AnswerCount - iIndex + 1) / intBaseValue)
         Next
 
         ReDim strDataArray(3)
