@@ -139,7 +139,7 @@ Partial Public Class Charts
                         If Val(ControlModule.PPApp.Version) > 11 Then
                             iTemp = CInt(iParaHeight * 0.94)
                         Else
-                            iTemp = CInt(iParaHeight)
+                            iTemp = iParaHeight
                         End If
                         iTop = iTop - 12
                     Case 3
