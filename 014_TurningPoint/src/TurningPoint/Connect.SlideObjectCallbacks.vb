@@ -160,8 +160,7 @@ Partial Public Class Connect
         If PPApp.Presentations.Count > 0 Then
             ' The range is read once before the loop, so every slide in this batch gets the same
             ' counter maximum.
-            Dim iRange As Integer = ControlModule.GetRange(False)
-            m_oResponseReminders.ResponseCounterMax = iRange
+            m_oResponseReminders.ResponseCounterMax = ControlModule.GetRange(False)
             Dim frm As New frmProgress
             Try
                 Dim counter As Integer = 1
