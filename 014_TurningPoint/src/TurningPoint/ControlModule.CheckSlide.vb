@@ -64,8 +64,7 @@ Partial Module ControlModule
         tsSlideOpts.Items.Item("btnPriorityRanking").Enabled = False
 
         ctlSlideOptions = m_oAnsTaskPane.Controls.Item("gbFIBSlide")
-        Dim FIBVal As String = oSel.SlideRange(1).Tags.Item("Values")
-        m_oAnsTaskPane.FillFIBCombo(FIBVal)
+        m_oAnsTaskPane.FillFIBCombo(oSel.SlideRange(1).Tags.Item("Values"))
         ' The numeric layout swaps the keyword box for the range button, and the group is shorter
         ' (92 instead of 154).
         If IsNumericResponse Then
