@@ -53,8 +53,7 @@ Partial Module ControlModule
         End If
 
         ' add default presentation settings to the presentation and copy over any settings from the TPConfig file
-        Dim oPresSettings As TPPresentationSettings = m_oSettings.PresentationSettings
-        oPresSettings.WritePresentationTags(Pres)
+        m_oSettings.PresentationSettings.WritePresentationTags(Pres)
 
         ' Marks the tags just written as saved, so a new presentation the user has not touched is
         ' not reported as changed.
@@ -99,9 +98,7 @@ Partial Module ControlModule
             m_oKeySim.Clear()
 
             '//-- Need to grab the TP shape count here so that we can set the RespMax value.
-            Dim iRangeMax As Integer = GetRange(False)
-
-            m_oResponseReminders.ResponseCounterMax = iRangeMax
+            m_oResponseReminders.ResponseCounterMax = GetRange(False)
 
         End If
 
