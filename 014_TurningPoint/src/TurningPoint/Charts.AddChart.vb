@@ -212,8 +212,8 @@ Partial Public Class Charts
                 ControlModule.PPApp.ActivePresentation.PageSetup.SlideWidth, _
                     iTemp, "MSGraph.Chart")
             End If
-            ' Every branch adds the chart with Visible = 0, so it starts hidden.
-            oShape.Visible = 0
+            ' Every branch adds the chart with Visible = msoFalse, so it starts hidden.
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.Offset Then
             'Offset chart. OLE object of the PowerPoint graph type.
             Dim iHeight As Double
@@ -302,7 +302,7 @@ Partial Public Class Charts
             CurSlide.Shapes("TPAnswers").Height = CSng(ControlModule.PPApp.ActivePresentation.PageSetup.SlideHeight * 0.73)
             oShape = CurSlide.Shapes.AddOLEObject(iLeft, iTop, _
                 iWidth, iHeight, "MSGraph.Chart")
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.ThreeDColumn Then
             '3D column
             oShape = CurSlide.Shapes.AddPicture(ControlModule.m_oSettings. _
@@ -311,7 +311,7 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDColumn Then
             'TwoD Column
             oShape = CurSlide.Shapes.AddPicture(ControlModule.m_oSettings. _
@@ -320,7 +320,7 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.ThreeDPie Then
             ' Picture branches embed a preview bitmap from the FusionCharts path rather than
             ' linking it (LinkToFile False, SaveWithDocument True). The named .bmp must exist
@@ -331,7 +331,7 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDPie Then
             oShape = CurSlide.Shapes.AddPicture(ControlModule.m_oSettings. _
                 GetPath(Settings.TurningPointPaths.FusionCharts) & _
@@ -339,7 +339,7 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.ThreeDDoughnut Then
             oShape = CurSlide.Shapes.AddPicture(ControlModule.m_oSettings. _
                 GetPath(Settings.TurningPointPaths.FusionCharts) & _
@@ -347,7 +347,7 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDDoughnut Then
             oShape = CurSlide.Shapes.AddPicture(ControlModule.m_oSettings. _
                 GetPath(Settings.TurningPointPaths.FusionCharts) & _
@@ -355,7 +355,7 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         ElseIf ChartType = TPChartType.TwoDBar Then
             oShape = CurSlide.Shapes.AddPicture(ControlModule.m_oSettings. _
                 GetPath(Settings.TurningPointPaths.FusionCharts) & _
@@ -363,12 +363,12 @@ Partial Public Class Charts
                 MsoTriState.msoFalse, _
                 MsoTriState.msoTrue, ChartLeft, _
                 ChartTop, Width, Height)
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         Else
             ' Created at left 1721, off the slide, and then moved to ChartLeft below.
             oShape = CurSlide.Shapes.AddOLEObject(1721, ChartTop, Width, _
                 Height, "MSGraph.Chart")
-            oShape.Visible = 0
+            oShape.Visible = MsoTriState.msoFalse
         End If
 
         ' Horizontal and Offset keep their own computed positions. Every other type is moved to
