@@ -1376,7 +1376,7 @@ ExitPoint:
                 'Then when the answers go to 6 through 10, the width increases and height decreases
                 'I am trying to maintain the same height with the width to not take away too much real estate 
                 'for the shapes next to it.
-                oShape.LockAspectRatio = 0
+                oShape.LockAspectRatio = MsoTriState.msoFalse
 
                 ' The layout row comes from the paragraph count of the answers box, while the data
                 ' label tables below use iNumAnswers, so the two agree only when every answer is
@@ -1514,11 +1514,11 @@ ExitPoint:
                             ' LineRule values of -1 are msoTrue, so SpaceWithin, SpaceBefore and
                             ' SpaceAfter are counted in lines, not points. That gives single
                             ' spacing, nothing before, and one line after each paragraph.
-                            .ParagraphFormat.LineRuleWithin = -1
+                            .ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
                             .ParagraphFormat.SpaceWithin = 1
-                            .ParagraphFormat.LineRuleBefore = -1
+                            .ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
                             .ParagraphFormat.SpaceBefore = 0
-                            .ParagraphFormat.LineRuleAfter = -1
+                            .ParagraphFormat.LineRuleAfter = MsoTriState.msoTrue
                             .ParagraphFormat.SpaceAfter = 1
                         End With
 
@@ -1550,11 +1550,11 @@ ExitPoint:
 
                         With CurSlide.Shapes("TPAnswers").TextFrame.TextRange
                             .Font.Size = 20
-                            .ParagraphFormat.LineRuleWithin = -1
+                            .ParagraphFormat.LineRuleWithin = MsoTriState.msoTrue
                             .ParagraphFormat.SpaceWithin = 1
-                            .ParagraphFormat.LineRuleBefore = -1
+                            .ParagraphFormat.LineRuleBefore = MsoTriState.msoTrue
                             .ParagraphFormat.SpaceBefore = 0
-                            .ParagraphFormat.LineRuleAfter = -1
+                            .ParagraphFormat.LineRuleAfter = MsoTriState.msoTrue
                             .ParagraphFormat.SpaceAfter = 1
                         End With
 
