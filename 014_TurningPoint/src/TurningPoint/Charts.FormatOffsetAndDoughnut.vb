@@ -293,7 +293,7 @@ Partial Public Class Charts
                 .SpaceWithin = 1
                 .LineRuleBefore = Core.MsoTriState.msoTrue
                 .SpaceBefore = 0.2
-                .LineRuleAfter = 0
+                .LineRuleAfter = Core.MsoTriState.msoFalse
                 .SpaceAfter = 0
             End With
         End If
