@@ -21,11 +21,11 @@ Partial Public Class Charts2008
             With CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat
                 ' -1 is msoTrue, so within and before spacing count in lines. After spacing, set
                 ' with 0, counts in points.
-                .LineRuleWithin = -1
+                .LineRuleWithin = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceWithin = 1
-                .LineRuleBefore = -1
+                .LineRuleBefore = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceBefore = 0.2
-                .LineRuleAfter = 0
+                .LineRuleAfter = Microsoft.Office.Core.MsoTriState.msoFalse
                 .SpaceAfter = 0
             End With
         End If
@@ -171,22 +171,22 @@ Partial Public Class Charts2008
 
             ' We're using a custom slide layout that will need vertical spacing
             With CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat
-                .LineRuleWithin = -1
+                .LineRuleWithin = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceWithin = 1
-                .LineRuleBefore = -1
+                .LineRuleBefore = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceBefore = 0.2
-                .LineRuleAfter = 0
+                .LineRuleAfter = Microsoft.Office.Core.MsoTriState.msoFalse
                 .SpaceAfter = 0
             End With
 
             CurSlide.Shapes("TPAnswers").Left = 110
-        ElseIf CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat.LineRuleAfter = -1 Then
+        ElseIf CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat.LineRuleAfter = Microsoft.Office.Core.MsoTriState.msoTrue Then
             ' The bar charts don't allow for vertical alignment or auto-sizing in PPT2007
             With CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat
                 ' Puts after-spacing back in points and before-spacing in lines, matching the
                 ' spacing set when bMvSt is true.
-                .LineRuleAfter = 0
-                .LineRuleBefore = -1
+                .LineRuleAfter = Microsoft.Office.Core.MsoTriState.msoFalse
+                .LineRuleBefore = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceBefore = 0.2
             End With
         End If
@@ -243,11 +243,11 @@ Partial Public Class Charts2008
         If bMvSt Then
             ' We're using a custom slide layout that will need vertical spacing
             With CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat
-                .LineRuleWithin = -1
+                .LineRuleWithin = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceWithin = 1
-                .LineRuleBefore = -1
+                .LineRuleBefore = Microsoft.Office.Core.MsoTriState.msoTrue
                 .SpaceBefore = 0.2
-                .LineRuleAfter = 0
+                .LineRuleAfter = Microsoft.Office.Core.MsoTriState.msoFalse
                 .SpaceAfter = 0
             End With
         End If
