@@ -11,11 +11,11 @@ Namespace TurningPoint
             CurSlide.Shapes("TPAnswers").TextFrame.MarginTop = 10
             CurSlide.Shapes("TPAnswers").TextFrame.MarginBottom = 10
             With CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat
-                .LineRuleWithin = -1
+                .LineRuleWithin = O.Core.MsoTriState.msoTrue
                 .SpaceWithin = 1
-                .LineRuleBefore = -1
+                .LineRuleBefore = O.Core.MsoTriState.msoTrue
                 .SpaceBefore = 0
-                .LineRuleAfter = -1
+                .LineRuleAfter = O.Core.MsoTriState.msoTrue
                 .SpaceAfter = 1
             End With
 
