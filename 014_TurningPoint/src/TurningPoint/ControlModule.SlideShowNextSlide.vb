@@ -274,9 +274,9 @@ Partial Module ControlModule
                     Case "RC"
                         Try
                             If m_oResponseDevices.GetRFChannels.Length > 0 Then
-                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Underline = 0
-                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Bold = 0
-                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Italic = 0
+                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Underline = Microsoft.Office.Core.MsoTriState.msoFalse
+                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Bold = Microsoft.Office.Core.MsoTriState.msoFalse
+                                Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Italic = Microsoft.Office.Core.MsoTriState.msoFalse
                                 ' Branches on the character length of the channel string, not on a
                                 ' channel count. A one-character string gets no channel line, two
                                 ' characters are worded as a single channel, and anything longer
@@ -315,9 +315,9 @@ Partial Module ControlModule
                             End If
                         Catch ex As Exception
                             Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Text = DISPLAYTEXT.Item("Slides-SetRFChan") & vbCrLf & vbCrLf & DISPLAYTEXT.Item("Slides-RFSetChanInst1") & vbCrLf & vbCrLf & DISPLAYTEXT.Item("Slides-RFSetChanInst2") & vbCrLf & vbCrLf & DISPLAYTEXT.Item("Slides-RFSetChanInst3") & vbCrLf & vbCrLf & DISPLAYTEXT.Item("Slides-RFSetChanInst4")
-                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Underline = 0
-                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Bold = 0
-                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Italic = 0
+                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Underline = Microsoft.Office.Core.MsoTriState.msoFalse
+                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Bold = Microsoft.Office.Core.MsoTriState.msoFalse
+                            Wn.View.Slide.Shapes.Item(1).TextFrame.TextRange.Font.Italic = Microsoft.Office.Core.MsoTriState.msoFalse
                             Dim strRFChanTitle As String = DISPLAYTEXT.Item("Slides-SetRFChan")
                             Dim iRFPos As Integer = strRFChanTitle.LastIndexOf("ResponseCard RF")
                             If iRFPos >= 0 Then
