@@ -54,8 +54,8 @@ Partial Public Class Charts
                 If m_bUpdate = True Then
                     Try
                         If PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Tags("Mac") = "True" Then
-                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleHeight(1, -1)
-                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleWidth(1, -1)
+                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleHeight(1, Core.MsoTriState.msoTrue)
+                            PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").ScaleWidth(1, Core.MsoTriState.msoTrue)
                             PPApp.ActivePresentation.Slides(m_iCurSlideIndex).Shapes("TPChart").Left = 10
                             ' Removing the tag makes this reset happen once; later updates leave size
                             ' and position alone.
