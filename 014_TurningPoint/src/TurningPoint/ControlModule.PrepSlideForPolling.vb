@@ -16,7 +16,7 @@ Partial Module ControlModule
         bNeedsTPLastEvent = False
         bMakeActive = False
 
-        Dim bIsCultureCurrant As Boolean = SetCulture()
+        Dim bCultureChanged As Boolean = SetCulture()
         Try
 
         If oSlide.Tags("NumericResponse") = "True" Then
@@ -310,7 +310,7 @@ Partial Module ControlModule
 
         Finally
         ' Culture is restored only when SetCulture reported it changed.
-        If bIsCultureCurrant Then RestoreCulture()
+        If bCultureChanged Then RestoreCulture()
         End Try
 
     End Sub
