@@ -23,7 +23,7 @@ Partial Public Class Charts
         Dim lThumbNom As Double
         Dim iQuestMaxSize As Integer
         Dim Incr As Integer
-        Dim scrColor As Graph.Series
+        Dim oSeries As Graph.Series
         Dim lAvailableChartNom As Double
         Dim lAnswerHeight As Double
         Dim lAmtOverflow As Integer
@@ -167,14 +167,14 @@ Partial Public Class Charts
         ' Fewer than 8 answers leaves room around the labels, so the size drops by 2.
         If NumAnswers < 8 Then iQuestMaxSize = iQuestMaxSize - 2
 
-        For Each scrColor In CurChart.SeriesCollection
-            scrColor.HasDataLabels = True
-            scrColor.DataLabels.font.size = iQuestMaxSize
+        For Each oSeries In CurChart.SeriesCollection
+            oSeries.HasDataLabels = True
+            oSeries.DataLabels.font.size = iQuestMaxSize
 
             ' 4 is xlLabelPositionInsideBase, which puts each value at the start of its bar.
-            scrColor.DataLabels.Position = 4
-            scrColor.Border.LineStyle = -4142
-            ReleaseCOMObjects(scrColor)
+            oSeries.DataLabels.Position = 4
+            oSeries.Border.LineStyle = -4142
+            ReleaseCOMObjects(oSeries)
         Next
     End Sub
 
@@ -256,7 +256,7 @@ Partial Public Class Charts
         'Format slide for Pie style chart.
         Dim iQuestMaxSize As Integer
         Dim Incr As Integer
-        Dim scrColor As Graph.Series
+        Dim oSeries As Graph.Series
         Dim lAvailableChartNom As Double
         Dim lAnswerHeight As Integer
         Dim dSizeAdj As Double
@@ -311,17 +311,17 @@ Partial Public Class Charts
         'Format data labels.
         iQuestMaxSize = GetClosestFont(CurChart.PlotArea.Width / (2 * NumAnswers) / 2)
 
-        For Each scrColor In CurChart.SeriesCollection
-            scrColor.HasDataLabels = True
-            scrColor.DataLabels.AutoScaleFont = False
+        For Each oSeries In CurChart.SeriesCollection
+            oSeries.HasDataLabels = True
+            oSeries.DataLabels.AutoScaleFont = False
             ' -4160 is xlTop.
-            scrColor.DataLabels.VerticalAlignment = -4160
+            oSeries.DataLabels.VerticalAlignment = -4160
             ' Pie labels are 1.5 times the base size. For example, a base of 20 passes 30.
-            scrColor.DataLabels.font.size = GetClosestFont((iQuestMaxSize) * 1.5)
+            oSeries.DataLabels.font.size = GetClosestFont((iQuestMaxSize) * 1.5)
             '20090512
         Next
 
-        ReleaseCOMObjects(scrColor)
+        ReleaseCOMObjects(oSeries)
 
     End Sub
 #End Region
@@ -331,7 +331,7 @@ Partial Public Class Charts
         'Format slide for Pie style chart.
         Dim iQuestMaxSize As Integer
         Dim Incr As Integer
-        Dim scrColor As Excel.Series
+        Dim oSeries As Excel.Series
 
         If bMvSt Then
             With CurSlide.Shapes("TPAnswers").TextFrame.TextRange.ParagraphFormat
@@ -388,18 +388,18 @@ Partial Public Class Charts
         'Format data labels.
         iQuestMaxSize = GetClosestFont(CurChart.PlotArea.Width / (2 * NumAnswers) / 2)
 
-        For Each scrColor In CurChart.SeriesCollection
-            scrColor.HasDataLabels = True
+        For Each oSeries In CurChart.SeriesCollection
+            oSeries.HasDataLabels = True
             ' Best fit lets the engine place each pie label inside or outside its slice.
-            scrColor.DataLabels.Position = Excel.XlDataLabelPosition.xlLabelPositionBestFit
+            oSeries.DataLabels.Position = Excel.XlDataLabelPosition.xlLabelPositionBestFit
             '20090512
-            scrColor.DataLabels.AutoScaleFont = False
-            scrColor.DataLabels.VerticalAlignment = -4160
-            scrColor.DataLabels.font.size = GetClosestFont((iQuestMaxSize) * 1.5)
+            oSeries.DataLabels.AutoScaleFont = False
+            oSeries.DataLabels.VerticalAlignment = -4160
+            oSeries.DataLabels.font.size = GetClosestFont((iQuestMaxSize) * 1.5)
         Next
 
         CurChart.HasTitle = False
-        ReleaseCOMObjects(scrColor)
+        ReleaseCOMObjects(oSeries)
     End Sub
 
 #End Region
