@@ -32,7 +32,7 @@ Namespace TurningPoint
             Dim ques As TPQuestion
             Dim ans As TPAnswer
             Dim corans As TPAnswer
-            Dim incorrectList As String = ""
+            Dim correctAnswers As String = ""
             ' Numbers only the graded questions, starting at 1, so it can differ from the
             ' question's position in session.Questions.
             Dim questionID = 1
@@ -46,25 +46,25 @@ Namespace TurningPoint
                         If (corans.IsCorrect) Then
                             ' Correct answer texts are joined with no separator. The list is
                             ' cleared after each question, so answers do not carry over.
-                            incorrectList = incorrectList & corans.Text
+                            correctAnswers = correctAnswers & corans.Text
                         End If
                     Next
-                    padText &= Messages.getMessage("LMSServices-ReportCorrectAnswers") & incorrectList & vbCrLf
+                    padText &= Messages.getMessage("LMSServices-ReportCorrectAnswers") & correctAnswers & vbCrLf
                     padText &= Messages.getMessage("LMSServices-ReportUsersAnswers")
-                    incorrectList = ""
+                    correctAnswers = ""
                     Dim rsp As TPResponse = participant.Responses(ques.Key)
                     ' With no response for this question, the "Your response(s): " line is left
                     ' empty.
                     If (rsp IsNot Nothing) Then
-                        Dim fs As String = rsp.Response
-                        Dim kk As Integer = 0
+                        Dim responseText As String = rsp.Response
+                        Dim charIndex As Integer = 0
                         ' Each character of the stored response is one selected answer, and Val
                         ' turns it into the lookup number. For example, "13" looks up answers 1
                         ' and 3, and a non-digit character gives 0.
-                        While (kk < fs.Length)
-                            ans = ques.AnswerLookup(Val(fs(kk)))
-                            padText &= "(" & ans.Value & ") " & ans.Text & " (" & fs(kk) & ") "
-                            kk = kk + 1
+                        While (charIndex < responseText.Length)
+                            ans = ques.AnswerLookup(Val(responseText(charIndex)))
+                            padText &= "(" & ans.Value & ") " & ans.Text & " (" & responseText(charIndex) & ") "
+                            charIndex = charIndex + 1
                         End While
                     End If
                     padText &= vbCrLf & vbCrLf
