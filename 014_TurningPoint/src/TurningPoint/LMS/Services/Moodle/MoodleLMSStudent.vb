@@ -13,7 +13,7 @@ Namespace TurningPoint.LMS.Services.Moodle
         Private fName As String
         Private lName As String
         Private uname As String
-        Private bbScore As String
+        Private moodleScore As String
 
         Public Sub New(ByVal newId As String, ByVal newDeviceId As String, ByVal newFirstName As String, ByVal newLastName As String, ByVal username As String)
             sId = newId
@@ -66,10 +66,10 @@ Namespace TurningPoint.LMS.Services.Moodle
 
         Public Property Score() As String Implements ILMSStudent.Score
             Get
-                Return bbScore
+                Return moodleScore
             End Get
             Set(ByVal Value As String)
-                bbScore = Value
+                moodleScore = Value
             End Set
         End Property
 
