@@ -159,7 +159,7 @@ End Class
 Public Class D2LLMSStudent
     Implements ILMSStudent
 
-    Private sId, dId, fName, lName, bbScore, uname As String
+    Private sId, dId, fName, lName, d2lScore, uname As String
 
     Public Sub New(ByVal newDeviceId As String, ByVal newLastName As String, ByVal newFirstName As String, ByVal newUsername As String, ByVal newStudentId As String)
         sId = newStudentId
@@ -207,10 +207,10 @@ Public Class D2LLMSStudent
 
     Public Property Score As String Implements ILMSStudent.Score
         Get
-            Return bbScore
+            Return d2lScore
         End Get
         Set(ByVal value As String)
-            bbScore = value
+            d2lScore = value
         End Set
     End Property
 
