@@ -127,12 +127,12 @@ Public Class GlobalizedPropertyDescriptor
             End If
 
             If DISPLAYTEXT.Contains(Cat) Then
-                localizedDescription = DISPLAYTEXT(Cat)
+                localizedCategory = DISPLAYTEXT(Cat)
             Else
-                localizedDescription = Cat
+                localizedCategory = Cat
             End If
 
-            Return localizedDescription
+            Return localizedCategory
 
         End Get
     End Property
