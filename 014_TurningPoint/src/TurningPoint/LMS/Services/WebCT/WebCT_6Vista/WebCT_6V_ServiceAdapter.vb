@@ -53,22 +53,22 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
 
         Public Function getParticipantList(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor, ByVal institution As TurningPoint.LMS.API.ILMSInstitution, ByVal course As TurningPoint.LMS.API.ILMSCourse) As TurningPoint.TPSessionLibrary.TPParticipantList Implements ILMSServiceAdapter.getParticipantList
             host = lmsType.URL
-            Dim iNo As Object
-            iNo = externalDeviceStoreURL(session.loginInsID)
+            Dim deviceStoreURL As Object
+            deviceStoreURL = externalDeviceStoreURL(session.loginInsID)
             Dim deviceSorted As SortedList(Of String, String) = Nothing
             Dim students As List(Of TurningPoint.LMS.API.ILMSStudent) = New List(Of TurningPoint.LMS.API.ILMSStudent)
             Dim ids As Long()
             ids = getGradeBookService.getSectionStudentIDs(getSession(), CLng(course.Id))
             Dim Member As SubjectVO()
             Member = getGradeBookService.getMemberDescriptions(session, ids)
-            If iNo IsNot Nothing Then
+            If deviceStoreURL IsNot Nothing Then
                 Dim lst As String()
                 Dim iIdx As Integer
                 ReDim lst(Member.Length - 1)
                 For iIdx = 0 To Member.Length - 1
                     lst(iIdx) = Member(iIdx).webctID
                 Next
-                deviceSorted = webctHelper.downloadDeviceIDs(CStr(iNo), lst)
+                deviceSorted = webctHelper.downloadDeviceIDs(CStr(deviceStoreURL), lst)
             End If
 
             Dim elist As CalendarEntryVO()
@@ -457,7 +457,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
         Private Function externalDeviceStoreURL(ByVal institution As String) As String
             Dim cryptPWD As String
             Dim bytePWD As Byte()
-            Dim myPWD As String
+            Dim storeURL As String
             Dim s As System.Security.Cryptography.RandomNumberGenerator = System.Security.Cryptography.RandomNumberGenerator.Create()
             bytePWD = New Byte(11) {}
             Try
@@ -483,13 +483,13 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                 ser2.value = dE.Encrypt(cryptPWD)
                 vo(3) = ser2
                 auth = getContextService().login("/DeployableComponents/AuthenticationModules_TurningAuth", CLng(institution), vo)
-                myPWD = auth.subject.firstName + auth.subject.lastName
+                storeURL = auth.subject.firstName + auth.subject.lastName
             Catch ex As Exception
-                myPWD = Nothing
+                storeURL = Nothing
             End Try
 
 
-            Return myPWD
+            Return storeURL
         End Function
 
     End Class
