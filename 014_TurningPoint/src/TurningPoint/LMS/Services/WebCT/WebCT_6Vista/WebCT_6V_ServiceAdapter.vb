@@ -36,9 +36,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
 
-            Dim url As String = Nothing
-
-            Return url
+            Return Nothing
         End Function
 
         Public Function getLogoutURL(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor) As String Implements ILMSServiceAdapter.getLogoutURL
@@ -46,9 +44,7 @@ Namespace TurningPoint.LMS.Services.WebCT.WebCT_6Vista
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
 
-            Dim url As String = Nothing
-
-            Return url
+            Return Nothing
         End Function
 
         Public Function getParticipantList(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor, ByVal institution As TurningPoint.LMS.API.ILMSInstitution, ByVal course As TurningPoint.LMS.API.ILMSCourse) As TurningPoint.TPSessionLibrary.TPParticipantList Implements ILMSServiceAdapter.getParticipantList
