@@ -45,9 +45,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
 
-            Dim loginURL As String = Nothing
-
-            Return loginURL
+            Return Nothing
 
         End Function
 
@@ -62,9 +60,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
                 Throw New LMSException("Unable to connect to server.", LMSException.Type.LMSGeneral)
             End If
 
-            Dim logoutURL As String = Nothing
-
-            Return logoutURL
+            Return Nothing
 
         End Function '/getLogoutURL
 
@@ -200,8 +196,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
             End If
             Dim data() As String = Split(studentData, SEPARATOR)
             If data.Length < 4 Then Return Nothing
-            Dim newStudent As New SolvaLinStudent(data(3), data(0), data(1), data(2))
-            Return newStudent
+            Return New SolvaLinStudent(data(3), data(0), data(1), data(2))
         End Function
         Private Function createCourseFromRosterData(ByVal courseData As String) As SolvaLinCourse
             If courseData Is Nothing Then
@@ -209,8 +204,7 @@ Namespace TurningPoint.LMS.Services.SolvaLin
             End If
             Dim data() As String = Split(courseData, SEPARATOR)
             If data.Length < 2 Then Return Nothing
-            Dim newCourse As New SolvaLinCourse(data(0), data(1))
-            Return newCourse
+            Return New SolvaLinCourse(data(0), data(1))
         End Function
 
         ''' <summary>
