@@ -75,9 +75,7 @@ Namespace TurningPoint.LMS.Services.Blackboard
                 End If
 
             Next
-            Dim list As TPSessionLibrary.TPParticipantList = bbHelper.createParticipantList(studentList)
-
-            Return list
+            Return bbHelper.createParticipantList(studentList)
         End Function
 
         Public Function getGradebookDescriptors(ByVal lmsType As TurningPoint.LMS.API.ILMSDescriptor, _
