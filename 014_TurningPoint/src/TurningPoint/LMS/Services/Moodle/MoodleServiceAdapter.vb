@@ -155,8 +155,7 @@ Namespace TurningPoint.LMS.Services.Moodle
 
 
             'call up the course
-            Dim course As ILMSCourse = lmsCourse
-            Dim students() As MoodleCourseWS.courseParticipantDto = getCourseService().getClassRoster(uname, pwd, course.Id)
+            Dim students() As MoodleCourseWS.courseParticipantDto = getCourseService().getClassRoster(uname, pwd, lmsCourse.Id)
 
             'start looping through
             Dim currS As MoodleCourseWS.courseParticipantDto
