@@ -914,7 +914,7 @@ Public Class Data
             m_oXMLDoc.PreserveWhitespace = False
             Dim sId As String
             Dim bIsSimulated As Boolean
-            Dim iXmlVersion As String = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
+            Dim sTPVersion As String = Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString
             'first create the session node with attributes
             oNode = Me.m_oXMLDoc.CreateElement("session")
             sId = System.Guid.NewGuid.ToString
@@ -922,7 +922,7 @@ Public Class Data
             oNode.SetAttribute("id", sId.Replace("-", "").ToUpper)
             oNode.SetAttribute("name", "")
             oNode.SetAttribute("application", "TurningPoint")
-            oNode.SetAttribute("tpversion", iXmlVersion)
+            oNode.SetAttribute("tpversion", sTPVersion)
             oNode.SetAttribute("xmlversion", "2008")
             bIsSimulated = False
             ' Input source 1 is the response devices, which AddResponseNode also reads its times
@@ -1507,10 +1507,10 @@ Public Class Data
                     For Each oTempElement In oParticipant.ChildNodes
                         If oTempElement.Name.ToUpper = "USERDATA" AndAlso oTempElement.InnerText.ToUpper = sUserID Then
                             oParticipantList.RemoveChild(oParticipant)
-                            Dim sTemp As Integer = Val(oParticipantList.Attributes("count").Value)
-                            If sTemp > 0 Then
-                                sTemp = sTemp - 1
-                                oParticipantList.Attributes("count").Value = sTemp
+                            Dim iParticipantCount As Integer = Val(oParticipantList.Attributes("count").Value)
+                            If iParticipantCount > 0 Then
+                                iParticipantCount = iParticipantCount - 1
+                                oParticipantList.Attributes("count").Value = iParticipantCount
                             End If
                             ' Returning right after RemoveChild keeps the For Each from moving on
                             ' over the collection that was just changed.
