@@ -210,8 +210,7 @@ Public Class Data
             If Me.DeviceIDs.Contains(DeviceID) Then
                 Return ParticipantInfoList(Me.DeviceIDs.IndexOf(DeviceID))
             Else
-                Dim oEmpty As New ParticipantInfo
-                Return oEmpty
+                Return New ParticipantInfo
             End If
         End Function
 
@@ -221,8 +220,7 @@ Public Class Data
             If Me.ParticipantInfoList.Count > Index Then
                 Return Me.ParticipantInfoList(Index)
             Else
-                Dim oEmpty As New ParticipantInfo
-                Return oEmpty
+                Return New ParticipantInfo
             End If
         End Function
 
