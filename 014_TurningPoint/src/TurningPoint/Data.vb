@@ -1764,7 +1764,7 @@ Public Class Data
                                 oUserFieldNode = oPartInfo.SelectSingleNode("userdata")
                                 If Not oUserFieldNode Is Nothing Then
                                     If oUserFieldNode.InnerText.ToUpper = Values(3).ToUpper Then
-                                        oPartInfo.SetAttribute("id", CStr(ControlModule.LTrimZeros(Values(0))))
+                                        oPartInfo.SetAttribute("id", ControlModule.LTrimZeros(Values(0)))
                                         Try
                                             oPartInfo.SelectSingleNode("firstname").InnerText = Values(1)
                                         Catch ex
