@@ -536,7 +536,7 @@ Partial Public Class ResponseDevices
                 Return m_iBackL
             End Get
             Set(ByVal value As Integer)
-                m_iBackL = CInt(value)
+                m_iBackL = value
             End Set
         End Property
 
@@ -584,7 +584,7 @@ Partial Public Class ResponseDevices
                 Return bKeepAlive
             End Get
             Set(ByVal value As Boolean)
-                bKeepAlive = CBool(value)
+                bKeepAlive = value
             End Set
         End Property
 
@@ -663,7 +663,7 @@ Partial Public Class ResponseDevices
                 If m_bIsListening Then
                     StopListening()
                 End If
-                m_iPort = CInt(value)
+                m_iPort = value
                 If bTemp Then
                     StartListening(m_iBackL)
                 End If
@@ -705,7 +705,7 @@ Partial Public Class ResponseDevices
                 Return bSingleLineMode
             End Get
             Set(ByVal value As Boolean)
-                bSingleLineMode = CBool(value)
+                bSingleLineMode = value
             End Set
         End Property
 
