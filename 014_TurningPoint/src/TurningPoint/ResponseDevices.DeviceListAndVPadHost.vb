@@ -169,63 +169,63 @@ Partial Public Class ResponseDevices
                 If nLikeUserIndex <> -1 Then
                     ' Until it is reset below, i is an index into ParticipantInfoList, not into DeviceInfoList.
                     i = nLikeUserIndex
-                    Dim Info1 As Integer = -1
-                    Dim Info2 As Integer = -1
-                    Dim oldinfo1 As String = ""
-                    Dim oldinfo2 As String = ""
+                    Dim iFirstNameCol As Integer = -1
+                    Dim iLastNameCol As Integer = -1
+                    Dim sOldFirstName As String = ""
+                    Dim sOldLastName As String = ""
                     If m_oData.m_oCurrentParticipantList.HeaderNameHash.Contains("First Name") Then
-                        Info1 = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("First Name"), Integer)
-                        oldinfo1 = m_oData.m_oCurrentParticipantList.ParticipantInfoList(i).UserFields(Info1)
+                        iFirstNameCol = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("First Name"), Integer)
+                        sOldFirstName = m_oData.m_oCurrentParticipantList.ParticipantInfoList(i).UserFields(iFirstNameCol)
                     End If
                     If m_oData.m_oCurrentParticipantList.HeaderNameHash.Contains("Last Name") Then
-                        Info2 = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("Last Name"), Integer)
-                        oldinfo2 = m_oData.m_oCurrentParticipantList.ParticipantInfoList(i).UserFields(Info2)
+                        iLastNameCol = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("Last Name"), Integer)
+                        sOldLastName = m_oData.m_oCurrentParticipantList.ParticipantInfoList(i).UserFields(iLastNameCol)
                     End If
                     ' First and last names already stored for the participant take precedence over
                     ' the incoming ones. An empty stored name leaves the incoming value in place.
-                    If Info1 >= 0 AndAlso oldinfo1 <> "" Then
-                        Values(1) = oldinfo1
+                    If iFirstNameCol >= 0 AndAlso sOldFirstName <> "" Then
+                        Values(1) = sOldFirstName
                     End If
-                    If Info2 >= 0 AndAlso oldinfo2 <> "" Then
-                        Values(2) = oldinfo2
+                    If iLastNameCol >= 0 AndAlso sOldLastName <> "" Then
+                        Values(2) = sOldLastName
                     End If
                     ' Binding the device ID gives the participant a non-empty ID, so
                     ' FindLikeUserDatas will not match this row again.
                     m_oData.m_oCurrentParticipantList.ParticipantInfoList(i).SetID(DeviceID)
                     i = Me.DeviceIDs.IndexOf(DeviceID)
                 Else
-                    Dim nUnknownParticipantInfoList As Integer '// holds unknown participant info structure index based on informed user ID
-                    nUnknownParticipantInfoList = CheckUnknownParticipantUserData(Values(3))
-                    If nUnknownParticipantInfoList <> -1 Then
-                        i = nUnknownParticipantInfoList
+                    Dim nUnknownIndex As Integer '// holds unknown participant info structure index based on informed user ID
+                    nUnknownIndex = CheckUnknownParticipantUserData(Values(3))
+                    If nUnknownIndex <> -1 Then
+                        i = nUnknownIndex
                         Dim oUnknownUserInfo As Data.ParticipantInfo
                         oUnknownUserInfo = m_oData.m_oCurrentParticipantList.UnknownParticipantInfoList.Item(i)
-                        Dim Info1 As Integer = -1
-                        Dim Info2 As Integer = -1
-                        Dim oldinfo1 As String = ""
-                        Dim oldinfo2 As String = ""
+                        Dim iFirstNameCol As Integer = -1
+                        Dim iLastNameCol As Integer = -1
+                        Dim sOldFirstName As String = ""
+                        Dim sOldLastName As String = ""
                         Dim newfields() As String = oUnknownUserInfo(oUnknownUserInfo.UserFieldsLength)
                         If m_oData.m_oCurrentParticipantList.HeaderNameHash.Contains("First Name") Then
-                            Info1 = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("First Name"), Integer)
-                            oldinfo1 = oUnknownUserInfo.UserFields(Info1)
+                            iFirstNameCol = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("First Name"), Integer)
+                            sOldFirstName = oUnknownUserInfo.UserFields(iFirstNameCol)
                         End If
                         If m_oData.m_oCurrentParticipantList.HeaderNameHash.Contains("Last Name") Then
-                            Info2 = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("Last Name"), Integer)
-                            oldinfo2 = oUnknownUserInfo.UserFields(Info2)
+                            iLastNameCol = CType(m_oData.m_oCurrentParticipantList.HeaderNameHash("Last Name"), Integer)
+                            sOldLastName = oUnknownUserInfo.UserFields(iLastNameCol)
                         End If
                         ' A stored name wins. Otherwise the incoming name fills the new field, so
                         ' the moved participant always carries a name when a name column exists.
-                        If Info1 >= 0 AndAlso oldinfo1 <> "" Then
-                            newfields(Info1) = oldinfo1
-                            Values(1) = oldinfo1
-                        ElseIf Info1 >= 0 Then
-                            newfields(Info1) = Values(1)
+                        If iFirstNameCol >= 0 AndAlso sOldFirstName <> "" Then
+                            newfields(iFirstNameCol) = sOldFirstName
+                            Values(1) = sOldFirstName
+                        ElseIf iFirstNameCol >= 0 Then
+                            newfields(iFirstNameCol) = Values(1)
                         End If
-                        If Info2 >= 0 AndAlso oldinfo2 <> "" Then
-                            newfields(Info2) = oldinfo2
-                            Values(2) = oldinfo2
-                        ElseIf Info2 >= 0 Then
-                            newfields(Info2) = Values(2)
+                        If iLastNameCol >= 0 AndAlso sOldLastName <> "" Then
+                            newfields(iLastNameCol) = sOldLastName
+                            Values(2) = sOldLastName
+                        ElseIf iLastNameCol >= 0 Then
+                            newfields(iLastNameCol) = Values(2)
                         End If
                         oUnknownUserInfo.SetID(DeviceID)
                         ' The entry is removed from the unknown list before it is added as a
