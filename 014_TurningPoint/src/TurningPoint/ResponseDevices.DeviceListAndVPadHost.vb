@@ -623,23 +623,23 @@ Partial Public Class ResponseDevices
 
         Public ReadOnly Property LocalAddress() As String
             Get
-                Dim m_oNetworkInterface As NetworkInterface
-                For Each m_oNetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
+                Dim oNetworkInterface As NetworkInterface
+                For Each oNetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
 
                     ' The first IPv4 address is taken from an interface that has IPv4 properties
                     ' and a non-zero first gateway. If no interface qualifies, the address
                     ' resolved in the constructor is returned.
-                    If Not m_oNetworkInterface.GetIPProperties.GetIPv4Properties Is Nothing And _
-                        m_oNetworkInterface.GetIPProperties.GatewayAddresses.Count > 0 AndAlso _
-                        m_oNetworkInterface.GetIPProperties.GatewayAddresses.Item(0).Address.ToString() <> "0.0.0.0" Then
+                    If Not oNetworkInterface.GetIPProperties.GetIPv4Properties Is Nothing And _
+                        oNetworkInterface.GetIPProperties.GatewayAddresses.Count > 0 AndAlso _
+                        oNetworkInterface.GetIPProperties.GatewayAddresses.Item(0).Address.ToString() <> "0.0.0.0" Then
                         Dim oUnicastAddress As NetworkInformation.UnicastIPAddressInformation
-                        For Each oUnicastAddress In m_oNetworkInterface.GetIPProperties.UnicastAddresses
+                        For Each oUnicastAddress In oNetworkInterface.GetIPProperties.UnicastAddresses
                             If oUnicastAddress.Address.AddressFamily = AddressFamily.InterNetwork Then
                                 Return oUnicastAddress.Address.ToString
                             End If
                         Next
                     End If
-                Next m_oNetworkInterface
+                Next oNetworkInterface
 
                 Return m_oIPAddress.ToString
 
@@ -659,12 +659,12 @@ Partial Public Class ResponseDevices
             Set(ByVal value As Integer)
                 ' Restarting the listener makes a new port take effect at once, with the same
                 ' backlog.
-                Dim bTemp As Boolean = m_bIsListening
+                Dim bWasListening As Boolean = m_bIsListening
                 If m_bIsListening Then
                     StopListening()
                 End If
                 m_iPort = value
-                If bTemp Then
+                If bWasListening Then
                     StartListening(m_iBackL)
                 End If
             End Set
