@@ -128,7 +128,7 @@ Partial Public Class ResponseDevices
                     'new connection, let's create a new channel
                     'and assume it's approved for now
 
-                    Dim sBar As New ClientHandler(sTmpIn, Me, iConnectionID)
+                    Dim oHandler As New ClientHandler(sTmpIn, Me, iConnectionID)
 
                     'ok, here we are no longer in acceptcallback, to start receiving data
 
@@ -136,8 +136,8 @@ Partial Public Class ResponseDevices
                     ' keep-alive clock are already running when listeners learn the id. Reclaim
                     ' takes the same lock, so it never sees the handler before it has started.
                     SyncLock ClientSockets.SyncRoot
-                        ClientSockets.Add(sBar)
-                        sBar.Start()
+                        ClientSockets.Add(oHandler)
+                        oHandler.Start()
                     End SyncLock
 
                     Dim oArg As New ConnectedEventArgs
