@@ -436,7 +436,7 @@ Partial Public Class ResponseDevices
 
             ' simply listening on this Client Socket
             Public ClientThread As System.Threading.Thread
-            Public sClass As vPadHostAPI
+            Public oHost As vPadHostAPI
             Public iConnID As Integer
             Public disCon As Boolean
             Private _vLinksConnection As Boolean = False
@@ -462,7 +462,7 @@ Partial Public Class ResponseDevices
             End Property
 
             Public Sub New(ByRef Sock As System.Net.Sockets.Socket, ByRef you As vPadHostAPI, ByVal iCID As Integer)
-                Me.sClass = you
+                Me.oHost = you
                 Me.ClientSocket = Sock
 
                 ' When bLinger is set, Close waits up to 10 s for unsent data to go out.
@@ -487,7 +487,7 @@ Partial Public Class ResponseDevices
             Public Sub Process()
                 'could be dangerous, remotely control sizes
                 Dim data() As Byte
-                Dim da As String = ""
+                Dim sText As String = ""
                 ' ownsSocket is False, so closing the stream leaves the socket open. The socket is
                 ' closed explicitly after the loop.
                 Dim ns As New System.Net.Sockets.NetworkStream(ClientSocket, False)
@@ -513,19 +513,19 @@ Partial Public Class ResponseDevices
                             Try
                                 Dim iNumRead As Integer = ns.Read(data, 0, ClientSocket.ReceiveBufferSize)
                                 If iNumRead > 0 Then
-                                    da = System.Text.Encoding.UTF8.GetString(data, 0, iNumRead)
-                                    If da <> Nothing Then
+                                    sText = System.Text.Encoding.UTF8.GetString(data, 0, iNumRead)
+                                    If sText <> Nothing Then
                                         ' Once the disconnect string is seen, the rest of the
                                         ' chunk is not raised as data. The loop ends and the
                                         ' socket is closed.
-                                        If da.Contains(kVPadDisconnectString) Then
+                                        If sText.Contains(kVPadDisconnectString) Then
                                             disCon = True
                                             Dim oArg2 As New DisconnectedEventArgs
                                             oArg2.connectionId = iConnID
                                             oArg2.description = "OK"
                                             oArg2.statusCode = 0
-                                            sClass.FireOnDisconnectedEvent(oArg2)
-                                            sClass.oFreedConnIds.Add(iConnID)
+                                            oHost.FireOnDisconnectedEvent(oArg2)
+                                            oHost.oFreedConnIds.Add(iConnID)
                                             Exit While
                                         Else
                                             ' The markers are 9 characters, so Length > 8 means
@@ -533,28 +533,28 @@ Partial Public Class ResponseDevices
                                             ' stripped; pings are stripped and answered with a
                                             ' single pong per chunk. An info marker is
                                             ' acknowledged but left in the text.
-                                            If da.Length > 8 AndAlso da.Contains("vp2PONG_]") Then
-                                                da = da.Replace("vp2PONG_]", "")
+                                            If sText.Length > 8 AndAlso sText.Contains("vp2PONG_]") Then
+                                                sText = sText.Replace("vp2PONG_]", "")
                                             End If
-                                            If da.Length > 8 AndAlso da.Contains("vp2PING_]") Then
-                                                da = da.Replace("vp2PING_]", "")
+                                            If sText.Length > 8 AndAlso sText.Contains("vp2PING_]") Then
+                                                sText = sText.Replace("vp2PING_]", "")
                                                 ClientSocket.Send(System.Text.Encoding.UTF8.GetBytes("vp2PONG_]"), 9, System.Net.Sockets.SocketFlags.None)
                                             End If
-                                            If da.Length > 8 AndAlso da.Contains("vp2INFO_|") Then
+                                            If sText.Length > 8 AndAlso sText.Contains("vp2INFO_|") Then
                                                 ClientSocket.Send(System.Text.Encoding.UTF8.GetBytes("vp2ACK_]"), 8, System.Net.Sockets.SocketFlags.None)
                                             End If
                                         End If
                                     End If
-                                    Console.WriteLine(da)
+                                    Console.WriteLine(sText)
 
                                     ' OnDataIn is raised even when only markers arrived, so a
                                     ' chunk that was just "vp2PING_]" gives text "".
                                     Dim oArg As New DataInEventArgs
                                     oArg.connectionId = iConnID
-                                    oArg.text = da
+                                    oArg.text = sText
                                     ReDim Preserve data(iNumRead - 1)
                                     oArg.textB = data
-                                    sClass.FireOnDataInEvent(oArg)
+                                    oHost.FireOnDataInEvent(oArg)
                                 End If
 
                             Catch ioe As System.IO.IOException
@@ -565,8 +565,8 @@ Partial Public Class ResponseDevices
                                 oParam.connectionId = iConnID
                                 oParam.description = "Abrupt disconnection"
                                 oParam.errorCode = -1
-                                sClass.FireOnErrorEvent(oParam)
-                                sClass.oFreedConnIds.Add(iConnID)
+                                oHost.FireOnErrorEvent(oParam)
+                                oHost.oFreedConnIds.Add(iConnID)
                                 Exit While
                             Catch sockErr As System.Net.Sockets.SocketException
                                 disCon = True
@@ -574,13 +574,13 @@ Partial Public Class ResponseDevices
                                 oParam.connectionId = iConnID
                                 oParam.description = "Abrupt disconnection"
                                 oParam.errorCode = -1
-                                sClass.FireOnErrorEvent(oParam)
+                                oHost.FireOnErrorEvent(oParam)
                                 Dim oArg As New DisconnectedEventArgs
                                 oArg.connectionId = iConnID
                                 oArg.description = "OK"
                                 oArg.statusCode = 0
-                                sClass.FireOnDisconnectedEvent(oArg)
-                                sClass.oFreedConnIds.Add(iConnID)
+                                oHost.FireOnDisconnectedEvent(oArg)
+                                oHost.oFreedConnIds.Add(iConnID)
                                 Exit While
                             End Try
 
@@ -613,13 +613,13 @@ Partial Public Class ResponseDevices
                                 oParam.connectionId = iConnID
                                 oParam.description = "Abrupt disconnection"
                                 oParam.errorCode = -1
-                                sClass.FireOnErrorEvent(oParam)
-                                Dim sParam As New DisconnectedEventArgs
-                                sParam.connectionId = iConnID
-                                sParam.description = "OK"
-                                sParam.statusCode = 0
-                                sClass.FireOnDisconnectedEvent(sParam)
-                                sClass.oFreedConnIds.Add(iConnID)
+                                oHost.FireOnErrorEvent(oParam)
+                                Dim oArg As New DisconnectedEventArgs
+                                oArg.connectionId = iConnID
+                                oArg.description = "OK"
+                                oArg.statusCode = 0
+                                oHost.FireOnDisconnectedEvent(oArg)
+                                oHost.oFreedConnIds.Add(iConnID)
                                 Exit While
                             End Try
                         End If
