@@ -867,10 +867,10 @@ Partial Public Class ResponseDevices
             endPrt = Port
 
             ' Only the first resolved address of Host is tried.
-            Dim m_IPEndPoint As New System.Net.IPEndPoint(System.Net.Dns.GetHostEntry(endIP).AddressList(0), endPrt)
+            Dim oRemoteEndPoint As New System.Net.IPEndPoint(System.Net.Dns.GetHostEntry(endIP).AddressList(0), endPrt)
             m_sHost = New System.Net.Sockets.Socket(m_oIPAddress.AddressFamily, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
 
-            m_sHost.BeginConnect(m_IPEndPoint, New AsyncCallback(AddressOf WhenConnected), m_sHost)
+            m_sHost.BeginConnect(oRemoteEndPoint, New AsyncCallback(AddressOf WhenConnected), m_sHost)
         End Sub
 
         'async begin disconnect to avoid deadlocks while on same thread
