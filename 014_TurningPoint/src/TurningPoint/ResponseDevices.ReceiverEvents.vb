@@ -502,7 +502,7 @@ Partial Public Class ResponseDevices
             If _Test Then
 
 
-                'Fix for bugzilla 1336
+                ' CheckSerialNumber compares with m_sSerialNumber, so it is set first.
                 m_sSerialNumber = e.SerialNumber
                 'added to support USB Receiver 2
                 Dim iDeviceID As Integer = m_oRDSettings.RecvSerial.FindIndex(AddressOf CheckSerialNumber)
@@ -578,14 +578,13 @@ Partial Public Class ResponseDevices
         Dim iNumber As Integer
         Dim iDeviceID As Integer
 
-        'Fix for Bugzilla 658.
-
+        ' Responses count only while a receiver poll or a keyboard/simulated-data poll is open.
         If _PollingOpen = False And Not ControlModule.m_oKeySim.PollingOpen Then Return
 
         If _Test Then
 
 
-            'Fix for bugzilla 1336
+            ' CheckSerialNumber compares with m_sSerialNumber, so it is set first.
             m_sSerialNumber = e.SerialNumber
             'added to support USB Receiver 2
 
