@@ -505,12 +505,12 @@ Partial Public Class ResponseDevices
                 ' CheckSerialNumber compares with m_sSerialNumber, so it is set first.
                 m_sSerialNumber = e.SerialNumber
                 'added to support USB Receiver 2
-                Dim iDeviceID As Integer = m_oRDSettings.RecvSerial.FindIndex(AddressOf CheckSerialNumber)
-                If iDeviceID <> -1 Then
-                    If (m_oRDSettings.RecvType(iDeviceID) = "NA" Or m_oRDSettings.RecvType(iDeviceID) = "IR") Then
+                Dim iRecvIndex As Integer = m_oRDSettings.RecvSerial.FindIndex(AddressOf CheckSerialNumber)
+                If iRecvIndex <> -1 Then
+                    If (m_oRDSettings.RecvType(iRecvIndex) = "NA" Or m_oRDSettings.RecvType(iRecvIndex) = "IR") Then
                         asChannel = DISPLAYTEXT("NA")
                     Else
-                        asChannel = m_oRDSettings.RecvChannel(iDeviceID).ToString
+                        asChannel = m_oRDSettings.RecvChannel(iRecvIndex).ToString
                     End If
                 Else
                     asChannel = DISPLAYTEXT("NA")
@@ -576,7 +576,7 @@ Partial Public Class ResponseDevices
         Dim iCount As Integer
         Dim iTempNumber As Integer
         Dim iNumber As Integer
-        Dim iDeviceID As Integer
+        Dim iRecvIndex As Integer
 
         ' Responses count only while a receiver poll or a keyboard/simulated-data poll is open.
         If _PollingOpen = False And Not ControlModule.m_oKeySim.PollingOpen Then Return
@@ -588,12 +588,12 @@ Partial Public Class ResponseDevices
             m_sSerialNumber = e.SerialNumber
             'added to support USB Receiver 2
 
-            iDeviceID = m_oRDSettings.RecvSerial.FindIndex(AddressOf CheckSerialNumber)
-            If iDeviceID <> -1 Then
-                If (m_oRDSettings.RecvType(iDeviceID) = "NA" Or m_oRDSettings.RecvType(iDeviceID) = "IR") Then
+            iRecvIndex = m_oRDSettings.RecvSerial.FindIndex(AddressOf CheckSerialNumber)
+            If iRecvIndex <> -1 Then
+                If (m_oRDSettings.RecvType(iRecvIndex) = "NA" Or m_oRDSettings.RecvType(iRecvIndex) = "IR") Then
                     asChannel = DISPLAYTEXT("NA")
                 Else
-                    asChannel = m_oRDSettings.RecvChannel(iDeviceID).ToString
+                    asChannel = m_oRDSettings.RecvChannel(iRecvIndex).ToString
                 End If
             Else
                 asChannel = DISPLAYTEXT("NA")
