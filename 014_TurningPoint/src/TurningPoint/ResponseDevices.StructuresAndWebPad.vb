@@ -142,11 +142,9 @@ Partial Public Class ResponseDevices
             Get
                 If Sockets.Contains(Index) = True Then
                     Dim tmpIndex As Integer = Sockets.IndexOf(Index)
-                    Dim Device As New RPMonitorInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
-                    Return Device
+                    Return New RPMonitorInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
                 Else
-                    Dim Device As New RPMonitorInfo()
-                    Return Device
+                    Return New RPMonitorInfo()
                 End If
             End Get
         End Property
@@ -155,11 +153,9 @@ Partial Public Class ResponseDevices
             Get
                 If DeviceIDs.Contains(UCase(DeviceID)) Then
                     Dim tmpIndex As Integer = DeviceIDs.IndexOf(UCase(DeviceID))
-                    Dim Device As New RPMonitorInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
-                    Return Device
+                    Return New RPMonitorInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
                 Else
-                    Dim Device As New RPMonitorInfo()
-                    Return Device
+                    Return New RPMonitorInfo()
                 End If
             End Get
         End Property
@@ -235,11 +231,9 @@ Partial Public Class ResponseDevices
             Get
                 If Sockets.Contains(Index) = True Then
                     Dim tmpIndex As Integer = Sockets.IndexOf(Index)
-                    Dim Device As New vPadInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
-                    Return Device
+                    Return New vPadInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
                 Else
-                    Dim Device As New vPadInfo()
-                    Return Device
+                    Return New vPadInfo()
                 End If
             End Get
         End Property
@@ -248,11 +242,9 @@ Partial Public Class ResponseDevices
             Get
                 If DeviceIDs.Contains(UCase(DeviceID)) Then
                     Dim tmpIndex As Integer = DeviceIDs.IndexOf(UCase(DeviceID))
-                    Dim Device As New vPadInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
-                    Return Device
+                    Return New vPadInfo(DeviceIDs(tmpIndex), Sockets(tmpIndex))
                 Else
-                    Dim Device As New vPadInfo()
-                    Return Device
+                    Return New vPadInfo()
                 End If
             End Get
         End Property
