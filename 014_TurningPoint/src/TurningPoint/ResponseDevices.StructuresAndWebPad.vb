@@ -676,26 +676,26 @@ Partial Public Class ResponseDevices
             Exit Sub
         ElseIf m_oSettings.PresentationSettings.AllowUserFeedback Then
             'fetch the poll name from the response and pass it to the main poll
-            Dim user, PollName As String
+            Dim sSender, sQuestion As String
             DeviceData.ResponseType = ResponseType.QuestionComment
             Dim strDeviceID As String = LTrimZeros(DeviceID).ToUpper
             If m_oToolBarMenus.ParticipantsIndex = 1 Then
-                user = DISPLAYTEXT("Settings-Anonymous")
+                sSender = DISPLAYTEXT("Settings-Anonymous")
             Else
-                user = strDeviceID
+                sSender = strDeviceID
             End If
-            PollName = Question
+            sQuestion = Question
             If DeviceData.DeviceIDs.Contains(strDeviceID) = False Then
                 DeviceData.SetDeviceInfo(strDeviceID, "", 0, 0, False, -1)
 
             End If
-            RaiseEvent NewQuestionComment(user, PollName)
+            RaiseEvent NewQuestionComment(sSender, sQuestion)
         End If
     End Sub
 
     Private Sub m_oWebPadHost_NewResponse(ByVal DeviceID As String, ByVal Response As String, ByVal Time As Date) Handles m_oWebPadHost.NewResponse
-        Dim tmpVal As String
-        Dim tmp As Integer
+        Dim sReversed As String
+        Dim iAnswer As Integer
         Dim intIndex As Integer
         Dim strResponse As String
 
@@ -724,19 +724,19 @@ Partial Public Class ResponseDevices
         If _PollMode = PollingMode.pmMulti Then
             If Response.Length > 0 Then
                 If DeviceID.Length < 7 Then 'Multi-polling not available for RP3
-                    tmp = 0
-                    tmpVal = StrReverse(Response.Trim) & IIf(DeviceData.DeviceIDs.Contains(DeviceID), DeviceData.GetDeviceInfo(DeviceID).LastResponse, "")
-                    For intIndex = 1 To Len(tmpVal)
-                        If IsNumeric(Mid(tmpVal, intIndex, 1)) Then
-                            tmp = Val(Mid(tmpVal, intIndex, 1))
+                    iAnswer = 0
+                    sReversed = StrReverse(Response.Trim) & IIf(DeviceData.DeviceIDs.Contains(DeviceID), DeviceData.GetDeviceInfo(DeviceID).LastResponse, "")
+                    For intIndex = 1 To Len(sReversed)
+                        If IsNumeric(Mid(sReversed, intIndex, 1)) Then
+                            iAnswer = Val(Mid(sReversed, intIndex, 1))
                             'for Sankey, keypad 0 = answer 10
-                            If tmp = 0 And _ZeroBased = False Then
-                                tmp = 10
+                            If iAnswer = 0 And _ZeroBased = False Then
+                                iAnswer = 10
                             End If
-                            If (_ZeroBased = False And tmp >= _LowAnswerNumber And tmp <= _HighAnswerNumber) Or _
-                                (_ZeroBased = True And tmp >= _LowAnswerNumber - 1 And tmp <= _HighAnswerNumber - 1) Then
-                                If (InStr(strResponse, Mid(tmpVal, intIndex, 1)) = 0 And _AllowDuplicates = False) Or (_AllowDuplicates = True) Then
-                                    strResponse = strResponse & Mid(tmpVal, intIndex, 1)
+                            If (_ZeroBased = False And iAnswer >= _LowAnswerNumber And iAnswer <= _HighAnswerNumber) Or _
+                                (_ZeroBased = True And iAnswer >= _LowAnswerNumber - 1 And iAnswer <= _HighAnswerNumber - 1) Then
+                                If (InStr(strResponse, Mid(sReversed, intIndex, 1)) = 0 And _AllowDuplicates = False) Or (_AllowDuplicates = True) Then
+                                    strResponse = strResponse & Mid(sReversed, intIndex, 1)
                                 End If
                             End If
                         End If
@@ -748,10 +748,10 @@ Partial Public Class ResponseDevices
                         RaiseEvent NewResponse(DeviceID, strResponse)
                     End If
                 Else
-                    tmpVal = StrReverse(Response.Trim)
-                    AddResponse(DeviceID, tmpVal)
+                    sReversed = StrReverse(Response.Trim)
+                    AddResponse(DeviceID, sReversed)
                     'pass the data off to the parent control
-                    RaiseEvent NewResponse(DeviceID, tmpVal)
+                    RaiseEvent NewResponse(DeviceID, sReversed)
                 End If
             Else
                 AddResponse(DeviceID, "")
@@ -800,13 +800,13 @@ Partial Public Class ResponseDevices
 #End Region
     Private Sub tmrProcessRPMonitorData_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrProcessRPMonitorData.Tick
         Dim ClientRequest As RPMonitorData
-        Dim DeviceID As String
+        Dim sRequest As String
         tmrProcessRPMonitorData.Enabled = False
         Do While m_oRPMonitorData.Count > 0
             ClientRequest = m_oRPMonitorData(0)
-            DeviceID = ClientRequest.Data
+            sRequest = ClientRequest.Data
             m_oRPMonitorData.RemoveAt(0)
-            Select Case DeviceID
+            Select Case sRequest
                 Case "connectionrequest"
 
                 Case "disconnect"
