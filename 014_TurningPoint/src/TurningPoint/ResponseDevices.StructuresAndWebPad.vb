@@ -675,7 +675,7 @@ Partial Public Class ResponseDevices
             _NewPollItems.Add(New NewPollItem(DeviceID, "ResponseWare", Question, "0"))
             Exit Sub
         ElseIf m_oSettings.PresentationSettings.AllowUserFeedback Then
-            'fetch the poll name from the response and pass it to the main poll
+            'pass the question comment on under the sender's ID, or the anonymous label
             Dim sSender, sQuestion As String
             DeviceData.ResponseType = ResponseType.QuestionComment
             Dim strDeviceID As String = LTrimZeros(DeviceID).ToUpper
