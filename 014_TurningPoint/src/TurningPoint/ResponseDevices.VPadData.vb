@@ -13,30 +13,30 @@ Namespace TurningPoint
             Dim i, p As Integer
             Dim svPadCommands() As String
             Dim svPadParameters() As String
-            Dim svPadErrorBuffer As String
+            Dim svPadData As String
             Dim iDevice As Integer
             Try
                 While m_ovPadData.Count > 0
                     Dim oData As vPadData = m_ovPadData(0)
                     m_ovPadData.RemoveAt(0)
                     If m_ovPadHost(oData.Index) Then
-                        svPadErrorBuffer = ""
+                        svPadData = ""
                         iDevice = oData.Index
                         If m_svPadBuffer(iDevice) <> "" Then
-                            svPadErrorBuffer = m_svPadBuffer(iDevice)
+                            svPadData = m_svPadBuffer(iDevice)
                             m_svPadBuffer(iDevice) = ""
                         End If
 
                         ' Concatenate the data
                         Try
-                            svPadErrorBuffer &= oData.Data
+                            svPadData &= oData.Data
                         Catch ex As System.Exception
                         End Try
 
-                        If Len(svPadErrorBuffer) > 1 Then
-                            svPadCommands = Split(svPadErrorBuffer, kVPadCommandDelimiter)
+                        If Len(svPadData) > 1 Then
+                            svPadCommands = Split(svPadData, kVPadCommandDelimiter)
 
-                            If svPadErrorBuffer.Substring(svPadErrorBuffer.Length - 2) <> kVPadCommandDelimiter Then
+                            If svPadData.Substring(svPadData.Length - 2) <> kVPadCommandDelimiter Then
                                 ' Possibly a partial last command. Store it back in the buffer.
                                 m_svPadBuffer(iDevice) = svPadCommands(UBound(svPadCommands))
                                 svPadCommands(UBound(svPadCommands)) = ""
@@ -385,26 +385,26 @@ Namespace TurningPoint
                         End If
 
                     Else
-                        svPadErrorBuffer = ""
+                        svPadData = ""
 
                         ' Add on the data that went unprocessed last time
 
                         iDevice = oData.Index
                         If m_svPadBuffer(iDevice) <> "" Then
-                            svPadErrorBuffer = m_svPadBuffer(iDevice)
+                            svPadData = m_svPadBuffer(iDevice)
                             m_svPadBuffer(iDevice) = ""
                         End If
 
                         ' Concatenate the data
                         Try
-                            svPadErrorBuffer &= oData.Data
+                            svPadData &= oData.Data
                         Catch ex As System.Exception
                         End Try
 
-                        If Len(svPadErrorBuffer) > 1 Then
-                            svPadCommands = Split(svPadErrorBuffer, kVPadCommandDelimiter)
+                        If Len(svPadData) > 1 Then
+                            svPadCommands = Split(svPadData, kVPadCommandDelimiter)
 
-                            If svPadErrorBuffer.Substring(svPadErrorBuffer.Length - 2) <> kVPadCommandDelimiter Then
+                            If svPadData.Substring(svPadData.Length - 2) <> kVPadCommandDelimiter Then
                                 ' Possibly a partial last command. Store it back in the buffer.
                                 m_svPadBuffer(iDevice) = svPadCommands(UBound(svPadCommands))
                                 svPadCommands(UBound(svPadCommands)) = ""
@@ -452,8 +452,8 @@ Namespace TurningPoint
             Dim lTicks As Long = Date.Now.Ticks
             Dim iAnswerIndex As Integer
             Dim dResponsePoints As Double = 0
-            Dim bIsCorrect, bIsIncorrect, bIsWrong As Boolean
-            bIsWrong = False
+            Dim bIsCorrect, bIsIncorrect, bIsWager As Boolean
+            bIsWager = False
 
             If Not m_oCurShowSlideInfo.Anonymous Then
                 If m_oCurShowSlideInfo.SlideType = "Q" Then
@@ -478,7 +478,7 @@ Namespace TurningPoint
 
                 ElseIf m_oCurShowSlideInfo.SlideType = "W" Then
 
-                    bIsWrong = True
+                    bIsWager = True
 
                 ElseIf IsNumeric(m_oCurShowSlideInfo.AnswerPoints(0)) And Not m_oCurShowSlideInfo.SlideType = "E" Then
 
@@ -504,7 +504,7 @@ Namespace TurningPoint
                 End If
             End If
 
-            DeviceData.SetDeviceInfo(ControlModule.LTrimZeros(DeviceID.ToUpper), Response, lTicks, dResponsePoints, bIsCorrect, -1, bIsWrong, bIsIncorrect)
+            DeviceData.SetDeviceInfo(ControlModule.LTrimZeros(DeviceID.ToUpper), Response, lTicks, dResponsePoints, bIsCorrect, -1, bIsWager, bIsIncorrect)
 
         End Sub
 
