@@ -299,8 +299,6 @@ Namespace TurningPoint
                                                     If strSerialNumber = "" Then
                                                     Else
 
-                                                        Dim temp As String
-
                                                         If m_oRPInfoCollection.Count > 0 AndAlso m_oRPInfoCollection.ContainsKey(strSerialNumber) Then
                                                             Dim oRPInfo As RemotePollInfo = m_oRPInfoCollection(strSerialNumber)
                                                             oRPInfo.ConnectType = RemotePollInfo.ConnectionType.IP
@@ -311,10 +309,8 @@ Namespace TurningPoint
                                                                 oRPInfo.LocationName = oRPInfo.IP
                                                             End If
 
-                                                            temp = xmlDoc.DocumentElement.SelectSingleNode("responsecount").InnerText
-                                                            oRPInfo.ResponseCount = Val(temp)
-                                                            temp = xmlDoc.DocumentElement.SelectSingleNode("strength").InnerText
-                                                            oRPInfo.SignalStrength = Val(temp)
+                                                            oRPInfo.ResponseCount = Val(xmlDoc.DocumentElement.SelectSingleNode("responsecount").InnerText)
+                                                            oRPInfo.SignalStrength = Val(xmlDoc.DocumentElement.SelectSingleNode("strength").InnerText)
                                                             oRPInfo.Connected = True
 
                                                         Else
@@ -328,10 +324,8 @@ Namespace TurningPoint
                                                                 oRPInfo.LocationName = oRPInfo.IP
                                                             End If
 
-                                                            temp = xmlDoc.DocumentElement.SelectSingleNode("responsecount").InnerText
-                                                            oRPInfo.ResponseCount = Val(temp)
-                                                            temp = xmlDoc.DocumentElement.SelectSingleNode("strength").InnerText
-                                                            oRPInfo.SignalStrength = Val(temp)
+                                                            oRPInfo.ResponseCount = Val(xmlDoc.DocumentElement.SelectSingleNode("responsecount").InnerText)
+                                                            oRPInfo.SignalStrength = Val(xmlDoc.DocumentElement.SelectSingleNode("strength").InnerText)
                                                             oRPInfo.Time = Now()
                                                             oRPInfo.Connected = True
                                                             m_oRPInfoCollection.Add(oRPInfo.ID, oRPInfo)
