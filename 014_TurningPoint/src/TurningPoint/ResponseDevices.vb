@@ -667,18 +667,18 @@ Partial Public Class ResponseDevices
 	''' </summary>
 	Public Property LocalHostIP() As String
 		Get
-            Dim _sIPAddress As String
+            Dim sIPAddress As String
             If Not m_ovPadHost Is Nothing Then
-                _sIPAddress = m_ovPadHost.LocalAddress()
+                sIPAddress = m_ovPadHost.LocalAddress()
             Else
-                _sIPAddress = _LocalHostIP
+                sIPAddress = _LocalHostIP
             End If
 
             ' Nothing, or any address shorter than 6 characters, is reported as an empty string.
-            If _sIPAddress Is Nothing OrElse _sIPAddress.Length < 6 Then
+            If sIPAddress Is Nothing OrElse sIPAddress.Length < 6 Then
                 Return ""
             Else
-                Return _sIPAddress
+                Return sIPAddress
             End If
 
 		End Get
@@ -766,15 +766,15 @@ Partial Public Class ResponseDevices
 	''' </summary>
 	Public Function GetRFCount() As Integer
 		Dim iCnt As Integer
-		Dim iMax As Integer = 0
+		Dim iRFCount As Integer = 0
 
 		' Counts only the entries whose Type is "RF".
 		For iCnt = 0 To m_oGarmeNex.Count - 1
 			If m_oGarmeNex.Type(iCnt) = "RF" Then
-				iMax += 1
+				iRFCount += 1
 			End If
 		Next
-		Return iMax
+		Return iRFCount
 	End Function
 
 
