@@ -18,7 +18,7 @@ Partial Public Class ResponseReminders
 #Region "Public Sub & Functions"
 
     Public Sub IncrementRespCounter(ByVal CurVal As Long)
-        Dim RCObj As PowerPoint.Shape = CType(m_oCurrentShowSlide, PowerPoint._Slide).Shapes("ResponseCounter")
+        Dim RCObj As PowerPoint.Shape = m_oCurrentShowSlide.Shapes("ResponseCounter")
         ' The maximum is re-read on every update, so the default of 5 and any value set through
         ' ResponseCounterMax are overwritten here. Every style divides by it, so it must be above
         ' zero.
@@ -236,10 +236,10 @@ Partial Public Class ResponseReminders
         Try
             ' Option Compare Text applies to this <> test, but not to Equals below, which is why
             ' the tail of the path is upper-cased first.
-            If CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSound") <> "" Then
+            If m_oCurrentShowSlide.Tags("CountdownSound") <> "" Then
                 ' You can have spaces. see if the file exists first
-                If System.IO.File.Exists(CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSound")) Then
-                    Dim slideval As String = CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSound")
+                If System.IO.File.Exists(m_oCurrentShowSlide.Tags("CountdownSound")) Then
+                    Dim slideval As String = m_oCurrentShowSlide.Tags("CountdownSound")
                     ' Media Player can play ogg files but we dont play them
                     If slideval.Substring(slideval.Length - 4).ToUpper.Equals("AIFF") Or _
                     slideval.Substring(slideval.Length - 2).ToUpper.Equals("AU") Or _
@@ -255,12 +255,12 @@ Partial Public Class ResponseReminders
             End If
         Catch ex As Exception
             'just drop the tag and move on
-            CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags.Delete("CountdownSound")
+            m_oCurrentShowSlide.Tags.Delete("CountdownSound")
         End Try
         ' A slide tag overrides the presentation-wide setting. Val reads only the leading number,
         ' so "30s" gives 30 and text with no leading digits gives 0.
-        If CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSeconds") <> "" Then
-            m_iTimeLimit = Val(CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSeconds"))
+        If m_oCurrentShowSlide.Tags("CountdownSeconds") <> "" Then
+            m_iTimeLimit = Val(m_oCurrentShowSlide.Tags("CountdownSeconds"))
         Else
             m_iTimeLimit = m_oSettings.PresentationSettings.CountdownSeconds
         End If
@@ -274,8 +274,8 @@ Partial Public Class ResponseReminders
         m_bCountingDown = False
         m_oTimer.Enabled = False
         Try
-            If CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSound") <> "" Then
-                Dim slideval As String = CType(m_oCurrentShowSlide, PowerPoint._Slide).Tags("CountdownSound")
+            If m_oCurrentShowSlide.Tags("CountdownSound") <> "" Then
+                Dim slideval As String = m_oCurrentShowSlide.Tags("CountdownSound")
                 ' Media Player can play ogg files but we dont play them
                 If slideval.Substring(slideval.Length - 4).ToUpper.Equals("AIFF") Or _
                 slideval.Substring(slideval.Length - 2).ToUpper.Equals("AU") Or _
@@ -293,7 +293,7 @@ Partial Public Class ResponseReminders
         End Try
         Try
             ' A slide without a Countdown shape is skipped silently.
-            CType(m_oCurrentShowSlide, PowerPoint._Slide).Shapes("Countdown").Visible = Microsoft.Office.Core.MsoTriState.msoFalse
+            m_oCurrentShowSlide.Shapes("Countdown").Visible = Microsoft.Office.Core.MsoTriState.msoFalse
         Catch
         End Try
         ' Pass callback as True when the caller handles the end of polling itself.
