@@ -239,17 +239,17 @@ Partial Public Class ResponseReminders
             If m_oCurrentShowSlide.Tags("CountdownSound") <> "" Then
                 ' You can have spaces. see if the file exists first
                 If System.IO.File.Exists(m_oCurrentShowSlide.Tags("CountdownSound")) Then
-                    Dim slideval As String = m_oCurrentShowSlide.Tags("CountdownSound")
+                    Dim sSoundFile As String = m_oCurrentShowSlide.Tags("CountdownSound")
                     ' Media Player can play ogg files but we dont play them
-                    If slideval.Substring(slideval.Length - 4).ToUpper.Equals("AIFF") Or _
-                    slideval.Substring(slideval.Length - 2).ToUpper.Equals("AU") Or _
-                    slideval.Substring(slideval.Length - 3).ToUpper.Equals("MID") Or _
-                    slideval.Substring(slideval.Length - 4).ToUpper.Equals("MIDI") Or _
-                    slideval.Substring(slideval.Length - 3).ToUpper.Equals("MP3") Or _
-                    slideval.Substring(slideval.Length - 3).ToUpper.Equals("WAV") Or _
-                    slideval.Substring(slideval.Length - 3).ToUpper.Equals("WMA") Then
+                    If sSoundFile.Substring(sSoundFile.Length - 4).ToUpper.Equals("AIFF") Or _
+                    sSoundFile.Substring(sSoundFile.Length - 2).ToUpper.Equals("AU") Or _
+                    sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("MID") Or _
+                    sSoundFile.Substring(sSoundFile.Length - 4).ToUpper.Equals("MIDI") Or _
+                    sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("MP3") Or _
+                    sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("WAV") Or _
+                    sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("WMA") Then
                         spSound = New SoundProcess()
-                        spSound.StartSound(slideval)
+                        spSound.StartSound(sSoundFile)
                     End If
                 End If
             End If
@@ -275,15 +275,15 @@ Partial Public Class ResponseReminders
         m_oTimer.Enabled = False
         Try
             If m_oCurrentShowSlide.Tags("CountdownSound") <> "" Then
-                Dim slideval As String = m_oCurrentShowSlide.Tags("CountdownSound")
+                Dim sSoundFile As String = m_oCurrentShowSlide.Tags("CountdownSound")
                 ' Media Player can play ogg files but we dont play them
-                If slideval.Substring(slideval.Length - 4).ToUpper.Equals("AIFF") Or _
-                slideval.Substring(slideval.Length - 2).ToUpper.Equals("AU") Or _
-                slideval.Substring(slideval.Length - 3).ToUpper.Equals("MID") Or _
-                slideval.Substring(slideval.Length - 4).ToUpper.Equals("MIDI") Or _
-                slideval.Substring(slideval.Length - 3).ToUpper.Equals("MP3") Or _
-                slideval.Substring(slideval.Length - 3).ToUpper.Equals("WAV") Or _
-                slideval.Substring(slideval.Length - 3).ToUpper.Equals("WMA") Then
+                If sSoundFile.Substring(sSoundFile.Length - 4).ToUpper.Equals("AIFF") Or _
+                sSoundFile.Substring(sSoundFile.Length - 2).ToUpper.Equals("AU") Or _
+                sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("MID") Or _
+                sSoundFile.Substring(sSoundFile.Length - 4).ToUpper.Equals("MIDI") Or _
+                sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("MP3") Or _
+                sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("WAV") Or _
+                sSoundFile.Substring(sSoundFile.Length - 3).ToUpper.Equals("WMA") Then
                     ' spSound is only assigned when StartCountdown found the file. If it was never
                     ' assigned, the exception is swallowed by the empty Catch below.
                     spSound.StopSound()
