@@ -108,7 +108,7 @@ Public Class TXLTParser
         Dim Superscript As Boolean = False
         Dim Subscript As Boolean = False
 
-        Dim SlideID As String = ""
+        Dim sSessionID As String = ""
         Dim bCheckUnderline As Boolean = False
         Dim vertAlign As String = ""
         Dim ColorArr As String = ""
@@ -195,11 +195,11 @@ Public Class TXLTParser
 
         'get the attributes for the session
         If XMLNode.HasAttribute("id") Then
-            SlideID = XMLNode.Attributes.GetNamedItem("id").Value.ToString()
+            sSessionID = XMLNode.Attributes.GetNamedItem("id").Value.ToString()
         End If
 
         ' The session id is stored on the presentation; "" is written when the root has no id.
-        NewPresentation.Tags.Add("SessionID", SlideID)
+        NewPresentation.Tags.Add("SessionID", sSessionID)
         ' The view is read from the active window here and put back after the import.
         Curview = PPApp.ActiveWindow.ViewType
 
@@ -941,7 +941,7 @@ Public Class TXLTParser
         Dim tmpStringArray As String()
         Dim HasAnswer As Boolean
 
-        Dim APPTPange As Microsoft.Office.Interop.PowerPoint.TextRange
+        Dim oUnderlineRange As Microsoft.Office.Interop.PowerPoint.TextRange
         Dim bCorrect As Boolean
         Dim sCorrect As Boolean
         Dim sincorrect As String
@@ -963,32 +963,32 @@ Public Class TXLTParser
             SlideWidth = PPApp.ActivePresentation.PageSetup.SlideWidth
         End If
 
-        Dim oCurSlide As Integer = PPApp.ActivePresentation.Slides.Count
+        Dim iCurSlide As Integer = PPApp.ActivePresentation.Slides.Count
 
         Select Case CurSlideInfo.SType
             Case "M"
-                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M)   '2 cor 1 incor
+                iCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M)   '2 cor 1 incor
                 SLide = PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count)
                 QShape = SLide.Shapes(1)    'text
                 ' The question is wrapped in <u> markers so Find can locate exactly that span. The
                 ' span is underlined, then the markers are removed from the range.
                 QShape.TextFrame.TextRange.Text = DISPLAYTEXT("M2MScale") & " <u>" & CurSlideInfo.QuesText & "</u>"
                 'underline question text
-                APPTPange = QShape.TextFrame.TextRange.Find("<u>" & CurSlideInfo.QuesText & "</u>", , MsoTriState.msoTrue, MsoTriState.msoFalse)
-                APPTPange.Font.Underline = -1
-                APPTPange.Replace("<u>", "")
-                APPTPange.Replace("</u>", "")
-                APPTPange = Nothing
+                oUnderlineRange = QShape.TextFrame.TextRange.Find("<u>" & CurSlideInfo.QuesText & "</u>", , MsoTriState.msoTrue, MsoTriState.msoFalse)
+                oUnderlineRange.Font.Underline = -1
+                oUnderlineRange.Replace("<u>", "")
+                oUnderlineRange.Replace("</u>", "")
+                oUnderlineRange = Nothing
                 HasAnswer = False
                 bCorrect = False
             Case "E"
                 HasAnswer = True
                 bCorrect = False
-                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay)
+                iCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay)
             Case "F"
                 ' For numeric responses the keywords are passed split on ";". Keywords is "" after
                 ' ClearCurInfo, never Nothing.
-                oCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, , , , , , , , , , , , IsNumericResponse, IIf(IsNumericResponse, Split(CurSlideInfo.Keywords, ";"), Nothing))
+                iCurSlide = m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, , , , , , , , , , , , IsNumericResponse, IIf(IsNumericResponse, Split(CurSlideInfo.Keywords, ";"), Nothing))
                 HasAnswer = True
                 bCorrect = False
 
@@ -1004,12 +1004,12 @@ Public Class TXLTParser
                         ' slide is inserted after the current last slide, and its index is then
                         ' taken from the new slide count. AnswerCount must be between 2 and 10 for
                         ' a template slide to exist.
-                        oCurSlide = PPApp.ActivePresentation.Slides.InsertFromFile(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", PPApp.ActivePresentation.Slides.Count(), CurSlideInfo.AnswerCount - 1, CurSlideInfo.AnswerCount - 1)
+                        iCurSlide = PPApp.ActivePresentation.Slides.InsertFromFile(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.pptx", PPApp.ActivePresentation.Slides.Count(), CurSlideInfo.AnswerCount - 1, CurSlideInfo.AnswerCount - 1)
                     Else
-                        oCurSlide = PPApp.ActivePresentation.Slides.InsertFromFile(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", PPApp.ActivePresentation.Slides.Count(), CurSlideInfo.AnswerCount - 1, CurSlideInfo.AnswerCount - 1)
+                        iCurSlide = PPApp.ActivePresentation.Slides.InsertFromFile(m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData) & "\parser.ppt", PPApp.ActivePresentation.Slides.Count(), CurSlideInfo.AnswerCount - 1, CurSlideInfo.AnswerCount - 1)
                     End If
 
-                    oCurSlide = PPApp.ActivePresentation.Slides.Count
+                    iCurSlide = PPApp.ActivePresentation.Slides.Count
                     HasAnswer = True
                     bCorrect = True
                 Else
@@ -1020,7 +1020,7 @@ Public Class TXLTParser
         End Select
 
         'set current slide in PPTP
-        SLide = PPApp.ActivePresentation.Slides(oCurSlide)
+        SLide = PPApp.ActivePresentation.Slides(iCurSlide)
         ' HasAnswer and bCorrect decide which of TPQuestion and TPAnswers are filled. AShape stays
         ' Nothing for "M", "E" and "F".
         If HasAnswer = True Then
