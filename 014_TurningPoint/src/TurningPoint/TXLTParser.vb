@@ -975,7 +975,7 @@ Public Class TXLTParser
                 QShape.TextFrame.TextRange.Text = DISPLAYTEXT("M2MScale") & " <u>" & CurSlideInfo.QuesText & "</u>"
                 'underline question text
                 oUnderlineRange = QShape.TextFrame.TextRange.Find("<u>" & CurSlideInfo.QuesText & "</u>", , MsoTriState.msoTrue, MsoTriState.msoFalse)
-                oUnderlineRange.Font.Underline = -1
+                oUnderlineRange.Font.Underline = MsoTriState.msoTrue
                 oUnderlineRange.Replace("<u>", "")
                 oUnderlineRange.Replace("</u>", "")
                 oUnderlineRange = Nothing
