@@ -389,11 +389,9 @@ Public Class TPPListTemplateFile : Inherits TPSingleFile
 
     Public Overloads Function Open() As Xml.XmlDocument
         Dim sInitialDirectory As Object
-        Dim xDoc As New Xml.XmlDocument
         ' Templates are opened and saved from the ExportSchemes path, not the participants folder.
         sInitialDirectory = m_oSettings.GetPath(Settings.TurningPointPaths.ExportSchemes)
-        xDoc = Open(FileType.PListTemplate, sInitialDirectory, _sTemplateSavePath)
-        Return xDoc
+        Return Open(FileType.PListTemplate, sInitialDirectory, _sTemplateSavePath)
     End Function
     Public Overloads Function SilentOpen(ByVal sFilePath As Object) As Xml.XmlDocument
         Return MyBase.SilentOpen(sFilePath)
