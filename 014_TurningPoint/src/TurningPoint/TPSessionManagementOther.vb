@@ -1023,8 +1023,7 @@ Public Module TPSessionManagementOther
         ' This truncates toward zero by cutting the text at ".", so it relies on "." being the
         ' culture's decimal separator. For example, 7.9 gives 7 and -2.5 gives -2.
         Dim StringArray() As String = Split(CStr(Number), ".")
-        Number = CInt(StringArray(0))
-        Return Number
+        Return CInt(StringArray(0))
     End Function
 
 #End Region
