@@ -631,28 +631,28 @@ Public Class Slides
                 Dim TempName As String
                 Dim TempCol As Integer
                 Dim TempRow As Integer
-                Dim TempIndex As Integer
+                Dim iEntryCount As Integer
 
                 If CurType = TPSlideType.TeamBoard Then
                     NewSlide.Tags.Add("SlideType", "T")
                     oQuestion.TextFrame.TextRange.Text = DISPLAYTEXT.Item("Slides-TeamScores")
                     TempName = DISPLAYTEXT.Item("Slides-Team") & " "
-                    TempIndex = m_oSettings.PresentationSettings.TeamsInLeaderboard
+                    iEntryCount = m_oSettings.PresentationSettings.TeamsInLeaderboard
                 ElseIf CurType = TPSlideType.PartBoard Then
                     NewSlide.Tags.Add("SlideType", "P")
                     TempName = DISPLAYTEXT.Item("Slides-Participant") & " "
-                    TempIndex = m_oSettings.PresentationSettings.ParticipantsInLeaderboard
+                    iEntryCount = m_oSettings.PresentationSettings.ParticipantsInLeaderboard
                     oQuestion.TextFrame.TextRange.Text = DISPLAYTEXT.Item("Slides-PartScores")
                 Else
                     NewSlide.Tags.Add("SlideType", "S")
                     TempName = DISPLAYTEXT.Item("Slides-Participant") & " "
-                    TempIndex = m_oSettings.PresentationSettings.MaxResponders
+                    iEntryCount = m_oSettings.PresentationSettings.MaxResponders
                     oQuestion.TextFrame.TextRange.Text = DISPLAYTEXT.Item("Slides-FastRespTxt")
                 End If
 
                 ' Entries 1 to 10 fill columns 1 and 2, and entries 11 to 20 fill columns 3 and 4.
                 ' For example, entry 13 goes to row 3, column 3.
-                For j As Integer = 1 To TempIndex
+                For j As Integer = 1 To iEntryCount
                     If j < 11 Then
                         TempRow = j
                         TempCol = 1
