@@ -74,8 +74,8 @@ Public Class StatObjects
             Exit Sub
         End If
 
-        Dim SlideHeight As Integer = CInt(CDbl(PPApp.ActivePresentation.PageSetup.SlideHeight))
-        Dim SlideWidth As Integer = CInt(CDbl(PPApp.ActivePresentation.PageSetup.SlideWidth))
+        Dim SlideHeight As Integer = CInt(PPApp.ActivePresentation.PageSetup.SlideHeight)
+        Dim SlideWidth As Integer = CInt(PPApp.ActivePresentation.PageSetup.SlideWidth)
         Dim iAnimationEffectIndex As Integer
         Dim iDeletedStatObject As Integer = -1
         Dim Top As Integer
