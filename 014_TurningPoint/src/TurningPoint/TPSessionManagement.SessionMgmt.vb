@@ -122,9 +122,7 @@ Partial Public Class frmSessionMgmt
             Case "Sp", "Sl", "Sv"
                 Try
                     ' The last character picks the score kind: p is 1, l is 2 and v is 3.
-                    Dim Tag1 As String = Tag.Substring(Tag.Length - 1)
-
-                    Select Case Tag1
+                    Select Case Tag.Substring(Tag.Length - 1)
                         Case "p"
                             CurItem = GetScore(Index, 1)
                         Case "l"
