@@ -95,7 +95,7 @@ Public Class frmUserFeedback
         Dim oSMTP As System.Net.Mail.SmtpClient
 
 
-        If m_bSendSession Then 'ground work for changes related to QP-784
+        If m_bSendSession Then
             Try
                 ' Clearing first keeps an address added during an earlier, failed attempt from
                 ' being added twice.
@@ -153,7 +153,7 @@ Public Class frmUserFeedback
         End Try
 
 
-        If m_bSendSession Then 'ground work for changes related to QP-784
+        If m_bSendSession Then
             ' A new message drops the sent attachments, and txtFiles is cleared with it so the
             ' list and the message stay in step. Its attachments are disposed one by one, since
             ' Mono's MailMessage.Dispose leaves their file streams open.
@@ -165,7 +165,7 @@ Public Class frmUserFeedback
             txtBody.Clear()
             txtSubject.Clear()
             txtFiles.Clear()
-            txtTo.Focus()  'feature enhancement QP-1763
+            txtTo.Focus()
         Else
             ' Feedback mode closes after one successful send.
             Me.Close()
