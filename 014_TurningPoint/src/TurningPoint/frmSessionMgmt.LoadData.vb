@@ -368,13 +368,11 @@ Partial Public Class frmSessionMgmt
     Public Function ReverseString(ByVal targetString As String) _
     As String
         Dim arrayOfChars() As Char
-        Dim reversedString As String
 
         ' An empty string comes back empty. Characters are reversed one UTF-16 unit at a time.
         arrayOfChars = targetString.ToCharArray()
         Array.Reverse(arrayOfChars)
-        reversedString = New String(arrayOfChars)
-        Return reversedString
+        Return New String(arrayOfChars)
 
     End Function
 
