@@ -263,7 +263,7 @@ Partial Public Class frmSessionMgmt
     Private Function LoadResponses() As Boolean
         Dim iQCount As Long                                          'Represents current question on device
         Dim iPartCount As Long                                       'Represents current participant
-        Dim iIsNum As Integer
+        Dim iDeviceIndex As Integer
         Dim iRspNum As Long
         Dim sResponse As String
         Dim sTemp As String
@@ -285,9 +285,9 @@ Partial Public Class frmSessionMgmt
                         ' position of the device ID in Devices is also the position of its answer
                         ' text. A result of -1 means the device did not answer, and the segment
                         ' becomes "-".
-                        iIsNum = m_tQnA(iQCount).Devices.IndexOf(m_tResponses.PartResps(iPartCount).DeviceID)
-                        If iIsNum >= 0 Then
-                            m_tResponses.PartResps(iPartCount).Responses = m_tResponses.PartResps(iPartCount).Responses & m_tQnA(iQCount).Responses.Item(iIsNum) & ";"
+                        iDeviceIndex = m_tQnA(iQCount).Devices.IndexOf(m_tResponses.PartResps(iPartCount).DeviceID)
+                        If iDeviceIndex >= 0 Then
+                            m_tResponses.PartResps(iPartCount).Responses = m_tResponses.PartResps(iPartCount).Responses & m_tQnA(iQCount).Responses.Item(iDeviceIndex) & ";"
                         Else
                             m_tResponses.PartResps(iPartCount).Responses = m_tResponses.PartResps(iPartCount).Responses & "-;"
                         End If
@@ -296,11 +296,11 @@ Partial Public Class frmSessionMgmt
                         m_tResponses.PartResps(iPartCount).Responses = m_tResponses.PartResps(iPartCount).Responses & "-;"
 
                     Case Else                   'for p,t,r,c,n,s
-                        iIsNum = m_tQnA(iQCount).Devices.IndexOf(m_tResponses.PartResps(iPartCount).DeviceID)
-                        If iIsNum >= 0 Then
+                        iDeviceIndex = m_tQnA(iQCount).Devices.IndexOf(m_tResponses.PartResps(iPartCount).DeviceID)
+                        If iDeviceIndex >= 0 Then
                             'program used to break if there was maybe 20 percent or less
                             'of characters that weren't numbers
-                            sResponse = IIf(m_tQnA(iQCount).Responses.Item(iIsNum).Length > 1, ReverseString(m_tQnA(iQCount).Responses.Item(iIsNum)), m_tQnA(iQCount).Responses.Item(iIsNum))
+                            sResponse = IIf(m_tQnA(iQCount).Responses.Item(iDeviceIndex).Length > 1, ReverseString(m_tQnA(iQCount).Responses.Item(iDeviceIndex)), m_tQnA(iQCount).Responses.Item(iDeviceIndex))
                             ' sResponse was reversed above when longer than one character, so a
                             ' stored "312" is handled as "213". A single character is used as
                             ' stored.
