@@ -51,8 +51,8 @@ Public Class frmRWPoll
 
         Me.lblEventCode.Text = DISPLAYTEXT("RWW-EventCode")
         Me.lblOptional.Text = "(" & DISPLAYTEXT("RWW-Optional") & ")"
-        Me.toolTips.SetToolTip(Me.txtEventCode, DISPLAYTEXT("RWW-EventCode-tt-1") & Chr(13) & Chr(10) & DISPLAYTEXT("RWW-EventCode-tt-2"))
-        Me.toolTips.SetToolTip(Me.lblEventCode, DISPLAYTEXT("RWW-EventCode-tt-1") & Chr(13) & Chr(10) & DISPLAYTEXT("RWW-EventCode-tt-2"))
+        Me.toolTips.SetToolTip(Me.txtEventCode, DISPLAYTEXT("RWW-EventCode-tt-1") & vbCrLf & DISPLAYTEXT("RWW-EventCode-tt-2"))
+        Me.toolTips.SetToolTip(Me.lblEventCode, DISPLAYTEXT("RWW-EventCode-tt-1") & vbCrLf & DISPLAYTEXT("RWW-EventCode-tt-2"))
 
         'Reservation scheme
         Me.btnAccept.Text = DISPLAYTEXT("RWW-Accept")
