@@ -23,7 +23,7 @@ Partial Public Class frmRanking
                     For i = 1 To Me.ListView.Items.Count
                         ' Criterion first, then the tab-indented item. The outer loop over
                         ' criteria groups the slides by criterion.
-                        sTemp = sCriteria(x) & vbCrLf & ChrW(9) & Me.ListView.Items(i - 1).Text
+                        sTemp = sCriteria(x) & vbCrLf & vbTab & Me.ListView.Items(i - 1).Text
                         PPApp.ActivePresentation.Slides(iNum).Shapes("TPQuestion").TextFrame.TextRange.Text = sTemp
                         PPApp.ActivePresentation.Slides(iNum).Shapes("TPQuestion").TextFrame.AutoSize = PowerPoint.PpAutoSize.ppAutoSizeShapeToFitText
                         Application.DoEvents()
@@ -67,7 +67,7 @@ Partial Public Class frmRanking
 
                 For i = 1 To Me.ListView.Items.Count
                     For x = 1 To iXYZ
-                        sTemp = Me.ListView.Items(i - 1).Text & vbCrLf & ChrW(9) & sCriteria(x)
+                        sTemp = Me.ListView.Items(i - 1).Text & vbCrLf & vbTab & sCriteria(x)
                         PPApp.ActivePresentation.Slides(iNum).Shapes("TPQuestion").TextFrame.TextRange.Text = sTemp
                         PPApp.ActivePresentation.Slides(iNum).Shapes("TPQuestion").TextFrame.AutoSize = PowerPoint.PpAutoSize.ppAutoSizeShapeToFitText
                         If Me.CheckBox3.Checked = False Then
