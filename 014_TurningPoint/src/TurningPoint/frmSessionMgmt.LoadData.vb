@@ -80,7 +80,7 @@ Partial Public Class frmSessionMgmt
                     m_tQnA(iMNode).InitializeLists()
                     ' Vertical tabs are stripped and tabs turned into spaces so the question fits
                     ' on one list row.
-                    m_tQnA(iMNode).Question = tQuestionNode.SelectSingleNode("text").InnerText.Replace(Chr(11), "").Replace(Chr(11), " ").Replace(Chr(9), " ")
+                    m_tQnA(iMNode).Question = tQuestionNode.SelectSingleNode("text").InnerText.Replace(vbVerticalTab, "").Replace(vbVerticalTab, " ").Replace(vbTab, " ")
                     m_tQnA(iMNode).SlideType = tQuestionNode.GetAttribute("type")
                     If tQuestionNode.HasAttribute("zerobased") Then
                         ' CBool accepts "True", "False" or a number. Any other text throws here.
