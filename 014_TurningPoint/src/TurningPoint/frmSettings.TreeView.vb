@@ -141,7 +141,7 @@ Partial Public Class frmSettings
                                         ' Each paragraph's text keeps its trailing paragraph mark,
                                         ' Chr(13). Removing it stops the child node text from
                                         ' ending in a stray break.
-                                        s = Replace(s, Chr(13), "")
+                                        s = Replace(s, vbCr, "")
                                         ' Nodes(tmpNode.Index) resolves back to tmpNode only
                                         ' because tmpNode is a top-level node.
                                         tmpAnswerNode = TVSelection.Nodes(tmpNode.Index).Nodes.Add(iNum.ToString + "  " + s)
