@@ -1224,9 +1224,9 @@ Closed:
 
                 sTitle = Replace(sTitle, vbCrLf, "")
                 sTitle = Replace(sTitle, vbCr, "")
-                sTitle = Replace(sTitle, Chr(10), "")
-                sTitle = Replace(sTitle, Chr(11), "")
-                sTitle = Replace(sTitle, Chr(9), "")
+                sTitle = Replace(sTitle, vbLf, "")
+                sTitle = Replace(sTitle, vbVerticalTab, "")
+                sTitle = Replace(sTitle, vbTab, "")
                 oTitleElement.InnerText = sTitle
 
                 oSlideElement.AppendChild(oTitleElement)
