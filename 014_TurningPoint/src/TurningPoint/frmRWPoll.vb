@@ -627,10 +627,10 @@ Public Class frmRWPoll
     End Sub
 
     Private Sub btnProxy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProxy.Click
-        Dim cScheduleSettings As New frmProxySettings()
+        Dim ofrmProxySettings As New frmProxySettings()
 
-        cScheduleSettings.ShowDialog()
-        cScheduleSettings.Dispose()
+        ofrmProxySettings.ShowDialog()
+        ofrmProxySettings.Dispose()
 
         m_oResponseDevices.UpdateRDSettings()
     End Sub
