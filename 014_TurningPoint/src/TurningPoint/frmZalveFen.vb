@@ -76,10 +76,10 @@ Public Class frmZalveFen
 
             'Read XML doc in the users settings directory, if ENode is ZalveFen then read this VP Account
             'Username and Server since we don't keep a password.
-            Dim sUser As String = m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData)
-            If Not System.IO.Directory.Exists(sUser) Then System.IO.Directory.CreateDirectory(sUser)
+            Dim sSettings As String = m_oSettings.GetPath(Settings.TurningPointPaths.UserAppData)
+            If Not System.IO.Directory.Exists(sSettings) Then System.IO.Directory.CreateDirectory(sSettings)
 
-            Dim sSettingsFile As String = sUser & "\loginfo.xml"
+            Dim sSettingsFile As String = sSettings & "\loginfo.xml"
             Dim oXdoc As New System.Xml.XmlDocument
             oXdoc.Load(sSettingsFile)
             Dim nodeLogin As System.Xml.XmlNode = oXdoc.DocumentElement
