@@ -8,7 +8,7 @@ Partial Public Class frmSessionMgmt
 
 #Region "Export"
 	Public Sub BuildExport(ByVal Example As Boolean)
-		Dim sTypeOfChar As String
+		Dim sScore As String
 		Dim bJoinRemoved As Boolean
 		Dim sLine As String	' holds the line to be written in the code
 
@@ -103,16 +103,16 @@ Partial Public Class frmSessionMgmt
 										' 1, l gives 2 and v gives 3.
 										sScoreType = DataView.Items(i).Tag.substring(DataView.Items(i).Tag.length - 1).ToString
 										If sScoreType = "p" Then
-											sTypeOfChar = GetScore(Ndx_Line, 1)
+											sScore = GetScore(Ndx_Line, 1)
 										ElseIf sScoreType = "l" Then
-											sTypeOfChar = GetScore(Ndx_Line, 2)
+											sScore = GetScore(Ndx_Line, 2)
 										ElseIf sScoreType = "v" Then
-											sTypeOfChar = GetScore(Ndx_Line, 3)
+											sScore = GetScore(Ndx_Line, 3)
 										End If
 										If bJoinRemoved Then
-											sLine = sLine & m_tExport.JoinDelimiter & sTypeOfChar & m_tExport.Qualifier & m_tExport.delimiter
+											sLine = sLine & m_tExport.JoinDelimiter & sScore & m_tExport.Qualifier & m_tExport.delimiter
 										Else
-											sLine = sLine & m_tExport.Qualifier & sTypeOfChar & m_tExport.Qualifier & m_tExport.delimiter
+											sLine = sLine & m_tExport.Qualifier & sScore & m_tExport.Qualifier & m_tExport.delimiter
 										End If
 										bJoinRemoved = False
 									End If
