@@ -18,9 +18,9 @@ Partial Public Class frmSessionMgmt
 
         ' If neither option is checked, CalculateType keeps its earlier value.
         If optCI.Checked Then
-            m_tExport.CalculateType = 1
+            m_tExport.CalculateType = CALCS.Correct
         ElseIf optPVALS.Checked Then
-            m_tExport.CalculateType = 2
+            m_tExport.CalculateType = CALCS.Points
         End If
 
         Dim RetScore As String
@@ -43,7 +43,7 @@ Partial Public Class frmSessionMgmt
                     PosLoc(F) = False
                 Next
                 Select Case m_tExport.CalculateType
-                    Case 1
+                    Case CALCS.Correct
                         ' The denominator counts only unchecked (non-bonus) questions with at
                         ' least one "Correct" or positive numeric answer. Checked bonus questions
                         ' can still add to TNum, so a percentage can pass Max.
@@ -108,7 +108,7 @@ Partial Public Class frmSessionMgmt
                         If CorrectAns Then
                             TNum = TNum + 1
                         End If
-                    Case 2
+                    Case CALCS.Points
                         ' Skips list positions past the number of response groups this participant
                         ' has.
                         If Not i > UBound(RS) + 1 Then
@@ -160,7 +160,7 @@ Partial Public Class frmSessionMgmt
                 End Select
             Next
 
-            If (m_tExport.CalculateType = 2) Then
+            If (m_tExport.CalculateType = CALCS.Points) Then
                 ' DeviceIndex is only looked up for point scoring. Otherwise it stays 0 and passes
                 ' the check below. IndexOf gives -1 for a device not in the roster, which skips
                 ' the initial points.
@@ -175,7 +175,7 @@ Partial Public Class frmSessionMgmt
 
         Select Case SFormat
             Case 1 'Percentage
-                If (m_tExport.CalculateType = 1) Then
+                If (m_tExport.CalculateType = CALCS.Correct) Then
                     ' A nonzero QCnt is True. Example: Max 100, 7 correct of 10 counted questions
                     ' gives "70%".
                     If QCnt Then
@@ -189,7 +189,7 @@ Partial Public Class frmSessionMgmt
                 End If
 
             Case 2 'Grade
-                If (m_tExport.CalculateType = 1) Then
+                If (m_tExport.CalculateType = CALCS.Correct) Then
                     If QCnt Then
                         RetScore = FormatNumber(m_tScale.Max * TNum / QCnt, 0)
                     Else
@@ -217,7 +217,7 @@ Partial Public Class frmSessionMgmt
                 End If
 
             Case 3 'Points
-                If (m_tExport.CalculateType = 1) Then
+                If (m_tExport.CalculateType = CALCS.Correct) Then
                     If QCnt Then
                         RetScore = FormatNumber(m_tScale.Max * TNum / QCnt, 0)
                     Else
