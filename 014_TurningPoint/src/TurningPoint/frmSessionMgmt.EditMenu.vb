@@ -61,7 +61,7 @@ Partial Public Class frmSessionMgmt
 		' Recomputes the "points" attribute of one response node from the question's answer
 		' values, keywords, defaults and optional speed window.
 		Dim RTime As Double, [Partial] As Double, TotalPartialTime As Double
-		Dim m_Choice, QCount As Integer
+		Dim iDigit, iAnsIndex As Integer
 		Dim oPts As Double = 0
 		Dim Pts As Double
 		Dim RText As String = RespNode.InnerText
@@ -77,21 +77,21 @@ Partial Public Class frmSessionMgmt
 					' Each character of the response is one choice digit. oPts is reassigned on
 					' every pass rather than summed, so a multi-digit response ends up with the
 					' points of its last digit.
-					For m_Choice = 0 To RText.Length - 1
+					For iDigit = 0 To RText.Length - 1
 						If Not ZeroBased Then							'In this case, the first choice = 1 instead of zero, therefore this offset is corrected
 							' With one-based keypads, digit 1 maps to AnsVals(0) and 0 maps to the
 							' tenth slot, AnsVals(9). For example, "3" reads AnsVals(2) and "0"
 							' reads AnsVals(9).
-							If Val(RText.Substring(m_Choice, 1)) = 0 Then 'Response Value can = 0
-								QCount = 9 								 'Correct ZeroBased offset.
+							If Val(RText.Substring(iDigit, 1)) = 0 Then 'Response Value can = 0
+								iAnsIndex = 9 								 'Correct ZeroBased offset.
 							Else
-								QCount = Val(RText.Substring(m_Choice, 1)) - 1
+								iAnsIndex = Val(RText.Substring(iDigit, 1)) - 1
 							End If
 						Else
-							QCount = Val(RText.Substring(m_Choice, 1))
+							iAnsIndex = Val(RText.Substring(iDigit, 1))
 						End If
-						oPts = ReturnAnswerPoints(AnsVals(QCount), DefCor, DefIncor)
-					Next m_Choice
+						oPts = ReturnAnswerPoints(AnsVals(iAnsIndex), DefCor, DefIncor)
+					Next iDigit
 				End If
 			Else 'if Response is text or numeric rather than choices.
 				If IsNumericResponse Then
