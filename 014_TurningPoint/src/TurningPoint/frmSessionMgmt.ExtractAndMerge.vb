@@ -261,7 +261,7 @@ Partial Public Class frmSessionMgmt
     Public Function MergePlists(ByRef PartList() As TPSessionManagementOther.ParticipantList, ByVal SessionCount As Long, ByRef MergedPList As TPSessionManagementOther.ParticipantList) As Boolean
         Dim PartCount As Integer
         Dim TagNumber As Integer
-        Dim Len As Integer
+        Dim FieldIndex As Integer
         Dim NewIndex As Integer
         Dim x, y As Integer
 
@@ -297,14 +297,14 @@ Partial Public Class frmSessionMgmt
                                 ' Each field is placed by header name, not by position. For
                                 ' example, if the merged headers are A,B,C and the source has C,A,
                                 ' its fields go to slots 2 and 0 and the array grows to 3.
-                                Len = CInt(MergedPList.HeaderNameHash(PartList(x).HeaderIndex(TagNumber)))
+                                FieldIndex = CInt(MergedPList.HeaderNameHash(PartList(x).HeaderIndex(TagNumber)))
                                 ' Fields from different sessions may map past the copied length,
                                 ' so the array grows to the highest column. Unfilled slots stay
                                 ' Nothing.
-                                If UBound(MergedPList.Participant(0).Pfields) < Len Then
-                                    ReDim Preserve MergedPList.Participant(0).Pfields(Len)
+                                If UBound(MergedPList.Participant(0).Pfields) < FieldIndex Then
+                                    ReDim Preserve MergedPList.Participant(0).Pfields(FieldIndex)
                                 End If
-                                MergedPList.Participant(0).Pfields(Len) = PartList(x).Participant(y).Pfields(TagNumber)
+                                MergedPList.Participant(0).Pfields(FieldIndex) = PartList(x).Participant(y).Pfields(TagNumber)
                             Next TagNumber
                         End If
                         ' We can't count on the header order correspondence to the params.  Use the hashtable
@@ -323,11 +323,11 @@ Partial Public Class frmSessionMgmt
                             If Not (PartList(x).Participant(y).Pfields Is Nothing) Then
                                 ReDim Preserve MergedPList.Participant(NewIndex).Pfields(UBound(PartList(x).Participant(y).Pfields))
                                 For TagNumber = 0 To (UBound(PartList(x).Participant(y).Pfields))
-                                    Len = CInt(MergedPList.HeaderNameHash(PartList(x).HeaderIndex(TagNumber)))
-                                    If (UBound(MergedPList.Participant(NewIndex).Pfields)) < Len Then
-                                        ReDim Preserve MergedPList.Participant(NewIndex).Pfields(Len)
+                                    FieldIndex = CInt(MergedPList.HeaderNameHash(PartList(x).HeaderIndex(TagNumber)))
+                                    If (UBound(MergedPList.Participant(NewIndex).Pfields)) < FieldIndex Then
+                                        ReDim Preserve MergedPList.Participant(NewIndex).Pfields(FieldIndex)
                                     End If
-                                    MergedPList.Participant(NewIndex).Pfields(Len) = PartList(x).Participant(y).Pfields(TagNumber)
+                                    MergedPList.Participant(NewIndex).Pfields(FieldIndex) = PartList(x).Participant(y).Pfields(TagNumber)
                                 Next TagNumber
                             End If
                         End If
