@@ -156,14 +156,14 @@ Partial Public Class frmSessionMgmt
                 Dim sinforow As String = oNode.InnerText
                 ' Stored text that is a key in m_oHeaderDefs is replaced by the mapped value. Any
                 ' other text is kept as written.
-                If m_oHeaderDefs.Contains(CStr(sinforow)) Then
-                    sinforow = m_oHeaderDefs(CStr(sinforow))
+                If m_oHeaderDefs.Contains(sinforow) Then
+                    sinforow = m_oHeaderDefs(sinforow)
                 End If
 
                 ' Grows the array by one per node. With no child nodes, the array keeps the single
                 ' empty slot made just above.
                 ReDim Preserve m_bPartCheckedFields(iCount)
-                m_bPartCheckedFields(iCount) = CStr(sinforow)
+                m_bPartCheckedFields(iCount) = sinforow
                 iCount = iCount + 1
             Next oNode
 
