@@ -238,11 +238,11 @@ Partial Public Class frmSessionMgmt
                         stringarray = Microsoft.VisualBasic.Split(newEntry, ";")
                         newEntry = ""
                         For j = 0 To stringarray.Length - 1
-                            If Trim(CStr(stringarray(j))) <> "" Then
+                            If Trim(stringarray(j)) <> "" Then
                                 If j = stringarray.Length - 1 Then
-                                    newEntry = newEntry & Trim(CStr(stringarray(j)))
+                                    newEntry = newEntry & Trim(stringarray(j))
                                 Else
-                                    newEntry = newEntry & Trim(CStr(stringarray(j))) & ";"
+                                    newEntry = newEntry & Trim(stringarray(j)) & ";"
                                 End If
                             End If
                         Next
