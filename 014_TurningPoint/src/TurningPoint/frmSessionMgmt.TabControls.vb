@@ -491,7 +491,7 @@ Partial Public Class frmSessionMgmt
                 Else
                     ' "correct" and "incorrect" are matched in any case and shown as display text.
                     ' Any other value is shown as stored.
-                    OverrideCorrect = CStr(ikw.GetAttribute("value").ToUpper)
+                    OverrideCorrect = ikw.GetAttribute("value").ToUpper
                     If OverrideCorrect = "CORRECT" Then
                         Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewKVal") & DISPLAYTEXT("Correct")
                     ElseIf OverrideCorrect = "INCORRECT" Then
@@ -591,7 +591,7 @@ Partial Public Class frmSessionMgmt
                             If iexpkw.GetAttribute("value") = "" Then
                                 Me.lblEditAnsInfo.Text = DISPLAYTEXT("EAViewNoAVal")
                             Else
-                                OverrideCorrect = CStr(iexpkw.GetAttribute("value").ToUpper)
+                                OverrideCorrect = iexpkw.GetAttribute("value").ToUpper
                                 If OverrideCorrect = "CORRECT" Then
                                     OverrideCorrect = DISPLAYTEXT("Correct")
                                 ElseIf OverrideCorrect = "INCORRECT" Then
