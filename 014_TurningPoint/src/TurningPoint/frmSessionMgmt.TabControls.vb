@@ -443,7 +443,7 @@ Partial Public Class frmSessionMgmt
         Dim OverrideCorrect As String
         If m_DontFillEditAnswers Then Exit Sub
         Dim i As Integer
-        Dim ikw, iexpkw, ians, iexpans As XmlElement
+        Dim oKeywordsNode, oAnswerNode, oQuesNode, oAnswersNode As XmlElement
         Dim sAsk As String
         Try
             ' The answer list is cleared first. When the selection is cleared, SelectedItems(0)
@@ -453,8 +453,8 @@ Partial Public Class frmSessionMgmt
             ' m_oNode order.
             i = EditQuesView.SelectedItems(0).Index
 
-            iexpans = m_oNode(i).SelectSingleNode("answers")
-            ians = m_oNode(i)
+            oAnswersNode = m_oNode(i).SelectSingleNode("answers")
+            oQuesNode = m_oNode(i)
 
             ' A missing demo attribute counts as standard. A value CBool cannot read throws and
             ' leaves the rest of the form unfilled.
@@ -470,44 +470,44 @@ Partial Public Class frmSessionMgmt
             End Select
 
             'if it is a freeformat answer
-            sAsk = ians.GetAttribute("type")
+            sAsk = oQuesNode.GetAttribute("type")
             If sAsk = "F" OrElse sAsk = "E" Then
 
                 ' CBool throws when numericresponse is absent. The Catch then shows the raw
                 ' keywords text.
                 Try
                     'If the question has a numeric readout range and answer, display it
-                    If CBool(ians.GetAttribute("numericresponse")) Then
-                        m_frmMain.EditAnsView.Items.Add(ReturnFormattedNumRespString(ians.SelectSingleNode("keywords").InnerText))
+                    If CBool(oQuesNode.GetAttribute("numericresponse")) Then
+                        m_frmMain.EditAnsView.Items.Add(ReturnFormattedNumRespString(oQuesNode.SelectSingleNode("keywords").InnerText))
                     Else
-                        m_frmMain.EditAnsView.Items.Add(ians.SelectSingleNode("keywords").InnerText)
+                        m_frmMain.EditAnsView.Items.Add(oQuesNode.SelectSingleNode("keywords").InnerText)
                     End If
                 Catch ex As Exception
-                    m_frmMain.EditAnsView.Items.Add(ians.SelectSingleNode("keywords").InnerText)
+                    m_frmMain.EditAnsView.Items.Add(oQuesNode.SelectSingleNode("keywords").InnerText)
                 End Try
-                ikw = ians.SelectSingleNode("keywords")
-                If ikw.GetAttribute("value") = "" Then
+                oKeywordsNode = oQuesNode.SelectSingleNode("keywords")
+                If oKeywordsNode.GetAttribute("value") = "" Then
                     Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewNoKVal")
                 Else
                     ' "correct" and "incorrect" are matched in any case and shown as display text.
                     ' Any other value is shown as stored.
-                    OverrideCorrect = ikw.GetAttribute("value").ToUpper
+                    OverrideCorrect = oKeywordsNode.GetAttribute("value").ToUpper
                     If OverrideCorrect = "CORRECT" Then
                         Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewKVal") & DISPLAYTEXT("Correct")
                     ElseIf OverrideCorrect = "INCORRECT" Then
                         Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewKVal") & DISPLAYTEXT("Incorrect")
                     Else
-                        Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewKVal") & ikw.GetAttribute("value")
+                        Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewKVal") & oKeywordsNode.GetAttribute("value")
                     End If
                 End If
                 ' Only type F gets the answer context menu. Type E has it removed.
-                If UCase(ians.GetAttribute("type")) = "F" Then
+                If UCase(oQuesNode.GetAttribute("type")) = "F" Then
                     If EditAnsView.ContextMenu Is Nothing Then EditAnsView.ContextMenu = EditAnsMenu
                     ToggleDefaultAnswerValsMenuOptions(True)
                     Try
                         'If there's a numeric response, assume the scoring type
                         'is the default case
-                        If CBool(ians.Attributes("numericresponse").Value) Then
+                        If CBool(oQuesNode.Attributes("numericresponse").Value) Then
                             ToggleKeywordMenuOptions(True, False)
                         Else
                             ToggleKeywordMenuOptions(False, False)
@@ -530,10 +530,10 @@ Partial Public Class frmSessionMgmt
                 ToggleDefaultAnswerValsMenuOptions(True)
 
                 ToggleKeywordMenuOptions(False, True)
-                If Not iexpans Is Nothing Then
+                If Not oAnswersNode Is Nothing Then
                     Dim j As Integer = 1
-                    For Each iexpkw In iexpans.ChildNodes
-                        m_frmMain.EditAnsView.Items.Add(iexpkw.SelectSingleNode("text").InnerText)
+                    For Each oAnswerNode In oAnswersNode.ChildNodes
+                        m_frmMain.EditAnsView.Items.Add(oAnswerNode.SelectSingleNode("text").InnerText)
                         ' The value label is set only when the question has at least one answer.
                         If j = 1 Then Me.lblEditAnsInfo.Text = DISPLAYTEXT("EQViewAVal")
                         j += 1
@@ -541,15 +541,15 @@ Partial Public Class frmSessionMgmt
                 End If
             End If
 
-            FillCorIncDefaultLabels(ians)
+            FillCorIncDefaultLabels(oQuesNode)
 
         Catch ex As Exception
 
         End Try
-        ReleaseCOMObjects(iexpans)
-        iexpans = Nothing
-        ReleaseCOMObjects(iexpkw)
-        iexpkw = Nothing
+        ReleaseCOMObjects(oAnswersNode)
+        oAnswersNode = Nothing
+        ReleaseCOMObjects(oAnswerNode)
+        oAnswerNode = Nothing
     End Sub
 
     Private Sub EditQuesView_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles EditQuesView.MouseClick
@@ -570,7 +570,7 @@ Partial Public Class frmSessionMgmt
     Private Sub EditAnsView_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditAnsView.SelectedIndexChanged
         'sets up a form when an answer is clicked
         Dim i As Integer
-        Dim iexpans, iexpkw, iques As XmlElement
+        Dim oAnswersNode, oAnswerNode, oQuesNode As XmlElement
         Dim OverrideCorrect As String = ""
         ' Skipped while m_DontFillEditAnswers is set, as in the question handler.
         If m_DontFillEditAnswers Then Exit Sub
@@ -578,26 +578,26 @@ Partial Public Class frmSessionMgmt
             ' Clearing either selection makes SelectedItems(0) throw. The Catch then leaves the
             ' labels as they were.
             i = EditQuesView.SelectedItems(0).Index
-            iexpans = m_oNode(i).SelectSingleNode("answers")
-            iques = m_oNode(i)
+            oAnswersNode = m_oNode(i).SelectSingleNode("answers")
+            oQuesNode = m_oNode(i)
             ' Only type Q answers are looked up. The answer's position in EditAnsView must match
             ' its child order under "answers", which is the order the question handler adds them
             ' in.
-            If iques.GetAttribute("type") = "Q" Then
-                If Not iexpans Is Nothing Then
+            If oQuesNode.GetAttribute("type") = "Q" Then
+                If Not oAnswersNode Is Nothing Then
                     Dim j As Integer = 0
-                    For Each iexpkw In iexpans.ChildNodes
+                    For Each oAnswerNode In oAnswersNode.ChildNodes
                         If EditAnsView.SelectedItems(0).Index = j Then
-                            If iexpkw.GetAttribute("value") = "" Then
+                            If oAnswerNode.GetAttribute("value") = "" Then
                                 Me.lblEditAnsInfo.Text = DISPLAYTEXT("EAViewNoAVal")
                             Else
-                                OverrideCorrect = iexpkw.GetAttribute("value").ToUpper
+                                OverrideCorrect = oAnswerNode.GetAttribute("value").ToUpper
                                 If OverrideCorrect = "CORRECT" Then
                                     OverrideCorrect = DISPLAYTEXT("Correct")
                                 ElseIf OverrideCorrect = "INCORRECT" Then
                                     OverrideCorrect = DISPLAYTEXT("Incorrect")
                                 Else
-                                    OverrideCorrect = iexpkw.GetAttribute("value")
+                                    OverrideCorrect = oAnswerNode.GetAttribute("value")
                                 End If
                                 Me.lblEditAnsInfo.Text = DISPLAYTEXT("EAViewAVal") & OverrideCorrect
                             End If
@@ -606,17 +606,17 @@ Partial Public Class frmSessionMgmt
                         j += 1
                     Next
                 End If
-            ElseIf iques.GetAttribute("type") = "F" OrElse iques.GetAttribute("type") = "E" Then
+            ElseIf oQuesNode.GetAttribute("type") = "F" OrElse oQuesNode.GetAttribute("type") = "E" Then
                 MenuItem6.Visible = False
             End If
-            FillCorIncDefaultLabels(iques)
+            FillCorIncDefaultLabels(oQuesNode)
         Catch ex As Exception
 
         End Try
-        ReleaseCOMObjects(iexpans)
-        iexpans = Nothing
-        ReleaseCOMObjects(iexpkw)
-        iexpkw = Nothing
+        ReleaseCOMObjects(oAnswersNode)
+        oAnswersNode = Nothing
+        ReleaseCOMObjects(oAnswerNode)
+        oAnswerNode = Nothing
 
     End Sub
 #End Region
