@@ -601,9 +601,9 @@ Partial Public Class frmSessionMgmt
     End Sub
 
     Private Function IsKeyPressANumber(ByVal KeyCode As Keys) As Boolean
-        ' 48 to 57 are Keys.D0 to D9 on the top row, and 96 to 105 are Keys.NumPad0 to NumPad9.
-        If CInt(KeyCode) >= 48 AndAlso CInt(KeyCode) <= 57 Then Return True
-        If CInt(KeyCode) >= 96 AndAlso CInt(KeyCode) <= 105 Then Return True
+        ' Digits on the top row and on the number pad.
+        If KeyCode >= Keys.D0 AndAlso KeyCode <= Keys.D9 Then Return True
+        If KeyCode >= Keys.NumPad0 AndAlso KeyCode <= Keys.NumPad9 Then Return True
         Return False
     End Function
 
