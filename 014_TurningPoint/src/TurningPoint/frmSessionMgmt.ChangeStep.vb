@@ -238,8 +238,8 @@ Partial Public Class frmSessionMgmt
                         End If
                     Case SessionMgmtFunctions.EditSession 'Edit Session Data
 
-                        Dim bgiven As Boolean
-                        bgiven = False
+                        Dim bSameSession As Boolean
+                        bSameSession = False
 
                         If lv.SelectedItems.Count = 0 Then
                             TPMessageBox(DISPLAYTEXT("ChgStepSelEdit"), DISPLAYTEXT("TP-Reps"), MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -249,7 +249,7 @@ Partial Public Class frmSessionMgmt
 
                             'if the session chosen to be inspected is the same as the session it already holds, 
                             'then dont tamper with the information
-                            If m_sSessionName = lv.SelectedItems(0).Text Then bgiven = True
+                            If m_sSessionName = lv.SelectedItems(0).Text Then bSameSession = True
 
                             ' Overwritten only after the comparison above, which needs the
                             ' previously held name.
@@ -316,7 +316,7 @@ Partial Public Class frmSessionMgmt
 
                         ' When the same session is chosen again, the edit view keeps what it
                         ' already holds, even though the files were just re-extracted.
-                        If bgiven = False Then FillEditSessionInfo(vTP5DataFile)
+                        If bSameSession = False Then FillEditSessionInfo(vTP5DataFile)
 
                         pnlSessions.Visible = False
                         pnlEditSession.Visible = True
