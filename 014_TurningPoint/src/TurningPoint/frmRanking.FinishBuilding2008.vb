@@ -21,7 +21,7 @@ Partial Public Class frmRanking
     ''' </summary>
     Private Sub FinishBuilding2008()
         Dim oChart As Microsoft.Office.Interop.Excel.Chart
-        Dim m_oWB As Microsoft.Office.Interop.Excel.Workbook
+        Dim oWorkbook As Microsoft.Office.Interop.Excel.Workbook
         Dim j As Int32
         Dim i, a, c, d, e As Int32
         Dim x As String
@@ -191,8 +191,8 @@ Partial Public Class frmRanking
                             ' If the chart cannot be read, the error is shown and execution goes
                             ' on with oChart unchanged.
                             Try
-                                m_oWB = CType(PPApp.ActivePresentation.Slides(j).Shapes("TPChart").OLEFormat.Object, Microsoft.Office.Interop.Excel.Workbook)
-                                oChart = m_oWB.ActiveChart
+                                oWorkbook = CType(PPApp.ActivePresentation.Slides(j).Shapes("TPChart").OLEFormat.Object, Microsoft.Office.Interop.Excel.Workbook)
+                                oChart = oWorkbook.ActiveChart
                             Catch ex As Exception
                                 TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
                             End Try
@@ -210,7 +210,7 @@ Partial Public Class frmRanking
 
                                 End Try
                             End If
-                            If m_oWB IsNot Nothing Then ReleaseCOMObjects(m_oWB)
+                            If oWorkbook IsNot Nothing Then ReleaseCOMObjects(oWorkbook)
                             j = j + 1
                         End If
                     Next e
@@ -253,8 +253,8 @@ Partial Public Class frmRanking
         End If
 
         Try
-            m_oWB = CType(PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count).Shapes("TPChart").OLEFormat.Object, Microsoft.Office.Interop.Excel.Workbook)
-            oChart = m_oWB.ActiveChart
+            oWorkbook = CType(PPApp.ActivePresentation.Slides(PPApp.ActivePresentation.Slides.Count).Shapes("TPChart").OLEFormat.Object, Microsoft.Office.Interop.Excel.Workbook)
+            oChart = oWorkbook.ActiveChart
         Catch ex As Exception
             TPMessageBox(ex.ToString, "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)
         End Try
@@ -312,7 +312,7 @@ Partial Public Class frmRanking
         ' Releases the chart's COM reference once all settings are done; oChart is not used after
         ' this.
         ReleaseCOMObjects(oChart)
-        If m_oWB IsNot Nothing Then ReleaseCOMObjects(m_oWB)
+        If oWorkbook IsNot Nothing Then ReleaseCOMObjects(oWorkbook)
     End Sub
 
 End Class
