@@ -198,7 +198,7 @@ Partial Public Class frmSettings
     ''' <summary>The response device rows: receiver channels, vPad and presenter settings.</summary>
     Private Function DeviceSetting(ByVal SettingName As String, ByVal Apply As Boolean, ByVal NewValue As String, ByVal FillCombo As Boolean) As String
         Dim oRD As ResponseDevices = m_oResponseDevices
-        Dim bBool As Boolean = (NewValue = SettingText("True") OrElse String.Equals(NewValue, "True", StringComparison.OrdinalIgnoreCase))
+        Dim bNewValue As Boolean = (NewValue = SettingText("True") OrElse String.Equals(NewValue, "True", StringComparison.OrdinalIgnoreCase))
         Dim sResult As String
         If SettingName.StartsWith("Receiver") AndAlso IsNumeric(SettingName.Substring(8)) Then
             Dim i As Integer = CInt(SettingName.Substring(8)) - 1
@@ -223,13 +223,13 @@ Partial Public Class frmSettings
                 If FillCombo Then SettingCombo1.Items.AddRange(New Object() {SettingText("True"), SettingText("False")})
                 If Apply Then
                     Select Case SettingName
-                        Case "Force Channel Change" : s.ForceChannelChange = bBool
-                        Case "Enforce Participant List" : s.EnforceParticipantList = bBool
-                        Case "Invalid Response Notification" : s.InvalidResponseNotification = bBool
-                        Case "Enable vPad" : s.vPadEnabled = bBool
-                        Case "Always Show Login Info" : s.AlwaysShowLoginInfo = bBool
-                        Case "Enable iPhone Presenter" : s.EnableiPhonePresenter = bBool
-                        Case "Enable RemotePoll Monitor" : s.EnableRPMonitor = bBool : s.RPMonitorEnabled = bBool
+                        Case "Force Channel Change" : s.ForceChannelChange = bNewValue
+                        Case "Enforce Participant List" : s.EnforceParticipantList = bNewValue
+                        Case "Invalid Response Notification" : s.InvalidResponseNotification = bNewValue
+                        Case "Enable vPad" : s.vPadEnabled = bNewValue
+                        Case "Always Show Login Info" : s.AlwaysShowLoginInfo = bNewValue
+                        Case "Enable iPhone Presenter" : s.EnableiPhonePresenter = bNewValue
+                        Case "Enable RemotePoll Monitor" : s.EnableRPMonitor = bNewValue : s.RPMonitorEnabled = bNewValue
                     End Select
                 End If
             Case "Expected Devices", "vPad Port Number", "iPhone Presenter Port", "RemotePoll Monitor Port", "Bonjour Name", "PresenterCard"
