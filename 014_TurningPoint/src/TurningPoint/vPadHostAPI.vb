@@ -411,8 +411,6 @@ Public Class vPadHostAPI
             For i = 0 To ClientSockets.Count - 1
                 Dim c As ClientHandler = ClientSockets(i)
                 If c.iConnID = connectionId Then
-                    Dim s As String
-                    s = c.ClientSocket.RemoteEndPoint().ToString
                     Return CType(c.ClientSocket.RemoteEndPoint(), IPEndPoint).Address.ToString
                 End If
             Next
