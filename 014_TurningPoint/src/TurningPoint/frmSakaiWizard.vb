@@ -128,7 +128,7 @@ Public Class frmSakaiWizard
 
     Dim curSess As Boolean = False
     Dim curStep As Integer = 1
-    Dim s As String
+    Dim sSavedServer As String
     Dim p As String
     'get the values of the 2 combo boxes and convert them into good data.
     Public sHost As String
@@ -190,7 +190,7 @@ Public Class frmSakaiWizard
         ' Add any initialization after the InitializeComponent() call.
 
         Dim sAppPath, sFile As String
-        s = ""
+        sSavedServer = ""
         p = ""
 
         Try
@@ -220,7 +220,7 @@ Public Class frmSakaiWizard
                                     Select Case xNT.Name
                                         Case "ip"
                                             ' If several ip nodes exist, the last one wins.
-                                            s = xNT.InnerText
+                                            sSavedServer = xNT.InnerText
                                     End Select
                                 Next
                             End If
@@ -236,9 +236,9 @@ Public Class frmSakaiWizard
         End Try
 
 
-        ' A missing or unreadable file leaves s empty, so the server box starts blank. User name
-        ' and password are never restored from the file.
-        Me.server.Text = s
+        ' A missing or unreadable file leaves sSavedServer empty, so the server box starts blank.
+        ' User name and password are never restored from the file.
+        Me.server.Text = sSavedServer
         Me.uname.Text = ""
         Me.pass.Text = ""
 
