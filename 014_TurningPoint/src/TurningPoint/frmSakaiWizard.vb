@@ -472,11 +472,7 @@ Public Class frmSakaiWizard
                     PBar.Value = 0
                     PBar.Visible = True
 
-                    Dim iCnt As Integer = 0
-
                     PBar.Value = 1
-
-                    Dim tmpPass As String = sPass
 
                     'Initialize the SakaiServiceAdaptor object and try to connect to the Sakai server
                     Try
@@ -1806,8 +1802,7 @@ Public Class frmSakaiWizard
 
     Private Sub cboGradebookEntries_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboGradebookEntries.SelectedIndexChanged
         Dim objGPZone As LMS.API.ILMSGradebookDescriptor
-        Dim objId As Object = cboGradebookEntries.SelectedItem
-        objGPZone = CType(objId, LMS.API.ILMSGradebookDescriptor)
+        objGPZone = CType(cboGradebookEntries.SelectedItem, LMS.API.ILMSGradebookDescriptor)
 
         If Not objGPZone Is Nothing Then
             ' An existing item keeps its server maximum, so the box is filled and then locked.
