@@ -379,10 +379,10 @@ Partial Public Class frmStandards
         m_node = Nothing
     End Sub
 
-    Private Function SlideHasStandard(ByVal revSlide As String, ByVal stan As String) As Boolean
-        If revSlide = "" Then Return False
-        For Each entry As String In Split(revSlide, m_oSettings.DEL1)
-            If Split(entry, m_oSettings.DEL3)(0) = stan Then Return True
+    Private Function SlideHasStandard(ByVal sStandardsTag As String, ByVal sStandard As String) As Boolean
+        If sStandardsTag = "" Then Return False
+        For Each entry As String In Split(sStandardsTag, m_oSettings.DEL1)
+            If Split(entry, m_oSettings.DEL3)(0) = sStandard Then Return True
         Next
         Return False
     End Function
