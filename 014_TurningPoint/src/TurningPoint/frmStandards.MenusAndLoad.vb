@@ -492,37 +492,37 @@ Partial Public Class frmStandards
                     PPApp.ActivePresentation.Tags.Add("TPStandards", sMStans)
                 Catch ex As Exception
                 End Try
-                Dim sSTan As String
-                Dim sETan As String
+                Dim sNewTag As String
+                Dim sOldTag As String
                 For iCount = 1 To PPApp.ActivePresentation.Slides.Count
 
-                    sSTan = ""
-                    sETan = ""
+                    sNewTag = ""
+                    sOldTag = ""
 
                     Try
-                        sETan = PPApp.ActivePresentation.Slides.Item(iCount).Tags("TPStandards")
+                        sOldTag = PPApp.ActivePresentation.Slides.Item(iCount).Tags("TPStandards")
                     Catch ex As Exception
-                        sETan = ""
+                        sOldTag = ""
                     End Try
 
                     For intCount As Integer = 0 To StanView.Items.Count - 1
                         ' A standard already counts as present only if its text matches the name
                         ' (the part before DEL3) of a whole entry of the slide's existing tag.
-                        If Not SlideHasStandard(sETan, StanView.Items(intCount).Text) Then
-                            sSTan = sSTan & m_oSettings.DEL1 & StanView.Items(intCount).Text
+                        If Not SlideHasStandard(sOldTag, StanView.Items(intCount).Text) Then
+                            sNewTag = sNewTag & m_oSettings.DEL1 & StanView.Items(intCount).Text
                         End If
                     Next
-                    If sSTan <> "" Then
+                    If sNewTag <> "" Then
                         ' This drops the first character, which is the leading DEL1 added by the
                         ' loop when DEL1 is one character long.
-                        sSTan = sSTan.Substring(1, sSTan.Length - 1)
+                        sNewTag = sNewTag.Substring(1, sNewTag.Length - 1)
                     End If
                     ' Existing slide standards come first and new ones are appended, so tagging
                     ' the whole presentation never removes a standard a slide already had.
-                    If sETan <> "" And sSTan <> "" Then
-                        sSTan = sETan & m_oSettings.DEL1 & sSTan
-                    ElseIf sETan <> "" Then
-                        sSTan = sETan
+                    If sOldTag <> "" And sNewTag <> "" Then
+                        sNewTag = sOldTag & m_oSettings.DEL1 & sNewTag
+                    ElseIf sOldTag <> "" Then
+                        sNewTag = sOldTag
                     End If
                     ' Tags.Add follows Delete so the tag is replaced; Delete fails when the tag is
                     ' absent, and that failure is ignored.
@@ -531,7 +531,7 @@ Partial Public Class frmStandards
                     Catch ex As Exception
                     End Try
                     Try
-                        PPApp.ActivePresentation.Slides.Item(iCount).Tags.Add("TPStandards", sSTan)
+                        PPApp.ActivePresentation.Slides.Item(iCount).Tags.Add("TPStandards", sNewTag)
                     Catch ex As Exception
                     End Try
 
