@@ -237,8 +237,8 @@ Partial Public Class frmStandards
                     Dim tag As String = PPApp.ActivePresentation.Tags.Item("TPStandards")
                     StanView.BeginUpdate()
                     ' Each pass consumes one entry up to the next DEL1. The entry after the last
-                    ' DEL1 is handled at 247. An entry without DEL3 gets the tag "NA", so A DEL3 x
-                    ' DEL1 B lists A (x) and B (NA).
+                    ' DEL1 is handled after the loop. An entry without DEL3 gets the tag "NA", so
+                    ' A DEL3 x DEL1 B lists A (x) and B (NA).
                     While tag.IndexOf(m_oSettings.DEL1) >= 0
                         If tag.Substring(0, tag.IndexOf(m_oSettings.DEL1)).Contains(m_oSettings.DEL3) = True Then
                             Dim arrArr As String()
