@@ -216,11 +216,11 @@ Public Class frmCountdownCircle
         If Not m_oCurrentShowSlide Is Nothing Then
             ' Office stores a colour as red + green*256 + blue*65536, so the low byte goes in as
             ' the red argument of FromArgb; for example 255 (pure red) gives FromArgb(255, 0, 0).
-            Dim BB As Integer = (m_oCurrentShowSlide.ColorScheme.Colors(PowerPoint.PpColorSchemeIndex.ppFill).RGB Mod 256)
+            Dim RR As Integer = (m_oCurrentShowSlide.ColorScheme.Colors(PowerPoint.PpColorSchemeIndex.ppFill).RGB Mod 256)
             Dim GG As Integer = Int(m_oCurrentShowSlide.ColorScheme.Colors(PowerPoint.PpColorSchemeIndex.ppFill).RGB / 256) Mod 256
-            Dim RR As Integer = Int(m_oCurrentShowSlide.ColorScheme.Colors(PowerPoint.PpColorSchemeIndex.ppFill).RGB / 256 / 256) Mod 256
+            Dim BB As Integer = Int(m_oCurrentShowSlide.ColorScheme.Colors(PowerPoint.PpColorSchemeIndex.ppFill).RGB / 256 / 256) Mod 256
 
-            oBackColor = color.FromArgb(BB, GG, RR)
+            oBackColor = color.FromArgb(RR, GG, BB)
         Else
             oBackColor = color.orange
         End If
