@@ -137,7 +137,7 @@ Partial Public Class ToolBarMenus
                     Dim oSlide As PowerPoint.Slide = PPApp.ActivePresentation.Slides(iSlideNumber)
                     Dim sChartClrs As String
 
-                    arrUseChoices = Split(oSlide.Tags.Item("Values"), CStr(m_oSettings.DEL1))
+                    arrUseChoices = Split(oSlide.Tags.Item("Values"), m_oSettings.DEL1)
 
 
                     ' Dimension the array values to be the same as the # of answers
@@ -167,7 +167,7 @@ Partial Public Class ToolBarMenus
                     ' Each entry gets a leading DEL1, and the first one is cut off when the tag is
                     ' written back.
                     For i As Integer = 0 To UBound(arrUseChoices)
-                        sValues = sValues + (CStr(m_oSettings.DEL1) & IIf(arrUseChoices(i) = "", "No Value", arrUseChoices(i)))
+                        sValues = sValues + (m_oSettings.DEL1 & IIf(arrUseChoices(i) = "", "No Value", arrUseChoices(i)))
                     Next
                     ' An entry was just set to "Correct", so this test always passes and no "No
                     ' Value" survives. E.g. entries "", "Correct", "" become Incorrect, Correct,
@@ -221,7 +221,7 @@ Partial Public Class ToolBarMenus
                     End If
                 End If
             Else
-                arrUseChoices = Split(objSelection.SlideRange(1).Tags.Item("Values"), CStr(m_oSettings.DEL1))
+                arrUseChoices = Split(objSelection.SlideRange(1).Tags.Item("Values"), m_oSettings.DEL1)
 
                 ' Dimension the array values to be the same as the # of answers
                 Try
@@ -238,7 +238,7 @@ Partial Public Class ToolBarMenus
                 ' Recreate the value tag
                 Dim sValues As String = ""
                 For i As Integer = 0 To UBound(arrUseChoices)
-                    sValues = sValues + (CStr(m_oSettings.DEL1) & IIf(arrUseChoices(i) = "", "No Value", arrUseChoices(i)))
+                    sValues = sValues + (m_oSettings.DEL1 & IIf(arrUseChoices(i) = "", "No Value", arrUseChoices(i)))
                 Next
                 If InStr(sValues, "Correct") <> 0 Then
                     sValues = sValues.Replace("No Value", "Incorrect")
