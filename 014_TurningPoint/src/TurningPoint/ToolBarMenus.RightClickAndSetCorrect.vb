@@ -119,7 +119,6 @@ Partial Public Class ToolBarMenus
     Public Sub SetCorrect2008(ByVal iAnswerNum As Integer)
         Dim arrUseChoices() As String
         Dim iShapeIndex As Integer
-        Dim sTemp As String
         Try
             Dim objSelection As PowerPoint.Selection
             objSelection = PPApp.ActiveWindow.Selection
@@ -157,10 +156,9 @@ Partial Public Class ToolBarMenus
                     End If
 
                     ' Set the array value being changed
-                    sTemp = "Correct"
                     ' An iAnswerNum beyond the array raises, and the outer Catch leaves the tag
                     ' unchanged.
-                    arrUseChoices(iAnswerNum - 1) = sTemp
+                    arrUseChoices(iAnswerNum - 1) = "Correct"
 
                     ' Recreate the value tag
                     Dim sValues As String = ""
@@ -232,8 +230,7 @@ Partial Public Class ToolBarMenus
                 End Try
 
                 ' Set the array value being changed
-                sTemp = "Correct"
-                arrUseChoices(iAnswerNum - 1) = sTemp
+                arrUseChoices(iAnswerNum - 1) = "Correct"
 
                 ' Recreate the value tag
                 Dim sValues As String = ""
