@@ -1504,12 +1504,12 @@ Public Class frmBranchingRules
     ''' </summary>
     Private Function saveData() As Boolean
         Dim iLoop As Integer
-        Dim iDamn As Integer
+        Dim iCondition As Integer
         Dim strTemp As String = ""
         Dim length As Integer
-        Dim iAnands As Integer
+        Dim iSegment As Integer
         Dim validArray() As String
-        Dim rules As Integer
+        Dim iSlideIndex As Integer
         If Not Me.m_acrtCurrent Is Nothing Then
             For iLoop = 0 To Me.m_acrtCurrent.Length - 1
                 ' A one-condition rule gets no trailing ";". The next rule therefore adds the
@@ -1572,8 +1572,8 @@ Public Class frmBranchingRules
                     ' ";". Example: percentage greater than 50 on answer 2, AND count of at least
                     ' 10 on answer 3, is written as "0,2,1,2,50,0,0,;1,3,5,1,10,5,6,R;".
                     length = 0
-                    For iDamn = 0 To Me.m_acrtCurrent(iLoop).iCount - 1
-                        If iDamn = 0 Then
+                    For iCondition = 0 To Me.m_acrtCurrent(iLoop).iCount - 1
+                        If iCondition = 0 Then
                             If strTemp = "" Then
                                 strTemp = strTemp & "0,"
                             ElseIf strTemp.LastIndexOf(";") <> strTemp.Length - 1 Then
@@ -1588,13 +1588,13 @@ Public Class frmBranchingRules
                             ' localized and, a space and a quote. That marks condition 1 as AND
                             ' (1); a localized or marks it as OR (2).
                             validArray = Split(Me.m_acrtCurrent(iLoop).sTemplate, "^")
-                            For iAnands = 0 To iDamn
-                                length = length + validArray(iAnands).Length
+                            For iSegment = 0 To iCondition
+                                length = length + validArray(iSegment).Length
                             Next
 
-                            If validArray(iDamn).EndsWith(ControlModule.DISPLAYTEXT("CtlMod-and") & " """) Then
+                            If validArray(iCondition).EndsWith(ControlModule.DISPLAYTEXT("CtlMod-and") & " """) Then
                                 strTemp = strTemp & "1,"
-                            ElseIf validArray(iDamn).EndsWith(ControlModule.DISPLAYTEXT("Setup-or") & " """) Then
+                            ElseIf validArray(iCondition).EndsWith(ControlModule.DISPLAYTEXT("Setup-or") & " """) Then
                                 strTemp = strTemp & "2,"
                             End If
                         End If
@@ -1603,24 +1603,24 @@ Public Class frmBranchingRules
                         If Me.m_acrtCurrent(iLoop).oRule(Me.m_acrtCurrent(iLoop).iCount - 1).sAnswer.Equals(ControlModule.DISPLAYTEXT("Branch-TotCor")) Then
                             strTemp = strTemp & "0,"
                         Else
-                            strTemp = strTemp & Split(Me.m_acrtCurrent(iLoop).oRule(iDamn).sAnswer, " ")(0) & ","
+                            strTemp = strTemp & Split(Me.m_acrtCurrent(iLoop).oRule(iCondition).sAnswer, " ")(0) & ","
                         End If
-                        If Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = ControlModule.DISPLAYTEXT("Branch-GT") Or Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = "1" Then
+                        If Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = ControlModule.DISPLAYTEXT("Branch-GT") Or Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = "1" Then
                             strTemp = strTemp & "1,"
-                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = ControlModule.DISPLAYTEXT("Branch-LT") Or Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = "2" Then
+                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = ControlModule.DISPLAYTEXT("Branch-LT") Or Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = "2" Then
                             strTemp = strTemp & "2,"
-                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = ControlModule.DISPLAYTEXT("Branch-EQ") Or Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = "3" Then
+                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = ControlModule.DISPLAYTEXT("Branch-EQ") Or Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = "3" Then
                             strTemp = strTemp & "3,"
-                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = ControlModule.DISPLAYTEXT("Branch-NE") Or Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = "4" Then
+                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = ControlModule.DISPLAYTEXT("Branch-NE") Or Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = "4" Then
                             strTemp = strTemp & "4,"
-                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = ControlModule.DISPLAYTEXT("Branch-GE") Or Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = "5" Then
+                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = ControlModule.DISPLAYTEXT("Branch-GE") Or Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = "5" Then
                             strTemp = strTemp & "5,"
-                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = ControlModule.DISPLAYTEXT("Branch-LE") Or Me.m_acrtCurrent(iLoop).oRule(iDamn).sCompOp = "6" Then
+                        ElseIf Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = ControlModule.DISPLAYTEXT("Branch-LE") Or Me.m_acrtCurrent(iLoop).oRule(iCondition).sCompOp = "6" Then
                             strTemp = strTemp & "6,"
                         Else
                             strTemp = strTemp & "0,"
                         End If
-                        Select Case Me.m_acrtCurrent(iLoop).oRule(iDamn).iTemplateID
+                        Select Case Me.m_acrtCurrent(iLoop).oRule(iCondition).iTemplateID
                             Case 0
                                 strTemp = strTemp & "2,"
                             Case 1
@@ -1632,8 +1632,8 @@ Public Class frmBranchingRules
                             Case Else
                                 strTemp = strTemp & "0,"
                         End Select
-                        strTemp = strTemp & Me.m_acrtCurrent(iLoop).oRule(iDamn).iValue & ","
-                        If iDamn < Me.m_acrtCurrent(iLoop).iCount - 1 Then
+                        strTemp = strTemp & Me.m_acrtCurrent(iLoop).oRule(iCondition).iValue & ","
+                        If iCondition < Me.m_acrtCurrent(iLoop).iCount - 1 Then
                             ' Every record of a compound rule except the last carries destinations
                             ' 0,0 and an empty name. The loader relies on that empty name to
                             ' create only one list row per rule.
@@ -1656,8 +1656,8 @@ Public Class frmBranchingRules
             ' When no rules are left, the tag is removed from the slide selected in the combo
             ' instead.
             If cboSlides.SelectedItem IsNot Nothing Then
-                rules = CInt(Split(cboSlides.SelectedItem.ToString, " ")(0))
-                ControlModule.PPApp.ActivePresentation.Slides.Item(rules).Tags.Delete("Branches")
+                iSlideIndex = CInt(Split(cboSlides.SelectedItem.ToString, " ")(0))
+                ControlModule.PPApp.ActivePresentation.Slides.Item(iSlideIndex).Tags.Delete("Branches")
             End If
         End If
         Return True
