@@ -1730,17 +1730,17 @@ Public Class frmBranchingRules
         Me.m_acrtCurrent = New CompoundRuleTemplate(0) {}
         ' The combo entry begins with the slide index, so the first space-delimited token
         ' identifies the source slide.
-        Dim tmp() As String = Split(cboSlides.SelectedItem, " ")
-        Dim tmp2 As PowerPoint.Slide
+        Dim sEntryTokens() As String = Split(cboSlides.SelectedItem, " ")
+        Dim oSlide As PowerPoint.Slide
         Dim counter As Integer
         Dim actual() As String
         Dim arrRules() As String
         Dim start As Integer
-        For Each tmp2 In ControlModule.PPApp.ActivePresentation.Slides
-            If tmp(0) = tmp2.SlideIndex Then
+        For Each oSlide In ControlModule.PPApp.ActivePresentation.Slides
+            If sEntryTokens(0) = oSlide.SlideIndex Then
                 ' Splitting on ";" leaves an empty last element after a compound rule. Empty
                 ' segments are skipped when counting records.
-                arrRules = Split(tmp2.Tags("Branches"), ";")
+                arrRules = Split(oSlide.Tags("Branches"), ";")
                 If arrRules.Length >= 1 And arrRules(0) <> "" Then
                     bAndRule.Enabled = True
                     bOrRule.Enabled = True
@@ -1801,7 +1801,7 @@ Public Class frmBranchingRules
                             ' Source slide, destinations and name are assigned from every record.
                             ' For a compound rule, the last record's values are the ones that
                             ' remain.
-                            Me.m_acrtCurrent(iLoop).iConditionalSlideID = CInt(tmp(0))
+                            Me.m_acrtCurrent(iLoop).iConditionalSlideID = CInt(sEntryTokens(0))
                             Me.m_acrtCurrent(iLoop).iDestSlideID1 = CInt(actual(5))
                             ' A record with no more than six fields gets destination 2 set to 0
                             ' and the default rule name.
