@@ -1183,9 +1183,7 @@ Public Class frmBranchingRules
                     ' getRule result of -1 abandons the edit.
                     If m_llallone.Text.Substring(m_llallone.Links(iindex).Start, m_llallone.Links(iindex).Length) = ControlModule.DISPLAYTEXT("Branch-lblCond") Then
                         m_bNew = True
-                        Dim ires As Integer = -1
-                        ires = getRule(iindex)
-                        If ires = -1 Then
+                        If getRule(iindex) = -1 Then
                             Return
                         End If
                     Else
