@@ -487,7 +487,7 @@ Public Class frmBranching
 
     Private Sub ValidateConditions()
         ''  var declarations
-        Dim DON As Boolean ' logical operator status
+        Dim bPrevBranches As Boolean ' the previous row branches to a slide
         Dim i As Integer ' control variable
         Dim LogicalOp As String ' logical operator text
 
@@ -496,7 +496,7 @@ Public Class frmBranching
         ''  logical operator ('None'), both in the text displayed and in the tag of the item.
         ''
         ''  Then each line is checked in turn.  If the previous line branches to a slide (the last field 
-        ''  of its tag is not zero) the DON flag is set.  A line with an AND coupling that follows such 
+        ''  of its tag is not zero) the bPrevBranches flag is set.  A line with an AND coupling that follows such 
         ''  a line is changed to an OR coupling, again both in the text displayed and in the tag.
         ''@Arguments
         ''  This routine does not contain any arguments.
@@ -516,20 +516,20 @@ Public Class frmBranching
             End If
 
             '   Now set any AND line that follows a branch to a slide as OR
-            DON = False
-            ' A row whose last tag field is not "0" sets DON for the next row. An AND ("1") on that
-            ' next row becomes OR ("2"). For example, "0,1,3,1,5,7" followed by "1,2,3,1,3,0"
+            bPrevBranches = False
+            ' A row whose last tag field is not "0" sets bPrevBranches for the next row. An AND ("1")
+            ' on that next row becomes OR ("2"). For example, "0,1,3,1,5,7" followed by "1,2,3,1,3,0"
             ' turns the second row into "2,2,3,1,3,0".
             For i = 0 To Me.BranchView.Items.Count - 1
                 strTag = Me.BranchView.Items(i).Tag
-                If (DON = True And strTag.Substring(0, 1) = "1") Then
+                If (bPrevBranches = True And strTag.Substring(0, 1) = "1") Then
                     Me.BranchView.Items(i).Text = Me.cboLogical.Items(2)
                     Me.BranchView.Items(i).Tag = "2" + strTag.Substring(1)
                 End If
                 If strTag.Substring(strTag.LastIndexOf(",") + 1) <> "0" Then
-                    DON = True
+                    bPrevBranches = True
                 Else
-                    DON = False
+                    bPrevBranches = False
                 End If
             Next i
         End If
