@@ -13,7 +13,7 @@ Partial Public Class ToolBarMenus
     ''' </summary>
     Public Sub SetIncorrect2008(ByVal iAnswerNum As Integer)
         Try
-            Dim s As PowerPoint.Selection = CType(PPApp, PowerPoint._Application).ActiveWindow.Selection
+            Dim s As PowerPoint.Selection = PPApp.ActiveWindow.Selection
             Dim sChartColors As String
 
             If s.ShapeRange.Item(1).Name.Contains("Picture Choice") = True Then
@@ -22,7 +22,7 @@ Partial Public Class ToolBarMenus
                 Dim iAnswer As Integer = Val(s.ShapeRange.Item(1).Name.Substring(s.ShapeRange.Item(1).Name.LastIndexOf(" ") + 1)) - 1
                 If s.SlideRange.Count = 1 Then 'For Single Slides Only
                     Dim iSlide As Integer = s.SlideRange.SlideIndex
-                    Dim oSlide = CType(CType(PPApp, PowerPoint._Application).ActivePresentation, PowerPoint._Presentation).Slides(iSlide)
+                    Dim oSlide = PPApp.ActivePresentation.Slides(iSlide)
                     Dim asVals() As String = Strings.Split(oSlide.Tags("Values"), m_oSettings.DEL1)
                     Try
                         ' The value list is resized to one entry per answer paragraph, trimming
@@ -84,7 +84,7 @@ Partial Public Class ToolBarMenus
                             m_oCharts.SetCorrectPoints(oChart1, oSlide.Tags("Values"), CType(Val(oSlide.Shapes("TPChart").Tags("ChartType")), Charts.TPChartType), sIndices, 0)
                             ' Version is a string such as "12.0", which Val turns into 12. Refresh
                             ' and DoEvents run only above 11.
-                            If Val(CType(PPApp, PowerPoint._Application).Version) > 11 Then
+                            If Val(PPApp.Version) > 11 Then
                                 oChart1.Refresh()
                                 System.Windows.Forms.Application.DoEvents()
                             End If
@@ -152,7 +152,7 @@ Partial Public Class ToolBarMenus
                             iOldNumAnswers = 0
                         End Try
                         m_oCharts.SetCorrectPoints(oChart1, s.SlideRange.Item(1).Tags("Values"), CType(Val(s.SlideRange.Item(1).Shapes("TPChart").Tags("ChartType")), Charts.TPChartType), sIndices, iOldNumAnswers)
-                        If Val(CType(PPApp, PowerPoint._Application).Version) > 11 Then
+                        If Val(PPApp.Version) > 11 Then
                             oChart1.Refresh()
                             System.Windows.Forms.Application.DoEvents()
                         End If
@@ -174,14 +174,14 @@ Partial Public Class ToolBarMenus
     ''' </summary>
     Public Sub SetNoValue2008(ByVal iAnswerNum As Integer)
         Try
-            Dim s As PowerPoint.Selection = CType(PPApp, PowerPoint._Application).ActiveWindow.Selection
+            Dim s As PowerPoint.Selection = PPApp.ActiveWindow.Selection
             Dim sChartColors As String
 
             If s.ShapeRange.Item(1).Name.Contains("Picture Choice") = True Then
                 Dim iAnswer As Integer = Val(s.ShapeRange.Item(1).Name.Substring(s.ShapeRange.Item(1).Name.LastIndexOf(" ") + 1)) - 1
                 If s.SlideRange.Count = 1 Then 'For Single Slides Only
                     Dim iSlide As Integer = s.SlideRange.SlideIndex
-                    Dim oSlide = CType(CType(PPApp, PowerPoint._Application).ActivePresentation, PowerPoint._Presentation).Slides(iSlide)
+                    Dim oSlide = PPApp.ActivePresentation.Slides(iSlide)
                     Dim asVals() As String = Strings.Split(oSlide.Tags("Values"), m_oSettings.DEL1)
                     Try
                         If UBound(asVals) <> oSlide.Shapes("TPAnswers").TextFrame.TextRange.Paragraphs(-1, -1).Count - 1 Then
@@ -222,7 +222,7 @@ Partial Public Class ToolBarMenus
                                 sIndices = m_oSettings.ChartColorIndices
                             End If
                             m_oCharts.SetCorrectPoints(oChart1, oSlide.Tags("Values"), CType(Val(oSlide.Shapes("TPChart").Tags("ChartType")), Charts.TPChartType), sIndices, 0)
-                            If Val(CType(PPApp, PowerPoint._Application).Version) > 11 Then
+                            If Val(PPApp.Version) > 11 Then
                                 oChart1.Refresh()
                                 System.Windows.Forms.Application.DoEvents()
                             End If
@@ -277,7 +277,7 @@ Partial Public Class ToolBarMenus
                             iOldNumAnswers = 0
                         End Try
                         m_oCharts.SetCorrectPoints(oChart1, s.SlideRange.Item(1).Tags("Values"), CType(Val(s.SlideRange.Item(1).Shapes("TPChart").Tags("ChartType")), Charts.TPChartType), sIndices, iOldNumAnswers)
-                        If Val(CType(PPApp, PowerPoint._Application).Version) > 11 Then
+                        If Val(PPApp.Version) > 11 Then
                             oChart1.Refresh()
                             System.Windows.Forms.Application.DoEvents()
                         End If
