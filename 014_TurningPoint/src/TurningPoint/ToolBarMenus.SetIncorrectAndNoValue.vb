@@ -36,10 +36,9 @@ Partial Public Class ToolBarMenus
                     If UBound(asVals) < iAnswer Then
                         ReDim Preserve asVals(iAnswer)
                     End If
-                    Dim sValue As String = "Incorrect"
                     ' iAnswerNum is 1-based. A number past the end of the array throws, and the
                     ' outer Try drops the whole change without saving anything.
-                    asVals(iAnswerNum - 1) = sValue
+                    asVals(iAnswerNum - 1) = "Incorrect"
                     Dim sVals As String = ""
                     Dim i As Integer
                     For i = 0 To UBound(asVals)
@@ -114,8 +113,7 @@ Partial Public Class ToolBarMenus
                     End If
                 Catch ex As Exception
                 End Try
-                Dim sValue As String = "Incorrect"
-                asVals(iAnswerNum - 1) = sValue
+                asVals(iAnswerNum - 1) = "Incorrect"
                 Dim sVals As String = ""
                 Dim i As Integer
                 For i = 0 To UBound(asVals)
@@ -192,8 +190,7 @@ Partial Public Class ToolBarMenus
                     If UBound(asVals) < iAnswer Then
                         ReDim Preserve asVals(iAnswer)
                     End If
-                    Dim sValue As String = "No Value"
-                    asVals(iAnswerNum - 1) = sValue
+                    asVals(iAnswerNum - 1) = "No Value"
                     Dim sVals As String = ""
                     Dim i As Integer
                     For i = 0 To UBound(asVals)
@@ -243,8 +240,7 @@ Partial Public Class ToolBarMenus
                     End If
                 Catch ex As Exception
                 End Try
-                Dim sValue As String = "No Value"
-                asVals(iAnswerNum - 1) = sValue
+                asVals(iAnswerNum - 1) = "No Value"
                 Dim sVals As String = ""
                 Dim i As Integer
                 For i = 0 To UBound(asVals)
