@@ -322,9 +322,9 @@ Partial Public Class ToolBarMenus
                 Else
                     strCountorPercent = PPApp.ActivePresentation.Slides(intSlideNumber).Tags("DCPercentString")
                 End If
-                ' Chr(11) is PowerPoint's in-paragraph line break. It is removed so the title is
+                ' vbVerticalTab is PowerPoint's in-paragraph line break. It is removed so the title is
                 ' passed as one line.
-                m_oCharts.PopulateDemoCompareChart(PPApp.ActivePresentation.Slides(intSlideNumber).Shapes("TPChart"), PPApp.ActivePresentation.Slides(intSlideNumber).Tags("DCTitle").Replace(Chr(11), ""), strCountorPercent, strType, True)
+                m_oCharts.PopulateDemoCompareChart(PPApp.ActivePresentation.Slides(intSlideNumber).Shapes("TPChart"), PPApp.ActivePresentation.Slides(intSlideNumber).Tags("DCTitle").Replace(vbVerticalTab, ""), strCountorPercent, strType, True)
             Catch ex As Exception
                 If intSlideNumber > 0 Then PPApp.ActivePresentation.Slides(intSlideNumber).Delete()
                 System.Windows.Forms.MessageBox.Show(ex.Message)
@@ -353,8 +353,8 @@ Partial Public Class ToolBarMenus
             Else
                 strCountorPercent = PPApp.ActivePresentation.Slides(intSlideNumber).Tags("CompPercentString")
             End If
-            ' Line breaks (Chr(11)) are removed from the title before it is passed to the chart.
-            m_oCharts.PopulateComparativeLinkChart(PPApp.ActivePresentation.Slides(intSlideNumber).Shapes("TPChart"), PPApp.ActivePresentation.Slides(intSlideNumber).Tags("CLTitle").Replace(Chr(11), ""), strCountorPercent, strType, True)
+            ' Line breaks (vbVerticalTab) are removed from the title before it is passed to the chart.
+            m_oCharts.PopulateComparativeLinkChart(PPApp.ActivePresentation.Slides(intSlideNumber).Shapes("TPChart"), PPApp.ActivePresentation.Slides(intSlideNumber).Tags("CLTitle").Replace(vbVerticalTab, ""), strCountorPercent, strType, True)
         End If
         ofrmCompareSlide = Nothing
     End Sub
