@@ -77,26 +77,26 @@ Partial Public Class ZipParser
                         oShape.TextFrame.TextRange.Replace("<answerbreak>", ControlChars.CrLf)
                     Case "br"
                         ' The range starts at the tag and extends past it, so Replace acts on the
-                        ' first matching break tag at or after startIndex. Chr(11) is a line break
+                        ' first matching break tag at or after startIndex. vbVerticalTab is a line break
                         ' within the same paragraph.
                         tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, endIndex)
                         If Val(PPApp.Version) < 12 Then
                             'XP or lower
                             If Not tmpRange.Find("<br>") Is Nothing Then
-                                tmpRange.Replace("<br>", Chr(11)) 'line break
+                                tmpRange.Replace("<br>", vbVerticalTab) 'line break
                             ElseIf Not tmpRange.Find("<br />") Is Nothing Then
-                                tmpRange.Replace("<br />", Chr(11))
+                                tmpRange.Replace("<br />", vbVerticalTab)
                             ElseIf Not tmpRange.Find("<br/>") Is Nothing Then
-                                tmpRange.Replace("<br/>", Chr(11))
+                                tmpRange.Replace("<br/>", vbVerticalTab)
                             End If
                         Else
                             'Office 2007 up
                             If Not tmpRange.Find("<br>") Is Nothing Then
-                                tmpRange.Replace("<br>", Chr(11)) 'line break
+                                tmpRange.Replace("<br>", vbVerticalTab) 'line break
                             ElseIf Not tmpRange.Find("<br />") Is Nothing Then
-                                tmpRange.Replace("<br />", Chr(11))
+                                tmpRange.Replace("<br />", vbVerticalTab)
                             ElseIf Not tmpRange.Find("<br/>") Is Nothing Then
-                                tmpRange.Replace("<br/>", Chr(11))
+                                tmpRange.Replace("<br/>", vbVerticalTab)
                             End If
                         End If
                         tmpRange = Nothing
@@ -105,7 +105,7 @@ Partial Public Class ZipParser
                         If Val(PPApp.Version) < 12 Then
                             'XP or lower
                             If Not tmpRange.Find("<p>") Is Nothing Then
-                                tmpRange.Replace("<p>", Chr(11))
+                                tmpRange.Replace("<p>", vbVerticalTab)
                             Else
                                 ' IndexOf is 0-based, so the first ">" sits at 1-based position
                                 ' index + 1, and the tag length is index - startIndex + 2. For
@@ -113,16 +113,16 @@ Partial Public Class ZipParser
                                 ' 11. This assumes no ">" appears in the text before this tag.
                                 Dim iIndexFirstClosingP As Integer = oShape.TextFrame.TextRange.Text.IndexOf(">")
                                 Dim sFirstClosingP As String = oShape.TextFrame.TextRange.Characters(startIndex, iIndexFirstClosingP - startIndex + 2).Text
-                                tmpRange.Replace(sFirstClosingP, Chr(11))
+                                tmpRange.Replace(sFirstClosingP, vbVerticalTab)
                             End If
                         Else
                             'Office 2007 Up
                             If Not tmpRange.Find("<p>") Is Nothing Then
-                                tmpRange.Replace("<p>", Chr(11))
+                                tmpRange.Replace("<p>", vbVerticalTab)
                             Else
                                 Dim iIndexFirstClosingP As Integer = oShape.TextFrame.TextRange.Text.IndexOf(">")
                                 Dim sFirstClosingP As String = oShape.TextFrame.TextRange.Characters(startIndex, iIndexFirstClosingP - startIndex + 2).Text
-                                tmpRange.Replace(sFirstClosingP, Chr(11))
+                                tmpRange.Replace(sFirstClosingP, vbVerticalTab)
                             End If
                         End If
                         tmpRange = Nothing
@@ -131,20 +131,20 @@ Partial Public Class ZipParser
                         If Val(PPApp.Version) < 12 Then
                             'XP or lower
                             If Not tmpRange.Find("</p>") Is Nothing Then
-                                tmpRange.Replace("</p>", Chr(11))
+                                tmpRange.Replace("</p>", vbVerticalTab)
                             Else
                                 Dim iIndexFirstClosingP As Integer = oShape.TextFrame.TextRange.Text.IndexOf(">")
                                 Dim sFirstClosingP As String = oShape.TextFrame.TextRange.Characters(startIndex, iIndexFirstClosingP - startIndex + 2).Text
-                                tmpRange.Replace(sFirstClosingP, Chr(11))
+                                tmpRange.Replace(sFirstClosingP, vbVerticalTab)
                             End If
                         Else
                             'Office 2007 up
                             If Not tmpRange.Find("</p>") Is Nothing Then
-                                tmpRange.Replace("</p>", Chr(11))
+                                tmpRange.Replace("</p>", vbVerticalTab)
                             Else
                                 Dim iIndexFirstClosingP As Integer = oShape.TextFrame.TextRange.Text.IndexOf(">")
                                 Dim sFirstClosingP As String = oShape.TextFrame.TextRange.Characters(startIndex, iIndexFirstClosingP - startIndex + 2).Text
-                                tmpRange.Replace(sFirstClosingP, Chr(11))
+                                tmpRange.Replace(sFirstClosingP, vbVerticalTab)
                             End If
                         End If
                         tmpRange = Nothing
@@ -582,14 +582,14 @@ Partial Public Class ZipParser
                         tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, endIndex + 1 - startIndex) 'get the text between the open and closed tags 
                         If Not tmpRange Is Nothing Then
                             ' A list start or end is set off by two line breaks.
-                            tmpRange.Replace(tmpRange.Text, Chr(11) & Chr(11))     'add vertical tabs
+                            tmpRange.Replace(tmpRange.Text, vbVerticalTab & vbVerticalTab)     'add vertical tabs
                         End If
                         tmpRange = Nothing
                     Case "li", "/li"
                         tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, endIndex + 1 - startIndex) 'get the text between the open and closed tags 
                         If Not tmpRange Is Nothing Then
                             ' Each list item starts on a new line, indented by a tab.
-                            tmpRange.Replace(tmpRange.Text, Chr(11) & Chr(9)) 'line break and tab to indicate new line
+                            tmpRange.Replace(tmpRange.Text, vbVerticalTab & vbTab) 'line break and tab to indicate new line
                         End If
                         tmpRange = Nothing
                     Case "font", "/font"
