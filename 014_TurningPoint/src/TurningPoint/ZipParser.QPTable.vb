@@ -141,9 +141,9 @@ Partial Public Class ZipParser
                     sTableString = sTableString.Remove(0, i)
                     i = 0
                     m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Font.Size = 10
-                    ' Chr(11) is the line break PowerPoint uses inside a paragraph. It is stripped
+                    ' vbVerticalTab is the line break PowerPoint uses inside a paragraph. It is stripped
                     ' so a data cell holds one line.
-                    m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Text = m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Text.ToString.Replace(Chr(11), "")
+                    m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Text = m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Text.ToString.Replace(vbVerticalTab, "")
 
                     Me.ReplaceHTMLTags(m_oCurrentTable.Cell(m_iRow, m_iCol).Shape, False)
                 ' Unknown tags and plain text are left in place, and scanning jumps to the next
