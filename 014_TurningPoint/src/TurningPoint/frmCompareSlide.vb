@@ -51,8 +51,8 @@ Public Class frmCompareSlide
                             ' become spaces so each item stays on one line. A slide with no
                             ' TPQuestion shape throws before either Add runs, so it is left out of
                             ' both lists.
-                            cboSlides.Items.Add(oSlide.SlideIndex & "  " & oSlide.Shapes("TPQuestion").TextFrame.TextRange.Text.Replace(Chr(11), " ").Replace(Chr(9), " "))
-                            cboLinkSlides.Items.Add(oSlide.SlideIndex & "  " & oSlide.Shapes("TPQuestion").TextFrame.TextRange.Text.Replace(Chr(11), " ").Replace(Chr(9), " "))
+                            cboSlides.Items.Add(oSlide.SlideIndex & "  " & oSlide.Shapes("TPQuestion").TextFrame.TextRange.Text.Replace(vbVerticalTab, " ").Replace(vbTab, " "))
+                            cboLinkSlides.Items.Add(oSlide.SlideIndex & "  " & oSlide.Shapes("TPQuestion").TextFrame.TextRange.Text.Replace(vbVerticalTab, " ").Replace(vbTab, " "))
                             oGUID.Add(oSlide.Tags("SlideGUID"))
                             oSlideID.Add(oSlide.SlideIndex)
                         Catch ex As Exception
