@@ -336,10 +336,10 @@ Partial Public Class frmPartMonitor
 
         If Not (oTextNode Is Nothing) Then
 
-            ' Vertical tab (Chr(11)) and tab become spaces so the question stays on one line in
+            ' Vertical tab (vbVerticalTab) and tab become spaces so the question stays on one line in
             ' the list.
             oListItem = QuesView.Items.Add(QuestionNodes.Count & ") " & _
-                                   oTextNode.InnerText.Replace(Chr(11), " ").Replace(vbTab, " "))
+                                   oTextNode.InnerText.Replace(vbVerticalTab, " ").Replace(vbTab, " "))
 
             iResponseCount = 0
             dTotalVal = 0
@@ -418,13 +418,13 @@ Partial Public Class frmPartMonitor
                 ' These types need both text and alias children, since InnerText is read from each
                 ' without a check.
                 oResponse = New Data.QuestionInfo(sQuesType, sPriorityRanking, _
-                                                  CType(Node, System.Xml.XmlElement).SelectSingleNode("text").InnerText.Replace(Chr(11), " ").Replace(vbTab, " "), _
-                                                  CType(Node, System.Xml.XmlElement).SelectSingleNode("alias").InnerText.Replace(Chr(11), " ").Replace(vbTab, " "), _
+                                                  CType(Node, System.Xml.XmlElement).SelectSingleNode("text").InnerText.Replace(vbVerticalTab, " ").Replace(vbTab, " "), _
+                                                  CType(Node, System.Xml.XmlElement).SelectSingleNode("alias").InnerText.Replace(vbVerticalTab, " ").Replace(vbTab, " "), _
                                                   dCorrectValue, dIncorrectValue, bDemo, bTeam, bSpeed, bZeroBased, iResponseStartTime, _
                                                   iResponseEndTime, bCorrect)
 
             Else
-                oResponse = New Data.QuestionInfo(sQuesType, oTextNode.InnerText.Replace(Chr(11), " ").Replace(vbTab, " "))
+                oResponse = New Data.QuestionInfo(sQuesType, oTextNode.InnerText.Replace(vbVerticalTab, " ").Replace(vbTab, " "))
             End If
 
 
@@ -1265,7 +1265,7 @@ Partial Public Class frmPartMonitor
                                                         bInCorrectAnswered = True
                                                     End If
                                                 End If
-                                                sPartIndResp &= .AnswersTextList(.AnswersList.IndexOf(CInt(sSingleChar))).Replace(Chr(11), _
+                                                sPartIndResp &= .AnswersTextList(.AnswersList.IndexOf(CInt(sSingleChar))).Replace(vbVerticalTab, _
                                                                        " ").Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ") & ", "
 
                                             Next iTempI
@@ -1346,7 +1346,7 @@ Partial Public Class frmPartMonitor
                         If (IsNumeric(sPartIndResp) AndAlso m_oData.m_oSessionData.m_oQuestionData(iSessionCount).Type = "Q") OrElse _
                             (m_oData.m_oSessionData.m_oQuestionData(iSessionCount).Type = "W" AndAlso sPartIndResp <> "-") Then
                             sPartIndResp = m_oData.m_oSessionData.m_oQuestionData(iSessionCount) _
-                            .AnswersTextList(m_oData.m_oSessionData.m_oQuestionData(iSessionCount).AnswersList.IndexOf(CInt(sPartIndResp))).Replace(Chr(11), _
+                            .AnswersTextList(m_oData.m_oSessionData.m_oQuestionData(iSessionCount).AnswersList.IndexOf(CInt(sPartIndResp))).Replace(vbVerticalTab, _
                                                        " ").Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ")
                         End If
 
