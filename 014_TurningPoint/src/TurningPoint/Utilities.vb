@@ -416,23 +416,23 @@ Module Utilities
                             sGraph = CType(Pres.Slides(iSldPos).Shapes(iShpCnt).OLEFormat.Object, MSGRAPH.Chart)
                             Select Case sGraph.ChartType
                                 Case MSGRAPH.XlChartType.xl3DPieExploded
-                                    vCType = 2
+                                    vCType = Charts.TPChartType.DisPie
                                 Case MSGRAPH.XlChartType.xlDoughnut
-                                    vCType = 9
+                                    vCType = Charts.TPChartType.Doughnut
                                 Case MSGRAPH.XlChartType.xlBarClustered
-                                    vCType = 3
+                                    vCType = Charts.TPChartType.Horizontal
                                 Case MSGRAPH.XlChartType.xlLine
-                                    vCType = 8
+                                    vCType = Charts.TPChartType.MMLine
                                 Case MSGRAPH.XlChartType.xlCylinderBarClustered
-                                    vCType = 4
+                                    vCType = Charts.TPChartType.Offset
                                 Case MSGRAPH.XlChartType.xl3DPie
-                                    vCType = 1
+                                    vCType = Charts.TPChartType.Pie
                                 Case MSGRAPH.XlChartType.xlBubble3DEffect
-                                    vCType = 22
+                                    vCType = Charts.TPChartType.RnkBubble
                                 Case MSGRAPH.XlChartType.xl3DColumn
-                                    vCType = 21
+                                    vCType = Charts.TPChartType.RnkXOnly
                                 Case MSGRAPH.XlChartType.xlCylinderColClustered
-                                    vCType = 0
+                                    vCType = Charts.TPChartType.Vertical
                             End Select
                             ' Val reads the leading number of the version string, so "12.0" passes
                             ' and "11.0" does not.
