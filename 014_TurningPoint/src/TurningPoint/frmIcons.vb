@@ -91,7 +91,7 @@ Public Class frmIcons
                 Next
             Next
             ' This replaces whatever the user had on the clipboard.
-            System.Windows.Forms.Clipboard.SetDataObject(CType(IconBitmap, System.Object))
+            System.Windows.Forms.Clipboard.SetDataObject(IconBitmap)
             button.PasteFace()
         End If
 
