@@ -98,7 +98,7 @@ Public Class frmDelete
         End If
 
         lstFiles.EndUpdate()
-        CType(PPApp, _Application).Activate()
+        PPApp.Activate()
     End Sub
 
     Private Sub frmDelete_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
