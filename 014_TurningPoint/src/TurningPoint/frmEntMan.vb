@@ -32,7 +32,7 @@ Namespace TurningPoint
       'Add any initialization after the InitializeComponent() call
       SetFormText()
       Try
-        ControlModule.FormatFormButtons(CType(Me, Form))
+        ControlModule.FormatFormButtons(Me)
       Catch ex As Exception
       End Try
 
