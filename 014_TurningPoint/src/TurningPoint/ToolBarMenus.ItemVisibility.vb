@@ -26,29 +26,29 @@ Partial Public Class ToolBarMenus
                 ' Captions are refreshed only when showing. Hiding leaves the last captions in
                 ' place.
                 If value AndAlso Not ControlModule.m_oCurrentSlide Is Nothing Then
-                    Dim c As Double = CDbl("100")
-                    Dim d As Double = CDbl("0")
+                    Dim dCorPoints As Double = CDbl("100")
+                    Dim dIncorPoints As Double = CDbl("0")
                     If Not ControlModule.m_oCurrentSlide Is Nothing Then
                         ' If a tag does not parse as a number, its default above is kept and
                         ' the captions are still updated.
                         Try
-                            c = CDbl(ControlModule.m_oCurrentSlide.Tags("CorrectPointValue"))
+                            dCorPoints = CDbl(ControlModule.m_oCurrentSlide.Tags("CorrectPointValue"))
                         Catch exC As Exception
                         End Try
                         Try
-                            d = CDbl(ControlModule.m_oCurrentSlide.Tags("IncorrectPointValue"))
+                            dIncorPoints = CDbl(ControlModule.m_oCurrentSlide.Tags("IncorrectPointValue"))
                         Catch exD As Exception
                         End Try
                     End If
                     ' The point value is appended in parentheses, so a tag of "10" gives the
                     ' display text followed by " (10)". The Double is converted with the current
                     ' culture, so a fractional value may show a comma.
-                    btnSetDefCorVal1.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultCor") & " (" & c & ")"
-                    btnSetDefCorVal2.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultCor") & " (" & c & ")"
-                    btnSetDefCorVal3.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultCor") & " (" & c & ")"
-                    btnSetDefICorVal1.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultIncor") & " (" & d & ")"
-                    btnSetDefICorVal2.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultIncor") & " (" & d & ")"
-                    btnSetDefICorVal3.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultIncor") & " (" & d & ")"
+                    btnSetDefCorVal1.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultCor") & " (" & dCorPoints & ")"
+                    btnSetDefCorVal2.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultCor") & " (" & dCorPoints & ")"
+                    btnSetDefCorVal3.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultCor") & " (" & dCorPoints & ")"
+                    btnSetDefICorVal1.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultIncor") & " (" & dIncorPoints & ")"
+                    btnSetDefICorVal2.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultIncor") & " (" & dIncorPoints & ")"
+                    btnSetDefICorVal3.Caption = ControlModule.DISPLAYTEXT("TBar-SetDefaultIncor") & " (" & dIncorPoints & ")"
                 End If
             Catch e As Exception
             End Try
