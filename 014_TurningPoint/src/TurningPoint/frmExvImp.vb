@@ -245,7 +245,7 @@ Public Class frmExvImp
             Next
         Next
 
-        Dim tot2 As Integer = 0
+        Dim totAvailable As Integer = 0
         i = 0
         Do While i <= 11
             If arrayTypes(i).amount > 0 Then
@@ -259,7 +259,7 @@ Public Class frmExvImp
                 ' Desired starts at 0, so the total of 0 in txtUseTot matches the grid.
                 Grid(2, numRows - 1).Value = 0
 
-                tot2 = tot2 + arrayTypes(i).amount
+                totAvailable = totAvailable + arrayTypes(i).amount
             End If
             i = i + 1
         Loop
@@ -270,7 +270,7 @@ Public Class frmExvImp
             txtUseTot.Left = 215
         End If
 
-        txtAvail.Text = tot2
+        txtAvail.Text = totAvailable
 
         ' Lines Panel2 up under the Available column so the available total sits below that
         ' column.
