@@ -210,8 +210,8 @@ Public Class frmExvImp
                 evImporter.SaveFile(APPDATA & "\exImportPrep.xml", EVENGINE2Lib.FileFormat.ev16XML)
 
                 'do first parse to get the tot number of usable questions
-                Dim x As New frmProgress
-                oExParser = New ExParse(x)
+                Dim oProgress As New frmProgress
+                oExParser = New ExParse(oProgress)
                 oExParser.FirstHalf(APPDATA & "\exImportPrep.xml")
 
                 FillGrid()
