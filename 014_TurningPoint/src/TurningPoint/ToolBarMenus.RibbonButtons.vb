@@ -387,7 +387,7 @@ Partial Public Class ToolBarMenus
     ''' user answers No, or after a successful SaveAs.
     ''' </summary>
     Public Function SaveCurrentPresentation() As Boolean
-        Dim bClosePresseed As Boolean = False
+        Dim bProceed As Boolean = False
         If Not PPApp.Presentations.Count() <= 0 Then
 
 
@@ -396,55 +396,55 @@ Partial Public Class ToolBarMenus
 
                 Dim dlgres As DialogResult = TPMessageBox(DISPLAYTEXT("TBar-ContSessionPresNotSaved-1") & vbCrLf & DISPLAYTEXT("TBar-ContSessionPresNotSaved-2"), "TurningPoint", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                 If dlgres = Windows.Forms.DialogResult.Cancel Then
-                    bClosePresseed = False
+                    bProceed = False
                 ElseIf dlgres = Windows.Forms.DialogResult.Yes Then
-                    Dim x As SaveFileDialog = New SaveFileDialog()
+                    Dim oSaveDialog As SaveFileDialog = New SaveFileDialog()
                     Dim extension As String = ".ppt"
                     If Val(PPApp.Version) > 11 Then
                         extension = ".pptx"
                     End If
-                    x.Filter = "(*" & extension & ")|*" & extension
+                    oSaveDialog.Filter = "(*" & extension & ")|*" & extension
 
                     If PPApp.ActivePresentation.FullName <> "" Then
                         ' The last 4 characters are compared for ".ppt" and the last 5 for
                         ' ".pptx". For example, on version 12 "Presentation1" becomes
                         ' "Presentation1.pptx", while "Deck.pptx" is kept as it is.
                         If Not (PPApp.ActivePresentation.FullName.Substring(PPApp.ActivePresentation.FullName.Length - 4) = extension) And Not (PPApp.ActivePresentation.FullName.Substring(PPApp.ActivePresentation.FullName.Length - 5) = extension) Then
-                            x.FileName = PPApp.ActivePresentation.FullName & extension
+                            oSaveDialog.FileName = PPApp.ActivePresentation.FullName & extension
                         Else
-                            x.FileName = PPApp.ActivePresentation.FullName
+                            oSaveDialog.FileName = PPApp.ActivePresentation.FullName
 
 
                         End If
 
                     Else
-                        x.FileName = "Presentation" & extension
+                        oSaveDialog.FileName = "Presentation" & extension
 
                     End If
 
-                    x.InitialDirectory = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal)
-                    Dim dlgDialogResult As DialogResult = x.ShowDialog
+                    oSaveDialog.InitialDirectory = Environment.GetFolderPath(System.Environment.SpecialFolder.Personal)
+                    Dim dlgDialogResult As DialogResult = oSaveDialog.ShowDialog
 
                     If dlgDialogResult = Windows.Forms.DialogResult.Cancel Then
-                        bClosePresseed = False
+                        bProceed = False
 
                     Else
-                        PPApp.ActivePresentation.SaveAs(x.FileName, PpSaveAsFileType.ppSaveAsDefault, MsoTriState.msoTriStateMixed)
-                        bClosePresseed = True
+                        PPApp.ActivePresentation.SaveAs(oSaveDialog.FileName, PpSaveAsFileType.ppSaveAsDefault, MsoTriState.msoTriStateMixed)
+                        bProceed = True
                     End If
 
                 Else
-                    bClosePresseed = True
+                    bProceed = True
                 End If
 
             Else
-                bClosePresseed = True
+                bProceed = True
             End If
 
         Else
-            bClosePresseed = True
+            bProceed = True
         End If
-        Return bClosePresseed
+        Return bProceed
     End Function
 
     Private Sub btnMean_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
