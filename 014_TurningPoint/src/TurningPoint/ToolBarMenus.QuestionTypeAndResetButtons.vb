@@ -16,45 +16,45 @@ Partial Public Class ToolBarMenus
     ''' their answer count from the button, and the rest pass 2.
     ''' </summary>
     Sub btnDoughnut_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(16 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.StdDoughnut, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Private Sub btnGeneric_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
         ' The answer count comes from the button's DescriptionText through Val, so "5" gives 5,
         ' and text with no leading digits gives 0.
-        m_oSlides.InsertNewSlide(4 + 1, Val(Ctrl.DescriptionText), False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.GenSlide, Val(Ctrl.DescriptionText), False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Private Sub btnLikert_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(11 + 1, Val(Ctrl.DescriptionText), False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Likert, Val(Ctrl.DescriptionText), False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnYN_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(8 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.YesNo, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnYNA_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(9 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.YesAbstainNo, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnTF_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(10 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.TrueFalse, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnLogIn_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(12 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.vPadLogIn, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnKPChannel_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(23 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.RespCardChannel, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Private Sub btnKPMatching_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(24 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.RespCardMatching, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnEssay_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(14 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.Essay, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnFillInBlank_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(13 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.FillInBlank, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnM2M_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(15 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.M2M, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     Sub btnPartBoard_Click(ByVal Ctrl As CommandBarButton, ByRef CancelDefault As Boolean)
-        m_oSlides.InsertNewSlide(7 + 1, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
+        m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2, False, "", "", 0, Nothing, False, True, Nothing, 0, False, False, Nothing)
     End Sub
     ''' <summary>
     ''' This only drops this class's references to the toolbar controls and does not delete them
