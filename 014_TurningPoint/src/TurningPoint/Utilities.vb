@@ -93,7 +93,7 @@ Module Utilities
                             CurSlide.Tags.Add("SlideType", "Q")
                             CurSlide.Tags.Add("SpeedScoring", "True")
                         Case "vPad"
-                            m_oSlides.InsertNewSlide(13, 2)
+                            m_oSlides.InsertNewSlide(Slides.TPSlideType.vPadLogIn, 2)
                             ' The added slide is expected at iSlideCnt + 1. Once the old slide is
                             ' deleted, the new one moves to index iSlideCnt, so every later
                             ' NewPres.Slides(iSlideCnt) lookup in this pass reads the replacement.
@@ -104,13 +104,13 @@ Module Utilities
                             CurSlide.Tags.Add("SlideType", "Q")
                             CurSlide.Tags.Add("TeamAssign", "True")
                         Case "TB"
-                            m_oSlides.InsertNewSlide(7, 2)
+                            m_oSlides.InsertNewSlide(Slides.TPSlideType.TeamBoard, 2)
                             CurSlide = NewPres.Slides(iSlideCnt + 1)
                             NewPres.Slides(iSlideCnt).Delete()
                             CurSlide.Tags.Add("TeamsinLeaderboard", NewPres.Tags("TotalTeams"))
                             CurSlide.Tags.Add("AccumulatePoints", NewPres.Tags("AccumulateTP"))
                         Case "PB"
-                            m_oSlides.InsertNewSlide(8, 2)
+                            m_oSlides.InsertNewSlide(Slides.TPSlideType.PartBoard, 2)
                             CurSlide = NewPres.Slides(iSlideCnt + 1)
                             NewPres.Slides(iSlideCnt).Delete()
                             CurSlide.Tags.Add("PartsinLeaderboard", NewPres.Tags("LBParticipants"))
