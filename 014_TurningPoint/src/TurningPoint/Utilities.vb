@@ -19,7 +19,7 @@ Module Utilities
         m_bWSCExit = True
         Dim iSlideCnt As Integer
 
-        Dim ChartSlide, NewChart As PPT.Shape
+        Dim oShape, NewChart As PPT.Shape
         Dim CurSlide As PPT.Slide
         Dim arrTags(6) As String
         Dim sSlideGUID As String
@@ -130,49 +130,49 @@ Module Utilities
                         ' skips the whole block, so slides without a countdown are left unchanged.
                         ' The string Style tag is compared as a number, so an empty tag also
                         ' throws and skips the block.
-                        ChartSlide = CurSlide.Shapes("CountdownNew")
-                        Select Case ChartSlide.Tags("Style")
+                        oShape = CurSlide.Shapes("CountdownNew")
+                        Select Case oShape.Tags("Style")
                             Case 0
-                                ChartSlide.Tags.Add("CDType", "Style_BallDrop")
+                                oShape.Tags.Add("CDType", "Style_BallDrop")
                             Case 1
-                                ChartSlide.Tags.Add("CDType", "Style_Letter")
+                                oShape.Tags.Add("CDType", "Style_Letter")
                             Case 2
-                                ChartSlide.Tags.Add("CDType", "Style_Clock")
+                                oShape.Tags.Add("CDType", "Style_Clock")
                             Case 3
-                                ChartSlide.Tags.Add("CDType", "Style_Timer")
+                                oShape.Tags.Add("CDType", "Style_Timer")
                             Case 4
                                 ' Styles 4 and 5 get a rebuilt countdown instead of a CDType tag.
                                 m_oResponseReminders.AddTranslatedCountdown(CurSlide, 4)
                             Case 5
                                 m_oResponseReminders.AddTranslatedCountdown(CurSlide, 5)
                             Case 6
-                                ChartSlide.Tags.Add("CDType", "Style_Sunset")
+                                oShape.Tags.Add("CDType", "Style_Sunset")
                             Case 7
-                                ChartSlide.Tags.Add("CDType", "Style_NoVote")
-                                ChartSlide.Tags.Delete("CDTimeLeft")
+                                oShape.Tags.Add("CDType", "Style_NoVote")
+                                oShape.Tags.Delete("CDTimeLeft")
                         End Select
                         ' Val gives 0 for a missing or non-numeric CountdownSeconds, so the time
                         ' limit becomes 0.
-                        ChartSlide.Tags.Add("CDTimeLimit", Val(CurSlide.Tags("CountdownSeconds")))
+                        oShape.Tags.Add("CDTimeLimit", Val(CurSlide.Tags("CountdownSeconds")))
                     Catch ex As Exception
                     End Try
                     'Convert rsptcounter Style values
                     Try
-                        ChartSlide = CurSlide.Shapes("ResponseCounter")
-                        Select Case ChartSlide.Tags("Style")
+                        oShape = CurSlide.Shapes("ResponseCounter")
+                        Select Case oShape.Tags("Style")
                             Case 0 'ResponseReminders.RespCounterStyle.style_FlagPole
-                                ChartSlide.Tags.Add("RCType", "Style_FlagPole")
+                                oShape.Tags.Add("RCType", "Style_FlagPole")
                             Case 1 'ResponseReminders.RespCounterStyle.style_Meter
-                                ChartSlide.Tags.Add("RCType", "Style_Meter")
+                                oShape.Tags.Add("RCType", "Style_Meter")
                             Case 2 'ResponseReminders.RespCounterStyle.style_Bubble
                                 ' The bubble counter is rebuilt rather than retagged, and the old
                                 ' shape is removed before the new one is added.
-                                ChartSlide.Delete()
+                                oShape.Delete()
                                 m_oResponseReminders.AddResponseCounter(CurSlide, ResponseReminders.RespCounterStyle.Style_Bubble)
                             Case 3 'ResponseReminders.RespCounterStyle.Style_Gauge
-                                ChartSlide.Tags.Add("RCType", "Style_Gauge")
+                                oShape.Tags.Add("RCType", "Style_Gauge")
                             Case 4 'ResponseReminders.RespCounterStyle.Style_Liquid
-                                ChartSlide.Tags.Add("RCType", "Style_Liquid")
+                                oShape.Tags.Add("RCType", "Style_Liquid")
                         End Select
                     Catch ex As Exception
                     End Try
@@ -180,10 +180,10 @@ Module Utilities
                     'Convert Bullet List Objects to store Text Length Values
                     If CurSlide.Tags("SlideType") = "Q" Then
                         Try
-                            ChartSlide = CurSlide.Shapes("TPAnswers")
-                            ChartSlide.Tags.Add("TextLength", ChartSlide.TextFrame.TextRange.Text.Length.ToString)
-                            ChartSlide.Tags.Add("FontSize", ChartSlide.TextFrame.TextRange.Font.Size.ToString)
-                            ChartSlide.Tags.Add("BulletType", ChartSlide.TextFrame.TextRange.ParagraphFormat.Bullet.Style.ToString)
+                            oShape = CurSlide.Shapes("TPAnswers")
+                            oShape.Tags.Add("TextLength", oShape.TextFrame.TextRange.Text.Length.ToString)
+                            oShape.Tags.Add("FontSize", oShape.TextFrame.TextRange.Font.Size.ToString)
+                            oShape.Tags.Add("BulletType", oShape.TextFrame.TextRange.ParagraphFormat.Bullet.Style.ToString)
                         Catch ex As Exception
                             'Do nothing
                         End Try
@@ -191,25 +191,25 @@ Module Utilities
                     End If
                     'convert chart type tags
                     Try
-                        ChartSlide = CurSlide.Shapes("TPChart")
+                        oShape = CurSlide.Shapes("TPChart")
                         ' Chart names become numeric codes stored on the TPChart shape. These
                         ' codes match the ones UpdateShapeTags2008 derives from the Graph chart
                         ' type. An unlisted name writes no code, but the slide's ChartType tag is
                         ' still deleted.
                         Select Case CurSlide.Tags("ChartType")
                             Case "Horizontal"
-                                ChartSlide.Tags.Add("ChartType", "3")
+                                oShape.Tags.Add("ChartType", "3")
                             Case "Vertical"
-                                ChartSlide.Tags.Add("ChartType", "0")
+                                oShape.Tags.Add("ChartType", "0")
                             Case "OffSet"
-                                ChartSlide.Tags.Add("ChartType", "4")
+                                oShape.Tags.Add("ChartType", "4")
                             Case "3DPie"
-                                ChartSlide.Tags.Add("ChartType", "1")
+                                oShape.Tags.Add("ChartType", "1")
                             Case "DisPie"
-                                ChartSlide.Tags.Add("ChartType", "2")
+                                oShape.Tags.Add("ChartType", "2")
                         End Select
                         CurSlide.Tags.Delete("ChartType")
-                        ChartSlide.Tags.Delete("TemplateChart")
+                        oShape.Tags.Delete("TemplateChart")
                     Catch ex As Exception
                         'Do nothing
                     End Try
