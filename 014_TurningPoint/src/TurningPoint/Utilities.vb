@@ -472,21 +472,21 @@ Module Utilities
     ''' aliases, and refreshes the chart when the answers changed.
     ''' </summary>
     Public Sub ConvertMacPresentation(ByRef oPres As PPT.Presentation)
-        Dim bFirstLine As Boolean = False
+        Dim bAliasesUpdated As Boolean = False
         Dim CurSlide As PPT.Slide
 
         For Each CurSlide In oPres.Slides()
             If CurSlide.Tags("SlideGUID") <> "" Then
 
-                bFirstLine = False
+                bAliasesUpdated = False
                 If Not (GetShape(CurSlide, "TPAnswers") Is Nothing) Then
                     If CurSlide.Shapes("TPAnswers").Tags("AnswerText") <> CurSlide.Shapes("TPAnswers").TextFrame.TextRange.Text Then
                         UpdateAliases(CurSlide)
                         CheckForChartUpdate(CurSlide, True)
-                        bFirstLine = True
+                        bAliasesUpdated = True
                     End If
                 End If
-                If GetShape(CurSlide, "TPQuestion") Is Nothing = False And Not bFirstLine Then
+                If GetShape(CurSlide, "TPQuestion") Is Nothing = False And Not bAliasesUpdated Then
                     If CurSlide.Tags("QuestionAlias") <> CurSlide.Shapes("TPQuestion").TextFrame.TextRange.Text Then
                         UpdateAliases(CurSlide)
                     End If
