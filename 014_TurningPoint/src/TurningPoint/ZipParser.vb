@@ -245,15 +245,15 @@ Partial Public Class ZipParser
                 ' The master file counts as present only if ExtractPath plus m_sFilename exists.
                 ' Its parser type picks the Respondus or D2L flags, and any other type clears
                 ' both.
-                Dim rpp As ParserFileType = GetMasterFile()
+                Dim eFileType As ParserFileType = GetMasterFile()
                 If System.IO.File.Exists(ExtractPath & "\" & m_sFilename) Then
                     bMaster = True
                 End If
                 If bMaster Then
-                    If rpp = ParserFileType.RespondusFile Then
+                    If eFileType = ParserFileType.RespondusFile Then
                         bRespondus = True
                         bD2L = False
-                    ElseIf rpp = ParserFileType.D2LFile Then
+                    ElseIf eFileType = ParserFileType.D2LFile Then
                         bD2L = True
                         bRespondus = False
                     Else
