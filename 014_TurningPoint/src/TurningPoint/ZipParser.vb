@@ -359,8 +359,8 @@ Partial Public Class ZipParser
                                 ' "</span>".
                                 Dim istart As Integer = tslide.QuesText.IndexOf("<span")
                                 Dim iend As Integer = tslide.QuesText.IndexOf(">", istart)
-                                Dim istr As Integer = iend - istart + 1
-                                tslide.QuesText = tslide.QuesText.Remove(istart, istr)
+                                Dim iTagLength As Integer = iend - istart + 1
+                                tslide.QuesText = tslide.QuesText.Remove(istart, iTagLength)
                                 istart = tslide.QuesText.IndexOf("</span>")
                                 If istart >= 0 Then tslide.QuesText = tslide.QuesText.Remove(istart, 7)
                             End If
@@ -369,8 +369,8 @@ Partial Public Class ZipParser
                                     If tslide.AnsText.Item(i).Contains("<span") Then
                                         Dim istart As Integer = tslide.AnsText.Item(i).IndexOf("<span")
                                         Dim iend As Integer = tslide.AnsText.Item(i).IndexOf(">", istart)
-                                        Dim istr As Integer = iend - istart + 1
-                                        tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, istr)
+                                        Dim iTagLength As Integer = iend - istart + 1
+                                        tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, iTagLength)
                                         istart = tslide.AnsText.Item(i).IndexOf("</span>")
                                         If istart >= 0 Then tslide.AnsText.Item(i) = tslide.AnsText.Item(i).Remove(istart, 7)
                                     ElseIf tslide.AnsText.Item(i).contains("</span>") Then
