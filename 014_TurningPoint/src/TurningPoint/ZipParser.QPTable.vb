@@ -34,12 +34,12 @@ Partial Public Class ZipParser
         Dim bInTag As Boolean
         Dim iEmptySpaceIndex As Integer
         Dim bDone As Boolean
-        Dim ic As Integer
+        Dim iTableCount As Integer
 
         iStart = -1
         iEnd = -1
         sTableString = ""
-        ic = 0
+        iTableCount = 0
         ' If a second closing tag is found, the cut goes up to it, so a table nested inside
         ' another is kept whole. The 8 added to the index is the length of "</table>", which keeps
         ' the closing tag in the string.
@@ -82,7 +82,7 @@ Partial Public Class ZipParser
                 Case "table"
                     sTableString = sTableString.Remove(i, iStart - i + 1)
                     bInTag = False
-                    ic = ic + 1
+                    iTableCount = iTableCount + 1
 
                 Case "/table"
                     sTableString = sTableString.Remove(i, iStart - i + 1)
@@ -156,7 +156,7 @@ Partial Public Class ZipParser
         End While
 
         'code to delete extra fields in tables generated
-        If ic > 1 Then
+        If iTableCount > 1 Then
             m_oCurrentTable.Columns(m_oCurrentTable.Columns.Count).Delete()
 
             While m_oCurrentTable.Cell(1, 1).Shape.TextFrame.TextRange.Text = ""
