@@ -50,7 +50,7 @@ Partial Public Class ZipParser
         Dim dblValue As Double
         Dim strVal As String
         Dim myCount As Integer
-        Dim cc As Graph.Chart
+        Dim oChart As Graph.Chart
         Dim chartColor As String
         Dim AnsBlank As String
         Dim PromptCount As Integer
@@ -814,8 +814,8 @@ Partial Public Class ZipParser
             End If
 
             'Adjust bullets or numbers
-            cc = tpSld.Shapes.Item("TPChart").OLEFormat.Object
-            m_oCharts.SetBullets(tpSld, cc, tpSld.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs.Count, False, False)
+            oChart = tpSld.Shapes.Item("TPChart").OLEFormat.Object
+            m_oCharts.SetBullets(tpSld, oChart, tpSld.Shapes.Item("TPAnswers").TextFrame.TextRange.Paragraphs.Count, False, False)
             ' A colour list stored on the slide takes precedence over the global setting.
             If (tpSld.Tags("ChartColorIndices") <> "") Then
                 chartColor = tpSld.Tags("ChartColorIndices")
@@ -825,15 +825,15 @@ Partial Public Class ZipParser
 
             'If colors are user defined make sure 
             If m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.UserDefined Then
-                m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
+                m_oCharts.SetChartColors(oChart, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                 tpSld.Tags.Add("ChartColors", 1)
             ElseIf m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.ColorScheme Then
-                m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), "", 0)
+                m_oCharts.SetChartColors(oChart, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), "", 0)
                 tpSld.Tags.Add("ChartColors", 0)
             ElseIf m_oSettings.PresentationSettings.ChartColors = TPPresentationSettings.TPChartColors.CorrectIncorrect Then
                 ' SetCorrectPoints reads the Values tag, so the Values tag must already be written
                 ' above before this runs.
-                m_oCharts.SetCorrectPoints(cc, tpSld.Tags("Values"), Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
+                m_oCharts.SetCorrectPoints(oChart, tpSld.Tags("Values"), Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                 tpSld.Tags.Add("ChartColors", 2)
             End If
 
@@ -841,13 +841,13 @@ Partial Public Class ZipParser
             If m_bQuestionPoint Then
                 Select Case m_sChartColors
                     Case "Color Scheme"
-                        m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), "", 0)
+                        m_oCharts.SetChartColors(oChart, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), "", 0)
                         tpSld.Tags.Add("ChartColors", 0)
                     Case "Correct Incorrect"
-                        m_oCharts.SetCorrectPoints(cc, tpSld.Tags("Values"), Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
+                        m_oCharts.SetCorrectPoints(oChart, tpSld.Tags("Values"), Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                         tpSld.Tags.Add("ChartColors", 2)
                     Case "User Defined"
-                        m_oCharts.SetChartColors(cc, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
+                        m_oCharts.SetChartColors(oChart, Val(tpSld.Shapes.Item("TPChart").Tags("ChartType")), chartColor, 0)
                         tpSld.Tags.Add("ChartColors", 1)
                 End Select
 
@@ -856,15 +856,15 @@ Partial Public Class ZipParser
             End If
 
             If Val(PPApp.Version) > 11 Then
-                cc.Refresh()
+                oChart.Refresh()
                 System.Windows.Forms.Application.DoEvents()
             End If
             ' The Graph server started for the chart must be updated, quit and released here.
             ' Otherwise each imported question leaves a Graph process running.
-            cc.Application.Update()
-            cc.Application.Quit()
-            ReleaseCOMObjects(cc)
-            cc = Nothing
+            oChart.Application.Update()
+            oChart.Application.Quit()
+            ReleaseCOMObjects(oChart)
+            oChart = Nothing
 
 
             'Remove para-0 and para-1 from answers shape.
