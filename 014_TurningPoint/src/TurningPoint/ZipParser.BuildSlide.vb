@@ -538,7 +538,7 @@ Partial Public Class ZipParser
                     ' Long answers are cut for chart labels. 23 characters plus "..." gives 26,
                     ' the first length that is not kept whole. A 30-character answer becomes its
                     ' first 23 characters followed by "...".
-                    strAnsValues = strAnsValues & CurSlideInfo.AnsText.Item(ii).ToString.Substring(0, 23).ToString & "..." & m_oSettings.DEL1
+                    strAnsValues = strAnsValues & CurSlideInfo.AnsText.Item(ii).ToString.Substring(0, 23) & "..." & m_oSettings.DEL1
                 End If
             End If
             ' A numeric question keeps only the first answer value, overwritten on each pass with
@@ -558,11 +558,11 @@ Partial Public Class ZipParser
             End If
         Next
         If csvAnsValues.Length > 1 AndAlso CurSlideInfo.SType <> "F" Then
-            csvAnsValues = csvAnsValues.Substring(0, csvAnsValues.Length - m_oSettings.DEL1.Length).ToString
-            strCorrects = strCorrects.Substring(0, strCorrects.Length - m_oSettings.DEL1.Length).ToString
+            csvAnsValues = csvAnsValues.Substring(0, csvAnsValues.Length - m_oSettings.DEL1.Length)
+            strCorrects = strCorrects.Substring(0, strCorrects.Length - m_oSettings.DEL1.Length)
         End If
         If strAnsValues.Length > 1 Then
-            strAnsValues = strAnsValues.Substring(0, strAnsValues.Length - m_oSettings.DEL1.Length).ToString
+            strAnsValues = strAnsValues.Substring(0, strAnsValues.Length - m_oSettings.DEL1.Length)
         End If
         tpSld.Tags.Add("ChartLabels", strAnsValues)
         ' With no correct answer, empty values become "No Value". The Values tag is written only
@@ -572,7 +572,7 @@ Partial Public Class ZipParser
             'convert blank answers to a default value when entering. Import does this too so it can meet with other TestView requirements.
             csvAnsValues = ""
             For j = 0 To strBullets.Length - 1
-                If strBullets(j).ToString.Equals("") Then
+                If strBullets(j).Equals("") Then
                     strBullets(j) = "No Value"
                 End If
             Next
@@ -729,11 +729,11 @@ Partial Public Class ZipParser
                 If CurSlideInfo.AnsAlias.Item(tagAns - 1).ToString.Length < 26 Then
                     strAnsValues = strAnsValues & CurSlideInfo.AnsText.Item(tagAns - 1).ToString & m_oSettings.DEL1
                 Else
-                    strAnsValues = strAnsValues & CurSlideInfo.AnsText.Item(tagAns - 1).ToString.Substring(0, 23).ToString & "..." & m_oSettings.DEL1
+                    strAnsValues = strAnsValues & CurSlideInfo.AnsText.Item(tagAns - 1).ToString.Substring(0, 23) & "..." & m_oSettings.DEL1
                 End If
             Next
             If strAnsValues.Length > 1 Then
-                strAnsValues = strAnsValues.Substring(0, strAnsValues.Length - m_oSettings.DEL1.Length).ToString
+                strAnsValues = strAnsValues.Substring(0, strAnsValues.Length - m_oSettings.DEL1.Length)
             End If
             tpSld.Tags.Add("ChartLabels", strAnsValues)
 
