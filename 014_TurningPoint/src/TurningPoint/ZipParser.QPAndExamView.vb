@@ -20,7 +20,7 @@ Partial Public Class ZipParser
 
 	Public Sub ParseQP()
 		Dim oProgress As New frmProgress
-		Dim ovt As PPT.PpViewType = PPT.PpViewType.ppViewNormal, e As QPData.QPParser.QPError
+		Dim ppOldView As PPT.PpViewType = PPT.PpViewType.ppViewNormal, e As QPData.QPParser.QPError
 		Dim iCntr As Integer = 0, iStartIndex As Integer = 0, iSlide As Integer
 		Dim p As New QPData.QPParser, s As QPData.QPParser.TPSlide
 
@@ -60,7 +60,7 @@ Partial Public Class ZipParser
 					'Get the current font
 					CurFontName = oPres.SlideMaster.TextStyles(PPT.PpTextStyleType.ppDefaultStyle).Levels(1).Font.Name
 
-					ovt = PPApp.ActiveWindow.ViewType
+					ppOldView = PPApp.ActiveWindow.ViewType
 					oProgress.lblCaption.Text = DISPLAYTEXT.Item("Parser-ProgressBuild")
 					oProgress.PBar.Value = 0
 					oProgress.PBar.Maximum = 10
@@ -128,7 +128,7 @@ Partial Public Class ZipParser
 					' before it starts.
 					m_tmrFormat.Start()
 
-					PPApp.ActiveWindow.ViewType = ovt
+					PPApp.ActiveWindow.ViewType = ppOldView
 					Exit Sub
 			End Select
 			' Only the error branches reach this line; the Finally loop waits on m_bDone, and on
