@@ -21,7 +21,7 @@ Partial Public Class ZipParser
 	Public Sub ParseQP()
 		Dim oProgress As New frmProgress
 		Dim ppOldView As PPT.PpViewType = PPT.PpViewType.ppViewNormal, e As QPData.QPParser.QPError
-		Dim iCntr As Integer = 0, iStartIndex As Integer = 0, iSlide As Integer
+		Dim iCntr As Integer = 0, iStartIndex As Integer = 0, iAnswer As Integer
 		Dim p As New QPData.QPParser, s As QPData.QPParser.TPSlide
 
 		Try
@@ -86,12 +86,12 @@ Partial Public Class ZipParser
 						End With
 						If Not (CurSlideInfo.AnsImages Is Nothing) Then
 							If CurSlideInfo.AnsImages.Count > 0 Then
-								For iSlide = 0 To CurSlideInfo.AnswerCount - 1
+								For iAnswer = 0 To CurSlideInfo.AnswerCount - 1
 									If Not (CurSlideInfo.AnsImages Is Nothing) Then
 										' AnsImages may hold fewer entries than AnswerCount, so
 										' indexes past its end are skipped.
-										If iSlide < CurSlideInfo.AnsImages.Count Then
-											If CurSlideInfo.AnsImages(iSlide) <> "" Then CurSlideInfo.HasAnsPics = True
+										If iAnswer < CurSlideInfo.AnsImages.Count Then
+											If CurSlideInfo.AnsImages(iAnswer) <> "" Then CurSlideInfo.HasAnsPics = True
 										End If
 									End If
 								Next
