@@ -21,7 +21,7 @@ Partial Public Class ZipParser
     ''' bTitle only decides whether non-link image sources are recorded on CurSlideInfo.
     ''' </summary>
     Private Sub ReplaceHTMLTags(ByRef oShape As PowerPoint.Shape, ByVal bTitle As Boolean)
-        Dim vTemp As Integer
+        Dim iCloseAnchor As Integer
 
         Dim iEndIndexOffset As Integer
         Dim endIndex As Integer
@@ -325,12 +325,12 @@ Partial Public Class ZipParser
                         tmpRange.Replace(tmpRange.Characters(0, tmpRange.Text.Length).Text, "")
                         tmpRange = Nothing
                     Case "a"
-                        vTemp = -1
-                        vTemp = oShape.TextFrame.TextRange.Find("</a>").Start                           'find the </a> tag
+                        iCloseAnchor = -1
+                        iCloseAnchor = oShape.TextFrame.TextRange.Find("</a>").Start                           'find the </a> tag
                         ' The span runs from the "<" through the end of the first "</a>". For
                         ' example, with "<a href="u">go</a>" at 1, "</a>" starts at 15, so the
                         ' length is 15 - 1 + 4 = 18.
-                        tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, vTemp - startIndex + 4) 'get the text between the open and closed tags
+                        tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, iCloseAnchor - startIndex + 4) 'get the text between the open and closed tags
                         If Not tmpRange Is Nothing Then
                             ' This is a 0-based offset within the span text. Substring(0, offset +
                             ' 1) is therefore exactly the opening tag; in the example above, the
