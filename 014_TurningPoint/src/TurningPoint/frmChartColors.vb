@@ -63,17 +63,17 @@ Public Class frmChartColors
     ''' control with BackColor and Tag.
     ''' </summary>
     Private Sub lblAnswers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblColor9.Click, lblColor8.Click, lblColor7.Click, lblColor6.Click, lblColor5.Click, lblColor4.Click, lblColor3.Click, lblColor2.Click, lblColor10.Click, lblColor1.Click, lblColorIncor.Click, lblColorCor.Click
-        Dim c As New frmColors
-        c.ShowDialog()
+        Dim oColorForm As New frmColors
+        oColorForm.ShowDialog()
         ' A negative index means nothing was picked, so the swatch keeps its colour and tag.
-        If c.ColorIndex > -1 Then
-            sender.backcolor = c.SelectedColor
+        If oColorForm.ColorIndex > -1 Then
+            sender.backcolor = oColorForm.SelectedColor
             ' The tag holds the palette number that Done writes out, so it must be set with the
             ' colour.
-            sender.tag = c.ColorIndex
+            sender.tag = oColorForm.ColorIndex
         End If
-        c.Dispose()
-        c = Nothing
+        oColorForm.Dispose()
+        oColorForm = Nothing
     End Sub
 
     ''' <summary>
