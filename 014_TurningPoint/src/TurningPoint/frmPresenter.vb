@@ -113,12 +113,12 @@ Public Class frmPresenter
         Dim oPresenterCmds As Xml.XmlElement
         Dim sCmds() As String
         Dim i As Integer
-        Dim m_oException As Exception
+        Dim oException As Exception
 
         Try
             oXMLdoc.Load(APPDATA & "\settings.xml")
         Catch ex As Exception
-            m_oException = ex
+            oException = ex
             TPMessageBox(APPDATA & "\settings.xml " & DISPLAYTEXT("Pres-MsgFileNotFndLoad"), DISPLAYTEXT("Pres-TitleFileNotFndLoad"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             ' After a failed load the boxes keep no selection and m_cboVals holds no values until
             ' the user picks.
@@ -150,7 +150,7 @@ Public Class frmPresenter
         Dim oPresenterCmds As Xml.XmlElement
         Dim oSettings As Xml.XmlElement
         Dim i As Integer
-        Dim m_oException As Exception
+        Dim oException As Exception
 
         ' Spaces are stripped, so " 12 34 " is stored as "1234".
         m_oSettings.RDPresenterID = txtDeviceID.Text.Replace(" ", "")
@@ -167,7 +167,7 @@ Public Class frmPresenter
             oXMLdoc.Load(APPDATA & "\settings.xml")
             oSettings = oXMLdoc.SelectSingleNode("settings")
         Catch ex As Exception
-            m_oException = ex
+            oException = ex
             TPMessageBox(APPDATA & "\settings.xml " & DISPLAYTEXT("Pres-MsgFileNotFndSave"), DISPLAYTEXT("Pres-TitleFileNotFnd"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Exit Sub
         End Try
