@@ -69,7 +69,7 @@ Public Class frmFeedback
         ' already shown.
         Try
             Dim i As Integer = 0
-            Dim temp As String()
+            Dim sFields As String()
             Dim message As String, messagewithtime As String
             For i = messCount To m_oResponseDevices.FeedbackList.Count - 1
 
@@ -91,7 +91,7 @@ Public Class frmFeedback
                 ' Header fields lie between index 1 and "_]", split on spaces. For "[A B C D_] hi"
                 ' IndexOf gives 8, the header is "A B C D" and the message is "hi". A missing "_]"
                 ' or fewer than two fields throws, and the catch drops the rest of this update.
-                temp = messagewithtime.Substring(1, messagewithtime.IndexOf("_]") - 1).Split(" ")
+                sFields = messagewithtime.Substring(1, messagewithtime.IndexOf("_]") - 1).Split(" ")
 
                 ' Skips "_]" and the one character after it.
                 message = messagewithtime.Substring(messagewithtime.IndexOf("_]") + 3)
@@ -99,16 +99,16 @@ Public Class frmFeedback
                 If Not m_bRightToLeft Then
                     ' Four or more fields: field 1 is the device and fields 2 and 3 the time.
                     ' Otherwise field 0 is the device and field 1 the time.
-                    If UBound(temp) > 2 Then
-                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & temp(1) & " " & DISPLAYTEXT("Feedback-Says") & " (" & temp(2) & " " & temp(3) & "): " & message
+                    If UBound(sFields) > 2 Then
+                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & sFields(1) & " " & DISPLAYTEXT("Feedback-Says") & " (" & sFields(2) & " " & sFields(3) & "): " & message
                     Else
-                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & temp(0) & " " & " (" & temp(1) & ") " & DISPLAYTEXT("Feedback-Says") & ": " & message
+                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & sFields(0) & " " & " (" & sFields(1) & ") " & DISPLAYTEXT("Feedback-Says") & ": " & message
                     End If
                 Else
-                    If UBound(temp) > 2 Then
-                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & temp(1) & " " & DISPLAYTEXT("Feedback-Says") & " " & temp(2) & " " & temp(3) & ": " & message
+                    If UBound(sFields) > 2 Then
+                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & sFields(1) & " " & DISPLAYTEXT("Feedback-Says") & " " & sFields(2) & " " & sFields(3) & ": " & message
                     Else 'just to be safe, if nothing just add something
-                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & temp(0) & " " & " " & temp(1) & " " & DISPLAYTEXT("Feedback-Says") & ": " & message
+                        txtMain.Text = txtMain.Text & DISPLAYTEXT("FieldDevID") & " " & sFields(0) & " " & " " & sFields(1) & " " & DISPLAYTEXT("Feedback-Says") & ": " & message
                     End If
 
                 End If
