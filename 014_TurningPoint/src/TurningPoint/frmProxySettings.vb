@@ -177,9 +177,7 @@ Public Class frmProxySettings
                 oProxy.BypassProxyOnLocal = True
 
                 If Me.chkAuth.Checked = True Then
-                    Dim cred As NetworkCredential
-                    cred = New NetworkCredential(Me.txtuser.Text, Me.txtpass.Text, Me.txtdomain.Text)
-                    oProxy.Credentials = cred
+                    oProxy.Credentials = New NetworkCredential(Me.txtuser.Text, Me.txtpass.Text, Me.txtdomain.Text)
                     Exit Try
                 End If
 
