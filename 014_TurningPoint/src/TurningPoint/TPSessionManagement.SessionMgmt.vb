@@ -121,14 +121,14 @@ Partial Public Class frmSessionMgmt
                 End If
             Case "Sp", "Sl", "Sv"
                 Try
-                    ' The last character picks the score kind: p is 1, l is 2 and v is 3.
+                    ' The last character picks the score kind: p is percent, l grade and v point total.
                     Select Case Tag.Substring(Tag.Length - 1)
                         Case "p"
-                            CurItem = GetScore(Index, 1)
+                            CurItem = GetScore(Index, EXValType._ValsPercent)
                         Case "l"
-                            CurItem = GetScore(Index, 2)
+                            CurItem = GetScore(Index, EXValType._ValsGrade)
                         Case "v"
-                            CurItem = GetScore(Index, 3)
+                            CurItem = GetScore(Index, EXValType._ValsTotal)
 
                     End Select
 

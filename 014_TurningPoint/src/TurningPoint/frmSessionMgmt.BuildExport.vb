@@ -100,14 +100,14 @@ Partial Public Class frmSessionMgmt
 										End If
 									ElseIf DataView.Items(i).Tag = "Sp" Or DataView.Items(i).Tag = "Sl" Or DataView.Items(i).Tag = "Sv" Then
 										' The last letter of the tag picks the score kind: p gives
-										' 1, l gives 2 and v gives 3.
+										' percent, l grade and v point total.
 										sScoreType = DataView.Items(i).Tag.substring(DataView.Items(i).Tag.length - 1).ToString
 										If sScoreType = "p" Then
-											sScore = GetScore(Ndx_Line, 1)
+											sScore = GetScore(Ndx_Line, EXValType._ValsPercent)
 										ElseIf sScoreType = "l" Then
-											sScore = GetScore(Ndx_Line, 2)
+											sScore = GetScore(Ndx_Line, EXValType._ValsGrade)
 										ElseIf sScoreType = "v" Then
-											sScore = GetScore(Ndx_Line, 3)
+											sScore = GetScore(Ndx_Line, EXValType._ValsTotal)
 										End If
 										If bJoinRemoved Then
 											sLine = sLine & m_tExport.JoinDelimiter & sScore & m_tExport.Qualifier & m_tExport.delimiter

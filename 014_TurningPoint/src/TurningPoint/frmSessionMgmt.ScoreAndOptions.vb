@@ -174,7 +174,7 @@ Partial Public Class frmSessionMgmt
         End If
 
         Select Case SFormat
-            Case 1 'Percentage
+            Case EXValType._ValsPercent
                 If (m_tExport.CalculateType = CALCS.Correct) Then
                     ' A nonzero QCnt is True. Example: Max 100, 7 correct of 10 counted questions
                     ' gives "70%".
@@ -188,7 +188,7 @@ Partial Public Class frmSessionMgmt
                     RetScore = FormatNumber(m_tScale.Max * TNum / m_tScale.TotalPoints, 0) & "%"
                 End If
 
-            Case 2 'Grade
+            Case EXValType._ValsGrade
                 If (m_tExport.CalculateType = CALCS.Correct) Then
                     If QCnt Then
                         RetScore = FormatNumber(m_tScale.Max * TNum / QCnt, 0)
@@ -216,7 +216,7 @@ Partial Public Class frmSessionMgmt
                     RetScore = "NA"
                 End If
 
-            Case 3 'Points
+            Case EXValType._ValsTotal
                 If (m_tExport.CalculateType = CALCS.Correct) Then
                     If QCnt Then
                         RetScore = FormatNumber(m_tScale.Max * TNum / QCnt, 0)
