@@ -382,7 +382,8 @@ Public Class PartTaskPane
     ''' <summary>
     ''' Rebuilds the list from the save folder. The extension test ignores case. Four characters are
     ''' cut off each name, which is the length of ".tpl" or ".tpp". A file whose name matches the
-    ''' None or Auto text is skipped, so those entries appear only once.
+    ''' None or Auto text is skipped, so those entries appear only once. A folder that cannot be
+    ''' read leaves the list as it was.
     ''' </summary>
     Private Sub FillParticipantLists()
         Try
@@ -390,8 +391,8 @@ Public Class PartTaskPane
                 Dim ReadFiles As ArrayList
                 m_bLock2 = True
                 ReadFiles = New ArrayList
-                lstAllLists.Items.Clear()
                 Dim PFiles As String() = IO.Directory.GetFiles(m_sPartPath)
+                lstAllLists.Items.Clear()
                 Dim i As Integer
                 For i = 0 To PFiles.Length - 1
                     If PFiles(i).LastIndexOf(".") <> -1 Then
@@ -410,14 +411,15 @@ Public Class PartTaskPane
                     End If
                 Next i
                 ReadFiles = Nothing
-                ' m_bDone is set only on this path. It stays False if m_bLock2 was already set or
-                ' an exception occurred.
+                ' m_bDone is set here and after an exception. It stays False if m_bLock2 was
+                ' already set.
                 m_bDone = True
                 m_bLock2 = False
             End If
         Catch ex As Exception
             TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
             m_bLock2 = False
+            m_bDone = True
         End Try
     End Sub
 

@@ -262,4 +262,40 @@ Public Class PartTaskPaneTests
             pane.DisableFileWatcher()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub RefreshFromAMissingFolderReturnsAfterItsMessage()
+        NewParticipantsFolder("Period 1.tpl")
+        Dim missing As String = Path.Combine(Path.GetTempPath(), "ctp-" & Guid.NewGuid.ToString("N"), "Participants")
+        Dim pane As New PartTaskPane
+        ' What the add-in does when the current list is gone (no responses yet).
+        AddHandler pane.SelectedListRenamedOrErased, Sub(e) pane.ExternalSetToPrevious(True)
+        Dim shown As Integer = 0
+        Dim ticksAfter As Integer = 0
+        ' Answers the pane's error messages. So that the test fails instead of hanging, a third
+        ' message makes the folder, and a refresh still waiting 5 s after the first is let go.
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick,
+            Sub()
+                For Each m As Form In Application.OpenForms.Cast(Of Form).ToArray
+                    If m.GetType.Name = "MessageBoxForm" AndAlso m.Visible AndAlso m.Tag Is Nothing Then
+                        shown += 1 : m.Tag = "answered" : m.DialogResult = DialogResult.OK
+                    End If
+                Next
+                If shown > 0 Then ticksAfter += 1
+                If shown >= 3 Then Directory.CreateDirectory(missing)
+                If ticksAfter >= 50 Then GetType(PartTaskPane).GetField("m_bDone", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(pane, True)
+            End Sub
+        Using f As Form = Host(pane)
+            t.Start()
+            Try
+                pane.ExternalFillLists(missing)
+            Finally
+                t.Stop()
+            End Try
+            Assert.Equal(1, shown)
+            Assert.True(ticksAfter < 50, "the refresh kept waiting after the failed fill")
+            Assert.Equal("(Auto)", Find(Of Label)(pane, "lblCurPList").Text)
+        End Using
+    End Sub
 End Class
