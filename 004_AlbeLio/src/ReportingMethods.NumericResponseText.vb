@@ -31,7 +31,7 @@ Partial Public Module ReportingMethods
     ''' </summary>
     Private Function ReturnFormattedNumericResponseString2(ByVal Keywords() As String) As String
 
-        Select Case Keywords.Length
+        Select Case If(Keywords Is Nothing, 0, Keywords.Length)
             Case 1
                 ReturnFormattedNumericResponseString2 = DISPLAYTEXT("CorrectAnswer") & " " & Keywords(0)
             Case 2

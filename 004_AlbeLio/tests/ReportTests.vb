@@ -232,6 +232,18 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub QuestionReportsShowANumericQuestionWithoutKeywords()
+        ' Question 4 asks for a number and has no keywords: its three responses are all counted as accepted.
+        Dim xml As String = TestSession.SessionXml.Replace("numericresponse=""False""", "numericresponse=""True""").Replace("<keywords value=""1"">blue</keywords>", "").Replace(">blue</response>", ">7</response>").Replace(">green</response>", ">8</response>")
+        For Each t In {({"nResQues", "A31", "I34"}), ({"nResQuesChart", "A60", "F63"}), ({"nIndexes", "A49", "I52"})}
+            Using wb As New XLWorkbook(Bundled(t(0), xml).Single())
+                Dim ws = wb.Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
+                Assert.Equal({"4.)  Color of the sky? (numeric response)", "3"}, {C(ws, t(1)), C(ws, t(2))})
+            End Using
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ResponseDetailShowsAKeywordOfTwoWords()
         Dim xml As String = TestSession.SessionXml.Replace(">blue</keywords>", ">light blue</keywords>")
         Dim ws = New XLWorkbook(Bundled("nResPartRDet", xml).Single()).Worksheets.First(Function(w) w.Visibility = XLWorksheetVisibility.Visible)
