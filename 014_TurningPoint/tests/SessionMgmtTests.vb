@@ -207,6 +207,38 @@ Public Class SessionMgmtTests
     End Sub
 
     <Fact>
+    Public Sub ParticipantMergeAfterClearLeavesOutTheClearedSessions()
+        Dim book As String = Path.Combine(Fx.Out, "cleared")
+        Environment.SetEnvironmentVariable("OFFICE_STUB_OUT", book)
+        Dim add As Action(Of Form, String) = Sub(f, s)
+                                                 Ctl(f, "txtColumn").Text = "Week 1"
+                                                 CType(Ctl(f, "btnColumn"), Button).PerformClick()
+                                                 Pick(f, "lvSessions", Fx.Name & "-" & s)
+                                                 Raise(Ctl(f, "lvSessions"), "OnDoubleClick", EventArgs.Empty)
+                                             End Sub
+        Try
+            Drive(Sub() Fx.Host.Execute("press ParticipantMerge"),
+                  OnForm("frmPartMerge", Sub(f)
+                                             add(f, "2")
+                                             ' Clear (the toolbar's fourth button), answered Yes below.
+                                             Dim bar As ToolBar = CType(Ctl(f, "tbrAddRemove"), ToolBar)
+                                             Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(3)))
+                                         End Sub),
+                  Function() AnswerBox("Yes"),
+                  OnForm("frmPartMerge", Sub(f)
+                                             add(f, "1")
+                                             CType(Ctl(f, "btnMerge"), Button).PerformClick()
+                                         End Sub, Function(f) CType(Ctl(f, "tvColumns"), TreeView).Nodes.Count = 0),
+                  OnForm("frmPartMerge", Click("btnExit"), Function(f) Ctl(f, "btnMerge").Text = "Merge"))
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STUB_OUT", Nothing)
+        End Try
+        ' Session 2's participant A1B2C6 was cleared with its column.
+        Dim sheet As Excel.Worksheet = New Excel.Application().Workbooks.Open(Directory.GetFiles(book, "*.xlsx").Single()).Worksheets(1)
+        Assert.Equal({"A1B2C3", "A1B2C4", "A1B2C5", ""}, Enumerable.Range(6, 4).Select(Function(r) CStr(sheet.Cells(r, 1).Value) & ""))
+    End Sub
+
+    <Fact>
     Public Sub MergeSessionsWritesOneSessionWithBothPolls()
         Dim merged As String = Fx.Session("merged")
         Extract("MergeSessionFiles", "BtnMerge", merged, "1", "2")
