@@ -477,6 +477,33 @@ Public Class PollingJobsTests
     End Sub
 #End Region
 
+#Region "Office language"
+    ''' <summary>An answer, then polling closes on a question slide whose TPChart is a picture: the culture set for Office's language is put back.</summary>
+    <Fact>
+    Public Sub ClosingOnAPictureChartKeepsTheCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Host.Execute("press FourAnswer")
+        Dim chart As PowerPoint.Shape = Slide(1).Shapes("TPChart")
+        Dim picture As PowerPoint.Shape = Slide(1).Shapes.AddPicture(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FusionCharts", "2DBar.bmp"), Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoTrue, chart.Left, chart.Top, chart.Width, chart.Height)
+        chart.Delete()
+        picture.Name = "TPChart"
+        Environment.SetEnvironmentVariable("OFFICE_STUB_LCID", If(culture.LCID = 1031, "1036", "1031"))
+        Try
+            InputSource(1)
+            Host.Execute("show start")
+            Key("2"c)
+            Host.Execute("show next")
+            Assert.Equal("1", Slide(1).Tags("TotalResponses"))
+            Assert.Equal(culture.LCID, Threading.Thread.CurrentThread.CurrentCulture.LCID)
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STUB_LCID", Nothing)
+            Host.Execute("show end")
+            InputSource(0)
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+#End Region
+
 #Region "Insert Slide"
     <Fact>
     Public Sub PieSlidesGetTheirOwnChart()
