@@ -502,6 +502,23 @@ Public Class PollingJobsTests
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>A ranking slide without its group id is shown: the culture set for Office's language is put back.</summary>
+    <Fact>
+    Public Sub RankingSlideWithoutGroupKeepsTheCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Host.Execute("press FourAnswer")
+        Slide(1).Tags.Add("SlideType", "R")
+        Environment.SetEnvironmentVariable("OFFICE_STUB_LCID", If(culture.LCID = 1031, "1036", "1031"))
+        Try
+            Host.Execute("show start")
+            Assert.Equal(culture.LCID, Threading.Thread.CurrentThread.CurrentCulture.LCID)
+        Finally
+            Environment.SetEnvironmentVariable("OFFICE_STUB_LCID", Nothing)
+            Host.Execute("show end")
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 #End Region
 
 #Region "Insert Slide"
