@@ -1435,11 +1435,7 @@ Public Class frmPartMerge
         If tvColumns.Nodes.Count > 0 Then
             If TPMessageBox(DISPLAYTEXT("btnClearMsg"), DISPLAYTEXT("btnClearTitle"), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then
                 m_ColumnsList.Clear()
-                For Each oNode As TreeNode In tvColumns.Nodes
-                    If Directory.Exists(PARTMERGEDATA & "\" & oNode.Text) = True Then
-                        Directory.Delete(PARTMERGEDATA & "\" & oNode.Text, True)
-                    End If
-                Next
+                CleanupPartMergeSessions()
                 tvColumns.Nodes.Clear()
                 m_CommonFieldsList.Clear()
                 m_FieldsList.Clear()
