@@ -263,4 +263,24 @@ Public Class ToolsTests
             PollingTests.StopReceiver(Host, sim)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' OK with a rule that lacks its answer shows the message and keeps the window open; nothing
+    ''' is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub ConditionalBranchingOkKeepsARuleWithoutItsAnswer()
+        Host.Execute("press YesNo")
+        Host.Execute("press FourAnswer")
+        Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
+        Drive(Sub() Host.Press("ConditionalBranching"),
+              Function() Dialog("frmBranchingRules") IsNot Nothing AndAlso Run("set dialog cboSlides 1 Do you agree?", "click dialog Add"),
+              Function() TopIs("Condition") AndAlso Run("set dialog ListBox Majority Rules", "click dialog OK"),
+              Function() TopIs("frmBranchingRules") AndAlso Run("click dialog Slide Selection"),
+              Function() TopIs("Slide Selection") AndAlso Run("set dialog ListView 2 Make a selection", "click dialog OK"),
+              Function() TopIs("frmBranchingRules") AndAlso Run("click dialog bOK"),
+              Function() AnswerBox("OK"),
+              Function() TopIs("frmBranchingRules") AndAlso Run("click dialog bCancel"))
+        Assert.Equal("", slide.Tags("Branches"))
+    End Sub
 End Class

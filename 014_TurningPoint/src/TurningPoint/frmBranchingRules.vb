@@ -1930,7 +1930,7 @@ Public Class frmBranchingRules
             For iLoop = 0 To Me.m_acrtCurrent.Length - 1
                 For iLoop2 = 0 To Me.m_acrtCurrent(iLoop).iCount - 1
                     If Me.m_acrtCurrent(iLoop).oRule(iLoop2).iTemplateID <> -1 Then
-                        ValidateLastRule(iLoop)
+                        If Not ValidateLastRule(iLoop) Then Return False
                     Else
                         ControlModule.TPMessageBox(ControlModule.DISPLAYTEXT("Branch-CompAll"), "TurningPoint", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                         Return False
