@@ -283,4 +283,20 @@ Public Class ToolsTests
               Function() TopIs("frmBranchingRules") AndAlso Run("click dialog bCancel"))
         Assert.Equal("", slide.Tags("Branches"))
     End Sub
+
+    ''' <summary>
+    ''' A saved percentage rule, loaded with its slide, passes the check: OK closes the window and
+    ''' writes the rule back unchanged.
+    ''' </summary>
+    <Fact>
+    Public Sub ConditionalBranchingOkKeepsASavedPercentageRule()
+        Host.Execute("press YesNo")
+        Host.Execute("press FourAnswer")
+        Dim slide As PowerPoint.Slide = Host.App.ActivePresentation.Slides(1)
+        slide.Tags.Add("Branches", "0,2,1,2,50,2,0,Percentage of Responses")
+        Drive(Sub() Host.Press("ConditionalBranching"),
+              Function() Dialog("frmBranchingRules") IsNot Nothing AndAlso Run("set dialog cboSlides 1 Do you agree?", "click dialog bOK"))
+        Assert.Null(Dialog("frmBranchingRules"))
+        Assert.Equal("0,2,1,2,50,2,0,Percentage of Responses", slide.Tags("Branches"))
+    End Sub
 End Class

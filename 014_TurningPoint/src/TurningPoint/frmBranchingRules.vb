@@ -1812,9 +1812,9 @@ Public Class frmBranchingRules
                             End If
                             ' Intermediate compound records end with an empty name and add no row,
                             ' so rows and m_acrtCurrent entries stay one-to-one. Subitem layout: 1
-                            ' is the source slide, 2 and 3 the destinations, 4 the template, and 5
-                            ' to 9 start as blank " ". Of those, 5 holds the answer, 6 the value,
-                            ' 7 the operator and 8 the template ID once edited.
+                            ' is the source slide, 2 and 3 the destinations, 4 the template, 5 the
+                            ' answer, 6 the value, 7 the operator and 8 the template ID of the
+                            ' rule's last condition (as editing mirrors them), and 9 a blank " ".
                             If m_acrtCurrent(iLoop).sName <> "" Then
                                 listitem = New ListViewItem
                                 listitem.Text = m_acrtCurrent(iLoop).sName
@@ -1822,10 +1822,10 @@ Public Class frmBranchingRules
                                 listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).iDestSlideID1)
                                 listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).iDestSlideID2)
                                 listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).sTemplate)
-                                listitem.SubItems.Add(" ")
-                                listitem.SubItems.Add(" ")
-                                listitem.SubItems.Add(" ")
-                                listitem.SubItems.Add(" ")
+                                listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).oRule(iLoop2).sAnswer)
+                                listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).oRule(iLoop2).iValue)
+                                listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).oRule(iLoop2).sCompOp)
+                                listitem.SubItems.Add(Me.m_acrtCurrent(iLoop).oRule(iLoop2).iTemplateID)
                                 listitem.SubItems.Add(" ")
                                 lvCBRules.Items.Add(listitem)
                             End If
