@@ -183,6 +183,20 @@ Public Class AddinJobsTests
     End Sub
 
     <Fact>
+    Public Sub AnswerValuesPaneShowsTheFirstSelectedSlidesValues()
+        ' With no slide tracked, a shape selected on slide 2 brings slide 2's stored values into the
+        ' pane in place of slide 1's.
+        Host.Execute("press FourAnswer")
+        Host.Execute("press FourAnswer")
+        Pres.Slides(2).Tags.Add("Values", "Correct|smicln|Incorrect|smicln|Incorrect|smicln|Incorrect")
+        Host.Execute("select slide 1")
+        Host.Execute("select none")
+        Pres.Slides(2).Shapes("TPAnswers").Select()
+        Dim pane As System.Windows.Forms.Control = Host.TaskPanes.Panes.Last(Function(p) p.ContentControl.GetType().Name = "TPActionPane").ContentControl
+        Assert.Equal("Correct", HandlerTests.Ctl(pane, "cboAns1Vals").Text)
+    End Sub
+
+    <Fact>
     Public Sub AnswerValuesPaneFollowsTheSlideKind()
         ' A deck opened on its fill-in-the-blank slide (no answers shape) shows the fill-in options;
         ' a chart put on its question slide keeps that slide's answer values shown.
