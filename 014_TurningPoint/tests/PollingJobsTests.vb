@@ -475,6 +475,15 @@ Public Class PollingJobsTests
         keypad.SetValues("A1B2C3", "2", 0, 0, False, 1, False, True)
         Assert.Equal(0.0, keypad.TotalPoints)
     End Sub
+
+    ''' <summary>A wager with no points banked, then a right answer (10 points) changed to one with no value: the keypad has no points.</summary>
+    <Fact>
+    Public Sub WageredAnswerChangedToNoValueKeepsNoPoints()
+        Dim keypad As New ResponseDevices.DeviceInfo("A1B2C3", "3", 0, 0, False, 0, True)
+        keypad.SetValues("A1B2C3", "1", 0, 10, True, 1)
+        keypad.SetValues("A1B2C3", "4", 0, 0, False, 1)
+        Assert.Equal(0.0, keypad.TotalPoints)
+    End Sub
 #End Region
 
 #Region "Office language"
