@@ -153,6 +153,16 @@ Public Class AddinJobsTests
         Assert.NotNull(Shape(s, "StatObject0"))
     End Sub
 
+    ''' <summary>A shape named Countdown without a Style tag (an older countdown, or a user's shape) is replaced by the new countdown.</summary>
+    <Fact>
+    Public Sub CountdownReplacesAnUntaggedCountdownShape()
+        Host.Execute("press FourAnswer")
+        Dim s As PowerPoint.Slide = Pres.Slides(1)
+        s.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeOval, 10, 10, 50, 50).Name = "Countdown"
+        CType(Module_("m_oResponseReminders"), TurningPoint.ResponseReminders).AddCountDown(s, TurningPoint.ResponseReminders.CountdownStyle.Style_Timer)
+        Assert.Equal("3", s.Shapes("Countdown").Tags("Style"))
+    End Sub
+
     <Fact>
     Public Sub ChartRedrawOfADeletedSlideEndsQuietly()
         ' Edited answers of a horizontal chart are redrawn by a timer once the slide is left; here
