@@ -205,5 +205,22 @@ Public Class SessionFileTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+
+    ''' <summary>Saving over an existing session file (the save dialog has asked to replace it) writes the new archive.</summary>
+    <Fact>
+    Public Sub SaveSessionReplacesAnExistingFile()
+        Dim tpz As String = Path.Combine(Path.GetTempPath(), "Quiz" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".tpz")
+        File.WriteAllText(tpz, "old")
+        Try
+            Dim sf As New TurningPoint.TPFileHandler.TPSessionFile()
+            Assert.True(sf.SaveBackupData(New TurningPoint.TPSessionLibrary.TPSession(), False))
+            Assert.True(sf.SilentSaveSession(tpz, False), sf.ErrorMessage)
+            Using zip As ZipArchive = ZipFile.OpenRead(tpz)
+                Assert.NotNull(zip.GetEntry("TPSession.xml"))
+            End Using
+        Finally
+            File.Delete(tpz)
+        End Try
+    End Sub
 End Class
 

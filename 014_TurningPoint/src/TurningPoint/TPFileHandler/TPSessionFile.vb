@@ -270,8 +270,8 @@ Public Class TPSessionFile
     ''' <summary>
     ''' The archive is first built as a GUID-named file in the working directory and copied only
     ''' once it is complete. It sits beside the session folder, not inside it, so it is never
-    ''' appended into itself. File.Copy does not overwrite, so an existing Destination ends in
-    ''' WriteSessionError.
+    ''' appended into itself. An existing Destination is overwritten; the save dialog has asked the
+    ''' user to replace it.
     ''' </summary>
     Private Function ZipFile(ByVal FolderToZip As String, ByVal Destination As String) As Boolean
         Dim TpzFileName As String = sWorkingDir & "\" & Guid.NewGuid.ToString & ".zip"
@@ -290,7 +290,7 @@ Public Class TPSessionFile
         End Try
 
         Try
-            System.IO.File.Copy(TpzFileName, Destination)
+            System.IO.File.Copy(TpzFileName, Destination, True)
             System.IO.File.Delete(TpzFileName)
             TpzFile.CloseZip()
         Catch ex As Exception
