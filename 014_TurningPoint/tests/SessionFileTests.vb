@@ -222,5 +222,17 @@ Public Class SessionFileTests
             File.Delete(tpz)
         End Try
     End Sub
+
+    ''' <summary>A fill-in-the-blank question's keywords come back as they were saved.</summary>
+    <Fact>
+    Public Sub FillInTheBlankKeywordsLoadAsSaved()
+        Dim session As New TurningPoint.TPSessionLibrary.TPSession()
+        Dim q = session.AddFillBlankQuestion()
+        q.AddAnswer("cat")
+        q.AddAnswer("dog")
+        Dim loaded As New TurningPoint.TPSessionLibrary.TPSession()
+        loaded.Load(session.Save())
+        Assert.Equal({"cat", "dog"}, loaded.Questions(0).Answers.Select(Function(a) a.Text))
+    End Sub
 End Class
 

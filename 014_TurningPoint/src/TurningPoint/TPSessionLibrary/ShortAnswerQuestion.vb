@@ -47,8 +47,8 @@ Public Class ShortAnswerQuestion
             If s = "" Then
                 s = a.Text
             Else
-                ' Keywords are joined with "; " into the inner text of a single element.
-                s += "; " & a.Text
+                ' Keywords are joined with ";" into the inner text of a single element.
+                s += ";" & a.Text
             End If
         Next
 
