@@ -234,5 +234,12 @@ Public Class SessionFileTests
         loaded.Load(session.Save())
         Assert.Equal({"cat", "dog"}, loaded.Questions(0).Answers.Select(Function(a) a.Text))
     End Sub
+
+    ''' <summary>Loading a session file of either version reports success.</summary>
+    <Fact>
+    Public Sub LoadingASessionReportsSuccess()
+        Assert.True(New TurningPoint.TPSessionLibrary.TPSession().Load(<session xmlversion="2008"><questions/></session>.ToString()))
+        Assert.True(New TurningPoint.TPSessionLibrary.TPSession().Load(<session><questions/></session>.ToString()))
+    End Sub
 End Class
 

@@ -716,6 +716,7 @@ Public Class TPSession
 
         ' Runs after every root child, so after all questions have been loaded.
         ParticipantList.Fix2006()
+        Return True
 
     End Function
 
@@ -849,6 +850,7 @@ Public Class TPSession
                 ParticipantList.oUnassignedAnonymous.Add(oPart)
             Next
         End If
+        Return True
 
     End Function
 
