@@ -382,6 +382,38 @@ Public Class SessionMgmtTests
     End Sub
 
     <Fact>
+    Public Sub EditSessionSumsThePointsOfEveryAnswerOfAMultipleResponse()
+        ' Session 1 with A1B2C3's entry "12": answers 1 and 2 chosen.
+        Dim edited As String = Fx.Session("multi")
+        Dim session As XElement = SessionXml(Fx.Session("1"))
+        session.Descendants("response").First(Function(r) r.@id = "A1B2C3").Value = "12"
+        Using zip As ZipArchive = ZipFile.Open(edited, ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
+                session.Save(w)
+            End Using
+        End Using
+        Dim backup As String = Path.Combine(Fx.Sessions, "Backup", Path.GetFileName(edited))
+        Try
+            Drive(Sub() Fx.Host.Execute("press EditSession"),
+                  OnForm("frmSessionMgmt", Sub(f)
+                                               Pick(f, "SessionView", Path.GetFileName(edited))
+                                               CType(Ctl(f, "btnNext"), Button).PerformClick()
+                                               Pick(f, "EditQuesView", "1) Make a selection")
+                                               Pick(f, "EditAnsView", "Choice 1", "Choice 2")
+                                               CType(f, TurningPoint.frmSessionMgmt).MenuItem5.PerformClick()
+                                               CType(Ctl(f, "btnSaveEditedSession"), Button).PerformClick()
+                                           End Sub),
+                  FileName(edited),
+                  Function() AnswerBox("OK"),
+                  Function() AnswerBox("OK"),
+                  OnForm("frmSessionMgmt", Click("btnFinish")))
+            Assert.Equal({"A1B2C3=200", "A1B2C4=100"}, SessionXml(edited).Descendants("response").Select(Function(r) r.@id & "=" & r.@points))
+        Finally
+            IO.File.Delete(backup)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LoadSessionIntoTheBackupListSelectsIt()
         Dim loaded As String = Path.Combine(Fx.Sessions, "Backup", Path.GetFileName(Fx.Session("1")))
         Dim selected As String() = Nothing

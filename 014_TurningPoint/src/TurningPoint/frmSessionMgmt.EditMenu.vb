@@ -74,9 +74,8 @@ Partial Public Class frmSessionMgmt
 				'get Response Value
 				If IsNumeric(RText) Then				'If it is not numeric, then it is incorrect.  
 					Correct = True							'Return = 0
-					' Each character of the response is one choice digit. oPts is reassigned on
-					' every pass rather than summed, so a multi-digit response ends up with the
-					' points of its last digit.
+					' Each character of the response is one choice digit. The points of every
+					' chosen answer are summed, so a multi-digit response scores all its choices.
 					For iDigit = 0 To RText.Length - 1
 						If Not ZeroBased Then							'In this case, the first choice = 1 instead of zero, therefore this offset is corrected
 							' With one-based keypads, digit 1 maps to AnsVals(0) and 0 maps to the
@@ -90,7 +89,7 @@ Partial Public Class frmSessionMgmt
 						Else
 							iAnsIndex = Val(RText.Substring(iDigit, 1))
 						End If
-						oPts = ReturnAnswerPoints(AnsVals(iAnsIndex), DefCor, DefIncor)
+						oPts += ReturnAnswerPoints(AnsVals(iAnsIndex), DefCor, DefIncor)
 					Next iDigit
 				End If
 			Else 'if Response is text or numeric rather than choices.
