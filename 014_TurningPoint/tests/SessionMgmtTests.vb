@@ -286,6 +286,21 @@ Public Class SessionMgmtTests
     End Sub
 
     <Fact>
+    Public Sub ExtractParticipantListFromAListWithoutHeaderItems()
+        Dim file As String = Path.Combine(Fx.Out, "noheaders.tpl")
+        ' Session 1 whose participant list has no headeritems element.
+        Dim session As XElement = SessionXml(Fx.Session("1"))
+        session.Element("participantlist").Element("headeritems").Remove()
+        Using zip As ZipArchive = ZipFile.Open(Fx.Session("noheaders"), ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
+                session.Save(w)
+            End Using
+        End Using
+        Extract("ExPartList", "BtnExtractPartList", file, "noheaders")
+        Assert.Equal({"A1B2C3", "A1B2C4", "A1B2C5"}, XElement.Load(file).Descendants("participant").Select(Function(p) p.@id))
+    End Sub
+
+    <Fact>
     Public Sub ExtractPowerPointWritesTheSessionsPresentation()
         ' Each presentation of the session is offered in its own save dialog: deck1.pptx, deck2.pptx ...
         Dim decks As Integer = 0

@@ -421,8 +421,8 @@ Partial Public Class frmSessionMgmt
         End If
         headers = partlist.SelectSingleNode("headeritems")
         ' The count is HeaderCount, not the number of distinct headers: 3 saved entries (one
-        ' repeated) plus 2 new groups gives 5. The participant list must already have a
-        ' headeritems element here.
+        ' repeated) plus 2 new groups gives 5. A list without headeritems got an empty one
+        ' above.
         headers.SetAttribute("count", HeaderCount)
 
         ' add partlist node to the new document
