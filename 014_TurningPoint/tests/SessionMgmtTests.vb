@@ -169,6 +169,36 @@ Public Class SessionMgmtTests
     End Sub
 
     <Fact>
+    Public Sub ExportSessionDataRefusesToMoveAJoinToTheTopOrBottomByKey()
+        Dim before As String() = Nothing, tags As String() = Nothing
+        Dim keys As Action(Of Form) =
+            Sub(f)
+                Pick(f, "SessionView", Path.GetFileName(Fx.Session("1")))
+                For i As Integer = 1 To 3
+                    CType(Ctl(f, "btnNext"), Button).PerformClick()
+                Next
+                Dim view As ListView = CType(Ctl(f, "DataView"), ListView)
+                Dim bar As ToolBar = CType(Ctl(f, "ToolBar2"), ToolBar)
+                Dim choose As Action(Of String) = Sub(tag) view.Items.Cast(Of ListViewItem).ToList().ForEach(Sub(i) i.Selected = CStr(i.Tag) = tag)
+                ' A blank above the score, joined to it (Insert Blank Space, then Join).
+                choose("Sp")
+                Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(0)))
+                choose("B")
+                Raise(bar, "OnButtonClick", New ToolBarButtonClickEventArgs(bar.Buttons(1)))
+                choose("J")
+                before = view.Items.Cast(Of ListViewItem).Select(Function(i) CStr(i.Tag)).ToArray()
+                Raise(view, "OnKeyDown", New KeyEventArgs(Windows.Forms.Keys.Alt Or Windows.Forms.Keys.PageDown))
+                Raise(view, "OnKeyDown", New KeyEventArgs(Windows.Forms.Keys.Alt Or Windows.Forms.Keys.PageUp))
+                tags = view.Items.Cast(Of ListViewItem).Select(Function(i) CStr(i.Tag)).ToArray()
+                f.Close()
+            End Sub
+        ' Each key is refused with a message, and the join stays between the blank and the score.
+        Drive(Sub() Fx.Host.Execute("press ExportSessionData"), OnForm("frmSessionMgmt", keys), Function() AnswerBox("OK"), Function() AnswerBox("OK"))
+        Assert.Equal("B J Sp", String.Join(" ", before.Skip(Array.IndexOf(before, "J") - 1).Take(3)))
+        Assert.Equal(before, tags)
+    End Sub
+
+    <Fact>
     Public Sub ExportCsvWritesEachKeypadsScores()
         Dim file As String = Path.Combine(Fx.Out, "moodle.csv")
         Drive(Sub() Fx.Host.Execute("press ExportCSV"),
