@@ -385,4 +385,15 @@ Public Class ReportTests
         Assert.Empty(saved)
     End Sub
 
+    <Theory>
+    <InlineData("nResPart")>
+    <InlineData("nM2MRes")>
+    <InlineData("nOAllStds")>
+    <InlineData("nIndStds")>
+    Public Sub OtherReportsOnASessionFileThatFailsToLoadShowOneMessageAndSaveNothing(ByVal Leaf As String)
+        Dim saved As String() = Bundled(Leaf, TestSession.SessionXml.Substring(0, 200))
+        Assert.Single(Ui.Messages)
+        Assert.Empty(saved)
+    End Sub
+
 End Class
