@@ -43,10 +43,12 @@ Partial Public Module ReportingMethods
 
         Cursor.Current = Cursors.WaitCursor
         Try
-            ' A load failure is shown to the user and does not stop the method.
+            ' A load failure is shown to the user, Excel is quit and no report is made.
             xmlDoc.Load(Path & "\TPSession.xml")
         Catch ex As Exception
             Language.TPMessageBox(ex.ToString, "DraleZa", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
+            xmlDoc = Nothing
+            xlApp.Quit()
         End Try
 
         If Not xmlDoc Is Nothing Then

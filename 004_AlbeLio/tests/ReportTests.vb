@@ -390,6 +390,7 @@ Public Class ReportTests
     <InlineData("nM2MRes")>
     <InlineData("nOAllStds")>
     <InlineData("nIndStds")>
+    <InlineData("nStats")>
     Public Sub OtherReportsOnASessionFileThatFailsToLoadShowOneMessageAndSaveNothing(ByVal Leaf As String)
         Dim saved As String() = Bundled(Leaf, TestSession.SessionXml.Substring(0, 200))
         Assert.Single(Ui.Messages)
