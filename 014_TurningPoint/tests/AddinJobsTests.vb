@@ -283,6 +283,33 @@ Public Class AddinJobsTests
     End Sub
 
     <Fact>
+    Public Sub ExamViewImportEndsWithAnAnswerInAFontNotListed()
+        ' The ribbon's XML Importer given an ExamView file, into a new presentation: the second
+        ' answer is in a font that the file's font table does not list.
+        Dim xml As String = Path.Combine(Path.GetTempPath(), "examview" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".xml")
+        Dim questions = <examview>
+                            <font-table><font-entry number="1"><name>Arial</name></font-entry></font-table>
+                            <question type="MC">
+                                <text>Which number is even?</text>
+                                <choice-a>One</choice-a>
+                                <choice-b><font number="2">Two</font></choice-b>
+                                <answer>B</answer>
+                            </question>
+                        </examview>
+        questions.Save(xml)
+        Dim before As Integer = Host.App.Presentations.Count
+        Try
+            ' Without an end to the answer's tag loop, this call never returns.
+            SessionFileTests.Answering(xml, Sub() Host.Execute("press controlXMLDocument"))
+            Assert.Equal(before + 1, Host.App.Presentations.Count)
+            Assert.Contains("Two", Pres.Slides(1).Tags("AnswersAlias"))
+        Finally
+            If Host.App.Presentations.Count > before Then Pres.Close()
+            File.Delete(xml)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub QtiImportReadsTheItemsAfterAnEmptyElement()
         ' The ribbon's QTI importer, into a new presentation: a package whose assessment opens with
         ' an empty metadata element before its section.

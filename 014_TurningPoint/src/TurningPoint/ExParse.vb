@@ -1048,7 +1048,14 @@ Public Class ExParse
                         xQ.LoadXml("<question>" & oASh.TextFrame.TextRange.Text.Replace(strRem, ControlChars.Cr) & "</question>")
                         xA = xQ.DocumentElement
 
+                        ' As for the question, passes stop after 101, so an answer tag that no case
+                        ' removes cannot loop forever.
+                        Dim iDo As Integer = 0
                         While xA.InnerText.Equals(xA.InnerXml) = False
+                            If iDo > 100 Then
+                                Exit While
+                            End If
+                            iDo += 1
                             Dim xList As System.Xml.XmlNodeList = xA.ChildNodes
                             Dim xNN As XmlNode
                             For Each xNN In xList
