@@ -352,6 +352,49 @@ Public Class AddinJobsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub QtiImportPutsAHeaderRowIntoItsTable()
+        ' The ribbon's QTI importer, into a new presentation: the question holds a two-column
+        ' table with a header row.
+        Dim zip As String = Path.Combine(Path.GetTempPath(), "qti" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".zip")
+        Dim manifest = <manifest><resources><resource identifier="RESOURCE1" href="quiz.xml"/></resources></manifest>
+        Dim quiz = <questestinterop>
+                       <assessment title="Ages">
+                           <section ident="s1">
+                               <item ident="i1">
+                                   <presentation>
+                                       <material><mattext><%= "Who is older?<table cols=""2""><tr><th>Name</th><th>Age</th></tr></table>" %></mattext></material>
+                                       <response_lid ident="r1" rcardinality="Single">
+                                           <render_choice>
+                                               <response_label ident="a"><material><mattext>Ann</mattext></material></response_label>
+                                               <response_label ident="b"><material><mattext>Bob</mattext></material></response_label>
+                                           </render_choice>
+                                       </response_lid>
+                                   </presentation>
+                               </item>
+                           </section>
+                       </assessment>
+                   </questestinterop>
+        Using z As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(zip, IO.Compression.ZipArchiveMode.Create)
+            Using s As Stream = z.CreateEntry("imsmanifest.xml").Open()
+                manifest.Save(s)
+            End Using
+            Using s As Stream = z.CreateEntry("quiz.xml").Open()
+                quiz.Save(s)
+            End Using
+        End Using
+        Dim before As Integer = Host.App.Presentations.Count
+        Try
+            SessionFileTests.Answering(zip, Sub() Host.Execute("press QTIDocument"))
+            Dim table As PowerPoint.Table = Pres.Slides(1).Shapes.Cast(Of PowerPoint.Shape)().First(Function(sh) sh.HasTable = Microsoft.Office.Core.MsoTriState.msoTrue).Table
+            Assert.Equal({"Name", "Age"}, {table.Cell(1, 1), table.Cell(1, 2)}.Select(Function(c) c.Shape.TextFrame.TextRange.Text))
+            Assert.Equal("Who is older?[Table]", Pres.Slides(1).Shapes("TPQuestion").TextFrame.TextRange.Text)
+        Finally
+            If Host.App.Presentations.Count > before Then Pres.Close()
+            File.Delete(zip)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' Saves the active presentation, opens the file again (PresentationOpen converts older decks),
     ''' checks the opened one and closes both.

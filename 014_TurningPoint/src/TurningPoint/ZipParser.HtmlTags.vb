@@ -493,7 +493,7 @@ Partial Public Class ZipParser
                         If Not tmpRange Is Nothing Then
                             tmpRange.Font.Bold = True 'set the font to bold
                             tmpRange.Replace("</th>", "")
-                            tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, endIndex + 1 - startIndex)
+                            tmpRange = oShape.TextFrame.TextRange.Characters(startIndex, thEndIndex - startIndex)
                             If Not tmpRange Is Nothing Then
                                 m_iCol += 1                                     'increment to get the current column
                                 If Not bRespondus Then
@@ -502,7 +502,7 @@ Partial Public Class ZipParser
                                         m_oCurrentTable.Columns.Add()
                                     End If
                                 End If
-                                m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Text = tmpRange.Text
+                                m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Text = tmpRange.Text.Substring(endIndex + 1 - startIndex)
                                 m_oCurrentTable.Cell(m_iRow, m_iCol).Shape.TextFrame.TextRange.Font.Size = 18
                                 tmpRange.Replace(tmpRange.Text, "")
                             End If
