@@ -309,23 +309,23 @@ Public Class AddinJobsTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub QtiImportReadsTheItemsAfterAnEmptyElement()
-        ' The ribbon's QTI importer, into a new presentation: a package whose assessment opens with
-        ' an empty metadata element before its section.
+    ''' <summary>
+    ''' The ribbon's QTI importer, into a new presentation, given a package with one quiz file of
+    ''' one single-choice item; check looks at the new presentation before it is closed.
+    ''' </summary>
+    Private Sub ImportQti(question As String, answers As String(), check As Action, Optional metadata As Boolean = False)
         Dim zip As String = Path.Combine(Path.GetTempPath(), "qti" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".zip")
         Dim manifest = <manifest><resources><resource identifier="RESOURCE1" href="quiz.xml"/></resources></manifest>
         Dim quiz = <questestinterop>
-                       <assessment title="Colours">
-                           <qtimetadata/>
+                       <assessment title="Quiz">
+                           <%= If(metadata, <qtimetadata/>, Nothing) %>
                            <section ident="s1">
                                <item ident="i1">
                                    <presentation>
-                                       <material><mattext>Which colour is the sky?</mattext></material>
+                                       <material><mattext><%= question %></mattext></material>
                                        <response_lid ident="r1" rcardinality="Single">
                                            <render_choice>
-                                               <response_label ident="a"><material><mattext>Blue</mattext></material></response_label>
-                                               <response_label ident="b"><material><mattext>Red</mattext></material></response_label>
+                                               <%= answers.Select(Function(t, i) <response_label ident=<%= ChrW(97 + i) %>><material><mattext><%= t %></mattext></material></response_label>) %>
                                            </render_choice>
                                        </response_lid>
                                    </presentation>
@@ -345,7 +345,7 @@ Public Class AddinJobsTests
         Try
             SessionFileTests.Answering(zip, Sub() Host.Execute("press QTIDocument"))
             Assert.Equal(before + 1, Host.App.Presentations.Count)
-            Assert.Contains("Which colour is the sky?", SavedSlide(1).ToString())
+            check()
         Finally
             If Host.App.Presentations.Count > before Then Pres.Close()
             File.Delete(zip)
@@ -353,46 +353,21 @@ Public Class AddinJobsTests
     End Sub
 
     <Fact>
+    Public Sub QtiImportReadsTheItemsAfterAnEmptyElement()
+        ' The assessment opens with an empty metadata element before its section.
+        ImportQti("Which colour is the sky?", {"Blue", "Red"},
+                  Sub() Assert.Contains("Which colour is the sky?", SavedSlide(1).ToString()), metadata:=True)
+    End Sub
+
+    <Fact>
     Public Sub QtiImportPutsAHeaderRowIntoItsTable()
-        ' The ribbon's QTI importer, into a new presentation: the question holds a two-column
-        ' table with a header row.
-        Dim zip As String = Path.Combine(Path.GetTempPath(), "qti" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".zip")
-        Dim manifest = <manifest><resources><resource identifier="RESOURCE1" href="quiz.xml"/></resources></manifest>
-        Dim quiz = <questestinterop>
-                       <assessment title="Ages">
-                           <section ident="s1">
-                               <item ident="i1">
-                                   <presentation>
-                                       <material><mattext><%= "Who is older?<table cols=""2""><tr><th>Name</th><th>Age</th></tr></table>" %></mattext></material>
-                                       <response_lid ident="r1" rcardinality="Single">
-                                           <render_choice>
-                                               <response_label ident="a"><material><mattext>Ann</mattext></material></response_label>
-                                               <response_label ident="b"><material><mattext>Bob</mattext></material></response_label>
-                                           </render_choice>
-                                       </response_lid>
-                                   </presentation>
-                               </item>
-                           </section>
-                       </assessment>
-                   </questestinterop>
-        Using z As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(zip, IO.Compression.ZipArchiveMode.Create)
-            Using s As Stream = z.CreateEntry("imsmanifest.xml").Open()
-                manifest.Save(s)
-            End Using
-            Using s As Stream = z.CreateEntry("quiz.xml").Open()
-                quiz.Save(s)
-            End Using
-        End Using
-        Dim before As Integer = Host.App.Presentations.Count
-        Try
-            SessionFileTests.Answering(zip, Sub() Host.Execute("press QTIDocument"))
-            Dim table As PowerPoint.Table = Pres.Slides(1).Shapes.Cast(Of PowerPoint.Shape)().First(Function(sh) sh.HasTable = Microsoft.Office.Core.MsoTriState.msoTrue).Table
-            Assert.Equal({"Name", "Age"}, {table.Cell(1, 1), table.Cell(1, 2)}.Select(Function(c) c.Shape.TextFrame.TextRange.Text))
-            Assert.Equal("Who is older?[Table]", Pres.Slides(1).Shapes("TPQuestion").TextFrame.TextRange.Text)
-        Finally
-            If Host.App.Presentations.Count > before Then Pres.Close()
-            File.Delete(zip)
-        End Try
+        ' The question holds a two-column table with a header row.
+        ImportQti("Who is older?<table cols=""2""><tr><th>Name</th><th>Age</th></tr></table>", {"Ann", "Bob"},
+                  Sub()
+                      Dim table As PowerPoint.Table = Pres.Slides(1).Shapes.Cast(Of PowerPoint.Shape)().First(Function(sh) sh.HasTable = Microsoft.Office.Core.MsoTriState.msoTrue).Table
+                      Assert.Equal({"Name", "Age"}, {table.Cell(1, 1), table.Cell(1, 2)}.Select(Function(c) c.Shape.TextFrame.TextRange.Text))
+                      Assert.Equal("Who is older?[Table]", Pres.Slides(1).Shapes("TPQuestion").TextFrame.TextRange.Text)
+                  End Sub)
     End Sub
 
     ''' <summary>

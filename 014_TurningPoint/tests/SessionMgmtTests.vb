@@ -145,6 +145,14 @@ Public Class SessionMgmtTests
         End Using
     End Function
 
+    Private Shared Sub WriteSession(tpz As String, session As XElement)
+        Using zip As ZipArchive = ZipFile.Open(tpz, ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
+                session.Save(w)
+            End Using
+        End Using
+    End Sub
+
     Private Shared Function Responses(session As XElement) As String()
         Return session.Descendants("response").Select(Function(r) r.@id & "=" & r.Value).ToArray()
     End Function
@@ -298,11 +306,7 @@ Public Class SessionMgmtTests
         ' Session 1 without its participant list.
         Dim session As XElement = SessionXml(Fx.Session("1"))
         session.Element("participantlist").Remove()
-        Using zip As ZipArchive = ZipFile.Open(Fx.Session("nolist"), ZipArchiveMode.Create)
-            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
-                session.Save(w)
-            End Using
-        End Using
+        WriteSession(Fx.Session("nolist"), session)
         Drive(Sub() Fx.Host.Execute("press ExPartList"),
               OnForm("frmSessionMgmt", Sub(f)
                                            Pick(f, "SessionView", Path.GetFileName(Fx.Session("nolist")))
@@ -321,11 +325,7 @@ Public Class SessionMgmtTests
         ' Session 1 whose participant list has no headeritems element.
         Dim session As XElement = SessionXml(Fx.Session("1"))
         session.Element("participantlist").Element("headeritems").Remove()
-        Using zip As ZipArchive = ZipFile.Open(Fx.Session("noheaders"), ZipArchiveMode.Create)
-            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
-                session.Save(w)
-            End Using
-        End Using
+        WriteSession(Fx.Session("noheaders"), session)
         Extract("ExPartList", "BtnExtractPartList", file, "noheaders")
         Assert.Equal({"A1B2C3", "A1B2C4", "A1B2C5"}, XElement.Load(file).Descendants("participant").Select(Function(p) p.@id))
     End Sub
@@ -401,42 +401,12 @@ Public Class SessionMgmtTests
 
     <Fact>
     Public Sub EditSessionSavesOverTheSessionAndKeepsABackup()
+        ' Session 1 with A1B2C3's entry "12": answers 1 and 2 chosen, whose points are summed.
         Dim edited As String = Fx.Session("edit")
-        IO.File.Copy(Fx.Session("1"), edited)
-        Dim backup As String = Path.Combine(Fx.Sessions, "Backup", Path.GetFileName(edited))
-        Try
-            Drive(Sub() Fx.Host.Execute("press EditSession"),
-                  OnForm("frmSessionMgmt", Sub(f)
-                                               Pick(f, "SessionView", Path.GetFileName(edited))
-                                               CType(Ctl(f, "btnNext"), Button).PerformClick()
-                                               Pick(f, "EditQuesView", "1) Make a selection")
-                                               Pick(f, "EditAnsView", "Choice 1")
-                                               ' Change answer to "Correct" (the answers' context menu).
-                                               CType(f, TurningPoint.frmSessionMgmt).MenuItem5.PerformClick()
-                                               CType(Ctl(f, "btnSaveEditedSession"), Button).PerformClick()
-                                           End Sub),
-                  FileName(edited),
-                  Function() AnswerBox("OK"),
-                  Function() AnswerBox("OK"),
-                  OnForm("frmSessionMgmt", Click("btnFinish")))
-            Assert.Equal(IO.File.ReadAllBytes(Fx.Session("1")), IO.File.ReadAllBytes(backup))
-            Assert.Equal({"A1B2C3=100", "A1B2C4=0"}, SessionXml(edited).Descendants("response").Select(Function(r) r.@id & "=" & r.@points))
-        Finally
-            IO.File.Delete(backup)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub EditSessionSumsThePointsOfEveryAnswerOfAMultipleResponse()
-        ' Session 1 with A1B2C3's entry "12": answers 1 and 2 chosen.
-        Dim edited As String = Fx.Session("multi")
         Dim session As XElement = SessionXml(Fx.Session("1"))
         session.Descendants("response").First(Function(r) r.@id = "A1B2C3").Value = "12"
-        Using zip As ZipArchive = ZipFile.Open(edited, ZipArchiveMode.Create)
-            Using w As New StreamWriter(zip.CreateEntry("TPSession.xml").Open())
-                session.Save(w)
-            End Using
-        End Using
+        WriteSession(edited, session)
+        Dim original As Byte() = IO.File.ReadAllBytes(edited)
         Dim backup As String = Path.Combine(Fx.Sessions, "Backup", Path.GetFileName(edited))
         Try
             Drive(Sub() Fx.Host.Execute("press EditSession"),
@@ -445,6 +415,7 @@ Public Class SessionMgmtTests
                                                CType(Ctl(f, "btnNext"), Button).PerformClick()
                                                Pick(f, "EditQuesView", "1) Make a selection")
                                                Pick(f, "EditAnsView", "Choice 1", "Choice 2")
+                                               ' Change answer to "Correct" (the answers' context menu).
                                                CType(f, TurningPoint.frmSessionMgmt).MenuItem5.PerformClick()
                                                CType(Ctl(f, "btnSaveEditedSession"), Button).PerformClick()
                                            End Sub),
@@ -452,6 +423,7 @@ Public Class SessionMgmtTests
                   Function() AnswerBox("OK"),
                   Function() AnswerBox("OK"),
                   OnForm("frmSessionMgmt", Click("btnFinish")))
+            Assert.Equal(original, IO.File.ReadAllBytes(backup))
             Assert.Equal({"A1B2C3=200", "A1B2C4=100"}, SessionXml(edited).Descendants("response").Select(Function(r) r.@id & "=" & r.@points))
         Finally
             IO.File.Delete(backup)
