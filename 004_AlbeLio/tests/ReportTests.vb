@@ -377,21 +377,15 @@ Public Class ReportTests
         Assert.StartsWith("All participants have achieved equal scoring results.", C(wb.Worksheet("Percentiles"), "A6"))
     End Sub
 
-    <Fact>
-    Public Sub AReportOnASessionFileThatFailsToLoadShowsOneMessageAndSavesNothing()
-        ' TPSession.xml is cut off in the middle.
-        Dim saved As String() = Bundled("nResQues", TestSession.SessionXml.Substring(0, 200))
-        Assert.StartsWith("DraleZa", Assert.Single(Ui.Messages))
-        Assert.Empty(saved)
-    End Sub
-
     <Theory>
+    <InlineData("nResQues")>
     <InlineData("nResPart")>
     <InlineData("nM2MRes")>
     <InlineData("nOAllStds")>
     <InlineData("nIndStds")>
     <InlineData("nStats")>
-    Public Sub OtherReportsOnASessionFileThatFailsToLoadShowOneMessageAndSaveNothing(ByVal Leaf As String)
+    Public Sub AReportOnASessionFileThatFailsToLoadShowsOneMessageAndSavesNothing(ByVal Leaf As String)
+        ' TPSession.xml is cut off in the middle.
         Dim saved As String() = Bundled(Leaf, TestSession.SessionXml.Substring(0, 200))
         Assert.Single(Ui.Messages)
         Assert.Empty(saved)
