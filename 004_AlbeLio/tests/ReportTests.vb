@@ -385,6 +385,7 @@ Public Class ReportTests
     <InlineData("nIndStds")>
     <InlineData("nStats")>
     <InlineData("nCompLinks")>
+    <InlineData("nPartQC")>
     Public Sub AReportOnASessionFileThatFailsToLoadShowsOneMessageAndSavesNothing(ByVal Leaf As String)
         ' TPSession.xml is cut off in the middle.
         Dim saved As String() = Bundled(Leaf, TestSession.SessionXml.Substring(0, 200))
