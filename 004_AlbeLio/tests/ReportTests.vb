@@ -308,12 +308,14 @@ Public Class ReportTests
 
     <Fact>
     Public Sub TeamScoringPutsTheTenthChoiceInTheTenthTeamOnly()
-        ' A one-based team question with ten teams first: Ann picks the tenth (key 0), Bob the first.
+        ' A one-based team question with ten teams first, after an anonymous one: Ann picks the tenth (key 0), Bob the first.
         Dim wb = BookOn("nTeamPts", Sub(doc)
                                        Dim answers = String.Join("", Enumerable.Range(1, 10).Select(Function(n) "<answer value=''><text>T" & n & "</text><alias></alias></answer>"))
                                        Dim frag = doc.CreateDocumentFragment()
                                        frag.InnerXml = "<question slideid='S0' id='0' order='0' value='1' type='Q' team='True' demo='False' anonymous='False' zerobased='False' cvalue='0' ivalue='0'><text>Team?</text><alias>Team</alias><answers count='10'>" & answers & "</answers><responses starttime='0' endtime='100'><response id='10A001' time='5' points='0'>0</response><response id='10A002' time='6' points='0'>1</response></responses></question>"
                                        Dim questions = doc.SelectSingleNode("session/questions")
+                                       questions.PrependChild(frag)
+                                       frag.InnerXml = "<question slideid='SA' id='A' order='0' value='1' type='Q' demo='False' anonymous='True' zerobased='False' cvalue='0' ivalue='0'><text>Mood?</text><alias>Mood</alias><answers count='2'><answer value=''><text>Good</text><alias></alias></answer><answer value=''><text>Bad</text><alias></alias></answer></answers><responses starttime='0' endtime='100'><response id='10A001' time='1' points='0'>1</response></responses></question>"
                                        questions.PrependChild(frag)
                                    End Sub)
         Dim ws = wb.Worksheet("Team Scoring")
