@@ -28,8 +28,9 @@ Partial Public Class Charts2008
 
 #Region "Compare chart using the excel worksheet from graph arena's demographics slide"
     ''' <summary>
-    ''' Sets the chart title, pastes sValues into the first worksheet from A1, formats them, applies
-    ''' legend colours and percentage labels, then refreshes and shows the chart.
+    ''' Sets the chart title (when the chart has one), pastes sValues into the first worksheet from
+    ''' A1, formats them, applies legend colours and percentage labels, then refreshes and shows the
+    ''' chart.
     ''' </summary>
     Public Sub PopulateDemoCompareChart(ByRef oShape As PowerPoint.Shape, ByVal sTitle As String, ByVal sValues As String, ByVal NumberFormat As String)
         'For demographic audience compare slides
@@ -48,13 +49,15 @@ Partial Public Class Charts2008
             sTitle = sTitle.Replace(Chr(13), " ")
             sTitle = sTitle.Replace(Chr(10), " ")
             sTitle = sTitle.Replace(vbCrLf, " ")
-            If sTitle.Length <= 100 Then
-                oChart.ChartTitle.Caption = sTitle
-            Else
-                ' Titles over 100 characters are cut to 97 plus "...", so a 150-character title
-                ' becomes exactly 100 characters.
-                sTitle = sTitle.Substring(0, 97) & "..."
-                oChart.ChartTitle.Caption = sTitle
+            If oChart.HasTitle Then
+                If sTitle.Length <= 100 Then
+                    oChart.ChartTitle.Caption = sTitle
+                Else
+                    ' Titles over 100 characters are cut to 97 plus "...", so a 150-character title
+                    ' becomes exactly 100 characters.
+                    sTitle = sTitle.Substring(0, 97) & "..."
+                    oChart.ChartTitle.Caption = sTitle
+                End If
             End If
             oWS = CType(oWB.Worksheets.Item(1), Excel.Worksheet)
             oWS.Cells.ClearContents()
