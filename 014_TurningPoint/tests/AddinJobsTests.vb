@@ -359,6 +359,16 @@ Public Class AddinJobsTests
                   Sub() Assert.Contains("Which colour is the sky?", SavedSlide(1).ToString()), metadata:=True)
     End Sub
 
+    <Theory>
+    <InlineData("Is a<parabola curved?")>
+    <InlineData("Is a<variable named x?")>
+    <InlineData("Is a<graph a picture?")>
+    Public Sub QtiImportKeepsATagStartThatIsNeverClosed(question As String)
+        ' Without an end to the shape's tag loop, the import never returns.
+        ImportQti(question, {"Yes", "No"},
+                  Sub() Assert.Equal(question, Pres.Slides(1).Shapes("TPQuestion").TextFrame.TextRange.Text))
+    End Sub
+
     <Fact>
     Public Sub QtiImportPutsAHeaderRowIntoItsTable()
         ' The question holds a two-column table with a header row.

@@ -301,11 +301,13 @@ Partial Public Class ZipParser
             Dim endpara As Integer
             Dim startpara As Integer
             ' Opening "<para ...>" tags and their "</para>" are removed directly in the shape
-            ' text, one pair per pass.
+            ' text, one pair per pass. A "<para" with no ">" after it (then no later one has
+            ' one) ends the removal and stays as written, as do "<variable" and "<graph" below.
             While (s.TextFrame.TextRange.Text.IndexOf("<para") >= 0)
                 Try
                     startpara = s.TextFrame.TextRange.Text.IndexOf("<para")
                     endpara = s.TextFrame.TextRange.Text.IndexOf(">", startpara)
+                    If endpara < 0 Then Exit While
                     parrAns = s.TextFrame.TextRange.Text.Substring(startpara, endpara - startpara + 1)
                     parrAns.Replace("'", Chr(34))
                     rTempRange = s.TextFrame.TextRange.Find(parrAns, 0)
@@ -324,6 +326,7 @@ Partial Public Class ZipParser
                 Try
                     varstart = s.TextFrame.TextRange.Text.IndexOf("<variable")
                     varends = s.TextFrame.TextRange.Text.IndexOf(">", varstart)
+                    If varends < 0 Then Exit While
                     parrAns = s.TextFrame.TextRange.Text.Substring(varstart, varends - varstart + 1)
                     parrAns.Replace("'", Chr(34))
                     rTempRange = s.TextFrame.TextRange.Find(parrAns, 0)
@@ -341,6 +344,7 @@ Partial Public Class ZipParser
                 Try
                     graphstart = s.TextFrame.TextRange.Text.IndexOf("<graph")
                     graphend = s.TextFrame.TextRange.Text.IndexOf("</graph>", graphstart)
+                    If graphend < 0 Then Exit While
                     ' The added 8 is the length of "</graph>", so the whole graph element and its
                     ' content go, not only the opening tag. Example: "<graph" at 10 and "</graph>"
                     ' at 30 give a length of 28, which covers indexes 10 to 37.
