@@ -309,6 +309,32 @@ Public Class AddinJobsTests
         End Try
     End Sub
 
+    <Theory>
+    <InlineData("A", "Correct|smicln|Incorrect|smicln|Incorrect")>
+    <InlineData("C, A", "Correct|smicln|Incorrect|smicln|Correct")>
+    Public Sub ExamViewImportMarksTheMultipleResponseAnswers(answer As String, values As String)
+        Dim xml As String = Path.Combine(Path.GetTempPath(), "examview" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".xml")
+        Dim questions = <examview>
+                            <question type="MR">
+                                <text>Which numbers are odd?</text>
+                                <choice-a>One</choice-a>
+                                <choice-b>Two</choice-b>
+                                <choice-c>Three</choice-c>
+                                <answer><%= answer %></answer>
+                            </question>
+                        </examview>
+        questions.Save(xml)
+        Dim before As Integer = Host.App.Presentations.Count
+        Try
+            SessionFileTests.Answering(xml, Sub() Host.Execute("press controlXMLDocument"))
+            Assert.Equal(before + 1, Host.App.Presentations.Count)
+            Assert.Equal(values, Pres.Slides(1).Tags("Values"))
+        Finally
+            If Host.App.Presentations.Count > before Then Pres.Close()
+            File.Delete(xml)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' The ribbon's QTI importer, into a new presentation, given a package with one quiz file of
     ''' one single-choice item; check looks at the new presentation before it is closed.

@@ -2215,17 +2215,19 @@ Public Class ExParse
                         End If
                     Else
                         Dim iAnsLet As Integer = 0
-                        If sETmp.Length > 1 Then
+                        If sETmp.Length > 1 Or QuesType(curQues - 1) = "MR" Then
                             If QuesType(curQues - 1) = "MR" Then
                                 sETmp = sETmp.Replace(" ", "")
                                 Dim aryAns() As String = sETmp.Split(","c)
+                                ' Sorted, A comes first, so its 0 digit is not lost as a leading zero.
+                                Array.Sort(aryAns)
                                 Dim nx As Integer = 0
                                 iAnsLet = 0
                                 For nx = 0 To aryAns.Length - 1
-                                    ' MR answers such as "A,C" are packed as one digit per letter,
-                                    ' 0-based, in rising powers of ten: A gives 0 × 1 and C gives
-                                    ' 2 × 10, so the result is 20. BuildSlides reads the digits
-                                    ' back to mark the correct answers.
+                                    ' MR answers such as "A,C" (or one letter) are packed as one
+                                    ' digit per letter, 0-based, in rising powers of ten: A gives
+                                    ' 0 × 1 and C gives 2 × 10, so the result is 20. BuildSlides
+                                    ' reads the digits back to mark the correct answers.
                                     iAnsLet = CInt(iAnsLet + ((Asc(aryAns(nx)) - 65) * Math.Pow(10, nx)))
                                 Next
                             Else
@@ -2234,17 +2236,19 @@ Public Class ExParse
                         End If
                         ' Single answers map a letter to a 1-based index (A gives 1, C gives 3). T
                         ' and Y become 1 and F and N become 2, matching the True/False and Yes/No
-                        ' answers that addQType adds in that order. A packed MR value of 10 or
-                        ' more is kept as is.
-                        If iAnsLet < 10 Then iAnsLet = Asc(sETmp) - 64
-                        If sETmp = "T" Then
-                            iAnsLet = 1
-                        ElseIf sETmp = "F" Then
-                            iAnsLet = 2
-                        ElseIf sETmp = "Y" Then
-                            iAnsLet = 1
-                        ElseIf sETmp = "N" Then
-                            iAnsLet = 2
+                        ' answers that addQType adds in that order. A packed MR value is kept as
+                        ' is.
+                        If QuesType(curQues - 1) <> "MR" Then
+                            iAnsLet = Asc(sETmp) - 64
+                            If sETmp = "T" Then
+                                iAnsLet = 1
+                            ElseIf sETmp = "F" Then
+                                iAnsLet = 2
+                            ElseIf sETmp = "Y" Then
+                                iAnsLet = 1
+                            ElseIf sETmp = "N" Then
+                                iAnsLet = 2
+                            End If
                         End If
                         ReDim Preserve CorAns(curQues - 1)
                         CorAns(curQues - 1) = iAnsLet
