@@ -223,16 +223,19 @@ Public Class SessionFileTests
         End Try
     End Sub
 
-    ''' <summary>A fill-in-the-blank question's keywords come back as they were saved.</summary>
-    <Fact>
-    Public Sub FillInTheBlankKeywordsLoadAsSaved()
+    ''' <summary>A fill-in-the-blank question's keywords, or none, come back as they were saved.</summary>
+    <Theory>
+    <InlineData("cat", "dog")>
+    <InlineData()>
+    Public Sub FillInTheBlankKeywordsLoadAsSaved(ParamArray keywords() As String)
         Dim session As New TurningPoint.TPSessionLibrary.TPSession()
         Dim q = session.AddFillBlankQuestion()
-        q.AddAnswer("cat")
-        q.AddAnswer("dog")
+        For Each k In keywords
+            q.AddAnswer(k)
+        Next
         Dim loaded As New TurningPoint.TPSessionLibrary.TPSession()
         loaded.Load(session.Save())
-        Assert.Equal({"cat", "dog"}, loaded.Questions(0).Answers.Select(Function(a) a.Text))
+        Assert.Equal(keywords, loaded.Questions(0).Answers.Select(Function(a) a.Text))
     End Sub
 
     ''' <summary>Loading a session file of either version reports success.</summary>

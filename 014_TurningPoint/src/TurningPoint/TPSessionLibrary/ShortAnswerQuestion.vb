@@ -112,7 +112,7 @@ Public Class ShortAnswerQuestion
                             End If
                     End Select
 
-                    If xml.InnerText IsNot Nothing Then
+                    If xml.InnerText <> "" Then
                         ' Each piece between ";" becomes one keyword, kept exactly as written.
                         saAnswers = Split(xml.InnerText, ";")
                         Call Me.SetAnswers(saAnswers)
