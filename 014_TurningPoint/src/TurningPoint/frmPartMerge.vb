@@ -705,6 +705,7 @@ Public Class frmPartMerge
                             Cursor.Current = Cursors.Default
                         End If
                         Try
+                            oXmlDoc = New XmlDocument
                             oXmlDoc.Load(PARTMERGEDATA & "\" & oTreeNode.Text & "\" & oTreeNode2.Text & "\TPSession.xml")
                         Catch ex As Exception
                             ' A session whose file fails to load is left out of this column.
