@@ -413,7 +413,9 @@ Public Class iPhonePresenter
                                 If tcpNetworkStream.DataAvailable Then
                                     iBytes = tcpNetworkStream.Read(tcpReceiveBuffer, 0, tcpClient.ReceiveBufferSize)
                                     If iBytes = 0 Then GoTo Closed
-                                    Me.m_oiPadData.Add(New iPhoneData(System.Text.ASCIIEncoding.ASCII.GetString(tcpReceiveBuffer, 0, iBytes)))
+                                    SyncLock Me.m_oiPadData
+                                        Me.m_oiPadData.Add(New iPhoneData(System.Text.ASCIIEncoding.ASCII.GetString(tcpReceiveBuffer, 0, iBytes)))
+                                    End SyncLock
 
                                 End If
 
@@ -466,11 +468,12 @@ Closed:
         If m_oiPadData.Count > 0 Then
             While m_oiPadData.Count > 0
 
-                oRawiPadData = m_oiPadData.Item(0)
+                SyncLock m_oiPadData
+                    oRawiPadData = m_oiPadData.Item(0)
+                    m_oiPadData.RemoveAt(0)
+                End SyncLock
 
                 Dim sRawiPadData As String = oRawiPadData.Data
-
-                m_oiPadData.RemoveAt(0)
 
 
                 Try
