@@ -538,6 +538,14 @@ Public Class PollingJobsTests
         Assert.Equal(CStr(Charts.TPChartType.Pie), Slide(1).Shapes("TPChart").Tags("ChartType"))
         Assert.Equal(CStr(Charts.TPChartType.DisPie), Slide(2).Shapes("TPChart").Tags("ChartType"))
     End Sub
+
+    ''' <summary>A Graph chart (3 series over 4 categories) built by category is one step a category.</summary>
+    <Fact>
+    Public Sub ChartBuiltByCategoryTakesOneStepPerCategory()
+        Dim chart As PowerPoint.Shape = Host.App.ActivePresentation.Slides.Add(1, PowerPoint.PpSlideLayout.ppLayoutText).Shapes.AddOLEObject(ClassName:="MSGraph.Chart")
+        chart.AnimationSettings.ChartUnitEffect = PowerPoint.PpChartUnitEffect.ppAnimateByCategory
+        Assert.Equal(4, CInt(CM.GetMethod("CountChartBuilds").Invoke(Nothing, {chart})))
+    End Sub
 #End Region
 End Class
 

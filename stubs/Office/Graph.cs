@@ -229,7 +229,7 @@ namespace Microsoft.Office.Interop.Graph
         private readonly Dictionary<int, Axis> axes = new Dictionary<int, Axis>();
         private readonly Dictionary<int, Series> series = new Dictionary<int, Series>();
         private ChartTitle title;
-        public Chart() { Application = new Application(this); HasAxis = new HasAxisFlags(this); }
+        public Chart() { Application = new Application(this); HasAxis = new HasAxisFlags(this); Group = new ChartGroup(this); }
         public Application Application { get; }
         public XlChartType ChartType { get; set; } = XlChartType.xlColumnClustered;
         public bool HasLegend { get; set; } = true;
@@ -310,7 +310,7 @@ namespace Microsoft.Office.Interop.Graph
             var g = new ChartGroups(this);
             return Index == null || Index is System.Reflection.Missing ? (object)g : g[Convert.ToInt32(Index)];
         }
-        internal readonly ChartGroup Group = new ChartGroup();
+        internal readonly ChartGroup Group;
         public object DoughnutGroups(object Index = null) => ChartGroups(Index);
         public void ApplyDataLabels(object Type = null, object LegendKey = null, object AutoText = null, object HasLeaderLines = null,
             object ShowSeriesName = null, object ShowCategoryName = null, object ShowValue = null, object ShowPercentage = null, object ShowBubbleSize = null, object Separator = null)
@@ -533,6 +533,10 @@ namespace Microsoft.Office.Interop.Graph
     }
     public class ChartGroup
     {
+        private readonly Chart c;
+        internal ChartGroup(Chart chart) { c = chart; }
+        /// <summary>The chart's series: this stand-in's chart has one chart group.</summary>
+        public object SeriesCollection(object Index = null) => c.SeriesCollection(Index);
         public object GapWidth { get; set; } = 150;
         public object Overlap { get; set; } = 0;
         public object VaryByCategories { get; set; } = false;

@@ -372,8 +372,8 @@ Partial Module ControlModule
         ' oChart is late bound, so the chart members below are resolved at run time.
         oChart = oShape.OLEFormat.Object
         Select Case oShape.AnimationSettings.ChartUnitEffect
-            ' Category elements and plain category both count every point across all chart groups,
-            ' so they give the same total.
+            ' Category elements count every point across all chart groups. Plain category is one
+            ' step a category, which is the point count of a series.
             Case PowerPoint.PpChartUnitEffect.ppAnimateByCategoryElements
                 For lStart = 1 To oChart.ChartGroups.Count
                     For lSeries = 1 To oChart.ChartGroups(lStart).SeriesCollection.Count
@@ -387,10 +387,8 @@ Partial Module ControlModule
                 Next
 
             Case PowerPoint.PpChartUnitEffect.ppAnimateByCategory
-                For lStart = 1 To oChart.ChartGroups.Count
-                    For lSeries = 1 To oChart.ChartGroups(lStart).SeriesCollection.Count
-                        iCount += oChart.ChartGroups(lStart).SeriesCollection(lSeries).Points.Count
-                    Next
+                For lStart = 1 To oChart.SeriesCollection.Count
+                    iCount = Math.Max(iCount, oChart.SeriesCollection(lStart).Points.Count)
                 Next
 
             Case PowerPoint.PpChartUnitEffect.ppAnimateBySeries
