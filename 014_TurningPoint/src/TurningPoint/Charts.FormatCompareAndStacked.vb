@@ -217,8 +217,8 @@ Partial Public Class Charts
     End Sub
 
     ''' <summary>
-    ''' Places the stacked ranking chart beside the "TPAnswers" text, then formats it as 100-style
-    ''' stacked bars with centred percent labels and hidden axes.
+    ''' Places the stacked ranking chart beside the "TPAnswers" text, then formats it as stacked
+    ''' bars with centred percent labels and hidden axes.
     ''' </summary>
     Private Sub FormatStackedRanking(ByRef CurSlide As PowerPoint.Slide, ByRef CurChart As Graph.Chart)
 
